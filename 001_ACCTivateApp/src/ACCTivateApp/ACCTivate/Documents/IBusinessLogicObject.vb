@@ -1,0 +1,12 @@
+Option Strict On
+Option Explicit On
+
+Namespace ACCTivateApp.ACCTivate.Documents
+	''' <summary>
+	''' Properties are set by name. The converter is passed in for turning text values into typed
+	''' ones.
+	''' </summary>
+	Public Interface IBusinessLogicObject
+		Sub SetProperty(ByVal PropertyName As String, ByVal Value As Object, ByVal DateTimeConverter As DataExchange.IConvert)
+	End Interface
+End Namespace

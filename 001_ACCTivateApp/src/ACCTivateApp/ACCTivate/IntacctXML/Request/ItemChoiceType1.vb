@@ -1,0 +1,18 @@
+Option Strict On
+Option Explicit On
+
+Imports System.Xml.Serialization
+
+Namespace ACCTivateApp.ACCTivate.IntacctXML.Request
+''' <summary>
+''' This enum is not exported to schema. The names expensetype and glaccountno are serialized as
+''' written.
+''' </summary>
+<Serializable(), _
+ System.CodeDom.Compiler.GeneratedCode("xsd", "2.0.50727.3038"), _
+ XmlType(Namespace:="http://www.inventory-vendor.example/xmlschema/intacct-request", IncludeInSchema:=False)> _
+Public Enum ItemChoiceType1
+	expensetype
+	glaccountno
+End Enum
+End Namespace

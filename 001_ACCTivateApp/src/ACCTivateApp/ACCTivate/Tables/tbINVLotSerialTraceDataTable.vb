@@ -1,0 +1,5 @@
+Namespace ACCTivateApp.ACCTivate.Tables
+    Partial Public Class tbINVLotSerialTraceDataTable
+
+    End Class
+End Namespace

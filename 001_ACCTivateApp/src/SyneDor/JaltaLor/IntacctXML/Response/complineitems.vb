@@ -1,0 +1,28 @@
+Imports System.Xml.Serialization
+
+Namespace SyneDor.JaltaLor.IntacctXML.Response
+<System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"),  _
+ System.SerializableAttribute(),  _
+ System.Diagnostics.DebuggerStepThroughAttribute(),  _
+ System.ComponentModel.DesignerCategoryAttribute("code"),  _
+ System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://www.jaltalor.com/xmlschema/intacct-response"),  _
+ System.Xml.Serialization.XmlRootAttribute([Namespace]:="http://www.jaltalor.com/xmlschema/intacct-response", IsNullable:=false)>  _
+Partial Public Class complineitems
+    
+    ''' <summary>
+    ''' This holds repeated complineitem elements placed directly under the root, with no wrapper
+    ''' element. When none appear the array is Nothing, so check before iterating.
+    ''' </summary>
+    Private complineitemField() As complineitem
+    
+    <System.Xml.Serialization.XmlElementAttribute("complineitem")>  _
+    Public Property complineitem() As complineitem()
+        Get
+            Return Me.complineitemField
+        End Get
+        Set
+            Me.complineitemField = value
+        End Set
+    End Property
+End Class
+End Namespace

@@ -1,0 +1,13 @@
+Imports System
+Imports Microsoft.VisualBasic
+
+Namespace SyneDor.JaltaLor
+	''' <summary>
+	''' Values are numbered from zero in declared order.
+	''' </summary>
+	Public Enum SearchTermType
+		PHRASE
+		NUMBER
+		WITH_PUNC
+	End Enum
+End Namespace

@@ -1,0 +1,5 @@
+Imports System.Windows.Controls
+Partial Public Class ActivityScreen
+    Inherits Grid
+
+End Class

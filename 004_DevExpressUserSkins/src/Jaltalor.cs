@@ -1,0 +1,20 @@
+namespace DevExpress.UserSkins {
+	public class Jaltalor {
+		public Jaltalor() { }
+
+		/// <summary>
+		/// Element 0 is the display name, element 1 the resource-name prefix.
+		/// </summary>
+		public string[] SkinInfo1 { 
+				get { 
+						// Each call builds a new array, so callers may modify it freely.
+						string[] array = new string[] { 
+								"Jaltalor", 
+								"jaltalor."
+						};
+						return array;
+					}
+			}
+	}
+
+}
