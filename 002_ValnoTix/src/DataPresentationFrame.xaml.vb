@@ -4,9 +4,9 @@ Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Data
 Imports System.Windows.Media
-Imports JaltaLorApp.JaltaLor
-Imports JaltaLorApp.JaltaLor.DataPresentation
-Imports JaltaLorApp.JaltaLorAppInterfaces
+Imports ACCTivateApp.ACCTivate
+Imports ACCTivateApp.ACCTivate.DataPresentation
+Imports ACCTivateApp.ACCTivateAppInterfaces
 #End Region
 
 ''' <summary>

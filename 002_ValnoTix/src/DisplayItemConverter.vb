@@ -1,5 +1,5 @@
 Imports System.Windows.Data
-Imports JaltaLorApp.JaltaLorAppInterfaces
+Imports ACCTivateApp.ACCTivateAppInterfaces
 Imports System.Globalization.CultureInfo
 
 Public Class DisplayItemConverter

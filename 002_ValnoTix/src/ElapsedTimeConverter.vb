@@ -1,10 +1,10 @@
 Imports System.Globalization.CultureInfo
 Imports System.Windows.Controls
 Imports System.Windows.Data
-Imports JaltaLorApp
+Imports ACCTivateApp
 
 ''' <summary>
-''' One-way only. The value goes to JaltaLor.Common.ElapsedTimeFormat unchecked, so null and DBNull
+''' One-way only. The value goes to ACCTivate.Common.ElapsedTimeFormat unchecked, so null and DBNull
 ''' handling is that method's.
 ''' </summary>
 <ValueConversion(GetType(DateTime), GetType(String))> _
@@ -14,7 +14,7 @@ Public Class ElapsedTimeConverter
 	Public Function Convert(ByVal value As Object, ByVal targetType As Type, ByVal parameter As Object, ByVal culture As System.Globalization.CultureInfo) As Object Implements System.Windows.Data.IValueConverter.Convert
 
 
-		Return JaltaLor.Common.ElapsedTimeFormat(value)
+		Return ACCTivate.Common.ElapsedTimeFormat(value)
 	End Function
 
 	Public Function ConvertBack(ByVal value As Object, ByVal targetType As Type, ByVal parameter As Object, ByVal culture As System.Globalization.CultureInfo) As Object Implements System.Windows.Data.IValueConverter.ConvertBack

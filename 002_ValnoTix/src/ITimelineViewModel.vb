@@ -1,6 +1,6 @@
 #Region " Imports "
 
-Imports JaltaLorApp
+Imports ACCTivateApp
 Imports System.ComponentModel
 
 #End Region

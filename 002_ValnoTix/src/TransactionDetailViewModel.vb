@@ -1,7 +1,7 @@
 Imports System.ComponentModel
-Imports JaltaLorApp
-Imports JaltaLorApp.JaltaLorAppInterfaces
-Imports JaltaLorApp.JaltaLor
+Imports ACCTivateApp
+Imports ACCTivateApp.ACCTivateAppInterfaces
+Imports ACCTivateApp.ACCTivate
 
 Public Class TransactionDetailViewModel
     Inherits DetailViewModel
@@ -272,7 +272,7 @@ Public Class TransactionDetailViewModel
                 Dim Posted As Object = cmdWarehouse.ExecuteScalar()
                 ' ExecuteScalar returns Nothing when no row matches. A null PostedToINV on a found
                 ' row is treated as not posted.
-                If Posted Is Nothing Then Throw New JaltaLorException(
+                If Posted Is Nothing Then Throw New ACCTivateException(
                     String.Format("Inventory transaction {0} not found", GUIDINVTransaction))
                 Return DefaultIfNull(Of Boolean)(Posted, False)
             End Using

@@ -1,7 +1,7 @@
 Imports System.Windows
-Imports JaltaLorApp
-Imports JaltaLorApp.JaltaLor
-Imports JaltaLorApp.JaltaLorAppInterfaces
+Imports ACCTivateApp
+Imports ACCTivateApp.ACCTivate
+Imports ACCTivateApp.ACCTivateAppInterfaces
 
 Public Class VendorListViewModel
     Inherits ListViewModel

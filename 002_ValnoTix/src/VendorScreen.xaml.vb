@@ -1,6 +1,6 @@
 Imports System.Windows
 Imports System.Windows.Controls
-Imports JaltaLorApp
+Imports ACCTivateApp
 
 Public Class VendorScreen : Implements IDetailScreen
 
@@ -19,7 +19,7 @@ Public Class VendorScreen : Implements IDetailScreen
         End Get
     End Property
 
-    Public Sub New(User As JaltaLorAppInterfaces.IUser, DetailID As Guid)
+    Public Sub New(User As ACCTivateAppInterfaces.IUser, DetailID As Guid)
         InitializeComponent()
         _User = User
         ' This must come after _User is assigned, because the change callback builds the view
@@ -55,7 +55,7 @@ Public Class VendorScreen : Implements IDetailScreen
         DetailIDChanged(DetailID)
     End Sub
 #Region "Data members"
-    Private _User As JaltaLorAppInterfaces.IUser
+    Private _User As ACCTivateAppInterfaces.IUser
 #End Region
 
 End Class

@@ -1,6 +1,6 @@
 namespace DevExpress.UserSkins {
-	public class Jaltalor {
-		public Jaltalor() { }
+	public class Acctivate {
+		public Acctivate() { }
 
 		/// <summary>
 		/// Element 0 is the display name, element 1 the resource-name prefix.

@@ -1,8 +1,8 @@
 Imports System.Threading
-Imports SyneDor
-Imports SyneDor.SyneDorInterfaces
+Imports ACCTivateApp
+Imports ACCTivateApp.ACCTivateAppInterfaces
 
-Namespace SyneDor.JaltaLor
+Namespace ACCTivateApp.ACCTivate
 
 ''' <summary>
 '''    Model that handles querying the sub-program for attached documents and refreshing attached document windows with the updated data.
@@ -111,18 +111,18 @@ Public Class AttachmentsModel
     ''' <summary>
     '''    Set the location of the attached documents.
     ''' </summary>
-    Public Sub SetAttachmentLocation(DocumentType As String, JaltaLorID As String, QuickBooksID As String, DocumentName As String, DocumentNumber As String)
-        Me.AttachmentLocation = New AttachmentLocation(DocumentType, JaltaLorID, QuickBooksID, DocumentName, DocumentNumber)
+    Public Sub SetAttachmentLocation(DocumentType As String, ACCTivateID As String, QuickBooksID As String, DocumentName As String, DocumentNumber As String)
+        Me.AttachmentLocation = New AttachmentLocation(DocumentType, ACCTivateID, QuickBooksID, DocumentName, DocumentNumber)
     End Sub
 
-    Public Sub SetAttachmentLocation(User As User, DocumentType As String, JaltaLorID As String, QuickBooksID As String, DocumentName As String, DocumentNumber As String)
+    Public Sub SetAttachmentLocation(User As User, DocumentType As String, ACCTivateID As String, QuickBooksID As String, DocumentName As String, DocumentNumber As String)
         Dim ServiceChanged As Boolean
         If m_User IsNot User Then
             ServiceChanged = True
         End If
 
         m_User = User
-        m_Location = New AttachmentLocation(DocumentType, JaltaLorID, QuickBooksID, DocumentName, DocumentNumber)
+        m_Location = New AttachmentLocation(DocumentType, ACCTivateID, QuickBooksID, DocumentName, DocumentNumber)
 
         ' A change of user refreshes the services, and that refresh also reloads the attachments,
         ' so one branch is enough. The user is compared by reference, not by value.
@@ -227,7 +227,7 @@ Public Class AttachmentsModel
         ' In Visual Basic, comparing Nothing with "" is equal, so a Nothing type or ID counts as
         ' empty here. The record type is required, along with at least one of the two IDs.
         ' Otherwise the list is emptied.
-        If Location IsNot Nothing AndAlso Location.DocumentType <> "" AndAlso (Location.JaltaLorID <> "" OrElse Location.QuickBooksID <> "") Then
+        If Location IsNot Nothing AndAlso Location.DocumentType <> "" AndAlso (Location.ACCTivateID <> "" OrElse Location.QuickBooksID <> "") Then
             For Each Service In Services
                 NewAttachmentList = Nothing
 
@@ -251,37 +251,37 @@ Public Class AttachmentsModel
     Public Function GetDocumentID(Service As IAttachmentService) As String
         If Location Is Nothing Then
             Return ""
-        ElseIf Service.UseJaltaLorID(Location.DocumentType) Then
-            Return Location.JaltaLorID
+        ElseIf Service.UseACCTivateID(Location.DocumentType) Then
+            Return Location.ACCTivateID
         Else
             Return Location.QuickBooksID
         End If
     End Function
 
-    Private Sub IAttachmentsModel_SetAttachmentLocation(User As IUser, DocumentType As String, JaltaLorID As String, QuickBooksID As String, DocumentName As String, DocumentNumber As String) Implements IAttachmentsModel.SetAttachmentLocation
-        SetAttachmentLocation(CType(User, User), DocumentType, JaltaLorID, QuickBooksID, DocumentName, DocumentNumber)
+    Private Sub IAttachmentsModel_SetAttachmentLocation(User As IUser, DocumentType As String, ACCTivateID As String, QuickBooksID As String, DocumentName As String, DocumentNumber As String) Implements IAttachmentsModel.SetAttachmentLocation
+        SetAttachmentLocation(CType(User, User), DocumentType, ACCTivateID, QuickBooksID, DocumentName, DocumentNumber)
     End Sub
 
-    Private Sub IAttachmentsModel_SetAttachmentLocation(DocumentType As String, JaltaLorID As String, QuickBooksID As String, DocumentName As String, DocumentNumber As String) Implements IAttachmentsModel.SetAttachmentLocation
-        SetAttachmentLocation(DocumentType, JaltaLorID, QuickBooksID, DocumentName, DocumentNumber)
+    Private Sub IAttachmentsModel_SetAttachmentLocation(DocumentType As String, ACCTivateID As String, QuickBooksID As String, DocumentName As String, DocumentNumber As String) Implements IAttachmentsModel.SetAttachmentLocation
+        SetAttachmentLocation(DocumentType, ACCTivateID, QuickBooksID, DocumentName, DocumentNumber)
     End Sub
 End Class
 
 ''' <summary>
-'''    Stores the document type, JaltaLor ID, QuickBooks ID, and an optional document name and number.
+'''    Stores the document type, ACCTivate ID, QuickBooks ID, and an optional document name and number.
 ''' </summary>
 Public Class AttachmentLocation
     Private m_DocumentType As String
-    Private m_JaltaLorID As String
+    Private m_ACCTivateID As String
     Private m_QuickBooksID As String
     Private m_DocumentName As String
     Private m_DocumentNumber As String
 
-    Public Sub New(DocumentType As String, JaltaLorID As String, QuickBooksID As String, DocumentName As String, DocumentNumber As String)
+    Public Sub New(DocumentType As String, ACCTivateID As String, QuickBooksID As String, DocumentName As String, DocumentNumber As String)
         m_DocumentType = DocumentType
         ' Only the IDs, name and number pass through Common.CStr2. DocumentType is stored as
         ' given.
-        m_JaltaLorID = Common.CStr2(JaltaLorID)
+        m_ACCTivateID = Common.CStr2(ACCTivateID)
         m_QuickBooksID = Common.CStr2(QuickBooksID)
         m_DocumentName = Common.CStr2(DocumentName)
         m_DocumentNumber = Common.CStr2(DocumentNumber)
@@ -293,9 +293,9 @@ Public Class AttachmentLocation
         End Get
     End Property
 
-    Public ReadOnly Property JaltaLorID As String
+    Public ReadOnly Property ACCTivateID As String
         Get
-            Return m_JaltaLorID
+            Return m_ACCTivateID
         End Get
     End Property
 
@@ -358,15 +358,15 @@ Public Class SmartVaultService
                 ' application settings, SmartVault is reported as required; if it has them, the
                 ' client is reported as not installed.
                 If ApplicationType = "" OrElse ApplicationId = "" Then
-                    Throw New JaltaLorException("SmartVault is required for attached documents." & ControlChars.NewLine & _
+                    Throw New ACCTivateException("SmartVault is required for attached documents." & ControlChars.NewLine & _
                                                  "https://software.example/smartvault")
                 Else
-                    Throw New JaltaLorException("SmartVault must be installed for attached documents." & ControlChars.NewLine & _
+                    Throw New ACCTivateException("SmartVault must be installed for attached documents." & ControlChars.NewLine & _
                                                  "https://help.software.example/link/265")
                 End If
             ElseIf ApplicationType <> "" And ApplicationId <> "" Then
                 If SDK.ConnectionState = Interop.SVault.Client.SDK.ClientConnectionState.ClientLoggedOff Then
-                    Throw New JaltaLorException("Not logged into SmartVault")
+                    Throw New ACCTivateException("Not logged into SmartVault")
                 End If
                 SDK.Unlock(ClientID)
             End If
@@ -401,7 +401,7 @@ Public Class SmartVaultService
             m_User = User
             m_State = State
             Errors = ValidateState(State)
-            If Errors <> "" Then Throw New JaltaLorException(Errors)
+            If Errors <> "" Then Throw New ACCTivateException(Errors)
 
             ' Try opening the context.  It must be possible to do this when the object is created, else throw an exception.
             Context = OpenContext()
@@ -496,9 +496,9 @@ Public Class SmartVaultService
                     Select Case Context.AssociationState
                         Case Interop.SVault.Client.SDK.ContextAssociationState.ContextNotProvisioned, _
                             Interop.SVault.Client.SDK.ContextAssociationState.ErrorAssociating
-                            Throw New JaltaLorException("Could not connect to SmartVault")
+                            Throw New ACCTivateException("Could not connect to SmartVault")
                         Case Interop.SVault.Client.SDK.ContextAssociationState.UnauthorizedAssociation
-                            Throw New JaltaLorException("Could not connect to SmartVault due to incorrect login/password")
+                            Throw New ACCTivateException("Could not connect to SmartVault due to incorrect login/password")
                     End Select
                 End If
             Catch ex As Exception
@@ -530,7 +530,7 @@ Public Class SmartVaultService
         Catch ex As Exception
             Context.Close()
         End Try
-        If ExceptionIfNotFound And Doc Is Nothing Then Throw New JaltaLorException("Attachment not found")
+        If ExceptionIfNotFound And Doc Is Nothing Then Throw New ACCTivateException("Attachment not found")
         Return Doc
     End Function
 
@@ -634,9 +634,9 @@ Public Class SmartVaultService
         End Try
     End Sub
 
-    Public Function UseJaltaLorID(DocumentType As String) As Boolean Implements IAttachmentService.UseJaltaLorID
+    Public Function UseACCTivateID(DocumentType As String) As Boolean Implements IAttachmentService.UseACCTivateID
         ' Customers and invoices are matched by their QuickBooks ID. Every other record type uses
-        ' the JaltaLor ID. The comparison ignores case under the current culture.
+        ' the ACCTivate ID. The comparison ignores case under the current culture.
         If DocumentType.Equals("Customer", StringComparison.CurrentCultureIgnoreCase) Then
             Return False
         ElseIf DocumentType.Equals("Invoice", StringComparison.CurrentCultureIgnoreCase) Then

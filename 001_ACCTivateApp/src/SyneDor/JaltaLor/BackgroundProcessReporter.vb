@@ -1,4 +1,4 @@
-Namespace SyneDor.JaltaLor
+Namespace ACCTivateApp.ACCTivate
 	''' <summary>
 	''' The background work receives the reporter it runs under.
 	''' </summary>

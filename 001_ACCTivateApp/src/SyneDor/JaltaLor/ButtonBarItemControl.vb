@@ -1,6 +1,6 @@
-Imports SyneDor.SyneDorInterfaces
+Imports ACCTivateApp.ACCTivateAppInterfaces
 
-Namespace SyneDor.JaltaLor
+Namespace ACCTivateApp.ACCTivate
 
     ''' <summary>
     ''' Base tile that tracks hover and selection and fills its background with the colour for that
@@ -187,7 +187,7 @@ Namespace SyneDor.JaltaLor
         Private m_LowerLeftCaption As String
         Private m_LowerRightCaption As String
 
-        Public Property Caption() As String Implements SyneDorInterfaces.IButtonBarItemControl.Caption
+        Public Property Caption() As String Implements ACCTivateAppInterfaces.IButtonBarItemControl.Caption
             Get
                 Return m_Caption
             End Get
@@ -197,7 +197,7 @@ Namespace SyneDor.JaltaLor
             End Set
         End Property
 
-        Public Property LowerLeftCaption() As String Implements SyneDorInterfaces.IButtonBarItemControl.LowerLeftCaption
+        Public Property LowerLeftCaption() As String Implements ACCTivateAppInterfaces.IButtonBarItemControl.LowerLeftCaption
             Get
                 Return m_LowerLeftCaption
             End Get
@@ -208,7 +208,7 @@ Namespace SyneDor.JaltaLor
         End Property
 
 
-        Public Property LowerRightCaption() As String Implements SyneDorInterfaces.IButtonBarItemControl.LowerRightCaption
+        Public Property LowerRightCaption() As String Implements ACCTivateAppInterfaces.IButtonBarItemControl.LowerRightCaption
             Get
                 Return m_LowerRightCaption
             End Get

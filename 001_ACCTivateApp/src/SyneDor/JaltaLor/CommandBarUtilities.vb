@@ -1,11 +1,11 @@
-Imports SyneDor.SyneDorInterfaces
+Imports ACCTivateApp.ACCTivateAppInterfaces
 Imports System.Runtime.InteropServices
 Imports System.IO.Compression
 Imports XtremeCommandBars
 
-Namespace SyneDor.JaltaLor
+Namespace ACCTivateApp.ACCTivate
 Public Class CommandBarUtilities
-    Implements SyneDorInterfaces.ICmdBarUtil
+    Implements ACCTivateAppInterfaces.ICmdBarUtil
 
     ''' <summary>
     ''' Shared across all instances; set by LoadIconset or Initialize and read by every icon helper.
@@ -163,7 +163,7 @@ Public Class CommandBarUtilities
     Public Const ID_MINUS_RED As Integer = 10906
     Public Const ID_EXIT_DOOR As Integer = 10907
 
-    'JaltaLor menubar icons
+    'ACCTivate menubar icons
     Public Const ID_FILE As Integer = 11001
     Public Const ID_FILE_CHANGE_COMPANY As Integer = 11002
     Public Const ID_FILE_BACKUP_COMPANY As Integer = 11003
@@ -405,13 +405,13 @@ Public Class CommandBarUtilities
     Public Const ID_HELP_SUPPORT_ON_THE_WEB As Integer = 22004
     Public Const ID_HELP_REQUEST_SUPPORT As Integer = 22005
     Public Const ID_HELP_REMOTE_SUPPORT As Integer = 22006
-    Public Const ID_HELP_EMAIL_JALTALOR_LOG_FILE As Integer = 22007
+    Public Const ID_HELP_EMAIL_ACCTIVATE_LOG_FILE As Integer = 22007
     Public Const ID_HELP_PRODUCT_INFORMATION As Integer = 22008
     Public Const ID_HELP_CONTACT_SALES As Integer = 22009
     Public Const ID_HELP_DEALER As Integer = 22010
     Public Const ID_HELP_DEALER_WEBSITE As Integer = 22011
     Public Const ID_HELP_DEALER_EMAIL As Integer = 22012
-    Public Const ID_HELP_REGISTER_JALTALOR As Integer = 22013
+    Public Const ID_HELP_REGISTER_ACCTIVATE As Integer = 22013
     Public Const ID_HELP_VIEW_CURRENT_USERS As Integer = 22014
     Public Const ID_HELP_ABOUT As Integer = 22015
     Public Const ID_HELP_USAGE_METRICS As Integer = 22016
@@ -608,7 +608,7 @@ Public Class CommandBarUtilities
         If Framework IsNot Nothing Then m_SkinFramework = TryCast(Framework, XtremeSkinFramework.SkinFramework)
 
         ' Done before the Try so colour setup happens even when the skin changes below fail.
-        JaltalorColors.ButtonFaceFromVB6(ButtonFaceVB6)
+        AcctivateColors.ButtonFaceFromVB6(ButtonFaceVB6)
 
         Try
             'Grab from interface
@@ -636,8 +636,8 @@ Public Class CommandBarUtilities
     ''' explicitly also means "use the default".
     ''' </summary>
     Private Sub SetSkinElement(Skin As DevExpress.Skins.Skin, Element As String, Optional BackColor As System.Drawing.Color = Nothing, Optional BorderColor As System.Drawing.Color = Nothing)
-        If BackColor = Nothing Then BackColor = JaltalorColors.Control
-        If BorderColor = Nothing Then BorderColor = JaltalorColors.DevExpressBorder
+        If BackColor = Nothing Then BackColor = AcctivateColors.Control
+        If BorderColor = Nothing Then BorderColor = AcctivateColors.DevExpressBorder
         With Skin(Element)
             ' Clears the skin bitmap so the flat colours and border below are what gets painted.
             .SetActualImage(Nothing)
@@ -897,12 +897,12 @@ Public Class CommandBarUtilities
     End Function
 
     ''' <summary>
-    ''' Last-resort image: a solid square of Width by Width pixels in JaltalorBlue.
+    ''' Last-resort image: a solid square of Width by Width pixels in AcctivateBlue.
     ''' </summary>
     Private Shared Function BlankImage(Width As Integer) As Image
         Dim i As Image = New Bitmap(Width, Width)
         Using g As System.Drawing.Graphics = Graphics.FromImage(i)
-            Using br As SolidBrush = New SolidBrush(JaltalorColors.JaltalorBlue)
+            Using br As SolidBrush = New SolidBrush(AcctivateColors.AcctivateBlue)
                 g.FillRectangle(br, 0, 0, Width, Width)
             End Using
         End Using
@@ -913,7 +913,7 @@ Public Class CommandBarUtilities
     ''' Loaded from resources once and kept for the life of the process.
     ''' </summary>
     Private Shared Function DefaultIcon() As System.Drawing.Icon
-        If m_DefaultIcon Is Nothing Then m_DefaultIcon = My.Resources.Jaltalor
+        If m_DefaultIcon Is Nothing Then m_DefaultIcon = My.Resources.Acctivate
         Return m_DefaultIcon
     End Function
 
@@ -979,7 +979,7 @@ Public Class CommandBarUtilities
         If System.IO.File.Exists(iconSetXMLPath) Then System.IO.File.Delete(iconSetXMLPath)
 
         If System.IO.File.Exists(iconSetPath) Then
-            ' The .bin file is a zip archive that must contain an entry named JaltalorIcons.xml;
+            ' The .bin file is a zip archive that must contain an entry named AcctivateIcons.xml;
             ' that entry is written to the temp folder before loading.
             Using zf As ZipArchive = ZipFile.Open(iconSetPath, ZipArchiveMode.Read)
                 Dim e As ZipArchiveEntry = zf.GetEntry("JaltalorIcons.xml")

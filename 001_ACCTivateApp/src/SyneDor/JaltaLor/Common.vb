@@ -1,11 +1,11 @@
-Imports SyneDor.SyneDorInterfaces
+Imports ACCTivateApp.ACCTivateAppInterfaces
 Imports ADODB
 Imports Microsoft.Win32
 Imports System.Xml.XPath
 Imports System
 Imports VB = Microsoft.VisualBasic
 Imports System.Security.Cryptography
-Namespace SyneDor.JaltaLor
+Namespace ACCTivateApp.ACCTivate
 	''' <summary>
 	''' Members are numbered from zero in declared order. Inserting or reordering members changes
 	''' the numbers of the later ones.

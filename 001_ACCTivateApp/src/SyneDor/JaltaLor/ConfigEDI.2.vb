@@ -2,20 +2,20 @@ Imports System.Collections.Generic
 Imports System.Data
 Imports System.Data.Common
 Imports System.Data.SqlClient
-Imports SyneDor.JaltaLor.EDI
+Imports ACCTivateApp.ACCTivate.EDI
 Imports DevExpress.Utils
 Imports DevExpress.XtraGrid.Columns
 Imports DevExpress.XtraEditors
 Imports System.Linq
-Imports SyneDor.JaltaLor
+Imports ACCTivateApp.ACCTivate
 Imports System.Collections.ObjectModel
 
-Namespace SyneDor.JaltaLor
+Namespace ACCTivateApp.ACCTivate
 
 ''' <Summary>
-''' Jaltalor Configuration 
+''' Acctivate Configuration 
 ''' </Summary>
-Partial Public Class ConfigEDI : Inherits Jaltalor.ConfigControl
+Partial Public Class ConfigEDI : Inherits Acctivate.ConfigControl
 
     Private Const MSG_SETTING_WILLUPDATENOW As String = "This setting will be updated immediately, without waiting for ""Save""." & vbCrLf & vbCrLf & "Continue?"
 
@@ -42,7 +42,7 @@ Partial Public Class ConfigEDI : Inherits Jaltalor.ConfigControl
     ' =================================================================================================
     ' PARTNER - SAVE LIST - WE JUST MAKE SURE THAT ALL OPTIONS ARE WRITTEN
     ' =================================================================================================
-    Private Sub Partner_SaveList(ByVal Session As JaltaLor.Session)
+    Private Sub Partner_SaveList(ByVal Session As ACCTivate.Session)
 
         ' The selected partner's grids are copied into its object before the loop, so on-screen
         ' edits for that partner are saved with the others. No other partner's values are on
@@ -370,7 +370,7 @@ Partial Public Class ConfigEDI : Inherits Jaltalor.ConfigControl
     ' =================================================================================================
     ' PARTNER - CUSTOMERS
     ' =================================================================================================
-    Private Function PartnerCustomerDT(ByVal Session As JaltaLor.Session, ByVal GUIDPartner As String) As DataTable
+    Private Function PartnerCustomerDT(ByVal Session As ACCTivate.Session, ByVal GUIDPartner As String) As DataTable
 
         Try
             ' The NOT NULL filter makes the LEFT JOINs act as inner joins. A partner with no
@@ -399,7 +399,7 @@ Partial Public Class ConfigEDI : Inherits Jaltalor.ConfigControl
     ' =================================================================================================
     ' PARTNER - VENDORS
     ' =================================================================================================
-    Private Function PartnerVendorDT(ByVal Session As JaltaLor.Session, ByVal GUIDPartner As String) As DataTable
+    Private Function PartnerVendorDT(ByVal Session As ACCTivate.Session, ByVal GUIDPartner As String) As DataTable
 
         ' Vendors link directly through tbVendor.GUIDPartner. A partner with none gives an empty
         ' table.
@@ -420,7 +420,7 @@ Partial Public Class ConfigEDI : Inherits Jaltalor.ConfigControl
     ' =================================================================================================
     ' PARTNER - WAREHOUSES
     ' =================================================================================================
-    Private Function PartnerWarehouseDT(ByVal Session As JaltaLor.Session, ByVal GUIDPartner As String) As DataTable
+    Private Function PartnerWarehouseDT(ByVal Session As ACCTivate.Session, ByVal GUIDPartner As String) As DataTable
 
         ' Same shape as the vendor query, with warehouses linked through tbWarehouse.GUIDPartner.
         Dim SQLText As String = (
@@ -441,7 +441,7 @@ Partial Public Class ConfigEDI : Inherits Jaltalor.ConfigControl
 
 #Region "Key/Value Lists"
 
-    Private Function KVList_DefaultCarrier(ByVal Session As JaltaLor.Session) As String()
+    Private Function KVList_DefaultCarrier(ByVal Session As ACCTivate.Session) As String()
         ' Each row becomes "Key=Value". A carrier X1 with no description gives "X1 - <no
         ' description>=X1".
         Return Session.Connections.ReturnDataTable("SELECT [Key]=[Carrier] + ' - ' + COALESCE([Description],'<no description>'),[Value]=[Carrier] FROM [dbo].[tbCarrier] ORDER BY [Carrier]", "Data", False).ToKeyValueArray("="c)
@@ -451,7 +451,7 @@ Partial Public Class ConfigEDI : Inherits Jaltalor.ConfigControl
         Return New String() {"EDI Only=E", "Include All=A"}
     End Function
 
-    Private Function KVList_IssueStatus(ByVal Session As JaltaLor.Session, Optional ByVal IssueTypeCode As String = "") As String()
+    Private Function KVList_IssueStatus(ByVal Session As ACCTivate.Session, Optional ByVal IssueTypeCode As String = "") As String()
         Dim SQLText As String = ""
 
         If IssueTypeCode.IsEmpty() Then
@@ -473,7 +473,7 @@ Partial Public Class ConfigEDI : Inherits Jaltalor.ConfigControl
         Return Session.Connections.ReturnDataTable(SQLText, "Data", False).ToKeyValueArray("="c)
     End Function
 
-    Private Function KVList_IssueType(ByVal Session As JaltaLor.Session) As String()
+    Private Function KVList_IssueType(ByVal Session As ACCTivate.Session) As String()
         ' As with statuses, '<not set>' with a NULL value is sorted in with the other keys.
         Return Session.Connections.ReturnDataTable("SELECT [Key]=[IssueType] + ' (' + [Description] + ')',[Value]=[GUIDIssueType] FROM [dbo].[tbIssueType] UNION ALL SELECT  [Key]='<not set>' ,[Value]=NULL ORDER BY [Key]", "Data", False).ToKeyValueArray("="c)
     End Function
@@ -482,7 +482,7 @@ Partial Public Class ConfigEDI : Inherits Jaltalor.ConfigControl
         Return New String() {"Booked=B", "Scheduled=S"}
     End Function
 
-    Private Function KVList_OrderWorkFlowStatus(ByVal Session As JaltaLor.Session) As String()
+    Private Function KVList_OrderWorkFlowStatus(ByVal Session As ACCTivate.Session) As String()
         ' A NULL Description or Abbreviation makes that row's Key NULL under default settings.
         Return Session.Connections.ReturnDataTable("SELECT [Key]=[Description] + ' (' + [Abbreviation] + ')',[Value]=[GUIDOrderWorkFlowStatus] FROM [dbo].[tbOrderWorkFlowStatus] UNION ALL SELECT  [Key]='<not set>' ,[Value]=NULL ORDER BY [Key]", "Data", False).ToKeyValueArray("="c)
     End Function
@@ -499,7 +499,7 @@ Partial Public Class ConfigEDI : Inherits Jaltalor.ConfigControl
         Return New String() {"Average=A", "Actual=C", "FIFO=F", "LIFO=L", "Standard=S"}
     End Function
 
-    Private Function KVList_ProductType(ByVal Session As JaltaLor.Session) As String()
+    Private Function KVList_ProductType(ByVal Session As ACCTivate.Session) As String()
         ' Only active product types are listed.
         Return Session.Connections.ReturnDataTable("SELECT [Key]=[Description],[Value]=[ProductType] FROM [dbo].[tbProductType] WHERE [Active]=1 ORDER BY [Key]", "Data", False).ToKeyValueArray("="c)
     End Function
@@ -512,12 +512,12 @@ Partial Public Class ConfigEDI : Inherits Jaltalor.ConfigControl
         Return New String() {"True=True", "False=False"}
     End Function
 
-    Private Function KVList_ProductClass(ByVal Session As JaltaLor.Session) As String()
+    Private Function KVList_ProductClass(ByVal Session As ACCTivate.Session) As String()
         ' Keys are "ProductClassID - Description" and values are the class GUID.
         Return Session.Connections.ReturnDataTable("SELECT [Key]=[ProductClassID] + ' - ' + [Description],[Value]=[GUIDProductClass] FROM [dbo].[tbProductClass] ORDER BY [ProductClassID]", "Data", False).ToKeyValueArray("="c)
     End Function
 
-    Private Function KVList_Customer(ByVal Session As JaltaLor.Session) As String()
+    Private Function KVList_Customer(ByVal Session As ACCTivate.Session) As String()
         ' The customer choice list is filled only when there are 100 customers or fewer. At 101 an
         ' empty array is returned and no choices are offered. COUNT skips NULL CustID values, and
         ' if the count cannot be read CInt2 gives 0, so the list is still loaded.
@@ -528,7 +528,7 @@ Partial Public Class ConfigEDI : Inherits Jaltalor.ConfigControl
         End If
     End Function
 
-    Private Function KVList_Warehouse(ByVal Session As JaltaLor.Session) As String()
+    Private Function KVList_Warehouse(ByVal Session As ACCTivate.Session) As String()
         ' Keys are "WarehouseID - Description" and values are the warehouse GUID.
         Return Session.Connections.ReturnDataTable("SELECT [Key]=[WarehouseID] + ' - ' + [Description],[Value]=[GUIDWarehouse] FROM [dbo].[tbWarehouse] ORDER BY [WarehouseID]", "Data", False).ToKeyValueArray("="c)
     End Function

@@ -1,16 +1,16 @@
 Imports DevExpress.XtraEditors
-Imports SyneDor.JaltaLorEnum.ACTION_TYPE
-Imports SyneDor.JaltaLorBLL.cCommon
+Imports ACCTivateApp.ACCTivateEnum.ACTION_TYPE
+Imports ACCTivateApp.ACCTivateBLL.cCommon
 Imports MobileBusinessLogic
-Imports SyneDor.JaltaLorEnum
+Imports ACCTivateApp.ACCTivateEnum
 Imports System.Configuration
 Imports System.ServiceModel
 Imports System.Security
-Imports SyneDor.JaltaLorBLL
-Imports SyneDor.JaltaLorBLL.cAdvCommon
-Namespace SyneDor.JaltaLor
+Imports ACCTivateApp.ACCTivateBLL
+Imports ACCTivateApp.ACCTivateBLL.cAdvCommon
+Namespace ACCTivateApp.ACCTivate
 Partial Public Class ConfigEDI
-    Inherits SyneDor.JaltaLor.ConfigControl
+    Inherits ACCTivateApp.ACCTivate.ConfigControl
 
     'Required by the Windows Form Designer
     Private components As System.ComponentModel.IContainer

@@ -1,6 +1,6 @@
-Imports JaltaLor.CompanyInfo
+Imports ACCTivate.CompanyInfo
 
-Imports SyneDor.SyneDorInterfaces
+Imports ACCTivateApp.ACCTivateAppInterfaces
 Imports Microsoft.SqlServer
 Imports Microsoft.SqlServer.Management
 Imports Microsoft.SqlServer.Management.Smo
@@ -9,10 +9,10 @@ Imports System.Data.OleDb
 Imports System.Data.SqlClient
 Imports System.IO
 Imports System.Text
-Namespace SyneDor.JaltaLor
+Namespace ACCTivateApp.ACCTivate
 Partial Public Class DBVerify
-    Implements SyneDor.SyneDorInterfaces.IDBVerify
-    Implements SyneDor.SyneDorInterfaces.IDBVerifyEventHookup
+    Implements ACCTivateApp.ACCTivateAppInterfaces.IDBVerify
+    Implements ACCTivateApp.ACCTivateAppInterfaces.IDBVerifyEventHookup
 
 
     Private Const JetTemplateName As String = "_AcctIntacct.mdb"
@@ -459,7 +459,7 @@ Partial Public Class DBVerify
         ElseIf NetType.Equals(GetType(Double)) Then
             Return SqlDbType.Float
         Else
-            Throw New JaltaLorException("Unknown conversion for type " + NetType.ToString)
+            Throw New ACCTivateException("Unknown conversion for type " + NetType.ToString)
         End If
     End Function
 
@@ -530,7 +530,7 @@ Partial Public Class DBVerify
         Catch x As Exception
             ' Rewrapped with the full message chain; the inner exception passed on is x's own
             ' inner exception, not x.
-            Throw New JaltaLorException(Common.GetAllExceptionMessages(x, " --> "), x.InnerException)
+            Throw New ACCTivateException(Common.GetAllExceptionMessages(x, " --> "), x.InnerException)
         End Try
 
     End Sub
@@ -572,7 +572,7 @@ Partial Public Class DBVerify
             BackupDir = GetStandardBackupDir()
         End If
         If BackupFile.IsEmpty() Then
-            BackupFile = m_CII.JaltaLorDatabaseName & ".bkf"
+            BackupFile = m_CII.ACCTivateDatabaseName & ".bkf"
         End If
         If Overwrite.IsFalse() Then
             ' "Data Source=SRV\INST;..." yields "SRV"; the instance name is dropped.
@@ -640,8 +640,8 @@ Partial Public Class DBVerify
         svr.ConnectionContext.StatementTimeout = 0
         m_oBackup = New Smo.Backup
         With m_oBackup
-            .Database = m_CII.JaltaLorDatabaseName
-            m_strBackupDatabase = m_CII.JaltaLorDatabaseName
+            .Database = m_CII.ACCTivateDatabaseName
+            m_strBackupDatabase = m_CII.ACCTivateDatabaseName
             BackupFile = IO.Path.Combine(BackupDir, BackupFile)
             .Devices.AddDevice(BackupFile, Smo.DeviceType.File)
             ' True overwrites the file's existing sets; False appends a new set after them.

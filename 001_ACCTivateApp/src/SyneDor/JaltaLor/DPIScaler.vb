@@ -1,4 +1,4 @@
-Namespace SyneDor.JaltaLor
+Namespace ACCTivateApp.ACCTivate
     ''' <summary>
     ''' Rescales a control tree once, from the 96 DPI design values to the DPI of the control's
     ''' Graphics, rounding each value to the nearest pixel.

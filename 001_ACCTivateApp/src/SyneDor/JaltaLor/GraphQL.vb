@@ -1,7 +1,7 @@
 Imports System
 Imports System.Globalization
 
-Namespace SyneDor.JaltaLor
+Namespace ACCTivateApp.ACCTivate
 	Public Class GraphQL
 		''' <summary>
 		''' Nothing becomes an empty string literal, not GraphQL null. For strings, backslashes are

@@ -1,6 +1,6 @@
-Imports SyneDor.SyneDorInterfaces
+Imports ACCTivateApp.ACCTivateAppInterfaces
 
-Namespace SyneDor.JaltaLor
+Namespace ACCTivateApp.ACCTivate
 	Public Interface IAddressValidator
 		''' <summary>
 		''' The validated address is returned, and whether Address itself is changed depends on the

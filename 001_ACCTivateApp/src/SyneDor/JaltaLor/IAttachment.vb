@@ -1,6 +1,6 @@
 Imports System.Collections.Generic
 
-Namespace SyneDor.JaltaLor
+Namespace ACCTivateApp.ACCTivate
 	''' <summary>
 	''' An attachment belongs to the IAttachmentService that created it. The dates are Date? so
 	''' implementations may leave them unset.
@@ -37,7 +37,7 @@ Namespace SyneDor.JaltaLor
 
 	Public Interface IAttachmentService
 		ReadOnly Property Name As String
-		Function UseJaltaLorID(DocumentType As String) As Boolean
+		Function UseACCTivateID(DocumentType As String) As Boolean
 
 		''' <summary>
 		''' DocumentType and DocumentID identify the owning record, and the same pair is passed to

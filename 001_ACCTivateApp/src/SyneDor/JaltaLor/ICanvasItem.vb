@@ -1,6 +1,6 @@
 Imports System.Drawing
 
-Namespace SyneDor.JaltaLor
+Namespace ACCTivateApp.ACCTivate
 	'''<summary>Interface implemented by an object that can be drawn
 	''' on a canvas.</summary>
 	Public Interface ICanvasItem

@@ -7,7 +7,7 @@ Imports DevExpress.XtraEditors.Filtering
 Imports Microsoft.Win32
 
 
-Namespace SyneDor.JaltaLor
+Namespace ACCTivateApp.ACCTivate
 	''' <summary>
 	''' Members a custom filter node exposes so the filter control can edit its operation and
 	''' operands.

@@ -1,7 +1,7 @@
 Imports System.Data
 Imports System.Drawing
 
-Namespace SyneDor.JaltaLor
+Namespace ACCTivateApp.ACCTivate
     ''' <summary>
     ''' An edge is backed by its DataRow and drawn between two node controls.
     ''' </summary>

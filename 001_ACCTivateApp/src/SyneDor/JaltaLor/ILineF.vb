@@ -1,6 +1,6 @@
 Imports System.Drawing
 
-Namespace SyneDor.JaltaLor
+Namespace ACCTivateApp.ACCTivate
 	''' <summary>
 	''' A line segment in floating-point coordinates, given by its two end points.
 	''' </summary>

@@ -1,7 +1,7 @@
 Imports System
 Imports System.Data
 
-Namespace SyneDor.JaltaLor
+Namespace ACCTivateApp.ACCTivate
 	Public Interface IPreviewNote
 		Sub LoadFromRow(Session As Session, Note As DataRow, AttachmentsByGUIDLink As DataView)
 

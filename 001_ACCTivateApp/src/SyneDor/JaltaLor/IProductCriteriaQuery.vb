@@ -2,7 +2,7 @@ Option Strict On
 Imports System.Collections
 Imports ADODB
 
-Namespace SyneDor.JaltaLor
+Namespace ACCTivateApp.ACCTivate
     <System.CLSCompliant(False)> _
     Public Interface IProductCriteriaQuery
         Function GetProductRS(ByVal Qualifiers As Hashtable, ByVal IDCustomer As String) As Recordset

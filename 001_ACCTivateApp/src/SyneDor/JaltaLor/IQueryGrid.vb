@@ -4,7 +4,7 @@ Imports System.Xml
 Imports System.Xml.XPath
 Imports DevExpress.Data
 
-Namespace SyneDor.JaltaLor
+Namespace ACCTivateApp.ACCTivate
 	''' <summary>
 	''' Grid contract that loads a saved layout from XML and writes its definition back through an
 	''' XmlTextWriter.

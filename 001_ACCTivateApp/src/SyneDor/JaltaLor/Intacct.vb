@@ -1,10 +1,10 @@
 Option Strict On
 
-Imports SyneDor.SyneDorInterfaces
-Imports SyneDor.JaltaLor.IntacctXML
-Imports SyneDor.JaltaLor.IntacctXML.Response
+Imports ACCTivateApp.ACCTivateAppInterfaces
+Imports ACCTivateApp.ACCTivate.IntacctXML
+Imports ACCTivateApp.ACCTivate.IntacctXML.Response
 
-Namespace SyneDor.JaltaLor
+Namespace ACCTivateApp.ACCTivate
 Partial Public Class Intacct
 	Implements IIntacct
 
@@ -218,10 +218,10 @@ Partial Public Class Intacct
 			cmd.Parameters("@AltDescription").Value = objItem.extdescription
 
 			cmd.Parameters("@GUIDProductClass").Value = objProductClass
-			cmd.Parameters("@CostMethod").Value = IntacctCostMethodToJaltaLor(objItem.costmethod)
+			cmd.Parameters("@CostMethod").Value = IntacctCostMethodToACCTivate(objItem.costmethod)
 			cmd.Parameters("@AssemblyType").Value = " "
 			cmd.Parameters("@InventoryControlType").Value = "S"
-			cmd.Parameters("@MaintainInventoryType").Value = IntacctItemTypeToJaltaLor(objItem.itemtype)
+			cmd.Parameters("@MaintainInventoryType").Value = IntacctItemTypeToACCTivate(objItem.itemtype)
 			cmd.Parameters("@UPC").Value = objItem.upc
 
 			With cmd.Parameters("@ProductType")
@@ -255,7 +255,7 @@ Partial Public Class Intacct
 	''' <summary>
 	''' Matching is case-sensitive. Any unlisted method is stored as an empty string, not NULL.
 	''' </summary>
-	Private Function IntacctCostMethodToJaltaLor(ByVal IntacctCM As String) As String
+	Private Function IntacctCostMethodToACCTivate(ByVal IntacctCM As String) As String
 		Select Case IntacctCM
 			Case "Standard"
 				Return "S"
@@ -274,7 +274,7 @@ Partial Public Class Intacct
 	''' <summary>
 	''' Only "Inventory" maps to 1. Every other item type, including Nothing, maps to 0.
 	''' </summary>
-	Private Function IntacctItemTypeToJaltaLor(ByVal IntacctIT As String) As Integer
+	Private Function IntacctItemTypeToACCTivate(ByVal IntacctIT As String) As Integer
 		Select Case IntacctIT
 			Case "Inventory"
 				Return 1

@@ -1,10 +1,10 @@
-Imports SyneDor.SyneDorInterfaces
+Imports ACCTivateApp.ACCTivateAppInterfaces
 Imports System.Xml.Serialization
 Imports System.Runtime.InteropServices
-Namespace SyneDor.JaltaLor
+Namespace ACCTivateApp.ACCTivate
 <ComVisible(True), ClassInterface(ClassInterfaceType.None), Guid("5512D0E3-B4DC-4ABB-97B3-CB4DA16B7FA2"), ProgId("SyneDor.JaltaLor.IntuitProcessCreditCard")>
 Public Class IntuitProcessCreditCard
-    Implements SyneDorInterfaces.IProcessCreditCard
+    Implements ACCTivateAppInterfaces.IProcessCreditCard
 
     Private ReadOnly _CCTestMode As Boolean
     Private ReadOnly _Session As Session
@@ -42,7 +42,7 @@ Public Class IntuitProcessCreditCard
         End Get
     End Property
 
-    Public ReadOnly Property OAuthClientID As String Implements SyneDorInterfaces.IProcessCreditCard.OAuthClientID
+    Public ReadOnly Property OAuthClientID As String Implements ACCTivateAppInterfaces.IProcessCreditCard.OAuthClientID
         Get
             Return OAuthClientID(_CCTestMode)
         End Get
@@ -57,7 +57,7 @@ Public Class IntuitProcessCreditCard
         End Get
     End Property
 
-    Public ReadOnly Property OAuthClientSecret As String Implements SyneDorInterfaces.IProcessCreditCard.OAuthClientSecret
+    Public ReadOnly Property OAuthClientSecret As String Implements ACCTivateAppInterfaces.IProcessCreditCard.OAuthClientSecret
         Get
             Return OAuthClientSecret(_CCTestMode)
         End Get
@@ -67,7 +67,7 @@ Public Class IntuitProcessCreditCard
     ''' The sandbox and production discovery documents differ, so the token endpoints always match
     ''' the credentials chosen by the same test mode.
     ''' </summary>
-    Public ReadOnly Property OAuthDiscoveryURL As String Implements SyneDorInterfaces.IProcessCreditCard.OAuthDiscoveryURL
+    Public ReadOnly Property OAuthDiscoveryURL As String Implements ACCTivateAppInterfaces.IProcessCreditCard.OAuthDiscoveryURL
         Get
             If _CCTestMode Then
                 Return "https://developer.api.intuit.com/.well-known/openid_sandbox_configuration"
@@ -356,9 +356,9 @@ Public Class IntuitProcessCreditCard
                 ' reconnect, so this gets its own message and error code instead of the generic
                 ' one.
                 If Client.ErrorJson IsNot Nothing AndAlso Client.ErrorJson.GetValue("/root/error") = "invalid_grant" Then
-                    Throw New JaltaLorException("Unable to process credit card because Jaltalor is no longer connected to Intuit Payments. Please go to File > Configuration Management > Services > Credit Card Processing to re-connect.", -2147216127)
+                    Throw New ACCTivateException("Unable to process credit card because Jaltalor is no longer connected to Intuit Payments. Please go to File > Configuration Management > Services > Credit Card Processing to re-connect.", -2147216127)
                 End If
-                Throw New JaltaLorException($"Could not get Intuit Payments access token: {Client.ErrorMessage}")
+                Throw New ACCTivateException($"Could not get Intuit Payments access token: {Client.ErrorMessage}")
             End If
             sess.IntuitPaymentsAccessToken = Client.AccessToken
             ' The refresh token returned by the client replaces the stored one, so the next

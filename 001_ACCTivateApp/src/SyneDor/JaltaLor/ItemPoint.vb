@@ -1,6 +1,6 @@
 Imports System.Drawing
 
-Namespace SyneDor.JaltaLor
+Namespace ACCTivateApp.ACCTivate
 	''' <summary>
 	''' One point of a canvas item, addressed by its index.
 	''' </summary>

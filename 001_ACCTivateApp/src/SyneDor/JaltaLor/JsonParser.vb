@@ -7,7 +7,7 @@ Imports System.Text
 Imports System.Xml
 Imports System.Xml.XPath
 
-Namespace SyneDor.JaltaLor
+Namespace ACCTivateApp.ACCTivate
 	Public Interface ISerializableToJson
 		Function ToJson() As String
 	End Interface
@@ -183,8 +183,8 @@ Namespace SyneDor.JaltaLor
 	''' <summary>
 	''' Carries the HTTP status code of a failed request along with the message.
 	''' </summary>
-	Public Class JaltaLorHttpRequestException
-		Inherits JaltaLorException
+	Public Class ACCTivateHttpRequestException
+		Inherits ACCTivateException
 
 		Private m_StatusCode As Integer
 

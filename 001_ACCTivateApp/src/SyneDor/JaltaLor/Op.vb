@@ -1,7 +1,7 @@
 Imports System.Drawing
 Imports System.Windows.Forms
 
-Namespace SyneDor.JaltaLor
+Namespace ACCTivateApp.ACCTivate
 	''' <summary>
 	''' Base for the editing tools. Mouse points arrive in design units, and an open change is
 	''' tracked so it is started once and ended once.

@@ -1,4 +1,4 @@
-Namespace SyneDor.JaltaLor
+Namespace ACCTivateApp.ACCTivate
 ''' <summary>
 ''' COM class exposing the order-detail grid to the host. Grid values with no COM form, such as
 ''' nullable Guids, are passed as strings. Events raised by the inner grid are raised again from
@@ -450,11 +450,11 @@ Public Class OrderDetailGridComInterop
     ''' Gets/Sets the user property
     ''' </summary>
     <CLSCompliant(False)>
-    Public Property User() As SyneDor.SyneDorInterfaces.IUser
+    Public Property User() As ACCTivateApp.ACCTivateAppInterfaces.IUser
         Get
             Return Grid.User
         End Get
-        Set(ByVal value As SyneDor.SyneDorInterfaces.IUser)
+        Set(ByVal value As ACCTivateApp.ACCTivateAppInterfaces.IUser)
             Grid.User = value
         End Set
     End Property
@@ -463,11 +463,11 @@ Public Class OrderDetailGridComInterop
     ''' Gets/Sets the Sales Order property
     ''' </summary>
     <CLSCompliant(False)>
-    Public Property SalesOrder() As SyneDor.SyneDorInterfaces.ISalesOrder
+    Public Property SalesOrder() As ACCTivateApp.ACCTivateAppInterfaces.ISalesOrder
         Get
             Return Grid.SalesOrder
         End Get
-        Set(ByVal value As SyneDor.SyneDorInterfaces.ISalesOrder)
+        Set(ByVal value As ACCTivateApp.ACCTivateAppInterfaces.ISalesOrder)
             Grid.SalesOrder = value
         End Set
     End Property
@@ -547,11 +547,11 @@ Public Class OrderDetailGridComInterop
     ''' <returns></returns>
     ''' <remarks></remarks>
     <CLSCompliant(False)>
-    Public Property SalesOrderDetail() As SyneDor.SyneDorInterfaces.ISalesOrderDetail
+    Public Property SalesOrderDetail() As ACCTivateApp.ACCTivateAppInterfaces.ISalesOrderDetail
         Get
             Return Grid.SalesOrderDetail
         End Get
-        Set(ByVal value As SyneDor.SyneDorInterfaces.ISalesOrderDetail)
+        Set(ByVal value As ACCTivateApp.ACCTivateAppInterfaces.ISalesOrderDetail)
             Grid.SalesOrderDetail = value
         End Set
     End Property

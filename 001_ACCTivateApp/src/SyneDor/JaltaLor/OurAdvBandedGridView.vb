@@ -7,7 +7,7 @@ Imports DevExpress.XtraGrid.Views.Grid
 Imports DevExpress.XtraGrid.Views.Grid.ViewInfo
 Imports DevExpress.Data
 
-Namespace SyneDor.JaltaLor
+Namespace ACCTivateApp.ACCTivate
   Public Class OurAdvBandedGridView
     Inherits DevExpress.XtraGrid.Views.BandedGrid.AdvBandedGridView
 
@@ -55,7 +55,7 @@ Namespace SyneDor.JaltaLor
       ' Let's make all grids look better..
       OptionsView.EnableAppearanceEvenRow = True
       Appearance.EvenRow.Options.UseBackColor = True
-      Appearance.EvenRow.BackColor = JaltalorColors.ThemeGridForeColorOdd
+      Appearance.EvenRow.BackColor = AcctivateColors.ThemeGridForeColorOdd
     End Sub
 
     ''' <summary>

@@ -1,7 +1,7 @@
-Imports SyneDor.JaltaLor.Documents
+Imports ACCTivateApp.ACCTivate.Documents
 
 
-Namespace SyneDor.JaltaLor
+Namespace ACCTivateApp.ACCTivate
 ''' <exclude />
 Public Class PicklistDropdownData
 
@@ -17,7 +17,7 @@ Public Class PicklistDropdownData
     Public LotSerialInventory As DataView
     Public LotSerialInventoryByGUIDINVLotSerial As DataView
 
-    Public Sub New(ByVal Session As SyneDor.JaltaLor.Session)
+    Public Sub New(ByVal Session As ACCTivateApp.ACCTivate.Session)
         m_Session = Session
     End Sub
 

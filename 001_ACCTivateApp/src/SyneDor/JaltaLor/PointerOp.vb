@@ -1,6 +1,6 @@
 Imports System.Drawing
 
-Namespace SyneDor.JaltaLor
+Namespace ACCTivateApp.ACCTivate
 	Public Class PointerOp
 		Inherits Op
 

@@ -1,7 +1,7 @@
 Imports ADODB
-Imports SyneDor.JaltaLor.PaymentProcessing
+Imports ACCTivateApp.ACCTivate.PaymentProcessing
 
-Namespace SyneDor.JaltaLor
+Namespace ACCTivateApp.ACCTivate
 Public Class ProcessCreditCard
     ''' <summary>
     ''' Returns "" when the path matches nothing, so callers cannot tell a missing element from an

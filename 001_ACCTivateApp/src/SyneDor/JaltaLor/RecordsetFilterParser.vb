@@ -1,7 +1,7 @@
 Imports System.Text
 Imports System.Text.RegularExpressions
 
-Namespace SyneDor.JaltaLor
+Namespace ACCTivateApp.ACCTivate
     Public Class RecordsetFilterParser
         Private Class FilterExpression
 

@@ -8,9 +8,9 @@ Imports CrystalDecisions.Shared
 Imports System.IO.Compression
 Imports System.ComponentModel
 Imports System.Drawing.Printing
-Imports SyneDor.SyneDorInterfaces
+Imports ACCTivateApp.ACCTivateAppInterfaces
 
-Namespace SyneDor.JaltaLor
+Namespace ACCTivateApp.ACCTivate
 
     Public Class Report
         Implements IReport
@@ -135,13 +135,13 @@ Namespace SyneDor.JaltaLor
             Dim Msg As String = ""
             InitByReportSettings(ReportInfo, Nothing, Criteria, Msg)
             ' This throws with the same message that LoadByReportSettings would return.
-            If Msg <> "" Then Throw New JaltaLorException(Msg)
+            If Msg <> "" Then Throw New ACCTivateException(Msg)
         End Sub
 
         Public Sub New(ByVal ReportInfo As ReportSettings, ReportObj As ReportDocument, ByVal Criteria As RptCriteria)
             Dim Msg As String = ""
             InitByReportSettings(ReportInfo, ReportObj, Criteria, Msg)
-            If Msg <> "" Then Throw New JaltaLorException(Msg)
+            If Msg <> "" Then Throw New ACCTivateException(Msg)
         End Sub
 
         Protected Sub New()

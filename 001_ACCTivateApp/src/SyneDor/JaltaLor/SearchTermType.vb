@@ -1,7 +1,7 @@
 Imports System
 Imports Microsoft.VisualBasic
 
-Namespace SyneDor.JaltaLor
+Namespace ACCTivateApp.ACCTivate
 	''' <summary>
 	''' Values are numbered from zero in declared order.
 	''' </summary>

@@ -1,6 +1,6 @@
 Imports System.Drawing
 
-Namespace SyneDor.JaltaLor
+Namespace ACCTivateApp.ACCTivate
 	''' <summary>
 	''' The selection held twice, as a flat list of points and as point indexes grouped by item.
 	''' Every Add and Remove updates both.

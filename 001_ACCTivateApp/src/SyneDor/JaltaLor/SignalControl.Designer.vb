@@ -1,4 +1,4 @@
-Namespace SyneDor.JaltaLor
+Namespace ACCTivateApp.ACCTivate
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()>
 Partial Class SignalControl
     Inherits System.Windows.Forms.UserControl

@@ -1,14 +1,14 @@
 Imports System.Runtime.InteropServices
 Imports System.Security.Permissions
 
-Namespace SyneDor.JaltaLor
+Namespace ACCTivateApp.ACCTivate
 ''' <summary>
 ''' COM clients bind to these three GUIDs, so changing them breaks existing registrations.
 ''' </summary>
 <ComClass(SignalControl.ClassId, SignalControl.InterfaceId, SignalControl.EventsId),
  ComVisible(True)>
 Public Class SignalControl
-    Implements SyneDorInterfaces.ISignalControl
+    Implements ACCTivateAppInterfaces.ISignalControl
 
     Public Const ClassId As String = "0AD27ABE-DC1A-4982-AE1A-338904942097"
     Public Const InterfaceId As String = "D1DB629B-600E-4914-A523-2AE1C68D7F2C"
@@ -147,7 +147,7 @@ Public Class SignalControl
     ''' m_Signalled collapses bursts of Signal calls into one Signalled event until RaiseSignalled
     ''' runs. Invoke runs it on the thread that owns the handle and waits for it.
     ''' </summary>
-    Public Overloads Sub Signal() Implements SyneDorInterfaces.ISignalControl.Signal
+    Public Overloads Sub Signal() Implements ACCTivateAppInterfaces.ISignalControl.Signal
         If Not m_Signalled Then
             m_Signalled = True
             ' Any exception from Invoke or from a Signalled handler is swallowed here.

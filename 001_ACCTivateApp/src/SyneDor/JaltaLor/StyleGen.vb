@@ -2,18 +2,18 @@ Imports System.Drawing
 Imports System.IO
 Imports System.Runtime.InteropServices
 
-Namespace SyneDor.JaltaLor
+Namespace ACCTivateApp.ACCTivate
 ''' <summary>
 ''' Copies a resource file and writes each PNG from the "png" folder beside the source into it as a
 ''' bitmap, flattened onto a background colour.
 ''' </summary>
 Public Class StyleGen
-    Implements SyneDor.SyneDorInterfaces.IStyleGen
+    Implements ACCTivateApp.ACCTivateAppInterfaces.IStyleGen
 
     Public Function DefaultColors(Optional CurrentColor As Integer = 0) As Integer()
         ' CustomColors takes integers with blue in the high byte, so pure red is 255 and pure blue
         ' is 16711680. Slot 0 shows the current colour first in the 16 custom slots.
-        Dim accent As Integer = ColorTranslator.ToOle(JaltalorColors.JaltalorBlue)
+        Dim accent As Integer = ColorTranslator.ToOle(AcctivateColors.AcctivateBlue)
 
         'Standard PowerBI Placketter colors 19Aug2019
         Dim colors As Integer() = {CurrentColor, accent, 0, 1052852, 29682, 3973180, 8404992, 11226758, 5921402, 6863320, 13402367, 4973050, 9692864, 14145372, 16702912, 12369084}
@@ -44,7 +44,7 @@ Public Class StyleGen
     End Function
 
 
-    Public Function Generate(SourcePath As String, DestinationPath As String, BackgroundColor As Color) As String Implements SyneDorInterfaces.IStyleGen.Generate
+    Public Function Generate(SourcePath As String, DestinationPath As String, BackgroundColor As Color) As String Implements ACCTivateAppInterfaces.IStyleGen.Generate
 
         ' Returns "" on success and the exception text otherwise. Callers must check the string,
         ' because nothing is thrown.

@@ -1,4 +1,4 @@
-Namespace SyneDor.JaltaLor
+Namespace ACCTivateApp.ACCTivate
 	''' <summary>
 	''' Declared without an access modifier, so it is Friend and visible only inside this assembly.
 	''' </summary>

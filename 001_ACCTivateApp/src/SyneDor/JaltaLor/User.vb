@@ -2,11 +2,11 @@ Imports System.Runtime.InteropServices
 Imports System.Text
 Imports System.Windows.Forms
 Imports System.Xml
-Imports JaltaLor.DataAccessHelper
-Imports SyneDor.SyneDorInterfaces
+Imports ACCTivate.DataAccessHelper
+Imports ACCTivateApp.ACCTivateAppInterfaces
 Imports System.Data.SqlClient
 
-Namespace SyneDor.JaltaLor
+Namespace ACCTivateApp.ACCTivate
 ''' <summary>
 ''' COM clients bind to this Guid and ProgId, so changing either breaks registered callers. With
 ''' ClassInterfaceType.None, COM sees only the implemented interfaces, not the extra public members.
@@ -33,7 +33,7 @@ Public Class User
     Friend Sub New(ByVal Company As Company, ByVal LogonID As String, ByVal Password As String, ByVal MachineName As String, ByVal AllocateUserLicense As Boolean)
         Dim newGUIDAccess As System.Guid?
         If Not Company.CompanyConnectionInformation.Application.ValidateUser(Company.CompanyID, LogonID, Password, m_SalespersonPKValue, m_RestrictBySalesperson, newGUIDAccess) Then
-            Throw New JaltaLorAuthenticationException("Invalid user name or password.")
+            Throw New ACCTivateAuthenticationException("Invalid user name or password.")
         End If
         ' m_UserLicense is still Nothing here; AllocateLicense replaces it when a seat is taken.
         ' ValidateUser must set newGUIDAccess whenever it returns True, since .Value on an empty
@@ -43,7 +43,7 @@ Public Class User
 
     Friend Sub New(ByVal Company As Company, ByVal GUIDAccess As Guid, ByVal MachineName As String, ByVal AllocateUserLicense As Boolean)
         If Not Company.CompanyConnectionInformation.Application.ValidateAccount(Company.CompanyID, GUIDAccess, m_LogonID, m_SalespersonPKValue, m_RestrictBySalesperson) Then
-            Throw New JaltaLorAuthenticationException("Invalid user account.")
+            Throw New ACCTivateAuthenticationException("Invalid user account.")
         End If
         ' LogonID here reads m_LogonID, which ValidateAccount has just filled through its ByRef
         ' argument, so this call must stay after the validation.
@@ -109,7 +109,7 @@ Public Class User
         ' Any exception is swallowed, and LastPartnerRegDate is written only after the post
         ' returns, so a failed post is attempted again at the next login that allocates a licence.
         Try
-            Dim rpc As New SyneDor.JaltaLor.XmlRpc()
+            Dim rpc As New ACCTivateApp.ACCTivate.XmlRpc()
             rpc.PostRequestReturnString(TradingPartnerUrl, TradingPartners, "", "", False, "text/xml", Nothing, "", "", False, 0)
             ' PostTradingPartnersInBG parses this value back with the invariant culture, so this
             ' format and that parse must stay in step.
@@ -224,7 +224,7 @@ Public Class User
             newUserLicense.Open(Me.Company.CompanyConnectionInformation.Application, Me.Company.CompanyID, LogonID, MachineName)
             m_UserLicense = newUserLicense
             ErrorLog.MsgLog(Me, "Jaltalor user license acquired (OpenUser)", Nothing, "")
-        Catch exc As JaltaLorLicenseException
+        Catch exc As ACCTivateLicenseException
             ErrorLog.MsgLog(Me.Application, "Could not acquire Jaltalor user license: " & exc.Message, Nothing, "")
             Throw
         End Try
@@ -264,7 +264,7 @@ Public Class User
                 ' this company's.
                 SqlClient.SqlConnection.ClearAllPools()
                 ErrorLog.MsgLog(Me, "Jaltalor user license released (CloseUser)", Nothing, "")
-            Catch exc As JaltaLorLicenseException
+            Catch exc As ACCTivateLicenseException
                 ErrorLog.MsgLog(Me, "Could not release Jaltalor user license: " & exc.Message, Nothing, "")
                 Throw
             End Try
@@ -471,7 +471,7 @@ Public Class User
     Private m_Email As String
 
     Private Sub GetExtraAccessValues()
-        Using conn As JaltaLor.Connections = Me.CompanyConnectionInformation.OpenConnections(15)
+        Using conn As ACCTivate.Connections = Me.CompanyConnectionInformation.OpenConnections(15)
             Dim sSQL As String = "SELECT a.Name, a.EMail, s.SalespersonID, s.Name As SalespersonName FROM tbAccess a INNER JOIN tbSalespersonInfo s ON s.GUIDSalesperson = a.GUIDSalesperson WHERE GUIDAccess = @GUIDAccess"
             Dim cmd As New SqlCommand(sSQL, conn.ConnectionADODotNet, conn.TransactionADODotNet)
             cmd.Parameters.Add("@GUIDAccess", SqlDbType.UniqueIdentifier).Value = m_GUIDAccess
@@ -553,7 +553,7 @@ Public Class User
 
     Public ReadOnly Property LogHeader() As ErrorLog.LogHeader Implements ILogHeader.LogHeader
         Get
-            Dim header As JaltaLor.ErrorLog.LogHeader = Me.Application.LogHeader
+            Dim header As ACCTivate.ErrorLog.LogHeader = Me.Application.LogHeader
             header.SqlVersion = Me.CompanyConnectionInformation.GetSQLVersion
             header.DBVersion = Me.CompanyConnectionInformation.GetDbVersion
             header.CompanyID = Me.CompanyID

@@ -1,4 +1,4 @@
-Namespace SyneDor.JaltaLor
+Namespace ACCTivateApp.ACCTivate
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class WarehouseLayoutControl
     Inherits System.Windows.Forms.UserControl
@@ -50,7 +50,7 @@ Partial Class WarehouseLayoutControl
         Me.SortLocationsMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.WorkPanelToolTip = New System.Windows.Forms.ToolTip(Me.components)
         Me.ZoomAllStatusBarButton = New System.Windows.Forms.PictureBox()
-        Me.MainToolStrip = New SyneDor.JaltaLor.ToolStripAcct()
+        Me.MainToolStrip = New ACCTivateApp.ACCTivate.ToolStripAcct()
         Me.PointerButton = New System.Windows.Forms.ToolStripButton()
         Me.PanButton = New System.Windows.Forms.ToolStripButton()
         Me.ZoomRectangleButton = New System.Windows.Forms.ToolStripButton()
@@ -73,11 +73,11 @@ Partial Class WarehouseLayoutControl
         Me.SortPathButton = New System.Windows.Forms.ToolStripButton()
         Me.HeatMapButton = New System.Windows.Forms.ToolStripMenuItem()
         Me.CreateLocationsButton = New System.Windows.Forms.ToolStripMenuItem()
-        Me.LocationList = New SyneDor.JaltaLor.ListViewAcct()
+        Me.LocationList = New ACCTivateApp.ACCTivate.ListViewAcct()
         Me.LocationHeader = New System.Windows.Forms.ColumnHeader()
-        Me.ZoomBar = New SyneDor.JaltaLor.CustomTrackBarNoFocus()
-        Me.WHScale = New SyneDor.JaltaLor.WarehouseLayoutScale()
-        Me.WorkPanel = New SyneDor.JaltaLor.WarehouseLayoutPanel()
+        Me.ZoomBar = New ACCTivateApp.ACCTivate.CustomTrackBarNoFocus()
+        Me.WHScale = New ACCTivateApp.ACCTivate.WarehouseLayoutScale()
+        Me.WorkPanel = New ACCTivateApp.ACCTivate.WarehouseLayoutPanel()
         Me.MainPanel.SuspendLayout()
         CType(Me.Splitter, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.Splitter.Panel1.SuspendLayout()
@@ -543,9 +543,9 @@ Partial Class WarehouseLayoutControl
 
     Friend WithEvents MainPanel As System.Windows.Forms.Panel
     Friend WithEvents Splitter As System.Windows.Forms.SplitContainer
-    Friend WithEvents LocationList As JaltaLor.ListViewAcct
+    Friend WithEvents LocationList As ACCTivate.ListViewAcct
     Friend WithEvents LocationHeader As System.Windows.Forms.ColumnHeader
-    Friend WithEvents MainToolStrip As JaltaLor.ToolStripAcct
+    Friend WithEvents MainToolStrip As ACCTivate.ToolStripAcct
     Friend WithEvents PointerButton As System.Windows.Forms.ToolStripButton
     Friend WithEvents ArrowButton As System.Windows.Forms.ToolStripButton
     Friend WithEvents BoundaryButton As System.Windows.Forms.ToolStripButton
@@ -583,10 +583,10 @@ Partial Class WarehouseLayoutControl
     Friend WithEvents CreateLocationsButton As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ToolStripLabel1 As System.Windows.Forms.ToolStripLabel
     Friend WithEvents ToolStripSeparator3 As System.Windows.Forms.ToolStripSeparator
-    Friend WithEvents ZoomBar As JaltaLor.CustomTrackBarNoFocus
-    Friend WithEvents WorkPanel As JaltaLor.WarehouseLayoutPanel
+    Friend WithEvents ZoomBar As ACCTivate.CustomTrackBarNoFocus
+    Friend WithEvents WorkPanel As ACCTivate.WarehouseLayoutPanel
     Friend WithEvents ZoomAllStatusBarButton As System.Windows.Forms.PictureBox
-    Friend WithEvents WHScale As JaltaLor.WarehouseLayoutScale
+    Friend WithEvents WHScale As ACCTivate.WarehouseLayoutScale
     Friend WithEvents MinusLabel As System.Windows.Forms.Label
     Friend WithEvents PlusLabel As System.Windows.Forms.Label
 End Class

@@ -1,10 +1,10 @@
 Imports System.Text
 
-Imports SyneDor.JaltaLor
+Imports ACCTivateApp.ACCTivate
 Imports System.Data.SqlClient
 Imports System.Runtime.CompilerServices
 
-Namespace SyneDor.JaltaLor
+Namespace ACCTivateApp.ACCTivate
 Public Class WarehouseLayoutControl
     Inherits UserControl
 

@@ -7,12 +7,12 @@ Imports System.Text
 Imports System.Xml
 Imports System.Xml.XPath
 
-Namespace SyneDor.JaltaLor
+Namespace ACCTivateApp.ACCTivate
 	'''<summary>This class holds a reference to an XML Document, 
 	''' providing a read-only Xpath-oriented set of members
 	''' to query it.</summary>
 	Public MustInherit Class XPathParserBase
-		Implements SyneDor.SyneDorInterfaces.IXPathParser
+		Implements ACCTivateApp.ACCTivateAppInterfaces.IXPathParser
 
 		''' <summary>An IXmlNamespaceResolver to lookup for XPath prefixes,
 		''' built either from a manager or externally (this is an 

@@ -1,4 +1,4 @@
-Namespace SyneDor.JaltaLor
+Namespace ACCTivateApp.ACCTivate
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class XpathScratchpad
     Inherits UserControlAcct
@@ -27,27 +27,27 @@ Partial Class XpathScratchpad
         Dim DataGridViewCellStyle2 As System.Windows.Forms.DataGridViewCellStyle = New System.Windows.Forms.DataGridViewCellStyle()
         Dim DataGridViewCellStyle3 As System.Windows.Forms.DataGridViewCellStyle = New System.Windows.Forms.DataGridViewCellStyle()
         Dim DataGridViewCellStyle4 As System.Windows.Forms.DataGridViewCellStyle = New System.Windows.Forms.DataGridViewCellStyle()
-        Me.Tabs = New SyneDor.JaltaLor.TabControlAcct()
-        Me.TabPage1 = New SyneDor.JaltaLor.TabPageAcct()
-        Me.ValuesResultGridView = New SyneDor.JaltaLor.DataGridViewAcct()
+        Me.Tabs = New ACCTivateApp.ACCTivate.TabControlAcct()
+        Me.TabPage1 = New ACCTivateApp.ACCTivate.TabPageAcct()
+        Me.ValuesResultGridView = New ACCTivateApp.ACCTivate.DataGridViewAcct()
         Me.Label4 = New System.Windows.Forms.Label()
-        Me.ValuesLoadButton = New SyneDor.JaltaLor.ButtonAcct()
-        Me.ValuesXmlText = New SyneDor.JaltaLor.TextBoxAcct()
+        Me.ValuesLoadButton = New ACCTivateApp.ACCTivate.ButtonAcct()
+        Me.ValuesXmlText = New ACCTivateApp.ACCTivate.TextBoxAcct()
         Me.Label3 = New System.Windows.Forms.Label()
-        Me.ValuesSelectText = New SyneDor.JaltaLor.TextBoxAcct()
+        Me.ValuesSelectText = New ACCTivateApp.ACCTivate.TextBoxAcct()
         Me.Label2 = New System.Windows.Forms.Label()
-        Me.ValuesMatchText = New SyneDor.JaltaLor.TextBoxAcct()
+        Me.ValuesMatchText = New ACCTivateApp.ACCTivate.TextBoxAcct()
         Me.Label1 = New System.Windows.Forms.Label()
-        Me.TabPage2 = New SyneDor.JaltaLor.TabPageAcct()
-        Me.TablesResultGridView = New SyneDor.JaltaLor.DataGridViewAcct()
+        Me.TabPage2 = New ACCTivateApp.ACCTivate.TabPageAcct()
+        Me.TablesResultGridView = New ACCTivateApp.ACCTivate.DataGridViewAcct()
         Me.Label7 = New System.Windows.Forms.Label()
-        Me.TablesLoadButton = New SyneDor.JaltaLor.ButtonAcct()
-        Me.TablesXmlText = New SyneDor.JaltaLor.TextBoxAcct()
+        Me.TablesLoadButton = New ACCTivateApp.ACCTivate.ButtonAcct()
+        Me.TablesXmlText = New ACCTivateApp.ACCTivate.TextBoxAcct()
         Me.Label5 = New System.Windows.Forms.Label()
-        Me.TablesSelectText = New SyneDor.JaltaLor.TextBoxAcct()
+        Me.TablesSelectText = New ACCTivateApp.ACCTivate.TextBoxAcct()
         Me.Label6 = New System.Windows.Forms.Label()
-        Me.TabPage3 = New SyneDor.JaltaLor.TabPageAcct()
-        Me.ReferenceText = New SyneDor.JaltaLor.TextBoxAcct()
+        Me.TabPage3 = New ACCTivateApp.ACCTivate.TabPageAcct()
+        Me.ReferenceText = New ACCTivateApp.ACCTivate.TextBoxAcct()
         Me.Tabs.SuspendLayout()
         Me.TabPage1.SuspendLayout()
         CType(Me.ValuesResultGridView, System.ComponentModel.ISupportInitialize).BeginInit()
@@ -379,27 +379,27 @@ Partial Class XpathScratchpad
         Me.ResumeLayout(False)
 
     End Sub
-    Friend WithEvents TabPage2 As SyneDor.JaltaLor.TabPageAcct
-    Friend WithEvents TabPage1 As SyneDor.JaltaLor.TabPageAcct
+    Friend WithEvents TabPage2 As ACCTivateApp.ACCTivate.TabPageAcct
+    Friend WithEvents TabPage1 As ACCTivateApp.ACCTivate.TabPageAcct
     Friend WithEvents Label4 As System.Windows.Forms.Label
-    Friend WithEvents ValuesLoadButton As SyneDor.JaltaLor.ButtonAcct
-    Friend WithEvents ValuesXmlText As SyneDor.JaltaLor.TextBoxAcct
+    Friend WithEvents ValuesLoadButton As ACCTivateApp.ACCTivate.ButtonAcct
+    Friend WithEvents ValuesXmlText As ACCTivateApp.ACCTivate.TextBoxAcct
     Friend WithEvents Label3 As System.Windows.Forms.Label
-    Friend WithEvents ValuesSelectText As SyneDor.JaltaLor.TextBoxAcct
+    Friend WithEvents ValuesSelectText As ACCTivateApp.ACCTivate.TextBoxAcct
     Friend WithEvents Label2 As System.Windows.Forms.Label
-    Friend WithEvents ValuesMatchText As SyneDor.JaltaLor.TextBoxAcct
+    Friend WithEvents ValuesMatchText As ACCTivateApp.ACCTivate.TextBoxAcct
     Friend WithEvents Label1 As System.Windows.Forms.Label
-    Friend WithEvents Tabs As SyneDor.JaltaLor.TabControlAcct
-    Friend WithEvents TablesLoadButton As SyneDor.JaltaLor.ButtonAcct
-    Friend WithEvents TablesXmlText As SyneDor.JaltaLor.TextBoxAcct
+    Friend WithEvents Tabs As ACCTivateApp.ACCTivate.TabControlAcct
+    Friend WithEvents TablesLoadButton As ACCTivateApp.ACCTivate.ButtonAcct
+    Friend WithEvents TablesXmlText As ACCTivateApp.ACCTivate.TextBoxAcct
     Friend WithEvents Label5 As System.Windows.Forms.Label
-    Friend WithEvents TablesSelectText As SyneDor.JaltaLor.TextBoxAcct
+    Friend WithEvents TablesSelectText As ACCTivateApp.ACCTivate.TextBoxAcct
     Friend WithEvents Label6 As System.Windows.Forms.Label
     Friend WithEvents Label7 As System.Windows.Forms.Label
-    Friend WithEvents TablesResultGridView As SyneDor.JaltaLor.DataGridViewAcct
-    Friend WithEvents ValuesResultGridView As SyneDor.JaltaLor.DataGridViewAcct
-    Friend WithEvents TabPage3 As SyneDor.JaltaLor.TabPageAcct
-    Friend WithEvents ReferenceText As SyneDor.JaltaLor.TextBoxAcct
+    Friend WithEvents TablesResultGridView As ACCTivateApp.ACCTivate.DataGridViewAcct
+    Friend WithEvents ValuesResultGridView As ACCTivateApp.ACCTivate.DataGridViewAcct
+    Friend WithEvents TabPage3 As ACCTivateApp.ACCTivate.TabPageAcct
+    Friend WithEvents ReferenceText As ACCTivateApp.ACCTivate.TextBoxAcct
 
 End Class
 End Namespace

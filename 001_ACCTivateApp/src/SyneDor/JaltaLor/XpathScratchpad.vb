@@ -6,9 +6,9 @@ Imports System.Text
 Imports System.Xml
 Imports System.Xml.XPath
 Imports System.Xml.Xsl
-Imports SyneDor.JaltaLor.DataExchange
+Imports ACCTivateApp.ACCTivate.DataExchange
 
-Namespace SyneDor.JaltaLor
+Namespace ACCTivateApp.ACCTivate
 <ComClass(XpathScratchpad.ClassId, XpathScratchpad.InterfaceId, XpathScratchpad.EventsId)>
 <ComVisible(True)>
 Public Class XpathScratchpad

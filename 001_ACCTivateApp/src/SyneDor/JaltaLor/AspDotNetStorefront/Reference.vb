@@ -5,7 +5,7 @@ Imports System
 Imports System.Web.Services
 Imports System.Web.Services.Protocols
 
-Namespace SyneDor.JaltaLor.AspDotNetStorefront
+Namespace ACCTivateApp.ACCTivate.AspDotNetStorefront
 	
 	''' <summary>
 	''' Tool-generated completion delegates for the service proxy's asynchronous calls. Edits are

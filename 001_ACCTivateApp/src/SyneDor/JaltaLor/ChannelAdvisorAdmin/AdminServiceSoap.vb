@@ -6,7 +6,7 @@ Imports System
 
 
 
-Namespace SyneDor.JaltaLor.ChannelAdvisorAdmin
+Namespace ACCTivateApp.ACCTivate.ChannelAdvisorAdmin
     
     ''' <summary>
     ''' Tool-generated WCF contract. The Namespace and Action values must match the service exactly,
@@ -22,15 +22,15 @@ Namespace SyneDor.JaltaLor.ChannelAdvisorAdmin
         ''' </summary>
         <System.ServiceModel.OperationContractAttribute(Action:="http://api.channeladvisor.com/webservices/GetAuthorizationList", ReplyAction:="*"),  _
          System.ServiceModel.XmlSerializerFormatAttribute()>  _
-        Function GetAuthorizationList(ByVal request As JaltaLor.ChannelAdvisorAdmin.GetAuthorizationListRequest) As JaltaLor.ChannelAdvisorAdmin.GetAuthorizationListResponse
+        Function GetAuthorizationList(ByVal request As ACCTivate.ChannelAdvisorAdmin.GetAuthorizationListRequest) As ACCTivate.ChannelAdvisorAdmin.GetAuthorizationListResponse
         
         <System.ServiceModel.OperationContractAttribute(Action:="http://api.channeladvisor.com/webservices/RequestAccess", ReplyAction:="*"),  _
          System.ServiceModel.XmlSerializerFormatAttribute()>  _
-        Function RequestAccess(ByVal request As JaltaLor.ChannelAdvisorAdmin.RequestAccessRequest) As JaltaLor.ChannelAdvisorAdmin.RequestAccessResponse
+        Function RequestAccess(ByVal request As ACCTivate.ChannelAdvisorAdmin.RequestAccessRequest) As ACCTivate.ChannelAdvisorAdmin.RequestAccessResponse
         
         <System.ServiceModel.OperationContractAttribute(Action:="http://api.channeladvisor.com/webservices/Ping", ReplyAction:="*"),  _
          System.ServiceModel.XmlSerializerFormatAttribute()>  _
-        Function Ping(ByVal request As JaltaLor.ChannelAdvisorAdmin.PingRequest) As JaltaLor.ChannelAdvisorAdmin.PingResponse
+        Function Ping(ByVal request As ACCTivate.ChannelAdvisorAdmin.PingRequest) As ACCTivate.ChannelAdvisorAdmin.PingResponse
         
     End Interface
     

@@ -1,4 +1,4 @@
-Imports SyneDor.JaltaLor.DataExchange
+Imports ACCTivateApp.ACCTivate.DataExchange
 Imports ADODB
 Imports MWSClientCsRuntime
 Imports MarketplaceWebService
@@ -12,7 +12,7 @@ Imports System.Web
 Imports System.Xml
 Imports System.Xml.XPath
 
-Namespace SyneDor.JaltaLor.DataExchange
+Namespace ACCTivateApp.ACCTivate.DataExchange
 Partial Public Class AmazonConnector
   Inherits ShoppingCartConnector
   Implements IDownloadOrdersByDateRange
@@ -21,10 +21,10 @@ Partial Public Class AmazonConnector
   Implements IUploadInventory
   Implements IUploadShipments
 
-  Private Session As JaltaLor.Session
-  Private Template As JaltaLor.ShoppingCartTemplate
+  Private Session As ACCTivate.Session
+  Private Template As ACCTivate.ShoppingCartTemplate
   Private TempDirectory As String
-  Private Log As JaltaLor.DataExchange.Log
+  Private Log As ACCTivate.DataExchange.Log
   Private m_Cancel As Boolean
   ''' <summary>
   ''' Lock and wait object shared by both download methods and Cancel. Monitor.Wait inside SyncLock
@@ -32,7 +32,7 @@ Partial Public Class AmazonConnector
   ''' </summary>
   Private MonitorObject As String = New String("")
 
-  Public Sub New(State As JaltaLor.DataExchange.ConnectorState)
+  Public Sub New(State As ACCTivate.DataExchange.ConnectorState)
     Me.Session = State.Session
     Me.Template = State.Template
     Me.TempDirectory = State.TempDirectory
@@ -41,7 +41,7 @@ Partial Public Class AmazonConnector
 
   Private ReadOnly Property DownloadItemsForPendingOrders As Boolean
     Get
-      Return JaltaLor.Common.CBoolean(Template.GetOption("Order", "DownloadItemsForPendingOrders"), False, False)
+      Return ACCTivate.Common.CBoolean(Template.GetOption("Order", "DownloadItemsForPendingOrders"), False, False)
     End Get
   End Property
 
@@ -63,7 +63,7 @@ Partial Public Class AmazonConnector
       Config.ServiceURL = Template.Url
 
       Dim Service As New MarketplaceWebServiceOrdersClient(Template.Username, Template.Password, "JaltaLor!",
-                                                           JaltaLor.Common.GetJaltaLorVersion().ToString(), Config)
+                                                           ACCTivate.Common.GetACCTivateVersion().ToString(), Config)
       Dim Request As GetOrderRequest
       Dim Response As GetOrderResponse = Nothing
 
@@ -107,7 +107,7 @@ Partial Public Class AmazonConnector
 
             ' Checked after every attempt, successful or throttled, so a cancel during the wait
             ' stops before another retry.
-            If m_Cancel Then Throw New JaltaLorCancelException("Canceled.")
+            If m_Cancel Then Throw New ACCTivateCancelException("Canceled.")
           Loop While RetryRequest
 
           ' Response is set here because the loop only exits after a successful call; every other
@@ -156,7 +156,7 @@ Partial Public Class AmazonConnector
       Config.ServiceURL = Template.Url
 
       Dim Service As New MarketplaceWebServiceOrdersClient(Template.Username, Template.Password, "JaltaLor!",
-                                                           JaltaLor.Common.GetJaltaLorVersion().ToString(), Config)
+                                                           ACCTivate.Common.GetACCTivateVersion().ToString(), Config)
       Dim Request As ListOrderItemsRequest
       Dim RequestByToken As ListOrderItemsByNextTokenRequest
       Dim Response As ListOrderItemsResponse = Nothing
@@ -200,7 +200,7 @@ Partial Public Class AmazonConnector
             End If
           End Try
 
-          If m_Cancel Then Throw New JaltaLorCancelException("Canceled.")
+          If m_Cancel Then Throw New ACCTivateCancelException("Canceled.")
         Loop While RetryRequest
 
         ResponseText = Response.ToXML()
@@ -237,7 +237,7 @@ Partial Public Class AmazonConnector
                 End If
               End Try
 
-              If m_Cancel Then Throw New JaltaLorCancelException("Canceled.")
+              If m_Cancel Then Throw New ACCTivateCancelException("Canceled.")
             Loop While RetryRequest
 
             ResponseText = ResponseByToken.ToXML()
@@ -392,7 +392,7 @@ Partial Public Class AmazonConnector
                              Template.Url)
 
       Dim Service As New MarketplaceWebServiceClient(Template.Username, Template.Password, "JaltaLor!",
-                                                     JaltaLor.Common.GetJaltaLorVersion().ToString(), Config)
+                                                     ACCTivate.Common.GetACCTivateVersion().ToString(), Config)
       Dim Request As New SubmitFeedRequest()
       Dim Response As SubmitFeedResponse
 
@@ -510,7 +510,7 @@ Partial Public Class AmazonConnector
                              Template.Url)
 
       Dim Service As New MarketplaceWebServiceClient(Template.Username, Template.Password, "JaltaLor!",
-                                                     JaltaLor.Common.GetJaltaLorVersion().ToString(), Config)
+                                                     ACCTivate.Common.GetACCTivateVersion().ToString(), Config)
       Dim Request As New SubmitFeedRequest()
       Dim Response As SubmitFeedResponse
 
@@ -601,7 +601,7 @@ Partial Public Class AmazonConnector
             Xml.WriteEndElement()
             Xml.WriteStartElement("Quantity")
             ' A quantity that can't be converted is sent as 0.
-            Xml.WriteValue(CStr(JaltaLor.Common.CLng2(Line("Quantity"), 0)))
+            Xml.WriteValue(CStr(ACCTivate.Common.CLng2(Line("Quantity"), 0)))
             Xml.WriteEndElement() 'Quantity
             Xml.WriteEndElement() 'Item
           Next

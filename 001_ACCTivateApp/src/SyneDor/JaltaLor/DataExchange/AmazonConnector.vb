@@ -5,13 +5,13 @@ Imports System.IO
 Imports System.Security.Cryptography
 Imports System.Threading
 Imports System.Globalization
-Imports SyneDor.JaltaLor.DataExchange
-Imports SyneDorInterfaces
+Imports ACCTivateApp.ACCTivate.DataExchange
+Imports ACCTivateAppInterfaces
 Imports amz = MarketplaceWebServiceOrders
 Imports mws = MarketplaceWebService
 Imports System.Web
 
-Namespace SyneDor.JaltaLor.DataExchange
+Namespace ACCTivateApp.ACCTivate.DataExchange
     ''' <summary>
     ''' Downloads orders through the Orders client and uploads inventory and shipment feeds through
     ''' the Feeds client. Downloads write numbered XML files into TempDirectory, which MergeOrders
@@ -216,7 +216,7 @@ Namespace SyneDor.JaltaLor.DataExchange
                     Template.Username, _
                     Template.Password, _
                     "JaltaLor!", _
-                    GetJaltaLorVersion.ToString, _
+                    GetACCTivateVersion.ToString, _
                     amzConfig)
 
                 Dim request As New amz.Model.GetOrderRequest
@@ -258,7 +258,7 @@ Namespace SyneDor.JaltaLor.DataExchange
                             End Try
                             ' Cancellation is checked after every attempt, including a successful
                             ' one, so a cancel discards the response just received.
-                            If m_Cancel Then Throw New JaltaLorCancelException("Canceled.")
+                            If m_Cancel Then Throw New ACCTivateCancelException("Canceled.")
                         Loop While Answer
 
                         'Save the entire output for this page into a file
@@ -314,7 +314,7 @@ Namespace SyneDor.JaltaLor.DataExchange
                     Template.Username, _
                     Template.Password, _
                     "JaltaLor!", _
-                    GetJaltaLorVersion.ToString, _
+                    GetACCTivateVersion.ToString, _
                     amzConfig)
 
                 Dim request As New amz.Model.ListOrderItemsRequest
@@ -359,7 +359,7 @@ Namespace SyneDor.JaltaLor.DataExchange
                                 Throw
                             End If
                         End Try
-                        If m_Cancel Then Throw New JaltaLorCancelException("Canceled.")
+                        If m_Cancel Then Throw New ACCTivateCancelException("Canceled.")
                     Loop While Answer
 
                     'Save the output for this XML tree into a string
@@ -394,7 +394,7 @@ Namespace SyneDor.JaltaLor.DataExchange
                                         Throw
                                     End If
                                 End Try
-                                If m_Cancel Then Throw New JaltaLorCancelException("Canceled.")
+                                If m_Cancel Then Throw New ACCTivateCancelException("Canceled.")
                             Loop While Answer
                             'Save the output for this XML tree into a string
                             ResponseText = itemsNextTokenResponse.ToXML
@@ -421,7 +421,7 @@ Namespace SyneDor.JaltaLor.DataExchange
                     Template.Username, _
                     Template.Password, _
                     "JaltaLor!", _
-                    GetJaltaLorVersion.ToString, _
+                    GetACCTivateVersion.ToString, _
                     amzConfig)
 
                 Dim request As New amz.Model.ListOrdersRequest
@@ -463,7 +463,7 @@ Namespace SyneDor.JaltaLor.DataExchange
                             Throw
                         End If
                     End Try
-                    If m_Cancel Then Throw New JaltaLorCancelException("Canceled.")
+                    If m_Cancel Then Throw New ACCTivateCancelException("Canceled.")
                 Loop While Answer
 
                 'Save the entire output into a string
@@ -504,7 +504,7 @@ Namespace SyneDor.JaltaLor.DataExchange
                                     Throw
                                 End If
                             End Try
-                            If m_Cancel Then Throw New JaltaLorCancelException("Canceled.")
+                            If m_Cancel Then Throw New ACCTivateCancelException("Canceled.")
                         Loop While Answer
                         'Save the entire output into a string
                         ResponseText = ordersNextTokenResponse.ToXML
@@ -699,7 +699,7 @@ Namespace SyneDor.JaltaLor.DataExchange
                     Template.Username, _
                     Template.Password, _
                     "JaltaLor!", _
-                    GetJaltaLorVersion.ToString, _
+                    GetACCTivateVersion.ToString, _
                     config)
 
                 Dim feedSubmitRequest As New mws.Model.SubmitFeedRequest
@@ -848,7 +848,7 @@ Namespace SyneDor.JaltaLor.DataExchange
                     Template.Username, _
                     Template.Password, _
                     "JaltaLor!", _
-                    GetJaltaLorVersion.ToString, _
+                    GetACCTivateVersion.ToString, _
                     config)
 
                 Dim feedSubmitRequest As New mws.Model.SubmitFeedRequest

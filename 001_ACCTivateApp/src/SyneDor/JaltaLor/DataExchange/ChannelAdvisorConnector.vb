@@ -1,13 +1,13 @@
 Imports System.IO
 Imports System.ServiceModel
-Imports SyneDor.JaltaLor.ChannelAdvisorAdmin
-Imports SyneDor.JaltaLor.ChannelAdvisorOrder
-Imports SyneDor.JaltaLor.ChannelAdvisorInventory
-Imports SyneDor.JaltaLor.ChannelAdvisorShipping
+Imports ACCTivateApp.ACCTivate.ChannelAdvisorAdmin
+Imports ACCTivateApp.ACCTivate.ChannelAdvisorOrder
+Imports ACCTivateApp.ACCTivate.ChannelAdvisorInventory
+Imports ACCTivateApp.ACCTivate.ChannelAdvisorShipping
 Imports System.Xml
 Imports System.Xml.XPath
 
-Namespace SyneDor.JaltaLor.DataExchange
+Namespace ACCTivateApp.ACCTivate.DataExchange
     ''' <summary>
     ''' Talks to the ChannelAdvisor SOAP services. Order downloads post hand-built XML, while
     ''' inventory and shipping go through generated WCF clients. Template.Password is sent as the
@@ -235,7 +235,7 @@ Namespace SyneDor.JaltaLor.DataExchange
             ' A response without a fault passes through. Any fault text aborts the caller before
             ' its response file is written.
             If sResultFaultString <> "" Then
-                Throw New JaltaLorException("Exception from web store: " & sResultFaultString)
+                Throw New ACCTivateException("Exception from web store: " & sResultFaultString)
             End If
         End Sub
 

@@ -1,9 +1,9 @@
-Imports JaltaLor.Core.Extensions
+Imports ACCTivate.Core.Extensions
 
-Namespace SyneDor.JaltaLor.DataExchange
+Namespace ACCTivateApp.ACCTivate.DataExchange
 
   ''' <summary>
-  ''' Translates code values such as carrier and carrier service between JaltaLor and store
+  ''' Translates code values such as carrier and carrier service between ACCTivate and store
   ''' templates. Each template's conversion rows are loaded into one shared table the first time
   ''' they are needed.
   ''' </summary>
@@ -20,7 +20,7 @@ Namespace SyneDor.JaltaLor.DataExchange
 
     Protected m_Conversions As DataTable
 
-    Protected m_ToJaltalorView As DataView
+    Protected m_ToAcctivateView As DataView
     Protected m_ToOtherView As DataView
 
     ''' <summary>
@@ -43,7 +43,7 @@ Namespace SyneDor.JaltaLor.DataExchange
       m_Conversions.Columns.Add("WebID", GetType(String))
 
       ' Create the base DataViews to search for row pieces:
-      m_ToJaltalorView = New DataView(m_Conversions, "", "TemplateID, Code, JaltalorBaseID, WebID", DataViewRowState.CurrentRows)
+      m_ToAcctivateView = New DataView(m_Conversions, "", "TemplateID, Code, JaltalorBaseID, WebID", DataViewRowState.CurrentRows)
       m_ToOtherView = New DataView(m_Conversions, "", "TemplateID, Code, JaltalorBaseID, JaltalorID", DataViewRowState.CurrentRows)
 
       m_MemoizedConvertCarrier = Function(Args) m_User.Company.ConvertCarrier(Args.Item1, Args.Item2)
@@ -90,7 +90,7 @@ Namespace SyneDor.JaltaLor.DataExchange
         For Each fromRow As DataRow In Conversions.Rows
           Dim toRow As DataRow = m_Conversions.ImportRowEx(fromRow)
 
-          ' Nulls become "" so an empty JaltalorBaseID or value can still match these rows. Callers
+          ' Nulls become "" so an empty AcctivateBaseID or value can still match these rows. Callers
           ' then get a string rather than DBNull.
           If (IsDBNull(toRow("JaltalorID"))) Then toRow("JaltalorID") = ""
           If (IsDBNull(toRow("JaltalorBaseID"))) Then toRow("JaltalorBaseID") = ""
@@ -145,23 +145,23 @@ Namespace SyneDor.JaltaLor.DataExchange
     ''' converters, and other codes pass through unchanged. An empty Value or empty result yields
     ''' DefaultValue.
     ''' </summary>
-    Public Function ToJaltalor(Code As String, Value As String, DefaultValue As String, JaltalorBaseID As String) As String
+    Public Function ToAcctivate(Code As String, Value As String, DefaultValue As String, AcctivateBaseID As String) As String
       Dim RetVal = ""
       If (Value <> "") Then
         Select Case LCase(Code)
           Case "carrier"
-            RetVal = m_MemoizedConvertCarrier(New Tuple(Of String, String)(Value, JaltalorBaseID))
+            RetVal = m_MemoizedConvertCarrier(New Tuple(Of String, String)(Value, AcctivateBaseID))
           Case "carrierservice"
-            ' Argument order differs from the carrier call: JaltalorBaseID comes first here.
-            RetVal = m_MemoizedConvertCarrierService(New Tuple(Of String, String, String)(JaltalorBaseID, Value, DefaultValue))
+            ' Argument order differs from the carrier call: AcctivateBaseID comes first here.
+            RetVal = m_MemoizedConvertCarrierService(New Tuple(Of String, String, String)(AcctivateBaseID, Value, DefaultValue))
           Case Else
-            ' Data is already in JaltaLor Format:
+            ' Data is already in ACCTivate Format:
         End Select
       End If
       Return If(RetVal = "", DefaultValue, RetVal)
     End Function
 
-    Public Function ToJaltalor(ByVal TemplateID As String, ByVal Code As String, ByVal Value As String, ByVal DefaultValue As String, ByVal JaltalorBaseID As String) As String
+    Public Function ToAcctivate(ByVal TemplateID As String, ByVal Code As String, ByVal Value As String, ByVal DefaultValue As String, ByVal AcctivateBaseID As String) As String
       If (TemplateID <> "") Then
         Dim TemplateIDLc = LCase(TemplateID)
         ' Unknown templates are loaded on demand. If the database returns no rows, the ID stays
@@ -171,33 +171,33 @@ Namespace SyneDor.JaltaLor.DataExchange
         End If
         If (m_GUIDTemplates.ContainsKey(TemplateIDLc)) Then
           ' Only the first matching row is used.
-          Dim Rows As DataRow() = m_ToJaltalorView.FindDataRows(New Object() {TemplateID, Code, JaltalorBaseID, Value})
+          Dim Rows As DataRow() = m_ToAcctivateView.FindDataRows(New Object() {TemplateID, Code, AcctivateBaseID, Value})
           If (Not Rows Is Nothing AndAlso Rows.Length > 0) Then
             Return Rows(0)("JaltalorID")
           End If
         End If
       End If
-      Return ToJaltalor(Code, Value, DefaultValue, JaltalorBaseID)
+      Return ToAcctivate(Code, Value, DefaultValue, AcctivateBaseID)
     End Function
 
     ''' <summary>
     ''' Same as the TemplateID overload but keyed by GUID; a null GUID goes straight to the
     ''' fallback.
     ''' </summary>
-    Public Function ToJaltalor(ByVal GUIDTemplate As Nullable(Of Guid), ByVal Code As String, ByVal Value As String, ByVal DefaultValue As String, ByVal JaltalorBaseID As String) As String
+    Public Function ToAcctivate(ByVal GUIDTemplate As Nullable(Of Guid), ByVal Code As String, ByVal Value As String, ByVal DefaultValue As String, ByVal AcctivateBaseID As String) As String
       If (GUIDTemplate.HasValue) Then
         If Not m_TemplateIDs.ContainsKey(GUIDTemplate.Value) Then
           LoadTemplate(GUIDTemplate.Value)
         End If
         If (m_TemplateIDs.ContainsKey(GUIDTemplate.Value)) Then
           Dim TemplateID As String = m_TemplateIDs(GUIDTemplate.Value)
-          Dim Rows As DataRow() = m_ToJaltalorView.FindDataRows(New Object() {TemplateID, Code, JaltalorBaseID, Value})
+          Dim Rows As DataRow() = m_ToAcctivateView.FindDataRows(New Object() {TemplateID, Code, AcctivateBaseID, Value})
           If (Not Rows Is Nothing AndAlso Rows.Length > 0) Then
             Return Rows(0)("JaltalorID")
           End If
         End If
       End If
-      Return ToJaltalor(Code, Value, DefaultValue, JaltalorBaseID)
+      Return ToAcctivate(Code, Value, DefaultValue, AcctivateBaseID)
     End Function
 
     ''' <summary>
@@ -207,14 +207,14 @@ Namespace SyneDor.JaltaLor.DataExchange
       Return Value
     End Function
 
-    Public Function ToOther(ByVal TemplateID As String, ByVal Code As String, ByVal Value As String, ByVal JaltalorBaseID As String) As String
+    Public Function ToOther(ByVal TemplateID As String, ByVal Code As String, ByVal Value As String, ByVal AcctivateBaseID As String) As String
       If (TemplateID <> "") Then
         Dim TemplateIDLc = LCase(TemplateID)
         If Not m_GUIDTemplates.ContainsKey(TemplateIDLc) Then
           LoadTemplate(TemplateID)
         End If
         If (m_GUIDTemplates.ContainsKey(TemplateIDLc)) Then
-          Dim Rows As DataRow() = m_ToOtherView.FindDataRows(New Object() {TemplateID, Code, JaltalorBaseID, Value})
+          Dim Rows As DataRow() = m_ToOtherView.FindDataRows(New Object() {TemplateID, Code, AcctivateBaseID, Value})
           If (Not Rows Is Nothing AndAlso Rows.Length > 0) Then
             Return Rows(0)("WebID")
           End If
@@ -223,14 +223,14 @@ Namespace SyneDor.JaltaLor.DataExchange
       Return ToOther(Code, Value)
     End Function
 
-    Public Function ToOther(ByVal GUIDTemplate As Nullable(Of Guid), ByVal Code As String, ByVal Value As String, ByVal JaltalorBaseID As String) As String
+    Public Function ToOther(ByVal GUIDTemplate As Nullable(Of Guid), ByVal Code As String, ByVal Value As String, ByVal AcctivateBaseID As String) As String
       If (GUIDTemplate.HasValue) Then
         If Not m_TemplateIDs.ContainsKey(GUIDTemplate.Value) Then
           LoadTemplate(GUIDTemplate.Value)
         End If
         If (m_TemplateIDs.ContainsKey(GUIDTemplate.Value)) Then
           Dim TemplateID = m_TemplateIDs(GUIDTemplate.Value)
-          Dim Rows As DataRow() = m_ToOtherView.FindDataRows(New Object() {TemplateID, Code, JaltalorBaseID, Value})
+          Dim Rows As DataRow() = m_ToOtherView.FindDataRows(New Object() {TemplateID, Code, AcctivateBaseID, Value})
           If (Not Rows Is Nothing AndAlso Rows.Length > 0) Then
             Return Rows(0)("WebID")
           End If

@@ -2,13 +2,13 @@ Imports System.IO
 Imports System.Xml
 Imports System.Xml.Xsl
 
-Namespace SyneDor.JaltaLor.DataExchange
+Namespace ACCTivateApp.ACCTivate.DataExchange
     ''' <summary>
     ''' Holds the working state for one exchange run: session, template, temp folder, log, progress
     ''' and compiled style sheets.
     ''' </summary>
     Public Class ConnectorState
-        Implements SyneDor.SyneDorInterfaces.IConnectorState
+        Implements ACCTivateApp.ACCTivateAppInterfaces.IConnectorState
 
         '================================================================================
         ' Member Variables
@@ -92,7 +92,7 @@ Namespace SyneDor.JaltaLor.DataExchange
         End Property
 
         '+++++++++++++++++++++++++++++++++
-        ReadOnly Property Log_Interface As SyneDor.SyneDorInterfaces.IDataExchangeLog Implements SyneDor.SyneDorInterfaces.IConnectorState.Log
+        ReadOnly Property Log_Interface As ACCTivateApp.ACCTivateAppInterfaces.IDataExchangeLog Implements ACCTivateApp.ACCTivateAppInterfaces.IConnectorState.Log
             Get
                 Return m_Log
             End Get
@@ -137,7 +137,7 @@ Namespace SyneDor.JaltaLor.DataExchange
             End Select
         End Function
 
-        Private Function OpenConnector_Interface() As SyneDor.SyneDorInterfaces.IShoppingCartConnector Implements SyneDor.SyneDorInterfaces.IConnectorState.OpenConnector
+        Private Function OpenConnector_Interface() As ACCTivateApp.ACCTivateAppInterfaces.IShoppingCartConnector Implements ACCTivateApp.ACCTivateAppInterfaces.IConnectorState.OpenConnector
             Return OpenConnector()
         End Function
         '+++++++++++++++++++++++++++++++++++++++++++++

@@ -1,7 +1,7 @@
 Imports System.Security.Cryptography
 Imports System.Text
 
-Namespace SyneDor.JaltaLor.DataExchange
+Namespace ACCTivateApp.ACCTivate.DataExchange
 
   ''' <summary>
   ''' Handles two stored formats. A value without colons is decrypted with Blowfish. A value of
@@ -66,7 +66,7 @@ Namespace SyneDor.JaltaLor.DataExchange
           End Using
         End Using
       Else
-        Throw New JaltaLorException("The encrypted number is in an unknown format.")
+        Throw New ACCTivateException("The encrypted number is in an unknown format.")
       End If
       Return ""
     End Function

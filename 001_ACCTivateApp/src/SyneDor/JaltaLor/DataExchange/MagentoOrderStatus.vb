@@ -1,4 +1,4 @@
-Namespace SyneDor.JaltaLor.DataExchange
+Namespace ACCTivateApp.ACCTivate.DataExchange
   ''' <summary>
   ''' Pairs a store order number with a status string.
   ''' </summary>

@@ -1,9 +1,9 @@
 Imports System.Data.SqlClient
 Imports System.Globalization
-Imports SyneDor.JaltaLor.DataExchange
-Imports SyneDorInterfaces
+Imports ACCTivateApp.ACCTivate.DataExchange
+Imports ACCTivateAppInterfaces
 
-Namespace SyneDor.JaltaLor.DataExchange
+Namespace ACCTivateApp.ACCTivate.DataExchange
     ''' <summary>
     ''' Store connector that talks to the Magento REST API with a bearer token. It writes every
     ''' response to a file named after the request kind and a running counter.
@@ -137,7 +137,7 @@ Namespace SyneDor.JaltaLor.DataExchange
             Dim msg As String = Response.GetValue("/root/message")
             If msg <> "" Then
                 If ThrowException Then
-                    Throw New JaltaLorException("Magento returned error message: " + msg)
+                    Throw New ACCTivateException("Magento returned error message: " + msg)
                 Else
                     Log.LogNote("Magento returned error: " & msg, Log.EntryType.WarningNote, False, Nothing)
                     Return True
@@ -262,7 +262,7 @@ Namespace SyneDor.JaltaLor.DataExchange
                     CheckForErrors(JsonResponse)
 
                     m_State.WriteFile("export-inventory-" & Counter & ".xml", JsonResponse.PrettyPrint)
-                Catch ex As JaltaLorHttpRequestException
+                Catch ex As ACCTivateHttpRequestException
                     ' A 404 skips this SKU so the remaining rows still upload. Any other HTTP
                     ' error stops the whole upload.
                     If ex.StatusCode = 404 Then

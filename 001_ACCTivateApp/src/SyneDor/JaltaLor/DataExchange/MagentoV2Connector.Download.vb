@@ -1,6 +1,6 @@
 Imports System.Xml
 
-Namespace SyneDor.JaltaLor.DataExchange
+Namespace ACCTivateApp.ACCTivate.DataExchange
 	Partial Public Class MagentoV2Connector
 
 		Public Sub DownloadOrders(Filter As FilterOperator, OutBasename As String) Implements IDownloadOrdersByFilter.DownloadOrders

@@ -1,6 +1,6 @@
 Imports System.Text
 
-Namespace SyneDor.JaltaLor.DataExchange
+Namespace ACCTivateApp.ACCTivate.DataExchange
 	Partial Public Class MagentoV2Connector
 
 		''' <summary>
@@ -32,7 +32,7 @@ Namespace SyneDor.JaltaLor.DataExchange
 					Parser = New JsonParser(Response)
 					CheckForErrors(Parser)
 					m_State.WriteFile($"export-inventory-{Line}.xml", Parser.PrettyPrint)
-				Catch ex As JaltaLorHttpRequestException
+				Catch ex As ACCTivateHttpRequestException
 					' A 404 skips only this row. Line still increments, so file numbers keep
 					' matching row positions.
 					If ex.StatusCode = 404 Then

@@ -1,6 +1,6 @@
-Imports SyneDor.JaltaLor.DataExchange.Log
+Imports ACCTivateApp.ACCTivate.DataExchange.Log
 
-Namespace SyneDor.JaltaLor.DataExchange
+Namespace ACCTivateApp.ACCTivate.DataExchange
 
 	Partial Public Class MagentoV2Connector
 		Inherits ShoppingCartConnector
@@ -77,7 +77,7 @@ Namespace SyneDor.JaltaLor.DataExchange
 			Dim Message As String = Response.GetValue("/root/message")
 			If Message <> "" Then
 				If ThrowException Then
-					Throw New JaltaLorException($"Magento returned error message: {Message}")
+					Throw New ACCTivateException($"Magento returned error message: {Message}")
 				Else
 					Log.LogNote($"Magento returned error: {Message}", EntryType.WarningNote)
 				End If

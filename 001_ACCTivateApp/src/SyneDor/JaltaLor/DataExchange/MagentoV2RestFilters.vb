@@ -1,6 +1,6 @@
 Imports System.Text
 
-Namespace SyneDor.JaltaLor.DataExchange
+Namespace ACCTivateApp.ACCTivate.DataExchange
 
   ''' <summary>
   ''' Turns a FilterOperator tree into the store's REST searchCriteria query string. Filters inside

@@ -2,7 +2,7 @@ Imports System.Xml.Linq
 Imports System.Xml.Serialization
 Imports System.Xml
 
-Namespace SyneDor.JaltaLor.DataExchange
+Namespace ACCTivateApp.ACCTivate.DataExchange
 Public Class NativeConnector
   Inherits ShoppingCartConnector
   Implements _
@@ -37,7 +37,7 @@ Public Class NativeConnector
     ' Any status other than exactly "Success" throws, and the message carries the status that came
     ' back.
     If XPath.GetValue("/a:Result/a:Status") <> "Success" _
-    Then Throw New JaltaLorException(Message & ": " & XPath.GetValue("/a:Result/a:Status"))
+    Then Throw New ACCTivateException(Message & ": " & XPath.GetValue("/a:Result/a:Status"))
   End Sub
 
 #Region "IDecryptCCNumbers"
@@ -153,7 +153,7 @@ Public Class NativeConnector
         End Using
       End Using
     Else
-      Throw New JaltaLorException("The encrypted number is in an unknown format.")
+      Throw New ACCTivateException("The encrypted number is in an unknown format.")
     End If
   End Function
 

@@ -1,7 +1,7 @@
 Imports System.Globalization
-Imports Order = SyneDor.JaltaLor.DataExchange.XmlSchema.Order
+Imports Order = ACCTivateApp.ACCTivate.DataExchange.XmlSchema.Order
 
-Namespace SyneDor.JaltaLor.DataExchange
+Namespace ACCTivateApp.ACCTivate.DataExchange
 Public Class OrderSortByDateComparator
     Implements IComparer(Of Order)
 

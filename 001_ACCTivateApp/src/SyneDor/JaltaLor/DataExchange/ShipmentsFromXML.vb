@@ -1,7 +1,7 @@
-Imports SyneDor.JaltaLor.DataExchange.XmlSchema
+Imports ACCTivateApp.ACCTivate.DataExchange.XmlSchema
 Imports System.Xml.Serialization
 
-Namespace SyneDor.JaltaLor.DataExchange
+Namespace ACCTivateApp.ACCTivate.DataExchange
 <XmlRoot(ElementName:="Envelope",Namespace:="http://www.jaltalor.com/xmlschema/")> _
 Public Class ShipmentsFromXML
   Public Shipments As List(Of XmlSchema.Shipment)

@@ -2,9 +2,9 @@ Imports System.Collections.Generic
 Imports System.Text
 Imports System.Xml
 Imports System.IO
-Imports SyneDor.SyneDorInterfaces
+Imports ACCTivateApp.ACCTivateAppInterfaces
 
-Namespace SyneDor.JaltaLor.DataExchange
+Namespace ACCTivateApp.ACCTivate.DataExchange
     ''' <summary>
     ''' A web-store import template held as one set of tables. Row 0 of ImportTable is the template,
     ''' and the first source file row is its store connection.
@@ -32,7 +32,7 @@ Namespace SyneDor.JaltaLor.DataExchange
         ''' Loads empty tables with the schema only ("1 = 0"), so the main constructor creates a new
         ''' template row and its default options. File types are loaded for the whole document.
         ''' </summary>
-        Public Sub New(ByVal Session As Jaltalor.Automation.Session, ByVal TemplateID As String, ByVal DocumentID As String)
+        Public Sub New(ByVal Session As Acctivate.Automation.Session, ByVal TemplateID As String, ByVal DocumentID As String)
             Me.New(Session, TemplateID, DocumentID, Session.Connections.ReturnDataTable("SELECT * FROM tbImport WHERE 1 = 0", "tbImport", False), Session.Connections.ReturnDataTable("SELECT * FROM tbImportSourceFile WHERE 1 = 0", "tbImportSourceFile", False), Session.Connections.ReturnDataTable("SELECT * FROM tbImportSourceFields WHERE 1 = 0", "tbImportSourceFields", False), Session.Connections.ReturnDataTable("SELECT * FROM tbImportTemplateOptions WHERE 1 = 0", "tbImportTemplateOptions", False), Session.Connections.ReturnDataTable("SELECT * FROM tbImportMap WHERE 1 = 0", "tbImportMap", False), Session.Connections.ReturnDataTable("SELECT * FROM tbImportConversion WHERE 1 = 0", "tbImportConversion", False), Session.Connections.ReturnDataTable("SELECT * FROM tbImportNamespace WHERE 1 = 0", "tbImportNamespace", False), Session.Connections.ReturnDataTable("SELECT * FROM tbImportTable WHERE 1 = 0", "tbImportTable", False), Session.Connections.ReturnDataTable("SELECT * FROM tbImportCodeConversion WHERE 1 = 0", "tbImportCodeConversion", False), Session.Connections.ReturnDataTable("SELECT * FROM tbImportSku WHERE 1 = 0", "tbImportSku", False), Session.Connections.ReturnDataTable("SELECT * FROM tbImpExpFileType WHERE DocumentID = '" + PrepLIKEString(DocumentID) + "'", "tbImpExpFileType", False))
         End Sub
 
@@ -41,11 +41,11 @@ Namespace SyneDor.JaltaLor.DataExchange
         ''' SetSource find no other file types on an instance built this way. Load gets every type
         ''' of the document.
         ''' </summary>
-        Public Sub New(ByVal Session As Jaltalor.Automation.Session, ByVal TemplateID As String)
+        Public Sub New(ByVal Session As Acctivate.Automation.Session, ByVal TemplateID As String)
             Me.New(Session, "", "", Session.Connections.ReturnDataTable("SELECT * FROM tbImport WHERE TemplateID = '" + PrepLIKEString(TemplateID) + "'", "tbImport", False), Session.Connections.ReturnDataTable("SELECT * FROM tbImportSourceFile WHERE TemplateID = '" + PrepLIKEString(TemplateID) + "'", "tbImportSourceFile", False), Session.Connections.ReturnDataTable("SELECT * FROM tbImportSourceFields WHERE TemplateID = '" + PrepLIKEString(TemplateID) + "'", "tbImportSourceFields", False), Session.Connections.ReturnDataTable("SELECT * FROM tbImportTemplateOptions WHERE TemplateID = '" + PrepLIKEString(TemplateID) + "'", "tbImportTemplateOptions", False), Session.Connections.ReturnDataTable("SELECT * FROM tbImportMap WHERE TemplateID = '" + PrepLIKEString(TemplateID) + "'", "tbImportMap", False), Session.Connections.ReturnDataTable("SELECT * FROM tbImportConversion WHERE TemplateID = '" + PrepLIKEString(TemplateID) + "'", "tbImportConversion", False), Session.Connections.ReturnDataTable("SELECT * FROM tbImportNamespace WHERE TemplateID = '" + PrepLIKEString(TemplateID) + "'", "tbImportNamespace", False), Session.Connections.ReturnDataTable("SELECT * FROM tbImportTable WHERE TemplateID = '" + PrepLIKEString(TemplateID) + "'", "tbImportTable", False), Session.Connections.ReturnDataTable("SELECT * FROM tbImportCodeConversion WHERE TemplateID = '" + PrepLIKEString(TemplateID) + "' ORDER BY JaltalorID, WebID", "tbImportCodeConversion", False), Session.Connections.ReturnDataTable("SELECT * FROM tbImportSku WHERE TemplateID = '" + PrepLIKEString(TemplateID) + "'", "tbImportSku", False), Session.Connections.ReturnDataTable("SELECT ft.* FROM tbImport i INNER JOIN tbImportSourceFile isf ON isf.TemplateID = i.TemplateID AND isf.Source = '0' INNER JOIN tbImpExpFileType ft ON ft.DocumentID = i.DocumentID AND ft.FileType = isf.FileType WHERE i.TemplateID = '" + PrepLIKEString(TemplateID) + "'", "tbImpExpFileType", False))
             ' The chained constructor got an empty DocumentID, so no template is created. An
             ' unknown TemplateID ends up here instead.
-            If Me.ImportTable.Rows.Count = 0 Then Throw New JaltaLorException("Import template '" + TemplateID + "' not found")
+            If Me.ImportTable.Rows.Count = 0 Then Throw New ACCTivateException("Import template '" + TemplateID + "' not found")
         End Sub
 
         <CLSCompliant(False)> Public Sub New(ByVal Session As Automation.Session, ByVal ImportRS As ADODB.Recordset, ByVal ImportSourceFileRS As ADODB.Recordset, ByVal ImportSourceFieldsRS As ADODB.Recordset, ByVal TemplateOptionsRS As ADODB.Recordset, ByVal ImportMapRS As ADODB.Recordset, ByVal ImportConversionRS As ADODB.Recordset, ByVal NamespaceRS As ADODB.Recordset, ByVal TableMapRS As ADODB.Recordset, ByVal CodeConversionRS As ADODB.Recordset, ByVal SkuRS As ADODB.Recordset, ByVal ImpExpFileTypeRS As ADODB.Recordset, ByVal RecordsetUtilities As IRecordsetUtilities)
@@ -75,7 +75,7 @@ Namespace SyneDor.JaltaLor.DataExchange
         ''' Views are built before any row is added. They are live, so rows added below and later
         ''' show up in lookups.
         ''' </summary>
-        Friend Sub New(ByVal Session As Jaltalor.Automation.Session, ByVal TemplateID As String, ByVal DocumentID As String, ByVal ImportTable As DataTable, ByVal ImportSourceFileTable As DataTable, ByVal ImportSourceFieldsTable As DataTable, ByVal TemplateOptionsTable As DataTable, ByVal ImportMapTable As DataTable, ByVal ImportConversionTable As DataTable, ByVal NamespaceTable As DataTable, ByVal TableMapTable As DataTable, ByVal CodeConversionTable As DataTable, ByVal SkuTable As DataTable, ByVal ImpExpFileTypeTable As DataTable)
+        Friend Sub New(ByVal Session As Acctivate.Automation.Session, ByVal TemplateID As String, ByVal DocumentID As String, ByVal ImportTable As DataTable, ByVal ImportSourceFileTable As DataTable, ByVal ImportSourceFieldsTable As DataTable, ByVal TemplateOptionsTable As DataTable, ByVal ImportMapTable As DataTable, ByVal ImportConversionTable As DataTable, ByVal NamespaceTable As DataTable, ByVal TableMapTable As DataTable, ByVal CodeConversionTable As DataTable, ByVal SkuTable As DataTable, ByVal ImpExpFileTypeTable As DataTable)
             Me.ImportTable = ImportTable
             Me.ImportSourceFileTable = ImportSourceFileTable
             Me.ImportSourceFieldsTable = ImportSourceFieldsTable
@@ -98,7 +98,7 @@ Namespace SyneDor.JaltaLor.DataExchange
 
                 t = Document.ImpExpDocumentType
                 ' Exactly one document type row is required; zero or several throw.
-                If t.Rows.Count <> 1 Then Throw New JaltaLorException("Import document type '" + DocumentID + "' not found.")
+                If t.Rows.Count <> 1 Then Throw New ACCTivateException("Import document type '" + DocumentID + "' not found.")
 
                 drNew = Me.ImportTable.NewRow
                 drNew("GUIDTemplate") = Guid.NewGuid
@@ -143,7 +143,7 @@ Namespace SyneDor.JaltaLor.DataExchange
         ''' <summary>
         ''' Returns Nothing for an unknown template, where the TemplateID constructor throws.
         ''' </summary>
-        Public Shared Function Load(ByVal Session As Jaltalor.Automation.Session, ByVal TemplateID As String) As ShoppingCartTemplate
+        Public Shared Function Load(ByVal Session As Acctivate.Automation.Session, ByVal TemplateID As String) As ShoppingCartTemplate
             Dim ds As DataSet = GetTemplateDataSet(Session, TemplateID)
             Dim dt As DataTable = ds.Tables("tbImport")
             Dim ImportSourceFileTable As DataTable = ds.Tables("tbImportSourceFile")
@@ -276,7 +276,7 @@ Namespace SyneDor.JaltaLor.DataExchange
         ''' The getter returns the converted address while the setter stores the raw one, so reading
         ''' back after a set may give a different string. Needs at least one source file row.
         ''' </summary>
-        Public Property Url() As String Implements SyneDorInterfaces.IShoppingCartTemplate.Url
+        Public Property Url() As String Implements ACCTivateAppInterfaces.IShoppingCartTemplate.Url
             Get
                 Return ConvertStorefrontUrlToWebserviceUrl(Trim(Me.ImportSourceFileTable.DefaultView(0)("FilePath") & ""))
             End Get
@@ -294,7 +294,7 @@ Namespace SyneDor.JaltaLor.DataExchange
         End Function
 
 
-        Public ReadOnly Property FileType() As String Implements SyneDorInterfaces.IShoppingCartTemplate.FileType
+        Public ReadOnly Property FileType() As String Implements ACCTivateAppInterfaces.IShoppingCartTemplate.FileType
             Get
                 Return Trim(Me.ImportSourceFileTable.DefaultView(0)("FileType") & "")
             End Get
@@ -306,7 +306,7 @@ Namespace SyneDor.JaltaLor.DataExchange
             End Get
         End Property
 
-        Public Property Username() As String Implements SyneDorInterfaces.IShoppingCartTemplate.Username
+        Public Property Username() As String Implements ACCTivateAppInterfaces.IShoppingCartTemplate.Username
             Get
                 Return Trim(Me.ImportSourceFileTable.DefaultView(0)("Username") & "")
             End Get
@@ -315,7 +315,7 @@ Namespace SyneDor.JaltaLor.DataExchange
             End Set
         End Property
 
-        Public Property Password() As String Implements SyneDorInterfaces.IShoppingCartTemplate.Password
+        Public Property Password() As String Implements ACCTivateAppInterfaces.IShoppingCartTemplate.Password
             Get
                 ' The password is kept encrypted in the row. Reads decrypt it and trim.
                 Return Trim(Common.DecryptPassword(Me.ImportSourceFileTable.DefaultView(0)("Password") & "", "PASSWORD_ENCRYPTION_KEY_PLACEHOLDER"))
@@ -329,19 +329,19 @@ Namespace SyneDor.JaltaLor.DataExchange
         ''' Throws when the template table is empty, as do the other properties that read row 0,
         ''' except Description.
         ''' </summary>
-        Public ReadOnly Property DocumentID() As String Implements SyneDorInterfaces.IShoppingCartTemplate.DocumentID
+        Public ReadOnly Property DocumentID() As String Implements ACCTivateAppInterfaces.IShoppingCartTemplate.DocumentID
             Get
                 Return CStr2(Me.ImportTable.Rows(0)("DocumentID"))
             End Get
         End Property
 
-        Public ReadOnly Property GUIDTemplate() As String Implements SyneDorInterfaces.IShoppingCartTemplate.GUIDTemplate
+        Public ReadOnly Property GUIDTemplate() As String Implements ACCTivateAppInterfaces.IShoppingCartTemplate.GUIDTemplate
             Get
                 Return ToStringGuid(Me.ImportTable.Rows(0)("GUIDTemplate"))
             End Get
         End Property
 
-        Public Property TemplateID() As String Implements SyneDorInterfaces.IShoppingCartTemplate.TemplateID
+        Public Property TemplateID() As String Implements ACCTivateAppInterfaces.IShoppingCartTemplate.TemplateID
             Get
                 Return Me.ImportTable.Rows(0)("TemplateID")
             End Get
@@ -362,7 +362,7 @@ Namespace SyneDor.JaltaLor.DataExchange
             End Set
         End Property
 
-        Public Property Active() As Boolean Implements SyneDorInterfaces.IShoppingCartTemplate.Active
+        Public Property Active() As Boolean Implements ACCTivateAppInterfaces.IShoppingCartTemplate.Active
             Get
                 Return FalseIfNull(Me.ImportTable.Rows(0)("Active"))
             End Get
@@ -381,7 +381,7 @@ Namespace SyneDor.JaltaLor.DataExchange
         ''' Returns "" both for a missing option and for a null value. With duplicate rows, the
         ''' first in sort order wins.
         ''' </summary>
-        Public Function GetOption(ByVal OptionGroup As String, ByVal OptionName As String) As String Implements SyneDorInterfaces.IShoppingCartTemplate.GetOption
+        Public Function GetOption(ByVal OptionGroup As String, ByVal OptionName As String) As String Implements ACCTivateAppInterfaces.IShoppingCartTemplate.GetOption
             Dim drvs As DataRowView() = Me.TemplateOptionsByOptionGroupOption.FindRows(New String() {OptionGroup, OptionName})
             If Not drvs Is Nothing AndAlso Not UBound(drvs) < 0 Then Return drvs(0)("Value") & ""
             Return ""
@@ -391,7 +391,7 @@ Namespace SyneDor.JaltaLor.DataExchange
         ''' DBNull deletes the option. A deleted row leaves the view, so GetOption then returns "".
         ''' Any other value inserts or updates the option.
         ''' </summary>
-        Public Sub SetOption(ByVal OptionGroup As String, ByVal OptionName As String, ByVal Value As Object) Implements SyneDorInterfaces.IShoppingCartTemplate.SetOption
+        Public Sub SetOption(ByVal OptionGroup As String, ByVal OptionName As String, ByVal Value As Object) Implements ACCTivateAppInterfaces.IShoppingCartTemplate.SetOption
             Dim drvs As DataRowView() = Me.TemplateOptionsByOptionGroupOption.FindRows(New String() {OptionGroup, OptionName})
             Dim dr As DataRow
             If (drvs Is Nothing OrElse UBound(drvs) < 0) AndAlso Not IsDBNull(Value) Then
@@ -462,15 +462,15 @@ Namespace SyneDor.JaltaLor.DataExchange
         ''' An overwrite is a delete plus an insert with a new GUID, not an in-place update. Without
         ''' Overwrite, an existing mapping is kept.
         ''' </summary>
-        Public Sub SetCodeConversion(ByVal Code As String, ByVal WebBaseID As String, ByVal WebID As String, ByVal JaltalorBaseID As String, ByVal JaltalorID As String, ByVal Overwrite As Boolean) Implements SyneDorInterfaces.IShoppingCartTemplate.SetCodeConversion
+        Public Sub SetCodeConversion(ByVal Code As String, ByVal WebBaseID As String, ByVal WebID As String, ByVal AcctivateBaseID As String, ByVal AcctivateID As String, ByVal Overwrite As Boolean) Implements ACCTivateAppInterfaces.IShoppingCartTemplate.SetCodeConversion
             If Overwrite OrElse Not Me.CodeConversionExists(Code, WebBaseID, WebID) Then
                 Me.RemoveCodeConversion(Code, WebBaseID, WebID)
                 Dim newRow As DataRow = Me.CodeConversionTable.NewRow()
                 newRow("GUIDImportCodeConversion") = GetGUID()
                 newRow("TemplateID") = TemplateID
                 newRow("Code") = Code
-                newRow("JaltalorBaseID") = JaltalorBaseID
-                newRow("JaltalorID") = JaltalorID
+                newRow("JaltalorBaseID") = AcctivateBaseID
+                newRow("JaltalorID") = AcctivateID
                 newRow("WebID") = WebID
                 newRow("WebBaseID") = WebBaseID
                 Me.CodeConversionTable.Rows.Add(newRow)
@@ -585,28 +585,28 @@ Namespace SyneDor.JaltaLor.DataExchange
             For Each c As Code In Codes
                 If Not String.Equals(c.bpa, Code, StringComparison.InvariantCultureIgnoreCase) Then Continue For
 
-                Dim JaltalorBaseID As String = ""
-                Dim JaltalorID As String = ""
+                Dim AcctivateBaseID As String = ""
+                Dim AcctivateID As String = ""
 
                 Select Case LCase(c.bpa)
                     Case "carrier"
                         ' Use magic mapping of carrier descriptions to standard carriers
-                        JaltalorID = Connector.State.Session.Company.ConvertCarrier(c.Description, "")
+                        AcctivateID = Connector.State.Session.Company.ConvertCarrier(c.Description, "")
                         ' If the code import sets numeric IDs, use magic mapping of carrier IDs to standard carriers
-                        If JaltalorID = "" Then JaltalorID = Connector.State.Session.Company.ConvertCarrier(c.ID, "")
+                        If AcctivateID = "" Then AcctivateID = Connector.State.Session.Company.ConvertCarrier(c.ID, "")
                     ' The description is tried first, then the web ID.
                     Case "carrierservice"
                         ' Look up the carrier ID previously set to use as the basis of
                         ' First Try the ID conversion
                         Dim drvs As DataRow = Me.FindCodeConversion("Carrier", "", c.BaseID)
-                        If drvs IsNot Nothing Then JaltalorBaseID = CStr2(drvs("JaltalorID"))
+                        If drvs IsNot Nothing Then AcctivateBaseID = CStr2(drvs("JaltalorID"))
                         ' Use magic mapping of carrier descriptions to standard carriers
-                        JaltalorID = Connector.State.Session.Company.ConvertCarrierService(JaltalorBaseID, c.Description, "")
+                        AcctivateID = Connector.State.Session.Company.ConvertCarrierService(AcctivateBaseID, c.Description, "")
                         ' If the code import sets numeric IDs, use magic mapping of carrier IDs to standard carriers
-                        If JaltalorID = "" Then JaltalorID = Connector.State.Session.Company.ConvertCarrierService(JaltalorBaseID, c.ID, "")
+                        If AcctivateID = "" Then AcctivateID = Connector.State.Session.Company.ConvertCarrierService(AcctivateBaseID, c.ID, "")
                 End Select
 
-                If JaltalorID <> "" Then Me.SetCodeConversion(c.bpa, c.BaseID, c.ID, JaltalorBaseID, JaltalorID, False)
+                If AcctivateID <> "" Then Me.SetCodeConversion(c.bpa, c.BaseID, c.ID, AcctivateBaseID, AcctivateID, False)
 
                 Dim drNew As DataRow = ImportCode.NewRow
                 With New Tables.tbImportCodeDataRow(drNew)
@@ -652,7 +652,7 @@ Namespace SyneDor.JaltaLor.DataExchange
         ''' succeeds. File types are never written. Row states are not reset here; AcceptChanges is
         ''' separate.
         ''' </summary>
-        Public Sub Update(ByVal Session As Jaltalor.Automation.Session)
+        Public Sub Update(ByVal Session As Acctivate.Automation.Session)
             Using tr As Automation.Transaction = Session.Connections.BeginTransaction()
 
                 Dim cmds As New List(Of Data.SqlClient.SqlCommand)
@@ -730,7 +730,7 @@ Namespace SyneDor.JaltaLor.DataExchange
         ''' <summary>
         ''' Writes one option at once, outside the transaction used by Update.
         ''' </summary>
-        Public Sub UpdateTemplateOption(ByVal Session As Jaltalor.Automation.Session, ByVal OptionGroup As String, ByVal OptionName As String, ByVal AcceptChanges As Boolean)
+        Public Sub UpdateTemplateOption(ByVal Session As Acctivate.Automation.Session, ByVal OptionGroup As String, ByVal OptionName As String, ByVal AcceptChanges As Boolean)
             Dim dr As Tables.tbImportTemplateOptionsDataRow = Me.FindTemplateOptionRow(OptionGroup, OptionName)
             If dr IsNot Nothing Then
                 dr.UpdateDatabase(Session.Connections)
@@ -755,7 +755,7 @@ Namespace SyneDor.JaltaLor.DataExchange
             Me.ImportConversionTable.AcceptChanges()
         End Sub
 
-        Private Sub Update(ByVal Session As SyneDorInterfaces.ISession) Implements IShoppingCartTemplate.Update
+        Private Sub Update(ByVal Session As ACCTivateAppInterfaces.ISession) Implements IShoppingCartTemplate.Update
             Me.Update(CType(Session, Automation.Session))
         End Sub
 
@@ -1237,7 +1237,7 @@ Namespace SyneDor.JaltaLor.DataExchange
                     Try
                         Nodes = Parser.Select(Match)
                     Catch ex As Exception
-                        Throw New JaltaLorException("The match expression """ & Match & """ for the xml value" & If(FieldsByMatch(Match).Count > 1, "s", "") & " named " & Join(FieldsByMatch(Match).ToArray().Map(Function(X As Tables.tbImportSourceFieldsDataRow) X.Name), ",") & " in the " & FieldsByMatch(Match)(0).SubdocumentID & " document is invalid: " & ex.Message)
+                        Throw New ACCTivateException("The match expression """ & Match & """ for the xml value" & If(FieldsByMatch(Match).Count > 1, "s", "") & " named " & Join(FieldsByMatch(Match).ToArray().Map(Function(X As Tables.tbImportSourceFieldsDataRow) X.Name), ",") & " in the " & FieldsByMatch(Match)(0).SubdocumentID & " document is invalid: " & ex.Message)
                     End Try
                     While Nodes.MoveNext
                         Dim LineInfo As IXmlLineInfo = CType(Nodes.Current, IXmlLineInfo)
@@ -1344,7 +1344,7 @@ Namespace SyneDor.JaltaLor.DataExchange
                                                 ' field name.
                                                 If ex.InnerException IsNot Nothing Then ex = ex.InnerException
                                             End If
-                                            Throw New JaltaLorException("The select expression """ + Import.Select + """ for the xml value named " + Import.Name + " in the " + Import.SubdocumentID + " document is invalid: " + ex.Message)
+                                            Throw New ACCTivateException("The select expression """ + Import.Select + """ for the xml value named " + Import.Name + " in the " + Import.SubdocumentID + " document is invalid: " + ex.Message)
                                         End Try
                                         Writer.WriteStartElement("http://www.jaltalor.com/xmlschema/", "Field")
                                         Writer.WriteAttribute("", "Name", Import.Name)
@@ -1481,7 +1481,7 @@ Namespace SyneDor.JaltaLor.DataExchange
         ''' <summary>
         ''' Unlike the other row 0 properties, this one tolerates an empty template table.
         ''' </summary>
-        Public Property Description() As String Implements SyneDorInterfaces.IShoppingCartTemplate.Description
+        Public Property Description() As String Implements ACCTivateAppInterfaces.IShoppingCartTemplate.Description
             Get
                 If Me.ImportTable.Rows.Count > 0 Then
                     Return CStr2(Me.ImportTable.Rows(0).Value("Description"))
@@ -1502,7 +1502,7 @@ Namespace SyneDor.JaltaLor.DataExchange
         ''' from the file type row. Only a change of type, compared without case, resets the URL and
         ''' all defaults.
         ''' </summary>
-        Public Sub SetSource(ByVal Session As Jaltalor.Automation.Session, ByVal FileType As String)
+        Public Sub SetSource(ByVal Session As Acctivate.Automation.Session, ByVal FileType As String)
             Dim InsertingRow As Boolean = False
             Dim ResetSource As Boolean = False
 
@@ -1520,7 +1520,7 @@ Namespace SyneDor.JaltaLor.DataExchange
             Dim ExampleURL As String = ""
 
             If FileType <> "" Then
-                If drType Is Nothing Then Throw New JaltaLorException("Unknown file type '" + FileType + "'")
+                If drType Is Nothing Then Throw New ACCTivateException("Unknown file type '" + FileType + "'")
 
                 FileType = CStr2(drType("FileType"))
                 ExampleURL = CStr2(drType("ExampleURL"))
@@ -1539,8 +1539,8 @@ Namespace SyneDor.JaltaLor.DataExchange
             If ResetSource Then Me.ResetSource(Session, True, True, True, True, True)
         End Sub
 
-        Private Sub SetSource(ByVal Session As SyneDorInterfaces.ISession, ByVal FileType As String) Implements IShoppingCartTemplate.SetSource
-            Me.SetSource(CType(Session, Jaltalor.Automation.Session), FileType)
+        Private Sub SetSource(ByVal Session As ACCTivateAppInterfaces.ISession, ByVal FileType As String) Implements IShoppingCartTemplate.SetSource
+            Me.SetSource(CType(Session, Acctivate.Automation.Session), FileType)
         End Sub
 
         ''' <summary>
@@ -1549,7 +1549,7 @@ Namespace SyneDor.JaltaLor.DataExchange
         ''' for this file type or for no file type. A per-file-type default wins over the document
         ''' default. Changes stay in memory until Update.
         ''' </summary>
-        Public Sub ResetSource(ByVal Session As Jaltalor.Automation.Session, ByVal ResetURL As Boolean, ByVal ResetXmlValues As Boolean, ByVal ResetOptions As Boolean, ByVal ResetMapping As Boolean, ByVal ResetConversions As Boolean)
+        Public Sub ResetSource(ByVal Session As Acctivate.Automation.Session, ByVal ResetURL As Boolean, ByVal ResetXmlValues As Boolean, ByVal ResetOptions As Boolean, ByVal ResetMapping As Boolean, ByVal ResetConversions As Boolean)
             Dim cmds As String = _
             " DECLARE @TemplateID VARCHAR(MAX) DECLARE @DocumentID VARCHAR(MAX) DECLARE @FileType VARCHAR(MAX) SELECT @TemplateID = '" + PrepLIKEString(Me.TemplateID) + "' SELECT @DocumentID = '" + PrepLIKEString(Me.DocumentID) + "' SELECT @FileType = '" + PrepLIKEString(Me.FileType) + "'" + _
             " SELECT @TemplateID AS TemplateID, 0 AS Source, * FROM tbImportDefaultNamespace WHERE DocumentID = @DocumentID AND FileType = @FileType" + _
@@ -1623,8 +1623,8 @@ Namespace SyneDor.JaltaLor.DataExchange
             End If
         End Sub
 
-        Private Sub ResetSource(ByVal Session As SyneDorInterfaces.ISession, ByVal ResetURL As Boolean, ByVal ResetXmlValues As Boolean, ByVal ResetOptions As Boolean, ByVal ResetMapping As Boolean, ByVal ResetConversions As Boolean) Implements IShoppingCartTemplate.ResetSource
-            Me.ResetSource(CType(Session, Jaltalor.Automation.Session), ResetURL, ResetXmlValues, ResetOptions, ResetMapping, ResetConversions)
+        Private Sub ResetSource(ByVal Session As ACCTivateAppInterfaces.ISession, ByVal ResetURL As Boolean, ByVal ResetXmlValues As Boolean, ByVal ResetOptions As Boolean, ByVal ResetMapping As Boolean, ByVal ResetConversions As Boolean) Implements IShoppingCartTemplate.ResetSource
+            Me.ResetSource(CType(Session, Acctivate.Automation.Session), ResetURL, ResetXmlValues, ResetOptions, ResetMapping, ResetConversions)
         End Sub
 
         ''' <summary>
@@ -1632,7 +1632,7 @@ Namespace SyneDor.JaltaLor.DataExchange
         ''' </summary>
         Private Sub ResetSource2(ByVal User As IUser, ByVal ResetURL As Boolean, ByVal ResetXmlValues As Boolean, ByVal ResetOptions As Boolean, ByVal ResetMapping As Boolean, ByVal ResetConversions As Boolean) Implements IShoppingCartTemplate.ResetSource2
 
-            Using Session As Automation.Session = CType(User, Jaltalor.Automation.User).OpenSession(15)
+            Using Session As Automation.Session = CType(User, Acctivate.Automation.User).OpenSession(15)
 
                 Me.ResetSource(Session, ResetURL, ResetXmlValues, ResetOptions, ResetMapping, ResetConversions)
             End Using
@@ -1683,7 +1683,7 @@ Namespace SyneDor.JaltaLor.DataExchange
             End If
         End Sub
 
-        Public Property LastOrderNumber() As String Implements SyneDorInterfaces.IShoppingCartTemplate.LastOrderNumber
+        Public Property LastOrderNumber() As String Implements ACCTivateAppInterfaces.IShoppingCartTemplate.LastOrderNumber
             Get
                 Return Trim(Me.GetOption("Source", "LastOrder"))
             End Get
@@ -1692,7 +1692,7 @@ Namespace SyneDor.JaltaLor.DataExchange
             End Set
         End Property
 
-        Public Property LastOrderTimestamp() As String Implements SyneDorInterfaces.IShoppingCartTemplate.LastOrderTimestamp
+        Public Property LastOrderTimestamp() As String Implements ACCTivateAppInterfaces.IShoppingCartTemplate.LastOrderTimestamp
             Get
                 Return Trim(Me.GetOption("Source", "LastOrderTimestamp"))
             End Get

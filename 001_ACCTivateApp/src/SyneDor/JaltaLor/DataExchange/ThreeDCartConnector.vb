@@ -2,7 +2,7 @@ Imports System.IO
 Imports System.Web.HttpUtility
 Imports System.Xml.XPath
 
-Namespace SyneDor.JaltaLor.DataExchange
+Namespace ACCTivateApp.ACCTivate.DataExchange
     Public Class ThreeDCartConnector
         Inherits ShoppingCartConnector
         Implements IDownloadOrder
@@ -66,7 +66,7 @@ Namespace SyneDor.JaltaLor.DataExchange
             If ErrorValue = 49 Then Return False
 
             If ErrorValue <> 0 Then
-                Throw New JaltaLorException("3dcart returned error " & ErrorValue & ": " & ErrorMessage)
+                Throw New ACCTivateException("3dcart returned error " & ErrorValue & ": " & ErrorMessage)
             End If
 
             Dim iter As XPathNodeIterator
@@ -89,7 +89,7 @@ Namespace SyneDor.JaltaLor.DataExchange
             Dim ErrorMessage As String = Common.GetXPathValue(nav, "/soap:Envelope/soap:Body/cart:updateOrderShipmentResponse/cart:updateOrderShipmentResult/Error/Description", ns)
 
             If ErrorValue <> 0 Then
-                Throw New JaltaLorException("3dcart returned error " & ErrorValue & ": " & ErrorMessage)
+                Throw New ACCTivateException("3dcart returned error " & ErrorValue & ": " & ErrorMessage)
             End If
         End Sub
 
@@ -107,7 +107,7 @@ Namespace SyneDor.JaltaLor.DataExchange
             If ErrorValue = 46 Then Return
 
             If ErrorValue <> 0 Then
-                Throw New JaltaLorException("3dcart returned error " & ErrorValue & ": " & ErrorMessage)
+                Throw New ACCTivateException("3dcart returned error " & ErrorValue & ": " & ErrorMessage)
             End If
         End Sub
 
@@ -122,7 +122,7 @@ Namespace SyneDor.JaltaLor.DataExchange
             Dim ErrorMessage As String = Common.GetXPathValue(nav, "/soap:Envelope/soap:Body/cart:getCustomerResponse/cart:getCustomerResult/Error/Description", ns)
 
             If ErrorValue <> 0 Then
-                Throw New JaltaLorException("3dcart returned error " & ErrorValue & ": " & ErrorMessage)
+                Throw New ACCTivateException("3dcart returned error " & ErrorValue & ": " & ErrorMessage)
             End If
         End Sub
 

@@ -2,7 +2,7 @@ Imports System.Reflection
 Imports System.Xml.Xsl
 Imports System.Xml.XPath
 
-Namespace SyneDor.JaltaLor.DataExchange
+Namespace ACCTivateApp.ACCTivate.DataExchange
     ''' <summary>
     ''' Resolves XPath function calls to public methods of registered objects, keyed by namespace
     ''' URI and local name.

@@ -1,4 +1,4 @@
-Namespace SyneDor.JaltaLor.DataMining
+Namespace ACCTivateApp.ACCTivate.DataMining
 
 	Public Class NLP
 		''' <summary>

@@ -1,6 +1,6 @@
-Imports SyneDor.JaltaLor.Components
+Imports ACCTivateApp.ACCTivate.Components
 
-Namespace SyneDor.JaltaLor.Documents
+Namespace ACCTivateApp.ACCTivate.Documents
 Partial Public Class CustomerSoldToAddress
 	Inherits AddressBase
 

@@ -1,6 +1,6 @@
-Imports SyneDor.SyneDorInterfaces
+Imports ACCTivateApp.ACCTivateAppInterfaces
 
-Namespace SyneDor.JaltaLor.Documents
+Namespace ACCTivateApp.ACCTivate.Documents
 	''' <summary>
 	''' One transaction of an inventory session, wrapping a tbINVTransaction row and its detail
 	''' lines.
@@ -43,7 +43,7 @@ Namespace SyneDor.JaltaLor.Documents
 			m_InvTransactionRow.RegNumber = InvSession.RegNumber
 			m_InvTransactionRow.TransactionNumber = TransactionNumber
 			m_InvTransactionRow.ExchangeRate = 1
-			m_InvTransactionRow.GUIDWarehouse = Global.SyneDor.JaltaLor.Warehouse.GetDefaultPOGUIDWarehouse(Session)
+			m_InvTransactionRow.GUIDWarehouse = Global.ACCTivateApp.ACCTivate.Warehouse.GetDefaultPOGUIDWarehouse(Session)
 			' Falls back to the company's first warehouse. This throws if the company has no
 			' warehouse rows.
 			If m_InvTransactionRow.GUIDWarehouse = "" Then m_InvTransactionRow.GUIDWarehouse = DBGUIDToString(Me.Session.Company.Warehouse.Rows(0)("GUIDWarehouse")) & ""
@@ -88,7 +88,7 @@ Namespace SyneDor.JaltaLor.Documents
 
 #End Region
 		Friend Shared Function DefaultWarehouseID(Session As Session) As String
-			Dim WarehouseID As String = Global.SyneDor.JaltaLor.Warehouse.GetDefaultPOWarehouseID(Session)
+			Dim WarehouseID As String = Global.ACCTivateApp.ACCTivate.Warehouse.GetDefaultPOWarehouseID(Session)
 			' Falls back to the company's first warehouse. This throws if the company has no
 			' warehouse rows.
 			If WarehouseID = "" Then WarehouseID = DBGUIDToString(Session.Company.Warehouse.Rows(0)("WarehouseID")) & ""
@@ -222,7 +222,7 @@ Namespace SyneDor.JaltaLor.Documents
 			End Get
 			Set(ByVal Value As String)
 				' Always throws here; a type that accepts PO numbers must override the setter.
-				Throw New JaltaLorException("PO Number can only be set on an inventory receipt.")
+				Throw New ACCTivateException("PO Number can only be set on an inventory receipt.")
 			End Set
 		End Property
 
@@ -235,7 +235,7 @@ Namespace SyneDor.JaltaLor.Documents
 				If Value = m_InvTransactionRow.GUIDWarehouse Then Exit Property
 				' Count includes details marked deleted, so any detail ever added blocks the
 				' change.
-				If m_Details.Count > 0 Then Throw New JaltaLorException("Cannot change warehouse after adding details to transaction")
+				If m_Details.Count > 0 Then Throw New ACCTivateException("Cannot change warehouse after adding details to transaction")
 				m_InvTransactionRow.GUIDWarehouse = Value
 			End Set
 		End Property
@@ -260,7 +260,7 @@ Namespace SyneDor.JaltaLor.Documents
 				If Value = m_InvTransactionRow.GUIDToWarehouse Then Exit Property
 				' Count includes details marked deleted, so any detail ever added blocks the
 				' change.
-				If m_Details.Count > 0 Then Throw New JaltaLorException("Cannot change warehouse after adding details to transaction")
+				If m_Details.Count > 0 Then Throw New ACCTivateException("Cannot change warehouse after adding details to transaction")
 				m_InvTransactionRow.GUIDToWarehouse = Value
 			End Set
 		End Property
@@ -443,7 +443,7 @@ Namespace SyneDor.JaltaLor.Documents
 			Comm.Parameters.Add("@RegNumber", SqlDbType.Int).Value = RegNumber
 			Dim SessionDS As DataSet = Session.Connections.ReturnDataSet(Comm, New String() {"INVRegister", "INVTransaction", "INVTransactionDetail", "INVLotSerial"}, False)
 			' An unknown register number throws instead of giving an empty session.
-			If SessionDS.Tables("INVRegister").Rows.Count = 0 Then Throw New JaltaLorException("Inventory session " & RegNumber & " not found.")
+			If SessionDS.Tables("INVRegister").Rows.Count = 0 Then Throw New ACCTivateException("Inventory session " & RegNumber & " not found.")
 
 			' Do the init stuff
 

@@ -1,6 +1,6 @@
-Imports SyneDor.JaltaLor.Components
+Imports ACCTivateApp.ACCTivate.Components
 
-Namespace SyneDor.JaltaLor.Documents
+Namespace ACCTivateApp.ACCTivate.Documents
 ''' <summary>
 ''' Order-side panel bars. Fixed bars are built in code by LoadSystemBar; user bars come from table
 ''' rows through NewBar(Row).
@@ -317,7 +317,7 @@ Public Class OrderManagementBars
 			oDocumentManagementBar.Add(oDocumentManagementButton)
 
 			' Add ready to package button if proper license
-			If (m_Session.Application.IsAuthorized(SyneDorInterfaces.LicenseOption.TabletPackageVerification) OrElse m_Session.Application.IsAuthorized(SyneDorInterfaces.LicenseOption.JaltalorMobileBLL)) Then
+			If (m_Session.Application.IsAuthorized(ACCTivateAppInterfaces.LicenseOption.TabletPackageVerification) OrElse m_Session.Application.IsAuthorized(ACCTivateAppInterfaces.LicenseOption.AcctivateMobileBLL)) Then
 				oDocumentManagementButton = oDocumentManagementBar.NewButton()
 				oDocumentManagementButton.GUID = "{2E4858F4-8C01-4170-9803-A6531D14D50B}"
 				oDocumentManagementButton.Description = "Ready to Package"
@@ -334,7 +334,7 @@ Public Class OrderManagementBars
 			oDocumentManagementButton.Amount = "Scheduled"
 			oDocumentManagementBar.Add(oDocumentManagementButton)
 
-			If (m_Session.Application.IsAuthorized(SyneDorInterfaces.LicenseOption.TabletPackageVerification) OrElse m_Session.Application.IsAuthorized(SyneDorInterfaces.LicenseOption.JaltalorMobileBLL)) Then
+			If (m_Session.Application.IsAuthorized(ACCTivateAppInterfaces.LicenseOption.TabletPackageVerification) OrElse m_Session.Application.IsAuthorized(ACCTivateAppInterfaces.LicenseOption.AcctivateMobileBLL)) Then
 				oDocumentManagementButton = oDocumentManagementBar.NewButton()
 				oDocumentManagementButton.GUID = "{5BFF5399-6FB6-44DB-91BF-09BC556840A3}"
 				oDocumentManagementButton.Description = "Packed"
@@ -351,7 +351,7 @@ Public Class OrderManagementBars
 			oDocumentManagementButton.Amount = "Scheduled"
 			oDocumentManagementBar.Add(oDocumentManagementButton)
 
-			If (m_Session.Application.IsAuthorized(SyneDorInterfaces.LicenseOption.TabletPackageVerification) OrElse m_Session.Application.IsAuthorized(SyneDorInterfaces.LicenseOption.JaltalorMobileBLL)) Then
+			If (m_Session.Application.IsAuthorized(ACCTivateAppInterfaces.LicenseOption.TabletPackageVerification) OrElse m_Session.Application.IsAuthorized(ACCTivateAppInterfaces.LicenseOption.AcctivateMobileBLL)) Then
 				oDocumentManagementButton = oDocumentManagementBar.NewButton()
 				oDocumentManagementButton.GUID = "{6C5FE334-C292-4D4F-B43F-151418EA3DD0}"
 				oDocumentManagementButton.Description = "Ready to Invoice Packages"

@@ -1,4 +1,4 @@
-Namespace SyneDor.JaltaLor.Documents
+Namespace ACCTivateApp.ACCTivate.Documents
 
 	Public Class OurObservableBindingList(Of T)
 		Inherits ObservableBindingList(Of T)

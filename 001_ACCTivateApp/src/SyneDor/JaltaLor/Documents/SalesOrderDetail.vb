@@ -1,9 +1,9 @@
-Imports SyneDor.JaltaLor.Tables
-Imports SyneDor.JaltaLor.DataExchange
+Imports ACCTivateApp.ACCTivate.Tables
+Imports ACCTivateApp.ACCTivate.DataExchange
 Imports System.ComponentModel
-Imports SyneDor.SyneDorInterfaces
+Imports ACCTivateApp.ACCTivateAppInterfaces
 
-Namespace SyneDor.JaltaLor.Documents
+Namespace ACCTivateApp.ACCTivate.Documents
 
   Partial Public Class SalesOrderDetail
     Implements IBusinessLogicObject, ISalesOrderDetail, INotifyPropertyChanged
@@ -353,7 +353,7 @@ Namespace SyneDor.JaltaLor.Documents
     ''' </summary>
     Public Sub Delete()
       Dim ErrorMessage As String = CanDelete()
-      If ErrorMessage <> "" Then Throw New JaltaLorException(ErrorMessage)
+      If ErrorMessage <> "" Then Throw New ACCTivateException(ErrorMessage)
       If GUIDIssue <> "" Then
         Unlink()
       Else
@@ -404,8 +404,8 @@ Namespace SyneDor.JaltaLor.Documents
 #Region "SalesOrderDetail"
 
     Public Function CreateSalesOrderDetail() As SalesOrderDetail
-      If Not AssemblyType = "B" Then Throw New JaltaLorException("Cannot add components to lines that are not for custom kits")
-      If Not SalesOrder.Session.Application.IsAuthorized(LicenseOption.Kitting) Then Throw New JaltaLorException("Not licensed for Custom Kitting")
+      If Not AssemblyType = "B" Then Throw New ACCTivateException("Cannot add components to lines that are not for custom kits")
+      If Not SalesOrder.Session.Application.IsAuthorized(LicenseOption.Kitting) Then Throw New ACCTivateException("Not licensed for Custom Kitting")
       Return Subcomponents.CreateSalesOrderDetail(Me)
     End Function
 
@@ -547,7 +547,7 @@ Namespace SyneDor.JaltaLor.Documents
           If AllowLineTypeChange(LineType, Value, Message) Then
             SetNewProduct(False, Value, ProductID, True, True, True) ' does the job of ChangeLineType
           Else
-            Throw New JaltaLorWarningException(Message)
+            Throw New ACCTivateWarningException(Message)
           End If
         End If
       End Set
@@ -658,7 +658,7 @@ Namespace SyneDor.JaltaLor.Documents
     ''' </summary>
     Public Function SetWarehouseID(ByVal Value As String) As String
       Dim GUIDWarehouseResult As String = ToStringGuid(SalesOrder.Session.Company.GetGUIDWarehouseFromWarehouseID(Value))
-      If GUIDWarehouseResult = "" Then Throw New JaltaLorWarningException(String.Format("Unknown warehouse ID: '{0}'", Value))
+      If GUIDWarehouseResult = "" Then Throw New ACCTivateWarningException(String.Format("Unknown warehouse ID: '{0}'", Value))
 
       Return SetGUIDWarehouse(GUIDWarehouseResult)
     End Function
@@ -678,7 +678,7 @@ Namespace SyneDor.JaltaLor.Documents
       End Get
       Set(ByVal Value As String)
         Dim ErrorMessage As String = SetWarehouseID(Value)
-        If ErrorMessage <> "" Then Throw New JaltaLorWarningException(ErrorMessage)
+        If ErrorMessage <> "" Then Throw New ACCTivateWarningException(ErrorMessage)
       End Set
     End Property
 
@@ -790,7 +790,7 @@ Namespace SyneDor.JaltaLor.Documents
       End Get
       Set(ByVal Value As String)
         Dim ErrorMessage As String = SetGUIDWarehouse(Value)
-        If ErrorMessage <> "" Then Throw New JaltaLorWarningException(ErrorMessage)
+        If ErrorMessage <> "" Then Throw New ACCTivateWarningException(ErrorMessage)
       End Set
     End Property
 
@@ -928,7 +928,7 @@ Namespace SyneDor.JaltaLor.Documents
           SetProduct(ResultGUIDProduct.Value, ResultProductID)
           RaiseEvent Changed(Me)
         Else
-          If Sequence > 1 AndAlso LineType.IsNotEqual("N") Then Throw New JaltaLorException("Ambiguous Product ID, multiple products exist that match this entry, possibly due to Alternate Product IDs.")
+          If Sequence > 1 AndAlso LineType.IsNotEqual("N") Then Throw New ACCTivateException("Ambiguous Product ID, multiple products exist that match this entry, possibly due to Alternate Product IDs.")
           If Not Handled Then SetNewProduct(False, LineType, Value, False, True, True)
         End If
       End Set
@@ -946,7 +946,7 @@ Namespace SyneDor.JaltaLor.Documents
       If Handled AndAlso GUIDProduct.HasValue AndAlso ProductID.IsNotEmpty Then
         Return True
       Else
-        If Sequence > 1 AndAlso LineType.IsNotEqual("N") Then Throw New JaltaLorException("Ambiguous Product ID, multiple products exist that match this entry, possibly due to Alternate Product IDs.")
+        If Sequence > 1 AndAlso LineType.IsNotEqual("N") Then Throw New ACCTivateException("Ambiguous Product ID, multiple products exist that match this entry, possibly due to Alternate Product IDs.")
         If Not Handled Then
           Dim SQL As String = "SELECT ProductID, GUIDProduct FROM tbProduct WHERE ProductID = " & DBQuote(ProductID, True)
           Dim Table = Session.Connections.ReturnDataTable(SQL, "Product")
@@ -1013,7 +1013,7 @@ Namespace SyneDor.JaltaLor.Documents
             GUIDWHLocation = ""
           Else
             Dim GUIDWarehouseLocation As String = ToStringGuid(SalesOrder.Session.Company.GetGUIDWHLocation(GUIDWarehouse, Value))
-            If GUIDWarehouseLocation = "" Then Throw New JaltaLorWarningException("Location '" & Value & "' not found")
+            If GUIDWarehouseLocation = "" Then Throw New ACCTivateWarningException("Location '" & Value & "' not found")
             GUIDWHLocation = GUIDWarehouseLocation
           End If
         End If
@@ -1193,7 +1193,7 @@ Namespace SyneDor.JaltaLor.Documents
         RaiseEvent Changed(Me)
         Return True
       End If
-      Throw New JaltaLorWarningException((If(SalesOrder.OrderNumber <> "", $"On Order {SalesOrder.OrderNumber}, line ", "Line ")) _
+      Throw New ACCTivateWarningException((If(SalesOrder.OrderNumber <> "", $"On Order {SalesOrder.OrderNumber}, line ", "Line ")) _
                                           & jb.LineNumber & ", an invalid price unit " & QuotedText(PriceUnit) & " was found for stocking unit " & QuotedText(Unit) & " for product " + jb.ProductID + ".")
     End Function
 
@@ -1920,7 +1920,7 @@ Namespace SyneDor.JaltaLor.Documents
               UnscheduleLine()
             End If
           Else
-            Throw New JaltaLorWarningException("On Order " + SalesOrder.OrderNumber + ", line " + CStr(jb.LineNumber) _
+            Throw New ACCTivateWarningException("On Order " + SalesOrder.OrderNumber + ", line " + CStr(jb.LineNumber) _
             + ", an invalid display unit " + QuotedText(Value) + " was found for stocking unit " + QuotedText(Unit) + " for product " + jb.ProductID + ".")
           End If
           RaiseEvent Changed(Me)
@@ -2065,7 +2065,7 @@ Namespace SyneDor.JaltaLor.Documents
           ' through SetQtyScheduled, so a direct change is refused. A value equal to the current
           ' one passes silently.
           If AssemblyType = "S" Then
-            Throw New JaltaLorException("Cannot change scheduled qty on top-level line of assortment.")
+            Throw New ACCTivateException("Cannot change scheduled qty on top-level line of assortment.")
           Else
             SetQtyScheduled(Value)
           End If
@@ -2575,7 +2575,7 @@ Namespace SyneDor.JaltaLor.Documents
 
           If ProductTable.Rows.Count = 0 Then
             If (SalesOrder.RejectInvalidProductIDs) Then
-              Throw New JaltaLorException("Invalid Product ID '" & ProductPK & "'")
+              Throw New ACCTivateException("Invalid Product ID '" & ProductPK & "'")
             Else
               _NewLineType = "N"
             End If
@@ -2638,7 +2638,7 @@ Namespace SyneDor.JaltaLor.Documents
             ' line with no warehouse.
             If ProductFound AndAlso IsIn(_NewLineType, "P", "S") AndAlso (WarehouseDataTable.Rows.Count = 0 OrElse WarehouseNotStocked()) Then
               If Not _NewGUIDWarehouse.HasValue Then
-                Throw New JaltaLorException("Product '" & CStr2(ProductRow("ProductID")) & "' is not stocked in any warehouse.")
+                Throw New ACCTivateException("Product '" & CStr2(ProductRow("ProductID")) & "' is not stocked in any warehouse.")
               End If
               SalesOrder.RaisePromptToAddWarehouseEvent(Me, _NewLineType, CStr2(ProductRow("ProductID")), ToGuid(ProductRow("GUIDProduct")), _NewGUIDWarehouse, 0, AddWarehouse, WarehousePromptShown, WarehouseAdded)
               If Not WarehouseAdded OrElse Not WarehousePromptShown Then
@@ -2716,9 +2716,9 @@ Namespace SyneDor.JaltaLor.Documents
                     jb.Freight = False
                   Else
                     If ProductPKIsGUID Then
-                      Throw New JaltaLorException("Invalid product")
+                      Throw New ACCTivateException("Invalid product")
                     Else
-                      Throw New JaltaLorException("Invalid Product ID '" & ProductPK & "'")
+                      Throw New ACCTivateException("Invalid Product ID '" & ProductPK & "'")
                     End If
                   End If
                 Else
@@ -2729,31 +2729,31 @@ Namespace SyneDor.JaltaLor.Documents
                     If _NewLineType.IsIn("P", "S") Then
                       _NewLineType = "D"
                     Else
-                      Throw New JaltaLorException("Product ID '" & ProductRow("ProductID") & "' is drop ship only")
+                      Throw New ACCTivateException("Product ID '" & ProductRow("ProductID") & "' is drop ship only")
                     End If
                   End If
                   If ProductMaintainInventoryType = Inventory.ItemType.itSpecialOrder And _NewLineType <> "S" Then
                     If IsIn(_NewLineType, "P", "D") Then
                       _NewLineType = "S"
                     Else
-                      Throw New JaltaLorException("Product ID '" & ProductRow("ProductID") & "' is for special order only")
+                      Throw New ACCTivateException("Product ID '" & ProductRow("ProductID") & "' is for special order only")
                     End If
                   End If
                   ' Charge products must sit on C lines, and C lines must hold charge products.
                   Dim bIsChargeType As Boolean = CType(ProductMaintainInventoryType, Inventory.ItemType).IsIn(Inventory.ItemType.itLabor, Inventory.ItemType.itOtherCharges, Inventory.ItemType.itShipping)
                   If bIsChargeType And _NewLineType <> "C" Then
-                    Throw New JaltaLorException("Charges are not allowed for this line type.")
+                    Throw New ACCTivateException("Charges are not allowed for this line type.")
                   End If
                   If Not bIsChargeType And _NewLineType = "C" Then
-                    Throw New JaltaLorException("Product is not a charge.")
+                    Throw New ACCTivateException("Product is not a charge.")
                   End If
                   ' D and S lines both need the drop-ship licence.
                   Dim bAllowDropShip As Boolean = Session.Application.IsAuthorized(LicenseOption.DropShipTracking)
                   If Not bAllowDropShip AndAlso _NewLineType = "D" Then
-                    Throw New JaltaLorException("Not licensed for drop shipping.")
+                    Throw New ACCTivateException("Not licensed for drop shipping.")
                   End If
                   If Not bAllowDropShip AndAlso _NewLineType = "S" Then
-                    Throw New JaltaLorException("Not licensed for special orders.")
+                    Throw New ACCTivateException("Not licensed for special orders.")
                   End If
                   m_ProductValues = Nothing
                   jb.LineType = _NewLineType
@@ -2795,7 +2795,7 @@ Namespace SyneDor.JaltaLor.Documents
               Dim ErrorMessage As String = "Unexpected/Invalid LineType while setting new product (SetNewProduct)."
               ErrorLog.MsgLog(SalesOrder.Session.User, ErrorMessage, Nothing, "")
               If ProductPKIsGUID Then
-                Throw New JaltaLorException("Line type must be P, N, S, D, or C to set GUIDProduct")
+                Throw New ACCTivateException("Line type must be P, N, S, D, or C to set GUIDProduct")
               End If
             End If
             jb.LineType = _NewLineType
@@ -3040,7 +3040,7 @@ Namespace SyneDor.JaltaLor.Documents
           TaxCode = ToAdodbGuid(SalesOrder.Session.Connections.ReturnValue("SELECT TOP 1 [GUIDTaxCode] FROM [tbTaxCode] WHERE [Taxable]=0", Nothing)) & ""
         End If
         If TaxCode = "" Then
-          Throw New JaltaLorException("Tax code is missing on one or more lines on the sales order and there are no exempt tax codes")
+          Throw New ACCTivateException("Tax code is missing on one or more lines on the sales order and there are no exempt tax codes")
         Else
           GUIDTaxCode = TaxCode
         End If

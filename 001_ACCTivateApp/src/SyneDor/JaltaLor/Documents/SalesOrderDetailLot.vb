@@ -1,8 +1,8 @@
 Imports System.Data.SqlClient
-Imports SyneDor.JaltaLor.DataExchange.BusinessLogicTools
-Imports SyneDor.JaltaLor.Tables
+Imports ACCTivateApp.ACCTivate.DataExchange.BusinessLogicTools
+Imports ACCTivateApp.ACCTivate.Tables
 
-Namespace SyneDor.JaltaLor.Documents
+Namespace ACCTivateApp.ACCTivate.Documents
 ''' <summary>
 ''' Lot or serial assignment for one sales order line, stored in a tbOrderDetailLotDataRow. Lot
 ''' number, expiration date, specification and reference are not stored on this row. They live on
@@ -11,7 +11,7 @@ Namespace SyneDor.JaltaLor.Documents
 ''' </summary>
 Public Class SalesOrderDetailLot
     Implements IBusinessLogicObject
-    Implements SyneDor.SyneDorInterfaces.ISalesOrderDetailLot
+    Implements ACCTivateApp.ACCTivateAppInterfaces.ISalesOrderDetailLot
 
     Public Property GUIDINVLotSerial As String
         Get
@@ -36,7 +36,7 @@ Public Class SalesOrderDetailLot
         dp.GUIDProduct = SalesOrderDetail.GUIDProduct
         pSalesOrderDetail = SalesOrderDetail
         m_bMultipleBinLocations = pSalesOrderDetail.SalesOrder.Session.Company.GetOptionBool("Inventory", "MultipleBinLocations") _
-          AndAlso pSalesOrderDetail.SalesOrder.Session.Application.License().IsAuthorized(SyneDorInterfaces.LicenseOption.MultipleBinLocations)
+          AndAlso pSalesOrderDetail.SalesOrder.Session.Application.License().IsAuthorized(ACCTivateAppInterfaces.LicenseOption.MultipleBinLocations)
     End Sub
 
     ''' <summary>
@@ -46,7 +46,7 @@ Public Class SalesOrderDetailLot
         pSalesOrderDetail = SalesOrderDetail
         dp = New tbOrderDetailLotDataRow(Row)
         m_bMultipleBinLocations = pSalesOrderDetail.SalesOrder.Session.Company.GetOptionBool("Inventory", "MultipleBinLocations") _
-          AndAlso pSalesOrderDetail.SalesOrder.Session.Application.License().IsAuthorized(SyneDorInterfaces.LicenseOption.MultipleBinLocations)
+          AndAlso pSalesOrderDetail.SalesOrder.Session.Application.License().IsAuthorized(ACCTivateAppInterfaces.LicenseOption.MultipleBinLocations)
     End Sub
 
     ''' <summary>
@@ -55,7 +55,7 @@ Public Class SalesOrderDetailLot
     ''' column found is passed on with the value.
     ''' </summary>
     Public Sub SetProperty(ByVal PropertyName As String, ByVal Value As Object, _
-      Optional ByVal Converter As DataExchange.IConvert = Nothing) Implements JaltaLor.DataExchange.IDataConvertible.SetProperty
+      Optional ByVal Converter As DataExchange.IConvert = Nothing) Implements ACCTivate.DataExchange.IDataConvertible.SetProperty
         If Value Is Nothing Then Exit Sub
         Dim oProp As DataColumn
         With pSalesOrderDetail.SalesOrder.INVLotSerials.Columns
@@ -75,19 +75,19 @@ Public Class SalesOrderDetailLot
     ''' <summary>
     ''' Reports the parent line's state, not this row's.
     ''' </summary>
-    Public ReadOnly Property InDatabase() As Boolean Implements JaltaLor.DataExchange.IBusinessLogicObject.InDatabase
+    Public ReadOnly Property InDatabase() As Boolean Implements ACCTivate.DataExchange.IBusinessLogicObject.InDatabase
         Get
             Return pSalesOrderDetail.InDatabase
         End Get
     End Property
 
-    Public ReadOnly Property MarkedAsDeleted() As Boolean Implements JaltaLor.DataExchange.IBusinessLogicObject.MarkedAsDeleted
+    Public ReadOnly Property MarkedAsDeleted() As Boolean Implements ACCTivate.DataExchange.IBusinessLogicObject.MarkedAsDeleted
         Get
             Return dp.MarkedAsDeleted
         End Get
     End Property
 
-    Public Sub Delete() Implements JaltaLor.DataExchange.IBusinessLogicObject.Delete
+    Public Sub Delete() Implements ACCTivate.DataExchange.IBusinessLogicObject.Delete
         dp.MarkAsDeleted()
         RaiseEvent Deleted(Me)
     End Sub
@@ -188,12 +188,12 @@ Public Class SalesOrderDetailLot
     Private Function LotSerialRecordWithException() As InventoryLotSerial
         Dim oRow As InventoryLotSerial = LotSerialRecord(True)
         If oRow Is Nothing Then
-            Throw New JaltaLorException("Lot/serial record not found")
+            Throw New ACCTivateException("Lot/serial record not found")
         End If
         Return oRow
     End Function
 
-    Public Property ExpirationDate As Object Implements SyneDorInterfaces.ISalesOrderDetailLot.ExpirationDate
+    Public Property ExpirationDate As Object Implements ACCTivateAppInterfaces.ISalesOrderDetailLot.ExpirationDate
         Get
             ' With no lot assigned this returns Nothing instead of throwing; the setter does not
             ' check.
@@ -207,7 +207,7 @@ Public Class SalesOrderDetailLot
             LotSerialRecordWithException.ExpirationDate = value
         End Set
     End Property
-    Private Sub ISalesOrderDetailLot_SetExpirationDate(Value As Object) Implements SyneDorInterfaces.ISalesOrderDetailLot.SetExpirationDate
+    Private Sub ISalesOrderDetailLot_SetExpirationDate(Value As Object) Implements ACCTivateAppInterfaces.ISalesOrderDetailLot.SetExpirationDate
         ExpirationDate = Value
     End Sub
 
@@ -254,7 +254,7 @@ Public Class SalesOrderDetailLot
         End Get
         Set(ByVal Value As String)
             ' Only meaningful per assignment, so it is refused unless multiple bins are on.
-            If Not m_bMultipleBinLocations Then Throw New JaltaLorException("Cannot set GUIDWHLocation if multiple location control configuration option is turned off.")
+            If Not m_bMultipleBinLocations Then Throw New ACCTivateException("Cannot set GUIDWHLocation if multiple location control configuration option is turned off.")
             dp.GUIDWHLocation = Value
             Dim oRow As DataRow = Warehouse.GetWHLocationDataRow( _
               pSalesOrderDetail.SalesOrder.Session, StringToDBGUID(Value))
@@ -353,7 +353,7 @@ Public Class SalesOrderDetailLot
         End Get
     End Property
 
-    Public Property Weight As Object Implements SyneDorInterfaces.ISalesOrderDetailLot.Weight
+    Public Property Weight As Object Implements ACCTivateAppInterfaces.ISalesOrderDetailLot.Weight
         Get
             Return dp.Weight
         End Get
@@ -362,11 +362,11 @@ Public Class SalesOrderDetailLot
         End Set
     End Property
 
-    Private Sub ISalesOrderDetailLot_SetWeight(Value As Object) Implements SyneDorInterfaces.ISalesOrderDetailLot.SetWeight
+    Private Sub ISalesOrderDetailLot_SetWeight(Value As Object) Implements ACCTivateAppInterfaces.ISalesOrderDetailLot.SetWeight
         Weight = Value
     End Sub
 
-    Public Property Length As Object Implements SyneDorInterfaces.ISalesOrderDetailLot.Length
+    Public Property Length As Object Implements ACCTivateAppInterfaces.ISalesOrderDetailLot.Length
         Get
             Return dp.Length
         End Get
@@ -375,7 +375,7 @@ Public Class SalesOrderDetailLot
         End Set
     End Property
 
-    Private Sub ISalesOrderDetailLot_SetLength(Value As Object) Implements SyneDorInterfaces.ISalesOrderDetailLot.SetLength
+    Private Sub ISalesOrderDetailLot_SetLength(Value As Object) Implements ACCTivateAppInterfaces.ISalesOrderDetailLot.SetLength
         Length = Value
     End Sub
 

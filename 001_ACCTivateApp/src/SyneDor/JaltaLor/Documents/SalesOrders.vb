@@ -1,6 +1,6 @@
-Imports SyneDor.JaltaLor.Tables
+Imports ACCTivateApp.ACCTivate.Tables
 
-Namespace SyneDor.JaltaLor.Documents
+Namespace ACCTivateApp.ACCTivate.Documents
 
   Public Class SalesOrders
     Implements IEnumerable(Of SalesOrder)
@@ -111,8 +111,8 @@ Namespace SyneDor.JaltaLor.Documents
   ''' ship-to fields, so changes appear in the order at once. The setters do not touch Overridden.
   ''' </summary>
   Public Class SalesOrderShipToAddress
-    Inherits SyneDor.JaltaLor.Interface.AddressBase
-    Implements SyneDorInterfaces.IAddressOverridable, SyneDorInterfaces.IAddressAttention
+    Inherits ACCTivateApp.ACCTivate.Interface.AddressBase
+    Implements ACCTivateAppInterfaces.IAddressOverridable, ACCTivateAppInterfaces.IAddressAttention
 
     ''' <summary>
     ''' A null order makes every member throw on first use.
@@ -218,7 +218,7 @@ Namespace SyneDor.JaltaLor.Documents
     End Property
 
     ''' <summary>use to see if the ship to address was overridden by the user</summary>
-    Public Property Overridden() As Boolean Implements SyneDorInterfaces.IAddressOverridable.Overridden
+    Public Property Overridden() As Boolean Implements ACCTivateAppInterfaces.IAddressOverridable.Overridden
       Get
         Return m_SalesOrder.ShipToOverride
       End Get
@@ -227,7 +227,7 @@ Namespace SyneDor.JaltaLor.Documents
       End Set
     End Property
 
-    Public Property Attn() As String Implements SyneDorInterfaces.IAddressAttention.Attn
+    Public Property Attn() As String Implements ACCTivateAppInterfaces.IAddressAttention.Attn
       Get
         Return m_SalesOrder.ShipToAttention
       End Get
@@ -243,8 +243,8 @@ Namespace SyneDor.JaltaLor.Documents
   ''' sold-to fields, and unlike the ship-to address it has no attention line.
   ''' </summary>
   Public Class SalesOrderSoldToAddress
-    Inherits SyneDor.JaltaLor.Interface.AddressBase
-    Implements SyneDorInterfaces.IAddressOverridable
+    Inherits ACCTivateApp.ACCTivate.Interface.AddressBase
+    Implements ACCTivateAppInterfaces.IAddressOverridable
 
     Private m_SalesOrder As SalesOrder
 
@@ -343,7 +343,7 @@ Namespace SyneDor.JaltaLor.Documents
     End Property
 
     ''' <summary>use to see if the sold to address was overridden by the user</summary>
-    Public Property Overridden() As Boolean Implements SyneDorInterfaces.IAddressOverridable.Overridden
+    Public Property Overridden() As Boolean Implements ACCTivateAppInterfaces.IAddressOverridable.Overridden
       Get
         Return m_SalesOrder.SoldToOverride
       End Get

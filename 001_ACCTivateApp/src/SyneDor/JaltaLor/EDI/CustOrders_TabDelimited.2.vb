@@ -1,9 +1,9 @@
-Imports SyneDor.JaltaLor
-Imports SyneDor.JaltaLor.DataExchange
-Imports SyneDor.JaltaLor.Documents
-Imports SyneDor.JaltaLor.Tables
+Imports ACCTivateApp.ACCTivate
+Imports ACCTivateApp.ACCTivate.DataExchange
+Imports ACCTivateApp.ACCTivate.Documents
+Imports ACCTivateApp.ACCTivate.Tables
 
-Namespace SyneDor.JaltaLor.EDI
+Namespace ACCTivateApp.ACCTivate.EDI
 ''' <summary>
 ''' Tab-delimited customer order import. The nested factories make orders and lines use the
 ''' subclasses below, which also save extra header and line data.

@@ -1,4 +1,4 @@
-Namespace SyneDor.JaltaLor.EDI
+Namespace ACCTivateApp.ACCTivate.EDI
 
 	''' <summary>
 	''' Contains the enumerated columns for a Customer PO (CustomerPO) tab-delimited EDI document. <para>

@@ -1,11 +1,11 @@
 Imports System.Data.SqlClient
 Imports ADODB
-Imports SyneDor.JaltaLor.Tables
-Imports SyneDor.JaltaLor.EDI
-Imports SyneDor.JaltaLor
-Imports SyneDor.JaltaLor.Documents
+Imports ACCTivateApp.ACCTivate.Tables
+Imports ACCTivateApp.ACCTivate.EDI
+Imports ACCTivateApp.ACCTivate
+Imports ACCTivateApp.ACCTivate.Documents
 
-Namespace SyneDor.JaltaLor.EDI
+Namespace ACCTivateApp.ACCTivate.EDI
 Public Class EDIShared
 
 #Region "Public Fields"
@@ -63,7 +63,7 @@ Public Class EDIShared
             If m_User Is Nothing Then
             Else
                 ' Initialize
-                m_Session = m_User.OpenSession(JaltaLor.SessionInfo.MODULES.EDI)
+                m_Session = m_User.OpenSession(ACCTivate.SessionInfo.MODULES.EDI)
                 ' Called for its side effect: the system row is created if missing before partners
                 ' are loaded.
                 SystemDT()
@@ -237,8 +237,8 @@ Public Class EDIShared
     ''' <summary>
     ''' Retrieves and populates a dictionary of Mailbox records for all incoming or outgoing transaction types for all active partners.
     ''' </summary>
-    Public Shared Function MailBoxList(User As JaltaLor.User, Optional TransactionID As String = "") As Dictionary(Of String, MailBox)
-        Dim sInTransactionIDs As String = DBQuote(String.Join("','", JaltaLor.EDI.TransactionType.IncomingTypes))
+    Public Shared Function MailBoxList(User As ACCTivate.User, Optional TransactionID As String = "") As Dictionary(Of String, MailBox)
+        Dim sInTransactionIDs As String = DBQuote(String.Join("','", ACCTivate.EDI.TransactionType.IncomingTypes))
         ' For each value, the transaction setting wins, then the partner's in or out setting
         ' chosen by direction, then the system row g. Incoming masks and extensions fall back to
         ' '*'. The outgoing extension falls back to 'txt', and the outgoing mask falls back to an
@@ -251,12 +251,12 @@ Public Class EDIShared
             & ",[MailBoxFileExt]=COALESCE(NULLIF(t.[MailBoxFileExt],''),CASE WHEN t.[TransactionID] IN(" & sInTransactionIDs & ") THEN COALESCE(NULLIF(p.[MailBoxInFileExt],''), NULLIF(g.[MailBoxInFileExt], ''),'*') ELSE COALESCE(NULLIF(p.[MailBoxOutFileExt],''),NULLIF(g.[MailBoxOutFileExt],''),'txt') END,'')" _
             & ",[FileFormat]=CASE WHEN COALESCE(o.[OptionValue],'False')='True' THEN 'NCR' ELSE 'TAB' END" _
             & " FROM [tbEDIPartnerTransaction] t LEFT JOIN(SELECT [GUIDPartner],[PartnerID],[OurID],[MailBoxInPath],[MailBoxInFileMask],[MailBoxInFileExt],[MailBoxOutPath],[MailBoxOutFileMask],[MailBoxOutFileExt] FROM [tbEDIPartner] WHERE [GUIDPartner]='{92DE5A66-EF96-4836-AF4E-0022146294CC}') g ON g.[GUIDPartner]='{92DE5A66-EF96-4836-AF4E-0022146294CC}' LEFT JOIN [tbEDIPartner] p ON p.[GUIDPartner]=t.[GUIDPartner] LEFT JOIN [tbEDIPartnerOption] o ON o.[GUIDPartner]=p.[GUIDPartner] AND o.[OptionLabel]='NCR' WHERE 1=1 AND t.[Enabled]=1" _
-            & " AND((p.[PartnerType]=" & DBQuote("C") & ") AND (t.[TransactionID] IN(" & DBQuote(String.Join("','", JaltaLor.EDI.TransactionType.CustomerTypes)) & ")) OR (p.[PartnerType]=" & DBQuote("W") & ") AND (t.[TransactionID] IN(" & DBQuote(String.Join("','", JaltaLor.EDI.TransactionType.WarehouseTypes)) & ")))" _
+            & " AND((p.[PartnerType]=" & DBQuote("C") & ") AND (t.[TransactionID] IN(" & DBQuote(String.Join("','", ACCTivate.EDI.TransactionType.CustomerTypes)) & ")) OR (p.[PartnerType]=" & DBQuote("W") & ") AND (t.[TransactionID] IN(" & DBQuote(String.Join("','", ACCTivate.EDI.TransactionType.WarehouseTypes)) & ")))" _
             & If(TransactionID.IsEmpty, "", " AND t.[TransactionID]=" & DBQuote(TransactionID)) _
             & " ORDER BY p.[PartnerID],t.[TransactionID]"
         Dim m As New Dictionary(Of String, MailBox)
         Dim dt As DataTable
-        Using s As Session = User.OpenSession(JaltaLor.SessionInfo.MODULES.EDI)
+        Using s As Session = User.OpenSession(ACCTivate.SessionInfo.MODULES.EDI)
             dt = s.Connections.ReturnDataSet(sSQL, "BoxList", True).Tables(0)
             For Each dr As DataRow In dt.Rows
                 Dim box As New MailBox(dr.AsString("PartnerID"), dr.AsString("FileFormat"), dr.AsString("TransactionID"), dr.AsString("MailBoxPath"), dr.AsString("MailBoxFileMask"), dr.AsString("MailBoxFileExt"))
@@ -305,11 +305,11 @@ Public Class EDIShared
             ' The "00000000" format pads to eight digits, so serial 42 becomes "00000042".
             FileStamp = FileStamp.IfEmpty(GetNextSerialNumber(m_Session, "FILESTAMP").ToString("00000000"))
         End If
-        If TransactionID.IsIn(JaltaLor.EDI.TransactionType.IncomingTypes) Then
+        If TransactionID.IsIn(ACCTivate.EDI.TransactionType.IncomingTypes) Then
             ' Partner(PartnerID) returns Nothing for an unknown ID, and this line then throws a
             ' NullReferenceException.
             FileMask = FileMask.IfEmpty(Partner(PartnerID).MailBoxInFileMask.IfEmpty(PartnerRecord_System().MailBoxInFileMask))
-        ElseIf TransactionID.IsIn(JaltaLor.EDI.TransactionType.OutgoingTypes) Then
+        ElseIf TransactionID.IsIn(ACCTivate.EDI.TransactionType.OutgoingTypes) Then
             FileMask = FileMask.IfEmpty(Partner(PartnerID).MailBoxOutFileMask.IfEmpty(PartnerRecord_System().MailBoxOutFileMask))
         End If
         ' %BRANCHID% is left in place for transaction 940 and removed for every other ID. A mask
@@ -353,7 +353,7 @@ Public Class EDIShared
 #End Region
 
 #Region "Options"
-    Private Function Options_ToHashTable(Session As JaltaLor.Session, OptionType As String, GUID As Guid, Optional IsNCR As Boolean = False, Optional ReverseSort As Boolean = False) As Hashtable
+    Private Function Options_ToHashTable(Session As ACCTivate.Session, OptionType As String, GUID As Guid, Optional IsNCR As Boolean = False, Optional ReverseSort As Boolean = False) As Hashtable
         Dim ht As Hashtable = System.Collections.Specialized.CollectionsUtil.CreateCaseInsensitiveHashtable()
         Try
             Dim sSQL As String = ""
@@ -406,7 +406,7 @@ Public Class EDIShared
         End If
         Return Nothing
     End Function
-    Public Function Partner_ExpandFTPServiceProvider(Partner As JaltaLor.EDI.EDIPartner, Optional sys As EDIPartner = Nothing) As String
+    Public Function Partner_ExpandFTPServiceProvider(Partner As ACCTivate.EDI.EDIPartner, Optional sys As EDIPartner = Nothing) As String
         If sys Is Nothing Then sys = PartnerRecord_System()
         Return Partner.FTPServiceProvider.IfEmpty(sys.FTPServiceProvider)
     End Function
@@ -418,12 +418,12 @@ Public Class EDIShared
     Public Function PartnersActive(Optional DoQuery As Boolean = False) As Integer
         If DoQuery Then
             ' Find out how many active partner records there are with transactions.
-            m_PartnerActiveCount = CInt2(m_User.Application.RunSQLReturnScalar(m_User.OpenSession(JaltaLor.SessionInfo.MODULES.EDI).Connections.ConnectionADODB,
+            m_PartnerActiveCount = CInt2(m_User.Application.RunSQLReturnScalar(m_User.OpenSession(ACCTivate.SessionInfo.MODULES.EDI).Connections.ConnectionADODB,
 "WITH Partner_CTE([PartnerID],[HasTransactions]) AS(SELECT p.[PartnerID]," & SQL_EDIPARTNER_HASTRANSACTIONS_SNIPPET & " FROM [dbo].[tbEDIPartner] p WHERE COALESCE(p.[GUIDPartner],'')<>'{92DE5A66-EF96-4836-AF4E-0022146294CC}') SELECT COUNT([PartnerID]) FROM Partner_CTE WHERE [HasTransactions]=1;"))
         End If
         ' -1 means no count has been taken. PartnerInfo or a DoQuery call sets it.
         If m_PartnerActiveCount < 0 Then
-            Throw New JaltaLorException("PartnerActiveCount has not been initialized, EDI.PartnerInfo must be called first.")
+            Throw New ACCTivateException("PartnerActiveCount has not been initialized, EDI.PartnerInfo must be called first.")
         End If
         Return m_PartnerActiveCount
     End Function
@@ -554,7 +554,7 @@ Public Class EDIShared
             If dt.HasRows Then
                 Return dt
             End If
-            Throw New JaltaLorException("EDI <system> record not found.  Could not create new.")
+            Throw New ACCTivateException("EDI <system> record not found.  Could not create new.")
         Catch ex As Exception
             Throw
         End Try
@@ -686,7 +686,7 @@ Public Class EDIShared
             IO.File.Move(Filename, sHistoryPath)
         End Try
     End Sub
-    Public Shared Function OrderWorkflowStatus_GetGUID(Session As JaltaLor.Session, WorkflowStatus As String) As String
+    Public Shared Function OrderWorkflowStatus_GetGUID(Session As ACCTivate.Session, WorkflowStatus As String) As String
         Return ReturnValue(Session, "SELECT TOP 1 [GUIDOrderWorkFlowStatus] FROM [dbo].[tbOrderWorkFlowStatus] WHERE [WorkFlowStatus]=@WorkFlowStatus",
                            New SqlParameter("@WorkFlowStatus", WorkflowStatus)).ToString()
     End Function

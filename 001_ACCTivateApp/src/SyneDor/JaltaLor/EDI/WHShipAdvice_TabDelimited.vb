@@ -1,9 +1,9 @@
-Imports SyneDor.JaltaLor.EDI.WHShipAdvice
-Imports SyneDor.JaltaLor
-Imports SyneDor.JaltaLor.Tables
-Imports SyneDor.JaltaLor.DataExchange
+Imports ACCTivateApp.ACCTivate.EDI.WHShipAdvice
+Imports ACCTivateApp.ACCTivate
+Imports ACCTivateApp.ACCTivate.Tables
+Imports ACCTivateApp.ACCTivate.DataExchange
 
-Namespace SyneDor.JaltaLor.EDI
+Namespace ACCTivateApp.ACCTivate.EDI
 
     ''' <summary>
     ''' Imports tab-delimited EDI 945 files. Each Shipment row starts a shipment, Package rows open
@@ -972,7 +972,7 @@ Namespace SyneDor.JaltaLor.EDI
                     If 43 <= UBound(Data) AndAlso Data(ShipColumn.CarrierBilling).IsNotEmpty Then
                         Try
                             .FreightCollect = GetFreightCollect(Session, .Carrier, Data(ShipColumn.CarrierBilling))
-                        Catch aex As JaltaLorException
+                        Catch aex As ACCTivateException
                             Message = aex.Message
                             Return False
                         End Try
@@ -1080,7 +1080,7 @@ Namespace SyneDor.JaltaLor.EDI
             If drv.Length > 0 Then
                 Return drv(0).Field(Of Boolean)("FreightCollect")
             Else
-                Throw New JaltaLorException("Could not find configuration for carrier {0}, billing option {1} in Configuration Management, Sales Orders -> Carrier Billing Option".FormatWith(Carrier.QuotedText, BillingOption.QuotedText))
+                Throw New ACCTivateException("Could not find configuration for carrier {0}, billing option {1} in Configuration Management, Sales Orders -> Carrier Billing Option".FormatWith(Carrier.QuotedText, BillingOption.QuotedText))
             End If
 
         End Function
@@ -1095,7 +1095,7 @@ Namespace SyneDor.JaltaLor.EDI
                 Dim OrderStatusGUID As String = EDIShared.OrderWorkflowStatus_GetGUID(Session, "S")
                 Dim UserName As String = Session.User.LogonID
                 Dim TodayDate As Date = Now
-                Dim MultipleBinLocations As Boolean = Session.Company.GetOptionBool("Inventory", "MultipleBinLocations") AndAlso Session.Application.License.IsAuthorized(SyneDorInterfaces.LicenseOption.MultipleLocations)   'Remove BinLocationID if turned off.
+                Dim MultipleBinLocations As Boolean = Session.Company.GetOptionBool("Inventory", "MultipleBinLocations") AndAlso Session.Application.License.IsAuthorized(ACCTivateAppInterfaces.LicenseOption.MultipleLocations)   'Remove BinLocationID if turned off.
                 While m_Details.Count > 0
                     Dim OrderGUID As String = m_Details(0).GUIDOrder
                     m_MatchValue = OrderGUID

@@ -1,7 +1,7 @@
 Option Explicit On
 Imports System.Data.SqlClient
-Imports SyneDor.MobileWarehouse
-Namespace SyneDor.JaltaLor.Tables
+Imports ACCTivateApp.MobileWarehouse
+Namespace ACCTivateApp.ACCTivate.Tables
 ''' <summary>
 ''' Typed wrapper over one tbINVTransactionDetail DataRow, held in m__Row. Shared members build
 ''' empty tables and SELECT text. Instance properties read and write the row by column name,

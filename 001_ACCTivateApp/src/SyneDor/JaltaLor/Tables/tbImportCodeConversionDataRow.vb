@@ -1,5 +1,5 @@
 Imports System.Data.SqlClient
-Namespace SyneDor.JaltaLor.Tables
+Namespace ACCTivateApp.ACCTivate.Tables
 Public Class tbImportCodeConversionDataRow
     Inherits TableRow
     Public Const SmallColumns As String = "[GUIDImportCodeConversion], [TemplateID], [Code], [JaltalorBaseID], [JaltalorID], [WebBaseID], [WebID]"
@@ -187,7 +187,7 @@ Public Class tbImportCodeConversionDataRow
     ''' <summary>
     ''' String
     ''' </summary>
-    Public Overridable Property JaltalorBaseID() As String
+    Public Overridable Property AcctivateBaseID() As String
         Get
             Return "" & m__Row.Item("JaltalorBaseID")
         End Get
@@ -198,7 +198,7 @@ Public Class tbImportCodeConversionDataRow
     ''' <summary>
     ''' String
     ''' </summary>
-    Public Overridable Property JaltalorID() As String
+    Public Overridable Property AcctivateID() As String
         Get
             Return "" & m__Row.Item("JaltalorID")
         End Get

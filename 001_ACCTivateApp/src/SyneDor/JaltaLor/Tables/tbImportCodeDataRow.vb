@@ -1,5 +1,5 @@
 Imports System.Data.SqlClient
-Namespace SyneDor.JaltaLor.Tables
+Namespace ACCTivateApp.ACCTivate.Tables
 Public Class tbImportCodeDataRow
     Inherits TableRow
     Public Const SmallColumns As String = "[GUIDImportCode], [TemplateID], [Code], [WebBaseID], [WebID], [Description]"

@@ -1,13 +1,13 @@
 Imports System.Data
 Imports System.Data.SqlClient
 
-Namespace SyneDor.JaltaLor.Tables
+Namespace ACCTivateApp.ACCTivate.Tables
 ''' <summary>
 ''' Typed wrapper around one row of tbPicklist. Every property reads and writes the wrapped DataRow
 ''' directly, so changes show up in whatever table owns that row.
 ''' </summary>
 Public Class tbPicklistDataRow
-  Inherits JaltaLor.TableRow
+  Inherits ACCTivate.TableRow
   '''<summary>
   '''Required columns to select to pass this to a control on a form or to a function that does not need all the columns.
   '''</summary>

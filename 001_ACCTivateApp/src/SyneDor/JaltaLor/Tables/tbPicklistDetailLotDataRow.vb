@@ -1,5 +1,5 @@
 Imports System.Data.SqlClient
-Namespace SyneDor.JaltaLor.Tables
+Namespace ACCTivateApp.ACCTivate.Tables
 Public Class tbPicklistDetailLotDataRow
     Inherits TableRow
     Public Const SmallColumns As String = "[GUIDPicklist], [GUIDPicklistDetail], [GUIDPicklistDetailLot], [GUIDINVLotSerial], [GUIDOrder], [GUIDOrderDetail], [QtyPicked], [WeightPicked], [LengthPicked], [QtyToPick]"

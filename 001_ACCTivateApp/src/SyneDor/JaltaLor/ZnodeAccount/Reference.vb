@@ -2,7 +2,7 @@ Option Strict On
 Option Explicit On
 
 
-Namespace SyneDor.JaltaLor.ZnodeAccount
+Namespace ACCTivateApp.ACCTivate.ZnodeAccount
     
     ''' <summary>
     ''' Carries the outcome of one account lookup by number. Result gives the Account or rethrows

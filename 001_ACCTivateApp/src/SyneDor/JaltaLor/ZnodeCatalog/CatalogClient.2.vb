@@ -1,20 +1,20 @@
 Option Strict Off
 Option Explicit On
 
-Namespace SyneDor.JaltaLor.ZnodeCatalog
+Namespace ACCTivateApp.ACCTivate.ZnodeCatalog
     
     Partial Friend Class CatalogClient
-        Inherits System.ServiceModel.ClientBase(Of SyneDor.JaltaLor.ZnodeCatalog.ICatalog)
-        Implements SyneDor.JaltaLor.ZnodeCatalog.ICatalog
+        Inherits System.ServiceModel.ClientBase(Of ACCTivateApp.ACCTivate.ZnodeCatalog.ICatalog)
+        Implements ACCTivateApp.ACCTivate.ZnodeCatalog.ICatalog
         
-        Public Overloads Sub AddProductAttributeBySkuPortalIdLocaleCodeAsync(ByVal sku As String, ByVal attribute As SyneDor.JaltaLor.ZnodeCatalog.Attribute, ByVal storeName As String, ByVal localeCode As String)
+        Public Overloads Sub AddProductAttributeBySkuPortalIdLocaleCodeAsync(ByVal sku As String, ByVal attribute As ACCTivateApp.ACCTivate.ZnodeCatalog.Attribute, ByVal storeName As String, ByVal localeCode As String)
             ' CType(Nothing, Object) selects the overload that takes userState and passes no
             ' state. As a result, UserState in the completion event args is Nothing for calls made
             ' through this form.
             Me.AddProductAttributeBySkuPortalIdLocaleCodeAsync(sku, attribute, storeName, localeCode, CType(Nothing,Object))
         End Sub
         
-        Public Overloads Sub AddProductAttributeBySkuPortalIdLocaleCodeAsync(ByVal sku As String, ByVal attribute As SyneDor.JaltaLor.ZnodeCatalog.Attribute, ByVal storeName As String, ByVal localeCode As String, ByVal userState As Object)
+        Public Overloads Sub AddProductAttributeBySkuPortalIdLocaleCodeAsync(ByVal sku As String, ByVal attribute As ACCTivateApp.ACCTivate.ZnodeCatalog.Attribute, ByVal storeName As String, ByVal localeCode As String, ByVal userState As Object)
             ' Each of the three delegates is created on first use and then kept for the life of
             ' this client, so repeated Async calls reuse them. The checks take no lock. Two
             ' threads making a first call together can each assign a delegate, but both point at
@@ -33,7 +33,7 @@ Namespace SyneDor.JaltaLor.ZnodeCatalog
             MyBase.InvokeAsync(Me.onBeginAddProductAttributeBySkuPortalIdLocaleCodeDelegate, New Object() {sku, attribute, storeName, localeCode}, Me.onEndAddProductAttributeBySkuPortalIdLocaleCodeDelegate, Me.onAddProductAttributeBySkuPortalIdLocaleCodeCompletedDelegate, userState)
         End Sub
         
-        Public Function UpdateProductAttribute(ByVal attribute As SyneDor.JaltaLor.ZnodeCatalog.Attribute) As SyneDor.JaltaLor.ZnodeCatalog.Response Implements SyneDor.JaltaLor.ZnodeCatalog.ICatalog.UpdateProductAttribute
+        Public Function UpdateProductAttribute(ByVal attribute As ACCTivateApp.ACCTivate.ZnodeCatalog.Attribute) As ACCTivateApp.ACCTivate.ZnodeCatalog.Response Implements ACCTivateApp.ACCTivate.ZnodeCatalog.ICatalog.UpdateProductAttribute
             ' Blocks the calling thread until the service replies. Faults and communication errors
             ' surface as exceptions from this call.
             Return MyBase.Channel.UpdateProductAttribute(attribute)
@@ -44,7 +44,7 @@ Namespace SyneDor.JaltaLor.ZnodeCatalog
         ''' still public and implement ICatalog, so removing or renaming them breaks the interface.
         ''' </summary>
         <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>  _
-        Public Function BeginUpdateProductAttribute(ByVal attribute As SyneDor.JaltaLor.ZnodeCatalog.Attribute, ByVal callback As System.AsyncCallback, ByVal asyncState As Object) As System.IAsyncResult Implements SyneDor.JaltaLor.ZnodeCatalog.ICatalog.BeginUpdateProductAttribute
+        Public Function BeginUpdateProductAttribute(ByVal attribute As ACCTivateApp.ACCTivate.ZnodeCatalog.Attribute, ByVal callback As System.AsyncCallback, ByVal asyncState As Object) As System.IAsyncResult Implements ACCTivateApp.ACCTivate.ZnodeCatalog.ICatalog.BeginUpdateProductAttribute
             ' The callback runs when the reply arrives or the call fails. It is not marshalled to
             ' the caller's synchronization context. Pass the returned IAsyncResult to
             ' EndUpdateProductAttribute on this same client to get the Response.
@@ -52,7 +52,7 @@ Namespace SyneDor.JaltaLor.ZnodeCatalog
         End Function
         
         <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>  _
-        Public Function EndUpdateProductAttribute(ByVal result As System.IAsyncResult) As SyneDor.JaltaLor.ZnodeCatalog.Response Implements SyneDor.JaltaLor.ZnodeCatalog.ICatalog.EndUpdateProductAttribute
+        Public Function EndUpdateProductAttribute(ByVal result As System.IAsyncResult) As ACCTivateApp.ACCTivate.ZnodeCatalog.Response Implements ACCTivateApp.ACCTivate.ZnodeCatalog.ICatalog.EndUpdateProductAttribute
             ' If the call has not finished, this blocks until it does. Any fault or communication
             ' error from the call is thrown here rather than from Begin. Each IAsyncResult should
             ' be ended once.
@@ -60,12 +60,12 @@ Namespace SyneDor.JaltaLor.ZnodeCatalog
         End Function
         
         Private Function OnBeginUpdateProductAttribute(ByVal inValues() As Object, ByVal callback As System.AsyncCallback, ByVal asyncState As Object) As System.IAsyncResult
-            Dim attribute As SyneDor.JaltaLor.ZnodeCatalog.Attribute = CType(inValues(0),SyneDor.JaltaLor.ZnodeCatalog.Attribute)
+            Dim attribute As ACCTivateApp.ACCTivate.ZnodeCatalog.Attribute = CType(inValues(0),ACCTivateApp.ACCTivate.ZnodeCatalog.Attribute)
             Return Me.BeginUpdateProductAttribute(attribute, callback, asyncState)
         End Function
         
         Private Function OnEndUpdateProductAttribute(ByVal result As System.IAsyncResult) As Object()
-            Dim retVal As SyneDor.JaltaLor.ZnodeCatalog.Response = Me.EndUpdateProductAttribute(result)
+            Dim retVal As ACCTivateApp.ACCTivate.ZnodeCatalog.Response = Me.EndUpdateProductAttribute(result)
             ' ClientBase expects End results as an Object array. This operation returns one value
             ' and has no out parameters, so the Response is the only element, at index 0.
             Return New Object() {retVal}
@@ -79,14 +79,14 @@ Namespace SyneDor.JaltaLor.ZnodeCatalog
                 ' ClientBase builds state after OnEndUpdateProductAttribute returns or throws. If
                 ' End threw, the exception is in e.Error and e.Results carries no Response. Read
                 ' e.Error or e.Cancelled before using the result.
-                Dim e As System.ServiceModel.ClientBase(Of SyneDor.JaltaLor.ZnodeCatalog.ICatalog).InvokeAsyncCompletedEventArgs = CType(state,System.ServiceModel.ClientBase(Of SyneDor.JaltaLor.ZnodeCatalog.ICatalog).InvokeAsyncCompletedEventArgs)
+                Dim e As System.ServiceModel.ClientBase(Of ACCTivateApp.ACCTivate.ZnodeCatalog.ICatalog).InvokeAsyncCompletedEventArgs = CType(state,System.ServiceModel.ClientBase(Of ACCTivateApp.ACCTivate.ZnodeCatalog.ICatalog).InvokeAsyncCompletedEventArgs)
                 ' e.Results is passed on unchanged, so the event args see the one-element array
                 ' from OnEndUpdateProductAttribute with the Response at index 0.
                 RaiseEvent UpdateProductAttributeCompleted(Me, New UpdateProductAttributeCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState))
             End If
         End Sub
         
-        Public Overloads Sub UpdateProductAttributeAsync(ByVal attribute As SyneDor.JaltaLor.ZnodeCatalog.Attribute)
+        Public Overloads Sub UpdateProductAttributeAsync(ByVal attribute As ACCTivateApp.ACCTivate.ZnodeCatalog.Attribute)
             Me.UpdateProductAttributeAsync(attribute, CType(Nothing,Object))
         End Sub
         
@@ -95,7 +95,7 @@ Namespace SyneDor.JaltaLor.ZnodeCatalog
         ''' event is raised on that context, for example the UI thread in a Windows Forms app, and
         ''' not on the thread where the reply arrived.
         ''' </summary>
-        Public Overloads Sub UpdateProductAttributeAsync(ByVal attribute As SyneDor.JaltaLor.ZnodeCatalog.Attribute, ByVal userState As Object)
+        Public Overloads Sub UpdateProductAttributeAsync(ByVal attribute As ACCTivateApp.ACCTivate.ZnodeCatalog.Attribute, ByVal userState As Object)
             If (Me.onBeginUpdateProductAttributeDelegate Is Nothing) Then
                 Me.onBeginUpdateProductAttributeDelegate = AddressOf Me.OnBeginUpdateProductAttribute
             End If
@@ -112,19 +112,19 @@ Namespace SyneDor.JaltaLor.ZnodeCatalog
             MyBase.InvokeAsync(Me.onBeginUpdateProductAttributeDelegate, New Object() {attribute}, Me.onEndUpdateProductAttributeDelegate, Me.onUpdateProductAttributeCompletedDelegate, userState)
         End Sub
         
-        Public Function AddProductAttributesById(ByVal productId As Integer, ByVal attributeList As SyneDor.JaltaLor.ZnodeCatalog.AttributeList) As SyneDor.JaltaLor.ZnodeCatalog.Response Implements SyneDor.JaltaLor.ZnodeCatalog.ICatalog.AddProductAttributesById
+        Public Function AddProductAttributesById(ByVal productId As Integer, ByVal attributeList As ACCTivateApp.ACCTivate.ZnodeCatalog.AttributeList) As ACCTivateApp.ACCTivate.ZnodeCatalog.Response Implements ACCTivateApp.ACCTivate.ZnodeCatalog.ICatalog.AddProductAttributesById
             Return MyBase.Channel.AddProductAttributesById(productId, attributeList)
         End Function
         
         <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>  _
-        Public Function BeginAddProductAttributesById(ByVal productId As Integer, ByVal attributeList As SyneDor.JaltaLor.ZnodeCatalog.AttributeList, ByVal callback As System.AsyncCallback, ByVal asyncState As Object) As System.IAsyncResult Implements SyneDor.JaltaLor.ZnodeCatalog.ICatalog.BeginAddProductAttributesById
+        Public Function BeginAddProductAttributesById(ByVal productId As Integer, ByVal attributeList As ACCTivateApp.ACCTivate.ZnodeCatalog.AttributeList, ByVal callback As System.AsyncCallback, ByVal asyncState As Object) As System.IAsyncResult Implements ACCTivateApp.ACCTivate.ZnodeCatalog.ICatalog.BeginAddProductAttributesById
             ' Pair with EndAddProductAttributesById on this client. The callback is not marshalled
             ' to the caller's synchronization context.
             Return MyBase.Channel.BeginAddProductAttributesById(productId, attributeList, callback, asyncState)
         End Function
         
         <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>  _
-        Public Function EndAddProductAttributesById(ByVal result As System.IAsyncResult) As SyneDor.JaltaLor.ZnodeCatalog.Response Implements SyneDor.JaltaLor.ZnodeCatalog.ICatalog.EndAddProductAttributesById
+        Public Function EndAddProductAttributesById(ByVal result As System.IAsyncResult) As ACCTivateApp.ACCTivate.ZnodeCatalog.Response Implements ACCTivateApp.ACCTivate.ZnodeCatalog.ICatalog.EndAddProductAttributesById
             Return MyBase.Channel.EndAddProductAttributesById(result)
         End Function
         
@@ -132,14 +132,14 @@ Namespace SyneDor.JaltaLor.ZnodeCatalog
             ' productId was boxed as an Integer by AddProductAttributesByIdAsync at index 0. The
             ' attribute list follows at index 1.
             Dim productId As Integer = CType(inValues(0),Integer)
-            Dim attributeList As SyneDor.JaltaLor.ZnodeCatalog.AttributeList = CType(inValues(1),SyneDor.JaltaLor.ZnodeCatalog.AttributeList)
+            Dim attributeList As ACCTivateApp.ACCTivate.ZnodeCatalog.AttributeList = CType(inValues(1),ACCTivateApp.ACCTivate.ZnodeCatalog.AttributeList)
             Return Me.BeginAddProductAttributesById(productId, attributeList, callback, asyncState)
         End Function
         
         Private Function OnEndAddProductAttributesById(ByVal result As System.IAsyncResult) As Object()
             ' End rethrows any failure of the call. ClientBase catches it and reports it through
             ' e.Error instead of returning this array.
-            Dim retVal As SyneDor.JaltaLor.ZnodeCatalog.Response = Me.EndAddProductAttributesById(result)
+            Dim retVal As ACCTivateApp.ACCTivate.ZnodeCatalog.Response = Me.EndAddProductAttributesById(result)
             Return New Object() {retVal}
         End Function
         
@@ -149,16 +149,16 @@ Namespace SyneDor.JaltaLor.ZnodeCatalog
         ''' </summary>
         Private Sub OnAddProductAttributesByIdCompleted(ByVal state As Object)
             If (Not (Me.AddProductAttributesByIdCompletedEvent) Is Nothing) Then
-                Dim e As System.ServiceModel.ClientBase(Of SyneDor.JaltaLor.ZnodeCatalog.ICatalog).InvokeAsyncCompletedEventArgs = CType(state,System.ServiceModel.ClientBase(Of SyneDor.JaltaLor.ZnodeCatalog.ICatalog).InvokeAsyncCompletedEventArgs)
+                Dim e As System.ServiceModel.ClientBase(Of ACCTivateApp.ACCTivate.ZnodeCatalog.ICatalog).InvokeAsyncCompletedEventArgs = CType(state,System.ServiceModel.ClientBase(Of ACCTivateApp.ACCTivate.ZnodeCatalog.ICatalog).InvokeAsyncCompletedEventArgs)
                 RaiseEvent AddProductAttributesByIdCompleted(Me, New AddProductAttributesByIdCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState))
             End If
         End Sub
         
-        Public Overloads Sub AddProductAttributesByIdAsync(ByVal productId As Integer, ByVal attributeList As SyneDor.JaltaLor.ZnodeCatalog.AttributeList)
+        Public Overloads Sub AddProductAttributesByIdAsync(ByVal productId As Integer, ByVal attributeList As ACCTivateApp.ACCTivate.ZnodeCatalog.AttributeList)
             Me.AddProductAttributesByIdAsync(productId, attributeList, CType(Nothing,Object))
         End Sub
         
-        Public Overloads Sub AddProductAttributesByIdAsync(ByVal productId As Integer, ByVal attributeList As SyneDor.JaltaLor.ZnodeCatalog.AttributeList, ByVal userState As Object)
+        Public Overloads Sub AddProductAttributesByIdAsync(ByVal productId As Integer, ByVal attributeList As ACCTivateApp.ACCTivate.ZnodeCatalog.AttributeList, ByVal userState As Object)
             If (Me.onBeginAddProductAttributesByIdDelegate Is Nothing) Then
                 Me.onBeginAddProductAttributesByIdDelegate = AddressOf Me.OnBeginAddProductAttributesById
             End If
@@ -173,19 +173,19 @@ Namespace SyneDor.JaltaLor.ZnodeCatalog
             MyBase.InvokeAsync(Me.onBeginAddProductAttributesByIdDelegate, New Object() {productId, attributeList}, Me.onEndAddProductAttributesByIdDelegate, Me.onAddProductAttributesByIdCompletedDelegate, userState)
         End Sub
         
-        Public Function AddProductAttributesBySku(ByVal sku As String, ByVal attributeList As SyneDor.JaltaLor.ZnodeCatalog.AttributeList) As SyneDor.JaltaLor.ZnodeCatalog.Response Implements SyneDor.JaltaLor.ZnodeCatalog.ICatalog.AddProductAttributesBySku
+        Public Function AddProductAttributesBySku(ByVal sku As String, ByVal attributeList As ACCTivateApp.ACCTivate.ZnodeCatalog.AttributeList) As ACCTivateApp.ACCTivate.ZnodeCatalog.Response Implements ACCTivateApp.ACCTivate.ZnodeCatalog.ICatalog.AddProductAttributesBySku
             Return MyBase.Channel.AddProductAttributesBySku(sku, attributeList)
         End Function
         
         <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>  _
-        Public Function BeginAddProductAttributesBySku(ByVal sku As String, ByVal attributeList As SyneDor.JaltaLor.ZnodeCatalog.AttributeList, ByVal callback As System.AsyncCallback, ByVal asyncState As Object) As System.IAsyncResult Implements SyneDor.JaltaLor.ZnodeCatalog.ICatalog.BeginAddProductAttributesBySku
+        Public Function BeginAddProductAttributesBySku(ByVal sku As String, ByVal attributeList As ACCTivateApp.ACCTivate.ZnodeCatalog.AttributeList, ByVal callback As System.AsyncCallback, ByVal asyncState As Object) As System.IAsyncResult Implements ACCTivateApp.ACCTivate.ZnodeCatalog.ICatalog.BeginAddProductAttributesBySku
             ' Pair with EndAddProductAttributesBySku on this client. Errors appear when End is
             ' called.
             Return MyBase.Channel.BeginAddProductAttributesBySku(sku, attributeList, callback, asyncState)
         End Function
         
         <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>  _
-        Public Function EndAddProductAttributesBySku(ByVal result As System.IAsyncResult) As SyneDor.JaltaLor.ZnodeCatalog.Response Implements SyneDor.JaltaLor.ZnodeCatalog.ICatalog.EndAddProductAttributesBySku
+        Public Function EndAddProductAttributesBySku(ByVal result As System.IAsyncResult) As ACCTivateApp.ACCTivate.ZnodeCatalog.Response Implements ACCTivateApp.ACCTivate.ZnodeCatalog.ICatalog.EndAddProductAttributesBySku
             Return MyBase.Channel.EndAddProductAttributesBySku(result)
         End Function
         
@@ -193,7 +193,7 @@ Namespace SyneDor.JaltaLor.ZnodeCatalog
             ' CType from Object to String converts whatever sits at index 0. A misplaced element
             ' becomes its string form instead of failing.
             Dim sku As String = CType(inValues(0),String)
-            Dim attributeList As SyneDor.JaltaLor.ZnodeCatalog.AttributeList = CType(inValues(1),SyneDor.JaltaLor.ZnodeCatalog.AttributeList)
+            Dim attributeList As ACCTivateApp.ACCTivate.ZnodeCatalog.AttributeList = CType(inValues(1),ACCTivateApp.ACCTivate.ZnodeCatalog.AttributeList)
             Return Me.BeginAddProductAttributesBySku(sku, attributeList, callback, asyncState)
         End Function
         
@@ -201,22 +201,22 @@ Namespace SyneDor.JaltaLor.ZnodeCatalog
         ''' Result layout: the Response alone, at index 0.
         ''' </summary>
         Private Function OnEndAddProductAttributesBySku(ByVal result As System.IAsyncResult) As Object()
-            Dim retVal As SyneDor.JaltaLor.ZnodeCatalog.Response = Me.EndAddProductAttributesBySku(result)
+            Dim retVal As ACCTivateApp.ACCTivate.ZnodeCatalog.Response = Me.EndAddProductAttributesBySku(result)
             Return New Object() {retVal}
         End Function
         
         Private Sub OnAddProductAttributesBySkuCompleted(ByVal state As Object)
             If (Not (Me.AddProductAttributesBySkuCompletedEvent) Is Nothing) Then
-                Dim e As System.ServiceModel.ClientBase(Of SyneDor.JaltaLor.ZnodeCatalog.ICatalog).InvokeAsyncCompletedEventArgs = CType(state,System.ServiceModel.ClientBase(Of SyneDor.JaltaLor.ZnodeCatalog.ICatalog).InvokeAsyncCompletedEventArgs)
+                Dim e As System.ServiceModel.ClientBase(Of ACCTivateApp.ACCTivate.ZnodeCatalog.ICatalog).InvokeAsyncCompletedEventArgs = CType(state,System.ServiceModel.ClientBase(Of ACCTivateApp.ACCTivate.ZnodeCatalog.ICatalog).InvokeAsyncCompletedEventArgs)
                 RaiseEvent AddProductAttributesBySkuCompleted(Me, New AddProductAttributesBySkuCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState))
             End If
         End Sub
         
-        Public Overloads Sub AddProductAttributesBySkuAsync(ByVal sku As String, ByVal attributeList As SyneDor.JaltaLor.ZnodeCatalog.AttributeList)
+        Public Overloads Sub AddProductAttributesBySkuAsync(ByVal sku As String, ByVal attributeList As ACCTivateApp.ACCTivate.ZnodeCatalog.AttributeList)
             Me.AddProductAttributesBySkuAsync(sku, attributeList, CType(Nothing,Object))
         End Sub
         
-        Public Overloads Sub AddProductAttributesBySkuAsync(ByVal sku As String, ByVal attributeList As SyneDor.JaltaLor.ZnodeCatalog.AttributeList, ByVal userState As Object)
+        Public Overloads Sub AddProductAttributesBySkuAsync(ByVal sku As String, ByVal attributeList As ACCTivateApp.ACCTivate.ZnodeCatalog.AttributeList, ByVal userState As Object)
             If (Me.onBeginAddProductAttributesBySkuDelegate Is Nothing) Then
                 Me.onBeginAddProductAttributesBySkuDelegate = AddressOf Me.OnBeginAddProductAttributesBySku
             End If
@@ -236,19 +236,19 @@ Namespace SyneDor.JaltaLor.ZnodeCatalog
         ''' takes a store name and a locale code as Strings instead, so callers choose the overload
         ''' by the kind of key they have.
         ''' </summary>
-        Public Function AddProductAttributesBySkuPortalIdLocaleId(ByVal sku As String, ByVal attributeList As SyneDor.JaltaLor.ZnodeCatalog.AttributeList, ByVal portalId As Integer, ByVal localeId As Integer) As SyneDor.JaltaLor.ZnodeCatalog.Response Implements SyneDor.JaltaLor.ZnodeCatalog.ICatalog.AddProductAttributesBySkuPortalIdLocaleId
+        Public Function AddProductAttributesBySkuPortalIdLocaleId(ByVal sku As String, ByVal attributeList As ACCTivateApp.ACCTivate.ZnodeCatalog.AttributeList, ByVal portalId As Integer, ByVal localeId As Integer) As ACCTivateApp.ACCTivate.ZnodeCatalog.Response Implements ACCTivateApp.ACCTivate.ZnodeCatalog.ICatalog.AddProductAttributesBySkuPortalIdLocaleId
             Return MyBase.Channel.AddProductAttributesBySkuPortalIdLocaleId(sku, attributeList, portalId, localeId)
         End Function
         
         <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>  _
-        Public Function BeginAddProductAttributesBySkuPortalIdLocaleId(ByVal sku As String, ByVal attributeList As SyneDor.JaltaLor.ZnodeCatalog.AttributeList, ByVal portalId As Integer, ByVal localeId As Integer, ByVal callback As System.AsyncCallback, ByVal asyncState As Object) As System.IAsyncResult Implements SyneDor.JaltaLor.ZnodeCatalog.ICatalog.BeginAddProductAttributesBySkuPortalIdLocaleId
+        Public Function BeginAddProductAttributesBySkuPortalIdLocaleId(ByVal sku As String, ByVal attributeList As ACCTivateApp.ACCTivate.ZnodeCatalog.AttributeList, ByVal portalId As Integer, ByVal localeId As Integer, ByVal callback As System.AsyncCallback, ByVal asyncState As Object) As System.IAsyncResult Implements ACCTivateApp.ACCTivate.ZnodeCatalog.ICatalog.BeginAddProductAttributesBySkuPortalIdLocaleId
             ' Pair with EndAddProductAttributesBySkuPortalIdLocaleId on this client. Errors appear
             ' when End is called.
             Return MyBase.Channel.BeginAddProductAttributesBySkuPortalIdLocaleId(sku, attributeList, portalId, localeId, callback, asyncState)
         End Function
         
         <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>  _
-        Public Function EndAddProductAttributesBySkuPortalIdLocaleId(ByVal result As System.IAsyncResult) As SyneDor.JaltaLor.ZnodeCatalog.Response Implements SyneDor.JaltaLor.ZnodeCatalog.ICatalog.EndAddProductAttributesBySkuPortalIdLocaleId
+        Public Function EndAddProductAttributesBySkuPortalIdLocaleId(ByVal result As System.IAsyncResult) As ACCTivateApp.ACCTivate.ZnodeCatalog.Response Implements ACCTivateApp.ACCTivate.ZnodeCatalog.ICatalog.EndAddProductAttributesBySkuPortalIdLocaleId
             Return MyBase.Channel.EndAddProductAttributesBySkuPortalIdLocaleId(result)
         End Function
         
@@ -259,7 +259,7 @@ Namespace SyneDor.JaltaLor.ZnodeCatalog
         ''' </summary>
         Private Function OnBeginAddProductAttributesBySkuPortalIdLocaleId(ByVal inValues() As Object, ByVal callback As System.AsyncCallback, ByVal asyncState As Object) As System.IAsyncResult
             Dim sku As String = CType(inValues(0),String)
-            Dim attributeList As SyneDor.JaltaLor.ZnodeCatalog.AttributeList = CType(inValues(1),SyneDor.JaltaLor.ZnodeCatalog.AttributeList)
+            Dim attributeList As ACCTivateApp.ACCTivate.ZnodeCatalog.AttributeList = CType(inValues(1),ACCTivateApp.ACCTivate.ZnodeCatalog.AttributeList)
             Dim portalId As Integer = CType(inValues(2),Integer)
             ' localeId is the last element. The array built at the Async call must hold exactly
             ' four values, or the index read fails.
@@ -272,23 +272,23 @@ Namespace SyneDor.JaltaLor.ZnodeCatalog
         ''' reported through e.Error.
         ''' </summary>
         Private Function OnEndAddProductAttributesBySkuPortalIdLocaleId(ByVal result As System.IAsyncResult) As Object()
-            Dim retVal As SyneDor.JaltaLor.ZnodeCatalog.Response = Me.EndAddProductAttributesBySkuPortalIdLocaleId(result)
+            Dim retVal As ACCTivateApp.ACCTivate.ZnodeCatalog.Response = Me.EndAddProductAttributesBySkuPortalIdLocaleId(result)
             Return New Object() {retVal}
         End Function
         
         Private Sub OnAddProductAttributesBySkuPortalIdLocaleIdCompleted(ByVal state As Object)
             If (Not (Me.AddProductAttributesBySkuPortalIdLocaleIdCompletedEvent) Is Nothing) Then
-                Dim e As System.ServiceModel.ClientBase(Of SyneDor.JaltaLor.ZnodeCatalog.ICatalog).InvokeAsyncCompletedEventArgs = CType(state,System.ServiceModel.ClientBase(Of SyneDor.JaltaLor.ZnodeCatalog.ICatalog).InvokeAsyncCompletedEventArgs)
+                Dim e As System.ServiceModel.ClientBase(Of ACCTivateApp.ACCTivate.ZnodeCatalog.ICatalog).InvokeAsyncCompletedEventArgs = CType(state,System.ServiceModel.ClientBase(Of ACCTivateApp.ACCTivate.ZnodeCatalog.ICatalog).InvokeAsyncCompletedEventArgs)
                 RaiseEvent AddProductAttributesBySkuPortalIdLocaleIdCompleted(Me, New AddProductAttributesBySkuPortalIdLocaleIdCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState))
             End If
         End Sub
         
-        Public Overloads Sub AddProductAttributesBySkuPortalIdLocaleIdAsync(ByVal sku As String, ByVal attributeList As SyneDor.JaltaLor.ZnodeCatalog.AttributeList, ByVal portalId As Integer, ByVal localeId As Integer)
+        Public Overloads Sub AddProductAttributesBySkuPortalIdLocaleIdAsync(ByVal sku As String, ByVal attributeList As ACCTivateApp.ACCTivate.ZnodeCatalog.AttributeList, ByVal portalId As Integer, ByVal localeId As Integer)
             ' Passes no userState, so UserState in the completion event args is Nothing.
             Me.AddProductAttributesBySkuPortalIdLocaleIdAsync(sku, attributeList, portalId, localeId, CType(Nothing,Object))
         End Sub
         
-        Public Overloads Sub AddProductAttributesBySkuPortalIdLocaleIdAsync(ByVal sku As String, ByVal attributeList As SyneDor.JaltaLor.ZnodeCatalog.AttributeList, ByVal portalId As Integer, ByVal localeId As Integer, ByVal userState As Object)
+        Public Overloads Sub AddProductAttributesBySkuPortalIdLocaleIdAsync(ByVal sku As String, ByVal attributeList As ACCTivateApp.ACCTivate.ZnodeCatalog.AttributeList, ByVal portalId As Integer, ByVal localeId As Integer, ByVal userState As Object)
             If (Me.onBeginAddProductAttributesBySkuPortalIdLocaleIdDelegate Is Nothing) Then
                 Me.onBeginAddProductAttributesBySkuPortalIdLocaleIdDelegate = AddressOf Me.OnBeginAddProductAttributesBySkuPortalIdLocaleId
             End If
@@ -310,19 +310,19 @@ Namespace SyneDor.JaltaLor.ZnodeCatalog
         ''' Takes storeName and localeCode as Strings, unlike the Integer portalId and localeId of
         ''' AddProductAttributesBySkuPortalIdLocaleId.
         ''' </summary>
-        Public Function AddProductAttributesBySkuPortalIdLocaleCode(ByVal sku As String, ByVal attributeList As SyneDor.JaltaLor.ZnodeCatalog.AttributeList, ByVal storeName As String, ByVal localeCode As String) As SyneDor.JaltaLor.ZnodeCatalog.Response Implements SyneDor.JaltaLor.ZnodeCatalog.ICatalog.AddProductAttributesBySkuPortalIdLocaleCode
+        Public Function AddProductAttributesBySkuPortalIdLocaleCode(ByVal sku As String, ByVal attributeList As ACCTivateApp.ACCTivate.ZnodeCatalog.AttributeList, ByVal storeName As String, ByVal localeCode As String) As ACCTivateApp.ACCTivate.ZnodeCatalog.Response Implements ACCTivateApp.ACCTivate.ZnodeCatalog.ICatalog.AddProductAttributesBySkuPortalIdLocaleCode
             Return MyBase.Channel.AddProductAttributesBySkuPortalIdLocaleCode(sku, attributeList, storeName, localeCode)
         End Function
         
         <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>  _
-        Public Function BeginAddProductAttributesBySkuPortalIdLocaleCode(ByVal sku As String, ByVal attributeList As SyneDor.JaltaLor.ZnodeCatalog.AttributeList, ByVal storeName As String, ByVal localeCode As String, ByVal callback As System.AsyncCallback, ByVal asyncState As Object) As System.IAsyncResult Implements SyneDor.JaltaLor.ZnodeCatalog.ICatalog.BeginAddProductAttributesBySkuPortalIdLocaleCode
+        Public Function BeginAddProductAttributesBySkuPortalIdLocaleCode(ByVal sku As String, ByVal attributeList As ACCTivateApp.ACCTivate.ZnodeCatalog.AttributeList, ByVal storeName As String, ByVal localeCode As String, ByVal callback As System.AsyncCallback, ByVal asyncState As Object) As System.IAsyncResult Implements ACCTivateApp.ACCTivate.ZnodeCatalog.ICatalog.BeginAddProductAttributesBySkuPortalIdLocaleCode
             ' Pair with EndAddProductAttributesBySkuPortalIdLocaleCode on this client. Errors
             ' appear when End is called.
             Return MyBase.Channel.BeginAddProductAttributesBySkuPortalIdLocaleCode(sku, attributeList, storeName, localeCode, callback, asyncState)
         End Function
         
         <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>  _
-        Public Function EndAddProductAttributesBySkuPortalIdLocaleCode(ByVal result As System.IAsyncResult) As SyneDor.JaltaLor.ZnodeCatalog.Response Implements SyneDor.JaltaLor.ZnodeCatalog.ICatalog.EndAddProductAttributesBySkuPortalIdLocaleCode
+        Public Function EndAddProductAttributesBySkuPortalIdLocaleCode(ByVal result As System.IAsyncResult) As ACCTivateApp.ACCTivate.ZnodeCatalog.Response Implements ACCTivateApp.ACCTivate.ZnodeCatalog.ICatalog.EndAddProductAttributesBySkuPortalIdLocaleCode
             Return MyBase.Channel.EndAddProductAttributesBySkuPortalIdLocaleCode(result)
         End Function
         
@@ -334,7 +334,7 @@ Namespace SyneDor.JaltaLor.ZnodeCatalog
         ''' </summary>
         Private Function OnBeginAddProductAttributesBySkuPortalIdLocaleCode(ByVal inValues() As Object, ByVal callback As System.AsyncCallback, ByVal asyncState As Object) As System.IAsyncResult
             Dim sku As String = CType(inValues(0),String)
-            Dim attributeList As SyneDor.JaltaLor.ZnodeCatalog.AttributeList = CType(inValues(1),SyneDor.JaltaLor.ZnodeCatalog.AttributeList)
+            Dim attributeList As ACCTivateApp.ACCTivate.ZnodeCatalog.AttributeList = CType(inValues(1),ACCTivateApp.ACCTivate.ZnodeCatalog.AttributeList)
             Dim storeName As String = CType(inValues(2),String)
             ' localeCode is the last of four elements. An array shorter than four throws
             ' IndexOutOfRangeException here, inside the async machinery, and the exception ends up
@@ -347,22 +347,22 @@ Namespace SyneDor.JaltaLor.ZnodeCatalog
         ''' Result layout: the Response alone, at index 0.
         ''' </summary>
         Private Function OnEndAddProductAttributesBySkuPortalIdLocaleCode(ByVal result As System.IAsyncResult) As Object()
-            Dim retVal As SyneDor.JaltaLor.ZnodeCatalog.Response = Me.EndAddProductAttributesBySkuPortalIdLocaleCode(result)
+            Dim retVal As ACCTivateApp.ACCTivate.ZnodeCatalog.Response = Me.EndAddProductAttributesBySkuPortalIdLocaleCode(result)
             Return New Object() {retVal}
         End Function
         
         Private Sub OnAddProductAttributesBySkuPortalIdLocaleCodeCompleted(ByVal state As Object)
             If (Not (Me.AddProductAttributesBySkuPortalIdLocaleCodeCompletedEvent) Is Nothing) Then
-                Dim e As System.ServiceModel.ClientBase(Of SyneDor.JaltaLor.ZnodeCatalog.ICatalog).InvokeAsyncCompletedEventArgs = CType(state,System.ServiceModel.ClientBase(Of SyneDor.JaltaLor.ZnodeCatalog.ICatalog).InvokeAsyncCompletedEventArgs)
+                Dim e As System.ServiceModel.ClientBase(Of ACCTivateApp.ACCTivate.ZnodeCatalog.ICatalog).InvokeAsyncCompletedEventArgs = CType(state,System.ServiceModel.ClientBase(Of ACCTivateApp.ACCTivate.ZnodeCatalog.ICatalog).InvokeAsyncCompletedEventArgs)
                 RaiseEvent AddProductAttributesBySkuPortalIdLocaleCodeCompleted(Me, New AddProductAttributesBySkuPortalIdLocaleCodeCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState))
             End If
         End Sub
         
-        Public Overloads Sub AddProductAttributesBySkuPortalIdLocaleCodeAsync(ByVal sku As String, ByVal attributeList As SyneDor.JaltaLor.ZnodeCatalog.AttributeList, ByVal storeName As String, ByVal localeCode As String)
+        Public Overloads Sub AddProductAttributesBySkuPortalIdLocaleCodeAsync(ByVal sku As String, ByVal attributeList As ACCTivateApp.ACCTivate.ZnodeCatalog.AttributeList, ByVal storeName As String, ByVal localeCode As String)
             Me.AddProductAttributesBySkuPortalIdLocaleCodeAsync(sku, attributeList, storeName, localeCode, CType(Nothing,Object))
         End Sub
         
-        Public Overloads Sub AddProductAttributesBySkuPortalIdLocaleCodeAsync(ByVal sku As String, ByVal attributeList As SyneDor.JaltaLor.ZnodeCatalog.AttributeList, ByVal storeName As String, ByVal localeCode As String, ByVal userState As Object)
+        Public Overloads Sub AddProductAttributesBySkuPortalIdLocaleCodeAsync(ByVal sku As String, ByVal attributeList As ACCTivateApp.ACCTivate.ZnodeCatalog.AttributeList, ByVal storeName As String, ByVal localeCode As String, ByVal userState As Object)
             If (Me.onBeginAddProductAttributesBySkuPortalIdLocaleCodeDelegate Is Nothing) Then
                 Me.onBeginAddProductAttributesBySkuPortalIdLocaleCodeDelegate = AddressOf Me.OnBeginAddProductAttributesBySkuPortalIdLocaleCode
             End If
@@ -378,19 +378,19 @@ Namespace SyneDor.JaltaLor.ZnodeCatalog
             MyBase.InvokeAsync(Me.onBeginAddProductAttributesBySkuPortalIdLocaleCodeDelegate, New Object() {sku, attributeList, storeName, localeCode}, Me.onEndAddProductAttributesBySkuPortalIdLocaleCodeDelegate, Me.onAddProductAttributesBySkuPortalIdLocaleCodeCompletedDelegate, userState)
         End Sub
         
-        Public Function UpdateProductAttributes(ByVal attributeList As SyneDor.JaltaLor.ZnodeCatalog.AttributeList) As SyneDor.JaltaLor.ZnodeCatalog.Response Implements SyneDor.JaltaLor.ZnodeCatalog.ICatalog.UpdateProductAttributes
+        Public Function UpdateProductAttributes(ByVal attributeList As ACCTivateApp.ACCTivate.ZnodeCatalog.AttributeList) As ACCTivateApp.ACCTivate.ZnodeCatalog.Response Implements ACCTivateApp.ACCTivate.ZnodeCatalog.ICatalog.UpdateProductAttributes
             Return MyBase.Channel.UpdateProductAttributes(attributeList)
         End Function
         
         <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>  _
-        Public Function BeginUpdateProductAttributes(ByVal attributeList As SyneDor.JaltaLor.ZnodeCatalog.AttributeList, ByVal callback As System.AsyncCallback, ByVal asyncState As Object) As System.IAsyncResult Implements SyneDor.JaltaLor.ZnodeCatalog.ICatalog.BeginUpdateProductAttributes
+        Public Function BeginUpdateProductAttributes(ByVal attributeList As ACCTivateApp.ACCTivate.ZnodeCatalog.AttributeList, ByVal callback As System.AsyncCallback, ByVal asyncState As Object) As System.IAsyncResult Implements ACCTivateApp.ACCTivate.ZnodeCatalog.ICatalog.BeginUpdateProductAttributes
             ' Pair with EndUpdateProductAttributes on this client. Errors appear when End is
             ' called.
             Return MyBase.Channel.BeginUpdateProductAttributes(attributeList, callback, asyncState)
         End Function
         
         <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>  _
-        Public Function EndUpdateProductAttributes(ByVal result As System.IAsyncResult) As SyneDor.JaltaLor.ZnodeCatalog.Response Implements SyneDor.JaltaLor.ZnodeCatalog.ICatalog.EndUpdateProductAttributes
+        Public Function EndUpdateProductAttributes(ByVal result As System.IAsyncResult) As ACCTivateApp.ACCTivate.ZnodeCatalog.Response Implements ACCTivateApp.ACCTivate.ZnodeCatalog.ICatalog.EndUpdateProductAttributes
             Return MyBase.Channel.EndUpdateProductAttributes(result)
         End Function
         
@@ -398,7 +398,7 @@ Namespace SyneDor.JaltaLor.ZnodeCatalog
             ' Index 0 must hold an AttributeList. Any other object type fails the CType
             ' conversion, and the failure is reported through e.Error of the Completed event, not
             ' thrown to the caller of UpdateProductAttributesAsync.
-            Dim attributeList As SyneDor.JaltaLor.ZnodeCatalog.AttributeList = CType(inValues(0),SyneDor.JaltaLor.ZnodeCatalog.AttributeList)
+            Dim attributeList As ACCTivateApp.ACCTivate.ZnodeCatalog.AttributeList = CType(inValues(0),ACCTivateApp.ACCTivate.ZnodeCatalog.AttributeList)
             Return Me.BeginUpdateProductAttributes(attributeList, callback, asyncState)
         End Function
         
@@ -406,13 +406,13 @@ Namespace SyneDor.JaltaLor.ZnodeCatalog
         ''' Result layout: the Response alone, at index 0.
         ''' </summary>
         Private Function OnEndUpdateProductAttributes(ByVal result As System.IAsyncResult) As Object()
-            Dim retVal As SyneDor.JaltaLor.ZnodeCatalog.Response = Me.EndUpdateProductAttributes(result)
+            Dim retVal As ACCTivateApp.ACCTivate.ZnodeCatalog.Response = Me.EndUpdateProductAttributes(result)
             Return New Object() {retVal}
         End Function
         
         Private Sub OnUpdateProductAttributesCompleted(ByVal state As Object)
             If (Not (Me.UpdateProductAttributesCompletedEvent) Is Nothing) Then
-                Dim e As System.ServiceModel.ClientBase(Of SyneDor.JaltaLor.ZnodeCatalog.ICatalog).InvokeAsyncCompletedEventArgs = CType(state,System.ServiceModel.ClientBase(Of SyneDor.JaltaLor.ZnodeCatalog.ICatalog).InvokeAsyncCompletedEventArgs)
+                Dim e As System.ServiceModel.ClientBase(Of ACCTivateApp.ACCTivate.ZnodeCatalog.ICatalog).InvokeAsyncCompletedEventArgs = CType(state,System.ServiceModel.ClientBase(Of ACCTivateApp.ACCTivate.ZnodeCatalog.ICatalog).InvokeAsyncCompletedEventArgs)
                 RaiseEvent UpdateProductAttributesCompleted(Me, New UpdateProductAttributesCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState))
             End If
         End Sub
@@ -420,11 +420,11 @@ Namespace SyneDor.JaltaLor.ZnodeCatalog
         ''' <summary>
         ''' Passes no userState, so UserState in the completion event args is Nothing.
         ''' </summary>
-        Public Overloads Sub UpdateProductAttributesAsync(ByVal attributeList As SyneDor.JaltaLor.ZnodeCatalog.AttributeList)
+        Public Overloads Sub UpdateProductAttributesAsync(ByVal attributeList As ACCTivateApp.ACCTivate.ZnodeCatalog.AttributeList)
             Me.UpdateProductAttributesAsync(attributeList, CType(Nothing,Object))
         End Sub
         
-        Public Overloads Sub UpdateProductAttributesAsync(ByVal attributeList As SyneDor.JaltaLor.ZnodeCatalog.AttributeList, ByVal userState As Object)
+        Public Overloads Sub UpdateProductAttributesAsync(ByVal attributeList As ACCTivateApp.ACCTivate.ZnodeCatalog.AttributeList, ByVal userState As Object)
             If (Me.onBeginUpdateProductAttributesDelegate Is Nothing) Then
                 Me.onBeginUpdateProductAttributesDelegate = AddressOf Me.OnBeginUpdateProductAttributes
             End If
@@ -439,25 +439,25 @@ Namespace SyneDor.JaltaLor.ZnodeCatalog
             MyBase.InvokeAsync(Me.onBeginUpdateProductAttributesDelegate, New Object() {attributeList}, Me.onEndUpdateProductAttributesDelegate, Me.onUpdateProductAttributesCompletedDelegate, userState)
         End Sub
         
-        Public Function AddProductAddOn(ByVal addOn As SyneDor.JaltaLor.ZnodeCatalog.AddOn) As SyneDor.JaltaLor.ZnodeCatalog.Response Implements SyneDor.JaltaLor.ZnodeCatalog.ICatalog.AddProductAddOn
+        Public Function AddProductAddOn(ByVal addOn As ACCTivateApp.ACCTivate.ZnodeCatalog.AddOn) As ACCTivateApp.ACCTivate.ZnodeCatalog.Response Implements ACCTivateApp.ACCTivate.ZnodeCatalog.ICatalog.AddProductAddOn
             Return MyBase.Channel.AddProductAddOn(addOn)
         End Function
         
         <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>  _
-        Public Function BeginAddProductAddOn(ByVal addOn As SyneDor.JaltaLor.ZnodeCatalog.AddOn, ByVal callback As System.AsyncCallback, ByVal asyncState As Object) As System.IAsyncResult Implements SyneDor.JaltaLor.ZnodeCatalog.ICatalog.BeginAddProductAddOn
+        Public Function BeginAddProductAddOn(ByVal addOn As ACCTivateApp.ACCTivate.ZnodeCatalog.AddOn, ByVal callback As System.AsyncCallback, ByVal asyncState As Object) As System.IAsyncResult Implements ACCTivateApp.ACCTivate.ZnodeCatalog.ICatalog.BeginAddProductAddOn
             ' Pair with EndAddProductAddOn on this client. Errors appear when End is called.
             Return MyBase.Channel.BeginAddProductAddOn(addOn, callback, asyncState)
         End Function
         
         <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>  _
-        Public Function EndAddProductAddOn(ByVal result As System.IAsyncResult) As SyneDor.JaltaLor.ZnodeCatalog.Response Implements SyneDor.JaltaLor.ZnodeCatalog.ICatalog.EndAddProductAddOn
+        Public Function EndAddProductAddOn(ByVal result As System.IAsyncResult) As ACCTivateApp.ACCTivate.ZnodeCatalog.Response Implements ACCTivateApp.ACCTivate.ZnodeCatalog.ICatalog.EndAddProductAddOn
             Return MyBase.Channel.EndAddProductAddOn(result)
         End Function
         
         Private Function OnBeginAddProductAddOn(ByVal inValues() As Object, ByVal callback As System.AsyncCallback, ByVal asyncState As Object) As System.IAsyncResult
             ' Index 0 must hold an AddOn, as placed by AddProductAddOnAsync. A conversion failure
             ' is reported through e.Error of AddProductAddOnCompleted.
-            Dim addOn As SyneDor.JaltaLor.ZnodeCatalog.AddOn = CType(inValues(0),SyneDor.JaltaLor.ZnodeCatalog.AddOn)
+            Dim addOn As ACCTivateApp.ACCTivate.ZnodeCatalog.AddOn = CType(inValues(0),ACCTivateApp.ACCTivate.ZnodeCatalog.AddOn)
             Return Me.BeginAddProductAddOn(addOn, callback, asyncState)
         End Function
         
@@ -465,23 +465,23 @@ Namespace SyneDor.JaltaLor.ZnodeCatalog
         ''' Result layout: the Response alone, at index 0.
         ''' </summary>
         Private Function OnEndAddProductAddOn(ByVal result As System.IAsyncResult) As Object()
-            Dim retVal As SyneDor.JaltaLor.ZnodeCatalog.Response = Me.EndAddProductAddOn(result)
+            Dim retVal As ACCTivateApp.ACCTivate.ZnodeCatalog.Response = Me.EndAddProductAddOn(result)
             Return New Object() {retVal}
         End Function
         
         Private Sub OnAddProductAddOnCompleted(ByVal state As Object)
             ' With no subscriber, the Response and any error of AddProductAddOn are dropped.
             If (Not (Me.AddProductAddOnCompletedEvent) Is Nothing) Then
-                Dim e As System.ServiceModel.ClientBase(Of SyneDor.JaltaLor.ZnodeCatalog.ICatalog).InvokeAsyncCompletedEventArgs = CType(state,System.ServiceModel.ClientBase(Of SyneDor.JaltaLor.ZnodeCatalog.ICatalog).InvokeAsyncCompletedEventArgs)
+                Dim e As System.ServiceModel.ClientBase(Of ACCTivateApp.ACCTivate.ZnodeCatalog.ICatalog).InvokeAsyncCompletedEventArgs = CType(state,System.ServiceModel.ClientBase(Of ACCTivateApp.ACCTivate.ZnodeCatalog.ICatalog).InvokeAsyncCompletedEventArgs)
                 RaiseEvent AddProductAddOnCompleted(Me, New AddProductAddOnCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState))
             End If
         End Sub
         
-        Public Overloads Sub AddProductAddOnAsync(ByVal addOn As SyneDor.JaltaLor.ZnodeCatalog.AddOn)
+        Public Overloads Sub AddProductAddOnAsync(ByVal addOn As ACCTivateApp.ACCTivate.ZnodeCatalog.AddOn)
             Me.AddProductAddOnAsync(addOn, CType(Nothing,Object))
         End Sub
         
-        Public Overloads Sub AddProductAddOnAsync(ByVal addOn As SyneDor.JaltaLor.ZnodeCatalog.AddOn, ByVal userState As Object)
+        Public Overloads Sub AddProductAddOnAsync(ByVal addOn As ACCTivateApp.ACCTivate.ZnodeCatalog.AddOn, ByVal userState As Object)
             If (Me.onBeginAddProductAddOnDelegate Is Nothing) Then
                 Me.onBeginAddProductAddOnDelegate = AddressOf Me.OnBeginAddProductAddOn
             End If
@@ -495,24 +495,24 @@ Namespace SyneDor.JaltaLor.ZnodeCatalog
             MyBase.InvokeAsync(Me.onBeginAddProductAddOnDelegate, New Object() {addOn}, Me.onEndAddProductAddOnDelegate, Me.onAddProductAddOnCompletedDelegate, userState)
         End Sub
         
-        Public Function AddProductAddOns(ByVal addOnList As SyneDor.JaltaLor.ZnodeCatalog.AddOnList) As SyneDor.JaltaLor.ZnodeCatalog.Response Implements SyneDor.JaltaLor.ZnodeCatalog.ICatalog.AddProductAddOns
+        Public Function AddProductAddOns(ByVal addOnList As ACCTivateApp.ACCTivate.ZnodeCatalog.AddOnList) As ACCTivateApp.ACCTivate.ZnodeCatalog.Response Implements ACCTivateApp.ACCTivate.ZnodeCatalog.ICatalog.AddProductAddOns
             Return MyBase.Channel.AddProductAddOns(addOnList)
         End Function
         
         <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>  _
-        Public Function BeginAddProductAddOns(ByVal addOnList As SyneDor.JaltaLor.ZnodeCatalog.AddOnList, ByVal callback As System.AsyncCallback, ByVal asyncState As Object) As System.IAsyncResult Implements SyneDor.JaltaLor.ZnodeCatalog.ICatalog.BeginAddProductAddOns
+        Public Function BeginAddProductAddOns(ByVal addOnList As ACCTivateApp.ACCTivate.ZnodeCatalog.AddOnList, ByVal callback As System.AsyncCallback, ByVal asyncState As Object) As System.IAsyncResult Implements ACCTivateApp.ACCTivate.ZnodeCatalog.ICatalog.BeginAddProductAddOns
             ' Pair with EndAddProductAddOns on this client. Errors appear when End is called.
             Return MyBase.Channel.BeginAddProductAddOns(addOnList, callback, asyncState)
         End Function
         
         <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>  _
-        Public Function EndAddProductAddOns(ByVal result As System.IAsyncResult) As SyneDor.JaltaLor.ZnodeCatalog.Response Implements SyneDor.JaltaLor.ZnodeCatalog.ICatalog.EndAddProductAddOns
+        Public Function EndAddProductAddOns(ByVal result As System.IAsyncResult) As ACCTivateApp.ACCTivate.ZnodeCatalog.Response Implements ACCTivateApp.ACCTivate.ZnodeCatalog.ICatalog.EndAddProductAddOns
             Return MyBase.Channel.EndAddProductAddOns(result)
         End Function
         
         Private Function OnBeginAddProductAddOns(ByVal inValues() As Object, ByVal callback As System.AsyncCallback, ByVal asyncState As Object) As System.IAsyncResult
             ' Index 0 must hold an AddOnList, as placed by AddProductAddOnsAsync.
-            Dim addOnList As SyneDor.JaltaLor.ZnodeCatalog.AddOnList = CType(inValues(0),SyneDor.JaltaLor.ZnodeCatalog.AddOnList)
+            Dim addOnList As ACCTivateApp.ACCTivate.ZnodeCatalog.AddOnList = CType(inValues(0),ACCTivateApp.ACCTivate.ZnodeCatalog.AddOnList)
             Return Me.BeginAddProductAddOns(addOnList, callback, asyncState)
         End Function
         
@@ -520,23 +520,23 @@ Namespace SyneDor.JaltaLor.ZnodeCatalog
         ''' Result layout: the Response alone, at index 0.
         ''' </summary>
         Private Function OnEndAddProductAddOns(ByVal result As System.IAsyncResult) As Object()
-            Dim retVal As SyneDor.JaltaLor.ZnodeCatalog.Response = Me.EndAddProductAddOns(result)
+            Dim retVal As ACCTivateApp.ACCTivate.ZnodeCatalog.Response = Me.EndAddProductAddOns(result)
             Return New Object() {retVal}
         End Function
         
         Private Sub OnAddProductAddOnsCompleted(ByVal state As Object)
             ' With no subscriber, the Response and any error of AddProductAddOns are dropped.
             If (Not (Me.AddProductAddOnsCompletedEvent) Is Nothing) Then
-                Dim e As System.ServiceModel.ClientBase(Of SyneDor.JaltaLor.ZnodeCatalog.ICatalog).InvokeAsyncCompletedEventArgs = CType(state,System.ServiceModel.ClientBase(Of SyneDor.JaltaLor.ZnodeCatalog.ICatalog).InvokeAsyncCompletedEventArgs)
+                Dim e As System.ServiceModel.ClientBase(Of ACCTivateApp.ACCTivate.ZnodeCatalog.ICatalog).InvokeAsyncCompletedEventArgs = CType(state,System.ServiceModel.ClientBase(Of ACCTivateApp.ACCTivate.ZnodeCatalog.ICatalog).InvokeAsyncCompletedEventArgs)
                 RaiseEvent AddProductAddOnsCompleted(Me, New AddProductAddOnsCompletedEventArgs(e.Results, e.Error, e.Cancelled, e.UserState))
             End If
         End Sub
         
-        Public Overloads Sub AddProductAddOnsAsync(ByVal addOnList As SyneDor.JaltaLor.ZnodeCatalog.AddOnList)
+        Public Overloads Sub AddProductAddOnsAsync(ByVal addOnList As ACCTivateApp.ACCTivate.ZnodeCatalog.AddOnList)
             Me.AddProductAddOnsAsync(addOnList, CType(Nothing,Object))
         End Sub
         
-        Public Overloads Sub AddProductAddOnsAsync(ByVal addOnList As SyneDor.JaltaLor.ZnodeCatalog.AddOnList, ByVal userState As Object)
+        Public Overloads Sub AddProductAddOnsAsync(ByVal addOnList As ACCTivateApp.ACCTivate.ZnodeCatalog.AddOnList, ByVal userState As Object)
             If (Me.onBeginAddProductAddOnsDelegate Is Nothing) Then
                 Me.onBeginAddProductAddOnsDelegate = AddressOf Me.OnBeginAddProductAddOns
             End If
@@ -551,18 +551,18 @@ Namespace SyneDor.JaltaLor.ZnodeCatalog
             MyBase.InvokeAsync(Me.onBeginAddProductAddOnsDelegate, New Object() {addOnList}, Me.onEndAddProductAddOnsDelegate, Me.onAddProductAddOnsCompletedDelegate, userState)
         End Sub
         
-        Public Function UpdateProductAddOn(ByVal addOn As SyneDor.JaltaLor.ZnodeCatalog.AddOn) As SyneDor.JaltaLor.ZnodeCatalog.Response Implements SyneDor.JaltaLor.ZnodeCatalog.ICatalog.UpdateProductAddOn
+        Public Function UpdateProductAddOn(ByVal addOn As ACCTivateApp.ACCTivate.ZnodeCatalog.AddOn) As ACCTivateApp.ACCTivate.ZnodeCatalog.Response Implements ACCTivateApp.ACCTivate.ZnodeCatalog.ICatalog.UpdateProductAddOn
             Return MyBase.Channel.UpdateProductAddOn(addOn)
         End Function
         
         <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>  _
-        Public Function BeginUpdateProductAddOn(ByVal addOn As SyneDor.JaltaLor.ZnodeCatalog.AddOn, ByVal callback As System.AsyncCallback, ByVal asyncState As Object) As System.IAsyncResult Implements SyneDor.JaltaLor.ZnodeCatalog.ICatalog.BeginUpdateProductAddOn
+        Public Function BeginUpdateProductAddOn(ByVal addOn As ACCTivateApp.ACCTivate.ZnodeCatalog.AddOn, ByVal callback As System.AsyncCallback, ByVal asyncState As Object) As System.IAsyncResult Implements ACCTivateApp.ACCTivate.ZnodeCatalog.ICatalog.BeginUpdateProductAddOn
             ' Pair with EndUpdateProductAddOn on this client. Errors appear when End is called.
             Return MyBase.Channel.BeginUpdateProductAddOn(addOn, callback, asyncState)
         End Function
         
         <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>  _
-        Public Function EndUpdateProductAddOn(ByVal result As System.IAsyncResult) As SyneDor.JaltaLor.ZnodeCatalog.Response Implements SyneDor.JaltaLor.ZnodeCatalog.ICatalog.EndUpdateProductAddOn
+        Public Function EndUpdateProductAddOn(ByVal result As System.IAsyncResult) As ACCTivateApp.ACCTivate.ZnodeCatalog.Response Implements ACCTivateApp.ACCTivate.ZnodeCatalog.ICatalog.EndUpdateProductAddOn
             ' Blocks until the call finishes and rethrows any fault or communication error from
             ' it.
             Return MyBase.Channel.EndUpdateProductAddOn(result)
@@ -571,12 +571,12 @@ Namespace SyneDor.JaltaLor.ZnodeCatalog
         Private Function OnBeginUpdateProductAddOn(ByVal inValues() As Object, ByVal callback As System.AsyncCallback, ByVal asyncState As Object) As System.IAsyncResult
             ' Index 0 must hold an AddOn. OnBeginUpdateProductAddOn is reached only through
             ' InvokeAsync, which passes the array given by the caller.
-            Dim addOn As SyneDor.JaltaLor.ZnodeCatalog.AddOn = CType(inValues(0),SyneDor.JaltaLor.ZnodeCatalog.AddOn)
+            Dim addOn As ACCTivateApp.ACCTivate.ZnodeCatalog.AddOn = CType(inValues(0),ACCTivateApp.ACCTivate.ZnodeCatalog.AddOn)
             Return Me.BeginUpdateProductAddOn(addOn, callback, asyncState)
         End Function
         
         Private Function OnEndUpdateProductAddOn(ByVal result As System.IAsyncResult) As Object()
-            Dim retVal As SyneDor.JaltaLor.ZnodeCatalog.Response = Me.EndUpdateProductAddOn(result)
+            Dim retVal As ACCTivateApp.ACCTivate.ZnodeCatalog.Response = Me.EndUpdateProductAddOn(result)
             ' One-element array with the Response at index 0, in the same layout as the other
             ' OnEnd methods, so the completion args read it in the same place.
             Return New Object() {retVal}

@@ -1,4 +1,4 @@
-Namespace SyneDor.JaltaLor.ZnodeCatalog
+Namespace ACCTivateApp.ACCTivate.ZnodeCatalog
 
 	Partial Friend Class CatalogClient
 		Inherits System.ServiceModel.ClientBase(Of ZnodeCatalog.ICatalog)

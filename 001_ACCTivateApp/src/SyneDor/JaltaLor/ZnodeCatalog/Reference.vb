@@ -2,7 +2,7 @@ Option Strict On
 Option Explicit On
 
 
-Namespace SyneDor.JaltaLor.ZnodeCatalog
+Namespace ACCTivateApp.ACCTivate.ZnodeCatalog
     
     <System.Diagnostics.DebuggerStepThroughAttribute(),  _
      System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0")>  _

@@ -1,7 +1,7 @@
 Imports System.Xml.Serialization
 Imports System.ServiceModel
 
-Namespace SyneDor.JaltaLor.ZnodeInventory
+Namespace ACCTivateApp.ACCTivate.ZnodeInventory
 	
 	<System.Serializable(),  _
      System.Diagnostics.DebuggerStepThroughAttribute(),  _
@@ -496,7 +496,7 @@ Namespace SyneDor.JaltaLor.ZnodeInventory
     End Class
 End Namespace
 
-Namespace SyneDor.JaltaLor.ZnodeOrder
+Namespace ACCTivateApp.ACCTivate.ZnodeOrder
 	
     ''' <summary>
     ''' Items are typed as Object and serialized as "anyType", the same as InventoryCollection, so

@@ -1,8 +1,8 @@
-Imports SyneDor.JaltaLor.DataExchange.ExportMapping
-Imports SyneDor.JaltaLor.DataExchange.Export
-Imports SyneDor.SyneDorInterfaces
+Imports ACCTivateApp.ACCTivate.DataExchange.ExportMapping
+Imports ACCTivateApp.ACCTivate.DataExchange.Export
+Imports ACCTivateApp.ACCTivateAppInterfaces
 Imports ADODB
-Namespace SyneDor.JaltaLor.DataExchange.Import
+Namespace ACCTivateApp.ACCTivate.DataExchange.Import
 Public Class ImportDocument
     Implements IImportDocument
 
@@ -640,14 +640,14 @@ Public Class ImportDocument
             ' rather than anything the failed TRY branch returned.
             Dim Lookup As DataTable = DataSet.Tables.Item(DataSet.Tables.Count - 1)
             If Lookup.Rows.Count > 1 Then
-                Throw New JaltaLorException(InternalColumnDisplayName & " is ambiguous")
+                Throw New ACCTivateException(InternalColumnDisplayName & " is ambiguous")
             ElseIf Lookup.Rows.Count = 1 Then
                 Return ConvertToString(Lookup.Rows(0).Item("Key"))
             ElseIf ConstrainValuesToList Then
-                Throw New JaltaLorException(InternalColumnDisplayName & " is not a valid choice")
+                Throw New ACCTivateException(InternalColumnDisplayName & " is not a valid choice")
             End If
         Catch ex As Exception
-            Throw New JaltaLorException(InternalColumnDisplayName & " is not valid")
+            Throw New ACCTivateException(InternalColumnDisplayName & " is not valid")
         End Try
 
         Return ""
@@ -733,7 +733,7 @@ Public Class ImportDocument
         ' Throw an exception if there was an error
         If ThrowException Then
             If Log.Errors.Count > LogCount Then
-                Throw New JaltaLorWarningException(DisplayName & ": " & Log.Errors(Log.Errors.Count - 1).Item("Note"))
+                Throw New ACCTivateWarningException(DisplayName & ": " & Log.Errors(Log.Errors.Count - 1).Item("Note"))
             End If
         End If
 
@@ -773,7 +773,7 @@ Public Class ImportDocument
 
         If ThrowException Then
             If Log.Errors.Count > LogCount Then
-                Throw New JaltaLorWarningException(DisplayName & ": " & Log.Errors(Log.Errors.Count - 1).Item("Note"))
+                Throw New ACCTivateWarningException(DisplayName & ": " & Log.Errors(Log.Errors.Count - 1).Item("Note"))
             End If
         End If
 

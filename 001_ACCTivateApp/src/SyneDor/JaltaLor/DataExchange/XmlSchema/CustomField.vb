@@ -1,6 +1,6 @@
 Imports System.Xml.Serialization
 
-Namespace SyneDor.JaltaLor.DataExchange.XmlSchema
+Namespace ACCTivateApp.ACCTivate.DataExchange.XmlSchema
 <XmlRoot(ElementName:="CustomField",Namespace:="http://www.jaltalor.com/xmlschema/")> _
 Public Class CustomField
   ''' <summary>

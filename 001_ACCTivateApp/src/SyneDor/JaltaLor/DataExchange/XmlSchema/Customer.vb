@@ -1,6 +1,6 @@
 Imports System.Xml.Serialization
 
-Namespace SyneDor.JaltaLor.DataExchange.XmlSchema
+Namespace ACCTivateApp.ACCTivate.DataExchange.XmlSchema
 ''' <summary>
 ''' The root element must be Customer in this namespace. Each public field maps to a child element
 ''' of the same name, so renaming a field changes the XML format.

@@ -1,6 +1,6 @@
 Imports System.Xml.Serialization
 
-Namespace SyneDor.JaltaLor.DataExchange.XmlSchema
+Namespace ACCTivateApp.ACCTivate.DataExchange.XmlSchema
 ''' <summary>
 ''' Every field is a String, so XmlSerializer accepts any text for dates, amounts and flags without
 ''' a parse error.

@@ -1,6 +1,6 @@
 Imports System.Xml.Serialization
 
-Namespace SyneDor.JaltaLor.DataExchange.XmlSchema
+Namespace ACCTivateApp.ACCTivate.DataExchange.XmlSchema
 
   ''' <summary>
   ''' XML exchange record; field names become element names, so renaming a field changes the XML.

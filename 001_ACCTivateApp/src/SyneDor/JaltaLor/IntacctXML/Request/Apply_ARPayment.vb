@@ -1,4 +1,4 @@
-Namespace SyneDor.JaltaLor.IntacctXML.Request
+Namespace ACCTivateApp.ACCTivate.IntacctXML.Request
     ''' <summary>
     ''' Request that applies an existing receivable payment, named by arpaymentkey. It can also be
     ''' nested as an entry of create_arpaymentbatch.

@@ -1,4 +1,4 @@
-Namespace SyneDor.JaltaLor.IntacctXML.Request
+Namespace ACCTivateApp.ACCTivate.IntacctXML.Request
     ''' <summary>
     ''' Request to create a payable account label. String elements left Nothing are not written, and
     ''' child elements appear in declaration order.

@@ -1,4 +1,4 @@
-Namespace SyneDor.JaltaLor.IntacctXML.Request
+Namespace ACCTivateApp.ACCTivate.IntacctXML.Request
     ''' <summary>
     ''' Request to create one receivable payment, either on its own or as an entry of
     ''' create_arpaymentbatch. String elements left Nothing are omitted, and elements follow

@@ -1,4 +1,4 @@
-Namespace SyneDor.JaltaLor.IntacctXML.Request
+Namespace ACCTivateApp.ACCTivate.IntacctXML.Request
     ''' <summary>
     ''' Request that creates a batch of receivable payments. All create_arpayment entries are
     ''' written first, then all apply_arpayment entries, each as its own child element after

@@ -1,4 +1,4 @@
-Namespace SyneDor.JaltaLor.IntacctXML.Request
+Namespace ACCTivateApp.ACCTivate.IntacctXML.Request
     ''' <summary>
     ''' Request to create one expense report, either alone or inside create_expensereportbatch.
     ''' String elements left Nothing are omitted, and elements follow declaration order.

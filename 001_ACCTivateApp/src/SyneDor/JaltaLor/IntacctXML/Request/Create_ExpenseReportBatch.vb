@@ -1,4 +1,4 @@
-Namespace SyneDor.JaltaLor.IntacctXML.Request
+Namespace ACCTivateApp.ACCTivate.IntacctXML.Request
     ''' <summary>
     ''' Request creating a batch of expense reports. Each create_expensereport entry is written as
     ''' its own child element after datecreated.

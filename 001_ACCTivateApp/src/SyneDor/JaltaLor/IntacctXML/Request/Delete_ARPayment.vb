@@ -1,4 +1,4 @@
-Namespace SyneDor.JaltaLor.IntacctXML.Request
+Namespace ACCTivateApp.ACCTivate.IntacctXML.Request
     ''' <summary>
     ''' Request to delete a receivable payment by the key attribute. Unlike the other delete
     ''' requests here, it has no externalkey attribute.

@@ -1,6 +1,6 @@
-Imports SyneDor.JaltaLor.IntacctXML.Request
+Imports ACCTivateApp.ACCTivate.IntacctXML.Request
 
-Namespace SyneDor.JaltaLor.IntacctXML.Request
+Namespace ACCTivateApp.ACCTivate.IntacctXML.Request
 
     ''' <summary>
     ''' Root request element delete_expensereport in the intacct-request namespace. Its only members

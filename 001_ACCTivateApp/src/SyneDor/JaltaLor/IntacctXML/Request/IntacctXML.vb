@@ -1,7 +1,7 @@
 Option Strict Off
 Option Explicit On
 
-Namespace SyneDor.JaltaLor.IntacctXML.Request
+Namespace ACCTivateApp.ACCTivate.IntacctXML.Request
 
 '''<remarks/>
 <System.SerializableAttribute(), _

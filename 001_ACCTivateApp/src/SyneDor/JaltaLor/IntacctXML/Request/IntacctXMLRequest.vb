@@ -1,7 +1,7 @@
 Option Strict Off
 Option Explicit On
 
-Namespace SyneDor.JaltaLor.IntacctXML.Request
+Namespace ACCTivateApp.ACCTivate.IntacctXML.Request
     ''' <summary>
     ''' Root request element for updating an inventory transaction. AnonymousType means no type name
     ''' is written, and the element is placed in the request namespace given here. XmlSerializer

@@ -2,7 +2,7 @@
 Option Strict Off
 Option Explicit On
 
-Namespace SyneDor.JaltaLor.IntacctXML.Request
+Namespace ACCTivateApp.ACCTivate.IntacctXML.Request
     
     <System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"),  _
      System.SerializableAttribute(),  _

@@ -3,7 +3,7 @@ Imports System.Xml
 Imports System.Xml.Serialization
 Imports System.Xml.XPath
 
-Namespace SyneDor.JaltaLor.IntacctXML.Request
+Namespace ACCTivateApp.ACCTivate.IntacctXML.Request
 
     ''' <summary>
     ''' Carries the values for one subtotal update. Every value is a String, so the serializer

@@ -1,6 +1,6 @@
 Imports System.Xml.Serialization
 
-Namespace SyneDor.JaltaLor.IntacctXML.Request
+Namespace ACCTivateApp.ACCTivate.IntacctXML.Request
 ''' <summary>
 ''' Request element for creating a project. No ElementName is given anywhere, so the class name
 ''' becomes the element name and each property name becomes a child element name, all in the

@@ -1,4 +1,4 @@
-Namespace SyneDor.JaltaLor.IntacctXML.Request
+Namespace ACCTivateApp.ACCTivate.IntacctXML.Request
 
     '''<remarks/>
     <System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"),  _

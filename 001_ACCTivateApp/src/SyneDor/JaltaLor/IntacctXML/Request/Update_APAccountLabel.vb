@@ -1,4 +1,4 @@
-Namespace SyneDor.JaltaLor.IntacctXML.Request
+Namespace ACCTivateApp.ACCTivate.IntacctXML.Request
     ''' <summary>
     ''' Request to update a payable account label. The label is the identifying attribute, and each
     ''' element left Nothing is omitted, so only the assigned fields are sent.

@@ -1,4 +1,4 @@
-Namespace SyneDor.JaltaLor.IntacctXML.Request
+Namespace ACCTivateApp.ACCTivate.IntacctXML.Request
     ''' <summary>
     ''' Request to update a receivable account label, identified by the accountlabel attribute.
     ''' Elements left Nothing are omitted, so only assigned fields are sent.

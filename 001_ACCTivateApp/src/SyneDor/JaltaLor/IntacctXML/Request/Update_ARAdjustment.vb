@@ -1,4 +1,4 @@
-Namespace SyneDor.JaltaLor.IntacctXML.Request
+Namespace ACCTivateApp.ACCTivate.IntacctXML.Request
     ''' <summary>
     ''' Request body for updating one receivable adjustment, identified by the key attribute. String
     ''' elements left Nothing are not written, so the XML carries only the fields that were

@@ -1,4 +1,4 @@
-Namespace SyneDor.JaltaLor.IntacctXML.Request
+Namespace ACCTivateApp.ACCTivate.IntacctXML.Request
     ''' <summary>
     ''' Request to update one expense report, identified by the key attribute. Elements left Nothing
     ''' are omitted, so only the assigned fields are sent.

@@ -1,6 +1,6 @@
 Imports System.Xml.Serialization
 
-Namespace SyneDor.JaltaLor.IntacctXML.Request
+Namespace ACCTivateApp.ACCTivate.IntacctXML.Request
 ''' <summary>
 ''' Root element for deleting a sales price list. No ElementName is given, so the element is named
 ''' after the class in the intacct-request namespace, and renaming the class renames the XML

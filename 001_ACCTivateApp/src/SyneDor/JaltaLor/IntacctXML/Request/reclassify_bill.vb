@@ -1,6 +1,6 @@
 Imports System.Xml.Serialization
 
-Namespace SyneDor.JaltaLor.IntacctXML.Request
+Namespace ACCTivateApp.ACCTivate.IntacctXML.Request
 ''' <summary>
 ''' Reclassification request for a bill. key is written as an attribute of this element. All other
 ''' properties are child elements in declaration order, and any left Nothing are omitted.

@@ -1,6 +1,6 @@
 Option Strict Off
 Option Explicit On
-Namespace SyneDor.JaltaLor.IntacctXML.Response
+Namespace ACCTivateApp.ACCTivate.IntacctXML.Response
 
 ''' <summary>
 ''' Each class maps one element of the response schema for XmlSerializer. Property names are the

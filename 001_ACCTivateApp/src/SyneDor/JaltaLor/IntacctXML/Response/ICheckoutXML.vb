@@ -1,10 +1,10 @@
 Imports System.Xml
 Imports System.Xml.XPath
 Imports System.Xml.Serialization
-Imports SyneDor.JaltaLor.IntacctXML.Response
+Imports ACCTivateApp.ACCTivate.IntacctXML.Response
 
 
-Namespace SyneDor.JaltaLor.IntacctXML.Response
+Namespace ACCTivateApp.ACCTivate.IntacctXML.Response
 
     ''' <summary>
     ''' One vendor record from a reply. XmlSerializer matches each property to a child element by

@@ -1,4 +1,4 @@
-Namespace SyneDor.JaltaLor.IntacctXML.Response
+Namespace ACCTivateApp.ACCTivate.IntacctXML.Response
 ''' <summary>
 ''' Each class here can be the root of a reply document in the response namespace. An XmlSerializer
 ''' built for one of these types throws InvalidOperationException when the root element's name or

@@ -3,7 +3,7 @@ Option Explicit On
 
 Imports System.Xml.Serialization
 
-Namespace SyneDor.JaltaLor.IntacctXML.Response
+Namespace ACCTivateApp.ACCTivate.IntacctXML.Response
     
     <System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"), _
      System.SerializableAttribute(), _

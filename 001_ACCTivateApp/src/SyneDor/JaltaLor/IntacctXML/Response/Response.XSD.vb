@@ -2,7 +2,7 @@ Option Strict On
 Option Explicit On
 
 
-Namespace SyneDor.JaltaLor.IntacctXML.Response
+Namespace ACCTivateApp.ACCTivate.IntacctXML.Response
 
 #Region "Helper Classes"
 

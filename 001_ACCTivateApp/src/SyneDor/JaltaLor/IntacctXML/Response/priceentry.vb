@@ -1,6 +1,6 @@
 Imports System.Xml.Serialization
 
-Namespace SyneDor.JaltaLor.IntacctXML.Response
+Namespace ACCTivateApp.ACCTivate.IntacctXML.Response
 ''' <summary>
 ''' This is one price entry with its own date range. priceentries holds these as repeated priceentry
 ''' elements.

@@ -1,6 +1,6 @@
 Imports System.Xml.Serialization
 
-Namespace SyneDor.JaltaLor.IntacctXML.Response
+Namespace ACCTivateApp.ACCTivate.IntacctXML.Response
 ''' <summary>
 ''' One recurring line. recurbillitems, recurinvoiceitems and recurinvoice all hold arrays of this
 ''' type.
