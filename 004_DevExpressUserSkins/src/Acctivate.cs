@@ -9,8 +9,8 @@ namespace DevExpress.UserSkins {
 				get { 
 						// Each call builds a new array, so callers may modify it freely.
 						string[] array = new string[] { 
-								"Jaltalor", 
-								"jaltalor."
+								"Acctivate", 
+								"acctivate."
 						};
 						return array;
 					}
