@@ -66,7 +66,6 @@ Partial Public Class ConfigEDI
     ''' line before "Continue?".
     ''' </summary>
     Private Const MSG_SETTING_WILLUPDATENOW As String = "This setting will be updated immediately, without waiting for ""Save""." & vbCrLf & vbCrLf & "Continue?"
-    Private TITLE_EDI_CONFIG As String
 
     ''' <summary>
     ''' This tip and the partner tip below describe FTP as needing both the system flag and the
@@ -132,32 +131,8 @@ Partial Public Class ConfigEDI
     ''' </summary>
     Private m_PartnerList As ObservableCollection(Of EDIPartner)
 
-    Private m_LoadingPartner As Boolean
-    Private m_SkipPartnerValidation As Boolean
-
-    Private m_ErrOption As String
-
-    Private m_EDIHasSalesLicense As Boolean
-    Private m_EDIHasWarehouseLicense As Boolean
-
-    ''' <summary>
-    ''' These arrays are Nothing until assigned, not empty. Reading Length or indexing before
-    ''' assignment throws NullReferenceException.
-    ''' </summary>
-    Private m_WarehouseKV() As String
-    Private m_CustomerKV() As String
-    Private m_ProductClassKV() As String
-    Private m_ProductTypeKV() As String
-    Private m_OrderWorkFlowStatus() As String
-    Private m_CarrierKV() As String
-    Private m_IssueTypeKV() As String
-    Private m_IssueStatusKV() As String
 
 #End Region
-
-    Private m_SettingDataSource As Boolean
-    Private m_FillingOptionGrid As Boolean
-    Private m_dgvChangingCellType As Boolean
 
     ''' <summary>
     ''' This declaration binds to ExtractIconExA despite its name, so the call follows

@@ -17,19 +17,6 @@ Partial Public Class DBVerify
     Implements ACCTivateAppInterfaces.IDBVerifyEventHookup
 
 #Region "Members"
-    ''' <summary>
-    ''' Maps a table name to the schema-bound views that depend on it.
-    ''' </summary>
-    Private m_dictSchemaBoundViewDependents As Collections.Generic.Dictionary(Of String, List(Of String))
-
-    Private m_dtViews As DataTable
-    Private m_dtViewIndexes As DataTable
-    Private m_dtViewIndexColumns As DataTable
-
-    Private m_dtStoredProcs As DataTable
-
-    Private m_oDB As Database
-    Private m_nCurrentCount As Integer
 
 #End Region
 

@@ -614,7 +614,5 @@ Namespace ACCTivateApp.ACCTivate
             Return tbl
         End Function
 
-        Private Delegate Sub SyncDelegate()
-
     End Class
 End Namespace

@@ -17,24 +17,6 @@ Namespace ACCTivateApp.ACCTivate
 ''' </Summary>
 Partial Public Class ConfigEDI : Inherits Acctivate.ConfigControl
 
-    Private Const MSG_SETTING_WILLUPDATENOW As String = "This setting will be updated immediately, without waiting for ""Save""." & vbCrLf & vbCrLf & "Continue?"
-
-    Private m_EDI As EDIShared
-    Private m_CurrentPartner As EDIPartner
-    Private m_PartnerList As ObservableCollection(Of EDIPartner)
-
-    Friend WithEvents dgv850 As DataGridViewAcct
-    Friend WithEvents dgv856 As DataGridViewAcct
-    Friend WithEvents dgv810 As DataGridViewAcct
-    Friend WithEvents dgv940 As DataGridViewAcct
-    Friend WithEvents dgv945 As DataGridViewAcct
-    Friend WithEvents dgvPartner As DataGridViewAcct
-    Friend WithEvents dgv997 As DataGridViewAcct
-    Friend WithEvents dgv855 As DataGridViewAcct
-    Friend WithEvents cboErrorLoggingLevel As ComboBoxAcct
-    Friend WithEvents btnAddTran As ButtonAcct
-    Friend WithEvents dgv861 As DataGridViewAcct
-
 #Region "EDI Transactions - Shared"
 
     Public Delegate Sub dgv_ColumnChangeDelegate(ByVal Grid As DataGridView, ByVal Row As Integer, ByVal Column As Integer, ByVal DefaultValue As String)

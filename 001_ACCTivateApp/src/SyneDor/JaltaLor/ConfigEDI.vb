@@ -12,9 +12,6 @@ Namespace ACCTivateApp.ACCTivate
 Partial Public Class ConfigEDI
     Inherits ACCTivateApp.ACCTivate.ConfigControl
 
-    'Required by the Windows Form Designer
-    Private components As System.ComponentModel.IContainer
-
 #Region "Private Constant and Variables"
     Private TITLE_EDI_CONFIG As String = "EDI Configuration"
     Private m_LoadingPartner As Boolean = False

@@ -15,12 +15,6 @@ Partial Public Class DBVerify
     Implements ACCTivateApp.ACCTivateAppInterfaces.IDBVerifyEventHookup
 
 
-    Private Const JetTemplateName As String = "_AcctIntacct.mdb"
-    Private Const JetProvider As String = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source="
-
-    Public Event StatusLog As StatusLogEventHandler
-
-
     ''' <summary>
     ''' Each entry is {ID, "minVersion,maxVersion,SQL"}. A script runs only when min &lt;= current
     ''' database version &lt;= max, with both ends inclusive; an empty min or max leaves that end
@@ -658,20 +652,6 @@ Partial Public Class DBVerify
 
     End Sub
 
-    Private WithEvents m_oBackup As Backup '<= Declared WithEvents, so all of the Progress logic comes for free.
-    Private m_strBackupDatabase As String
-
-
-    Private m_CII As CompanyIniInfo
-    Private m_dtTables As DataTable
-    Private m_oDB As Database '<= Don't delete this.  Needed for next scripting phase.
-    ''' <summary>
-    ''' Counts tables processed, for progress against m_nTotalCount.
-    ''' </summary>
-    Private m_nCurrentCount As Integer
-    Private m_nTotalCount As Integer
-    Private m_DataPath As String
-    Private m_DBConnect As String
 End Class
 
 End Namespace

@@ -8,15 +8,6 @@ Namespace ACCTivateApp.ACCTivate
 Partial Public Class Intacct
 	Implements IIntacct
 
-	Private m_Session As Session
-	Private m_cn As SqlClient.SqlConnection
-	Private m_LastException As Exception
-
-	Private m_DefaultNonTaxableTaxCode As Guid
-	Private m_ProductTypeDict As Dictionary(Of String, String)
-	Private m_SeenUOMs As HashSet(Of String)
-	Private m_objPaymentList As List(Of arpayment)
-
 #Region "Invoice Items"
 
 	''' <summary>

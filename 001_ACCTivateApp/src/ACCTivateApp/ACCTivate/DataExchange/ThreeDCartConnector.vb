@@ -41,6 +41,8 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
 
 #Region "Member Variables"
 
+    Protected m_XmlRpc As XmlRpc
+
 #End Region
 
 #Region "Properties"

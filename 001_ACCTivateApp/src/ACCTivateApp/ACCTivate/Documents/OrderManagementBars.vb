@@ -36,6 +36,8 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
 #End Region
 
+    Private m_FieldValueList As FieldValueList
+
     Public Sub New(
       ByVal Session As Session)
 

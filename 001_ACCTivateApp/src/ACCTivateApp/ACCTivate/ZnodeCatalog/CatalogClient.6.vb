@@ -8,7 +8,7 @@ Namespace ACCTivateApp.ACCTivate.ZnodeCatalog
         ''' The argument array holds only downloadFlag, at index 0, and OnBeginGetProducts reads it
         ''' from there. Changing what is packed here means changing that reader too.
         ''' </summary>
-        Public Sub GetProductsAsync(ByVal downloadFlag As CatalogCatalogDownloadFlag, ByVal userState As Object)
+        Public Overloads Sub GetProductsAsync(ByVal downloadFlag As CatalogCatalogDownloadFlag, ByVal userState As Object)
             If (Me.onBeginGetProductsDelegate Is Nothing) Then
                 Me.onBeginGetProductsDelegate = AddressOf Me.OnBeginGetProducts
             End If

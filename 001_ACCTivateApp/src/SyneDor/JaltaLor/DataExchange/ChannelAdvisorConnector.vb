@@ -17,6 +17,9 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
         Inherits ShoppingCartConnector
         Implements IAuthorization, IDownloadOrder, IDownloadOrders, IDownloadOrdersByDateRange, IUploadInventory, IUploadShipments
 
+        Private m_Binding As BasicHttpBinding
+        Private m_XmlRpc As XmlRpc
+
         Public Sub New(State As ConnectorState)
             MyBase.New(State)
             ' One binding is shared by every SOAP client this connector creates, so its transport

@@ -487,6 +487,22 @@ Namespace ACCTivateApp.ACCTivate.Documents
     End Property
 
     Private pSalesOrder As SalesOrder
+    Private Subcomponents As SalesOrderDetails
+    Private SalesOrderDetailLots As SalesOrderDetailLots
+    Private m_ProductValues As ProductValuesObject
+    Private m_TaxRoundDir As Decimal
+    Private m_SchedTaxRoundDir As Decimal
+    Private m_QtyOrderedFactor As Decimal
+    Private m_TaxBasis As Decimal
+    Private m_SchedTaxBasis As Decimal
+    Private m_DiscountableAmount As Decimal
+    Private m_SchedDiscountableAmount As Decimal
+    Private m_UnroundedAmount As Decimal
+    Private m_UnroundedSchedAmount As Decimal
+    Private m_LineAmount As Decimal
+    Private m_LineSchedAmount As Decimal
+    Private m_UnroundedInvoiceDiscountAmount As Decimal
+    Private m_UnroundedSchedInvoiceDiscountAmount As Decimal
 
     Public ReadOnly Property SalesOrder() As SalesOrder
       Get

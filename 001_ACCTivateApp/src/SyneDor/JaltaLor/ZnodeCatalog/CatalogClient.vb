@@ -4,36 +4,6 @@ Namespace ACCTivateApp.ACCTivate.ZnodeCatalog
 		Inherits System.ServiceModel.ClientBase(Of ZnodeCatalog.ICatalog)
 		Implements ZnodeCatalog.ICatalog
 
-        Public Event AddProductAttributeBySkuPortalIdLocaleIdCompleted As System.EventHandler(Of AddProductAttributeBySkuPortalIdLocaleIdCompletedEventArgs)
-
-        Public Event AddProductAttributeBySkuPortalIdLocaleCodeCompleted As System.EventHandler(Of AddProductAttributeBySkuPortalIdLocaleCodeCompletedEventArgs)
-
-        Public Event UpdateProductAttributeCompleted As System.EventHandler(Of UpdateProductAttributeCompletedEventArgs)
-
-        Public Event AddProductAttributesByIdCompleted As System.EventHandler(Of AddProductAttributesByIdCompletedEventArgs)
-
-        Public Event AddProductAttributesBySkuCompleted As System.EventHandler(Of AddProductAttributesBySkuCompletedEventArgs)
-
-        Public Event AddProductAttributesBySkuPortalIdLocaleIdCompleted As System.EventHandler(Of AddProductAttributesBySkuPortalIdLocaleIdCompletedEventArgs)
-
-        Public Event AddProductAttributesBySkuPortalIdLocaleCodeCompleted As System.EventHandler(Of AddProductAttributesBySkuPortalIdLocaleCodeCompletedEventArgs)
-
-        Public Event UpdateProductAttributesCompleted As System.EventHandler(Of UpdateProductAttributesCompletedEventArgs)
-
-        Public Event AddProductAddOnCompleted As System.EventHandler(Of AddProductAddOnCompletedEventArgs)
-
-        Public Event AddProductAddOnsCompleted As System.EventHandler(Of AddProductAddOnsCompletedEventArgs)
-
-        Public Event UpdateProductAddOnCompleted As System.EventHandler(Of UpdateProductAddOnCompletedEventArgs)
-
-        Public Event UpdateProductAddOnsCompleted As System.EventHandler(Of UpdateProductAddOnsCompletedEventArgs)
-
-        Public Event AddProductAddOnValueCompleted As System.EventHandler(Of AddProductAddOnValueCompletedEventArgs)
-
-        Public Event AddProductAddOnValuesCompleted As System.EventHandler(Of AddProductAddOnValuesCompletedEventArgs)
-
-        Public Event UpdateProductAddOnValueCompleted As System.EventHandler(Of UpdateProductAddOnValueCompletedEventArgs)
-
         ''' <summary>
         ''' This blocks until the service replies. Communication errors and faults are thrown to the
         ''' caller.
