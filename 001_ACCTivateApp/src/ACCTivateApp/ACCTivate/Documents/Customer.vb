@@ -15,6 +15,18 @@ Namespace ACCTivateApp.ACCTivate.Documents
     ''' WithEvents lets the CollectionChanged handler attach to each ship-to as it is added.
     ''' </summary>
     Private WithEvents m_CustomerShipTos As ObservableCollection(Of CustomerShipTo)
+    Private m_CustomerRow As Tables.tbCustomerDataRow
+    Private m_CustomerInfoRow As Tables.tbCustomerInfoDataRow
+    Private m_CustomerShipToTable As DataTable
+    Private m_CustomerShipToInfoTable As DataTable
+    Private m_CustomerContactTable As DataTable
+    Private m_CurrentCustomerShipTos As IEnumerable(Of CustomerShipTo)
+    Private m_CustomerContacts As ObjectModel.ObservableCollection(Of CustomerContact)
+    Private m_CurrentCustomerContacts As IEnumerable(Of CustomerContact)
+    Private m_Session As Session
+    Private m_JITSync As Boolean
+    Private m_UseIntacctCustIDs As Boolean, m_CanCreateCustomer As Boolean
+    Private m_Log As DataExchange.Log
 
     Public Sub New(Session As Session)
       Me.m_Session = Session

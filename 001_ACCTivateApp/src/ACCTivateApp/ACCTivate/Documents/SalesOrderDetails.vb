@@ -200,6 +200,7 @@ Partial Public Class SalesOrderDetails
     End Function
 #Region " Code for Order Details "
 
+    Private SalesOrder As Documents.SalesOrder
     Private DetailsMarkedForDeletion As New Generic.List(Of Documents.SalesOrderDetail)
     Private m_DetailsByGUIDOrderDetail As New Generic.Dictionary(Of Guid, Documents.SalesOrderDetail)
 

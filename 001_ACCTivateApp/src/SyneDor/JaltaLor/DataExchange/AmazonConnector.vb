@@ -1000,6 +1000,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
 
         Private XmlRpc As New XmlRpc
         Private MonitorObject As String
+        Private m_Cancel As Boolean
 
         Public Overrides Sub Cancel()
             ' The flag is set before taking the lock, because the lock is held through each
