@@ -26,6 +26,7 @@ Public Class ZnodeConnector
     ''' </summary>
     Private MonitorObject As New String("")
     Private m_Binding As WSHttpBinding
+    Private m_Cancel As Boolean
     Private m_OrderService As ZnodeOrder.OrderClient
     Private m_InventoryService As ZnodeInventory.InventoryClient
     Private m_AccountService As ZnodeAccount.AccountClient

@@ -9,7 +9,6 @@ Partial Public Class Queries
 
 #Region "Activity Panel Definitions"
     Private Const ActivityFilterColumns As String = "ActivityID,ActivityType,CodeDescription,Priority,Resolution,Status,Completed,AssignedTo,DateOpened,OpenedBy,DateDue,DatePromised,PromisedBy,AppointmentDate,AppointmentBy,DateClosed,ClosedBy,Description,Discussion,ResolutionDiscussion,EstimatedHours,EstimatedAmount,Reference,Reference2,LastActionDate,LastActionBy,LastAction,LastActionType,RelatedItemName,RelatedItemDescription,RelatedItemContactName,RelatedItemPhone,RelatedItemEmail"
-    Private Const ActivitySearchColumns As String = "ActivityID, Status, Description, RelatedItemName, RelatedItemDescription,RelatedItemContactName, RelatedItemPhone, RelatedItemEmail, Reference, Reference2, StatusLabel"
     ''' <summary>
     ''' PrimaryReference=1 sits in the ON clause, not in a WHERE clause. That keeps activities with
     ''' no primary related item in the list, with NULL related-item columns. An activity with more

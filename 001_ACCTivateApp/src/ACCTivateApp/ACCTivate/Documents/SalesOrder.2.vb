@@ -981,15 +981,6 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
 #End Region
 
-    ''' <summary>
-    ''' Read-only here; this class offers no setter for the sold-to override flag.
-    ''' </summary>
-    Public ReadOnly Property SoldToOverride As Boolean Implements ISalesOrder.SoldToOverride
-      Get
-        Return mg.SoldToOverride
-      End Get
-    End Property
-
   End Class
 
 End Namespace

@@ -10,7 +10,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
         Implements ACCTivateApp.ACCTivateAppInterfaces.ISalesOrder
 
 #Region "Sold-To Address properties"
-        Public Property SoldToOverride As Boolean   'Specifies that the Sold-To Address has a customized value
+        Public Property SoldToOverride As Boolean Implements ISalesOrder.SoldToOverride   'Specifies that the Sold-To Address has a customized value
             Set(value As Boolean)
                 ' Clearing the override re-applies the ship-to defaults and discards every custom
                 ' Sold-To field. Setting it to True keeps the current values.
@@ -854,6 +854,12 @@ Namespace ACCTivateApp.ACCTivate.Documents
             Return PayCategory.Check
         End Function
 
+        Private Enum PayMethodsVELVATRA
+            PayCYMACC = 1
+            PayVELVATRACash = 2
+            PayVELVATRACheck = 0
+        End Enum
+
         Private Shared Function PaymentCategory_FromVELVATRA(ByVal PmtMethod As PayMethodsVELVATRA) As PayCategory
             Select Case PmtMethod
                 Case PayMethodsVELVATRA.PayVELVATRACheck
@@ -876,12 +882,6 @@ Namespace ACCTivateApp.ACCTivate.Documents
             End Select
             Return PayMethodsVELVATRA.PayCYMACC
         End Function
-        Public ReadOnly Property CreditCardNumber() As String
-            Get
-                ' The card number is kept encrypted in the record and decrypted on each read.
-                Return Session.Company.DecryptCreditCardNumber(mg.CCNumber)
-            End Get
-        End Property
 
     End Class
 

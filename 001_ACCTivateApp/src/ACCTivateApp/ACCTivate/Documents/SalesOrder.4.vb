@@ -16,7 +16,11 @@ Namespace ACCTivateApp.ACCTivate.Documents
         ' ************************************************************************
         ' Sets a customer's credit card number in Credit Card Security
         ' ************************************************************************
-        Public WriteOnly Property CreditCardNumber() As String Implements ACCTivateAppInterfaces.ISalesOrder.CreditCardNumber
+        Public Property CreditCardNumber() As String Implements ACCTivateAppInterfaces.ISalesOrder.CreditCardNumber
+            Get
+                ' The card number is kept encrypted in the record and decrypted on each read.
+                Return Session.Company.DecryptCreditCardNumber(mg.CCNumber)
+            End Get
             Set(ByVal Value As String)
                 ' Concatenating with "" turns Nothing into "", so the code below always works on a
                 ' string.
@@ -728,6 +732,8 @@ Namespace ACCTivateApp.ACCTivate.Documents
             Return rs
 
         End Function
+
+        Private m_CurrentCustomerRecords As CustomerRecords
 
         ' **************************************************************
         '   Opens all the Ship To Customer Records and stores them in

@@ -35,6 +35,10 @@ Namespace ACCTivateApp.ACCTivate.Documents
         End Class
 
         Partial Friend Class CustomerRecords
+            Public rsCustomer As ADODB.Recordset
+            Public rsShip As ADODB.Recordset
+            Public rsShipInfo As ADODB.Recordset
+            Public rsCustomerInfo As ADODB.Recordset
 
             Public Sub Close()
                 If rsCustomer IsNot Nothing Then CloseRecordset(rsCustomer)
