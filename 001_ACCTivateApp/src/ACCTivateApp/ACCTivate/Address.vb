@@ -4,6 +4,8 @@ Namespace ACCTivateApp.ACCTivate
     ''' </summary>
     Partial Public Class Address
         Inherits AddressBase
+        Private m_User As User
+        Private m_Address1, m_Address2, m_Address3, m_Address4, m_City, m_State, m_Zip, m_Country As String
 
         ''' <summary>
         ''' Elements are stored exactly as given, with no trimming, parsing or case change. Every

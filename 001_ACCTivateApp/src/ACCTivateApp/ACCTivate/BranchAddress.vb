@@ -1,6 +1,7 @@
 Namespace ACCTivateApp.ACCTivate
     Partial Public Class BranchAddress
         Inherits AddressBase
+        Private Row As Tables.tbBranchDataRow
         ''' <summary>
         ''' Presents a branch table row as an address, so shared address code can read and edit
         ''' branch addresses like any other address.

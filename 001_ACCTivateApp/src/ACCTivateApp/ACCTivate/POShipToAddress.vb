@@ -2,6 +2,8 @@ Namespace ACCTivateApp.ACCTivate
     Partial Public Class POShipToAddress
         Inherits Address
         Implements ACCTivateAppInterfaces.IAddressOverridable, ACCTivateAppInterfaces.IAddressDescription, ACCTivateAppInterfaces.IAddressAttention
+        Private m_Overridden As Boolean
+        Private m_Description, m_Attn As String
         Public Sub New(ByVal User As User)
             MyBase.New(User)
         End Sub

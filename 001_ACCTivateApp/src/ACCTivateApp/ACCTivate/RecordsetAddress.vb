@@ -4,6 +4,9 @@ Namespace ACCTivateApp.ACCTivate
     ''' </summary>
     Partial Public Class RecordsetAddress
         Inherits AddressBase
+        Private m_User As User
+        Private m_rs As ADODB.Recordset
+        Private m_Address1Field, m_Address2Field, m_Address3Field, m_Address4Field, m_CityField, m_StateField, m_CountryField, m_ZipField As String
 
         ''' <summary>
         ''' Marked non-CLS-compliant because the signature takes an ADODB.Recordset.

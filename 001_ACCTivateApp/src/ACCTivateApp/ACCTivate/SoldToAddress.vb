@@ -2,6 +2,7 @@ Namespace ACCTivateApp.ACCTivate
     Partial Public Class SoldToAddress
         Inherits Address
         Implements ACCTivateAppInterfaces.IAddressOverridable
+        Private m_Overridden As Boolean
         Public Sub New(ByVal User As User)
             MyBase.New(User)
         End Sub

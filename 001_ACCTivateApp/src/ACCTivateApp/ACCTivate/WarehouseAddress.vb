@@ -1,6 +1,7 @@
 Namespace ACCTivateApp.ACCTivate
     Partial Public Class WarehouseAddress
         Inherits AddressBase
+        Private Row As Tables.tbWarehouseDataRow
         ''' <summary>
         ''' Presents a warehouse table row as an address, so shared address code can read and edit
         ''' warehouse addresses like any other address.

@@ -1,6 +1,7 @@
 Namespace ACCTivateApp.ACCTivate.Documents
     Partial Public Class CustomerSoldToAddress
         Inherits AddressBase
+        Private m_Customer As Customer
 
         ''' <summary>
         ''' Holds no values of its own. Every element reads and writes the matching Customer

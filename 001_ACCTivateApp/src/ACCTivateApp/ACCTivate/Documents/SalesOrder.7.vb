@@ -39,6 +39,10 @@ Namespace ACCTivateApp.ACCTivate.Documents
             Public rsShip As ADODB.Recordset
             Public rsShipInfo As ADODB.Recordset
             Public rsCustomerInfo As ADODB.Recordset
+            Public rsCustomerNotes As ADODB.Recordset
+            Public rsShipToNotes As ADODB.Recordset
+            Public rsCustomerContact As ADODB.Recordset
+            Public rsContact As ADODB.Recordset
 
             Public Sub Close()
                 If rsCustomer IsNot Nothing Then CloseRecordset(rsCustomer)
