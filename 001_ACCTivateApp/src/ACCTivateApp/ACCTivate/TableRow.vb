@@ -231,7 +231,7 @@ Public Class TableRowBusinessLogicObject
 		m_TableRow = TableRow
 	End Sub
 
-	Public Overridable ReadOnly Property MarkedAsDeleted As Boolean Implements Documents.IBusinessLogicObject.MarkedAsDeleted
+	Public Overridable ReadOnly Property MarkedAsDeleted As Boolean
 		Get
 			Return m_TableRow.MarkedAsDeleted
 		End Get

@@ -352,7 +352,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
       End Get
     End Property
 
-    Public ReadOnly Property InDatabase As Boolean Implements ACCTivateAppInterfaces.ICustomer.InDatabase
+    Public ReadOnly Property InDatabase As Boolean Implements ACCTivateAppInterfaces.ICustomer.InDatabase, IBusinessLogicObject.InDatabase
       Get
         Return m_CustomerRow.InDatabase
       End Get

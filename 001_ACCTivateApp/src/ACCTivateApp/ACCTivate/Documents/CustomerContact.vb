@@ -58,7 +58,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
             End Get
         End Property
 
-        Public ReadOnly Property InDatabase() As Boolean
+        Public ReadOnly Property InDatabase() As Boolean Implements IBusinessLogicObject.InDatabase
             Get
                 Return m_CustomerContactRow.InDatabase
             End Get
@@ -282,13 +282,13 @@ Namespace ACCTivateApp.ACCTivate.Documents
         ''' <summary>
         ''' Log and Session both forward to the owning customer.
         ''' </summary>
-        Private ReadOnly Property Log() As DataExchange.Log
+        Private ReadOnly Property Log() As DataExchange.Log Implements IBusinessLogicObject.Log
             Get
                 Return m_Customer.Log
             End Get
         End Property
 
-        Private ReadOnly Property Session() As Session
+        Private ReadOnly Property Session() As Session Implements IBusinessLogicObject.Session
             Get
                 Return m_Customer.Session
             End Get

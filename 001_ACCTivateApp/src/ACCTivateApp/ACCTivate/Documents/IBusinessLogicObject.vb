@@ -8,5 +8,8 @@ Namespace ACCTivateApp.ACCTivate.Documents
 	''' </summary>
 	Public Interface IBusinessLogicObject
 		Sub SetProperty(ByVal PropertyName As String, ByVal Value As Object, ByVal DateTimeConverter As DataExchange.IConvert)
+		ReadOnly Property Session() As Session
+		ReadOnly Property Log() As DataExchange.Log
+		ReadOnly Property InDatabase() As Boolean
 	End Interface
 End Namespace

@@ -69,7 +69,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
             End Get
         End Property
 
-        Public ReadOnly Property InDatabase As Boolean
+        Public ReadOnly Property InDatabase As Boolean Implements IBusinessLogicObject.InDatabase
             Get
                 Return m_InvDetailRow.InDatabase
             End Get

@@ -295,12 +295,12 @@ Namespace ACCTivateApp.ACCTivate.Documents
                 m_Row.Location = value
             End Set
         End Property
-        Public ReadOnly Property InDatabase() As Boolean
+        Public ReadOnly Property InDatabase() As Boolean Implements IBusinessLogicObject.InDatabase
             Get
                 Return m_Row.InDatabase
             End Get
         End Property
-        Private ReadOnly Property IBusinessLogicObject_Log() As Log
+        Private ReadOnly Property IBusinessLogicObject_Log() As Log Implements IBusinessLogicObject.Log
             Get
                 Return m_Parent.Log
             End Get
@@ -318,7 +318,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
             ' Nothing when no such column exists.
             Common.SetProperty(Me, PropertyName, Value, m_Row.DataRow.Table.Columns(PropertyName), Converter)
         End Sub
-        Private ReadOnly Property IBusinessLogicObject_Session() As Session
+        Private ReadOnly Property IBusinessLogicObject_Session() As Session Implements IBusinessLogicObject.Session
             Get
                 Return m_Parent.Session
             End Get

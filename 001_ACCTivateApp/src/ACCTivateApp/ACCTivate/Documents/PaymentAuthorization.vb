@@ -149,13 +149,13 @@ Namespace ACCTivateApp.ACCTivate.Documents
             Captured = 2
         End Enum
 
-        Public ReadOnly Property InDatabase As Boolean
+        Public ReadOnly Property InDatabase As Boolean Implements IBusinessLogicObject.InDatabase
             Get
                 Return Me.m_Row.InDatabase
             End Get
         End Property
 
-        Public ReadOnly Property Log As DataExchange.Log
+        Public ReadOnly Property Log As DataExchange.Log Implements IBusinessLogicObject.Log
             Get
                 Return Me.m_SalesOrder.Log
             End Get
@@ -167,7 +167,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
             End Get
         End Property
 
-        Public ReadOnly Property Session As Session
+        Public ReadOnly Property Session As Session Implements IBusinessLogicObject.Session
             Get
                 Return Me.m_SalesOrder.Session
             End Get

@@ -1585,7 +1585,7 @@ Public Class Picklist
         End Set
     End Property
 
-    Public ReadOnly Property InDatabase() As Boolean
+    Public ReadOnly Property InDatabase() As Boolean Implements IBusinessLogicObject.InDatabase
         Get
             Return m_DataRow.InDatabase
         End Get
@@ -1603,7 +1603,7 @@ Public Class Picklist
         End Get
     End Property
 
-    Public ReadOnly Property Session As Session
+    Public ReadOnly Property Session As Session Implements IBusinessLogicObject.Session
         Get
             Return Me.m_Session
         End Get

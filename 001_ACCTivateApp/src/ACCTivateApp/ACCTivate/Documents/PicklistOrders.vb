@@ -136,7 +136,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
 			End Get
 		End Property
 
-		Public ReadOnly Property Session() As Session
+		Public ReadOnly Property Session() As Session Implements IBusinessLogicObject.Session
 			Get
 				Return m_Parent.Session
 			End Get
@@ -144,12 +144,12 @@ Namespace ACCTivateApp.ACCTivate.Documents
 		Public Sub SetProperty(ByVal PropertyName As String, ByVal Value As Object, ByVal DateTimeConverter As IConvert) Implements IBusinessLogicObject.SetProperty
 			Common.SetProperty(Me, PropertyName, Value, m_DataRow.DataRow.Table.Columns(PropertyName), DateTimeConverter)
 		End Sub
-		Public ReadOnly Property InDatabase() As Boolean
+		Public ReadOnly Property InDatabase() As Boolean Implements IBusinessLogicObject.InDatabase
 			Get
 				Return m_DataRow.InDatabase
 			End Get
 		End Property
-		Public ReadOnly Property Log() As Log
+		Public ReadOnly Property Log() As Log Implements IBusinessLogicObject.Log
 			Get
 				Return m_Parent.Log
 			End Get

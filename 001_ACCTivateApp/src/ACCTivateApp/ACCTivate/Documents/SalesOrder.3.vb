@@ -450,13 +450,13 @@ Namespace ACCTivateApp.ACCTivate.Documents
                                     If Not lineItemNotForResale Then
                                         newGuidTaxCode = GUIDTaxCode
                                     Else
-                                        soDetail.mf.GUIDTaxCode = soDetail.SalesGUIDTaxCode
+                                        soDetail.jb.GUIDTaxCode = soDetail.SalesGUIDTaxCode
                                     End If
                                 End If
                             End If
                             If Not newGuidTaxCode Is Nothing Then
                                 If Session.Company.IsVAT Then
-                                    soDetail.mf.GUIDTaxCode = GUIDTaxCode
+                                    soDetail.jb.GUIDTaxCode = GUIDTaxCode
                                 Else
                                     'take the default taxable tax code if using the lineitem's specific tax code would contradict the header's taxable setting
                                     Dim temp As String = If(IsGUIDTaxCodeTaxable(soDetail.SalesGUIDTaxCode), GUIDTaxCode, If(soDetail.SalesGUIDTaxCode = "", DefaultNonTaxableTaxCode, soDetail.SalesGUIDTaxCode))
@@ -464,14 +464,14 @@ Namespace ACCTivateApp.ACCTivate.Documents
                                         temp = ""
                                     End If
                                     If temp <> "" Then
-                                        soDetail.mf.GUIDTaxCode = temp
+                                        soDetail.jb.GUIDTaxCode = temp
                                     End If
                                 End If
                             End If
                         ' Any line type other than P, S or C always takes the header tax code,
                         ' whatever the order's taxable setting.
                         Case Else
-                            soDetail.mf.GUIDTaxCode = GUIDTaxCode
+                            soDetail.jb.GUIDTaxCode = GUIDTaxCode
                     End Select
                 End If
             Next

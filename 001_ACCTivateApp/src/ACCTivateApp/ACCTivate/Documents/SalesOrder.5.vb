@@ -197,7 +197,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
         Public Sub Recompute(Optional ByVal NoWebserviceCalls As Boolean = False)
             ' The Finally block still refreshes totals, terms, display values and taxable flags
             ' when subtotal, discount or tax computation throws.
-            Dim TaxCalculator As ITaxCalculator = Session.OpenTaxCalculator(Me.TaxCategoryID, NoWebserviceCalls)
+            Dim TaxCalculator As ITaxCalculator = Operations.OpenTaxCalculator(Session, Me.TaxCategoryID, NoWebserviceCalls)
             Try
                 'This method first calculates each line subtotal.
                 'Then, it discounts each line
@@ -317,7 +317,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
                             ' With tax included, the price moves by the change in unit tax since
                             ' the last calculation, so price plus tax stays the same. For example,
                             ' price 10.03 with old unit tax 0.80 and new 0.83 becomes 10.00.
-                            sod.mf.Price = sod.mf.Price - (UnitLineTaxAmount - sod.LineTaxPrice)
+                            sod.jb.Price = sod.jb.Price - (UnitLineTaxAmount - sod.LineTaxPrice)
                         End If
                         sod.LineTaxPrice = UnitLineTaxAmount
                     Next
@@ -491,7 +491,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
         ''' </summary>
         Public Sub SubmitInvoice(ByVal InvoiceNumber As String, ByVal InvoiceDate As Date)
             Recompute(True)
-            Dim TaxCalculator As ITaxCalculator = Session.OpenTaxCalculator(Me.TaxCategoryID, False)
+            Dim TaxCalculator As ITaxCalculator = Operations.OpenTaxCalculator(Session, Me.TaxCategoryID, False)
             If TaxCalculator Is Nothing Then Exit Sub
             If TypeOf (TaxCalculator) Is AvalaraTaxCalculator Then
                 TaxCalculator.CalculateTax(Session, New SalesOrderTaxDocument(Me, FieldEnum.Scheduled, InvoiceNumber, InvoiceDate))

@@ -77,6 +77,9 @@ Namespace ACCTivateApp.ACCTivate.Documents
     Partial Public Class SalesOrderDetailLots
         Inherits ObservableBindingList(Of SalesOrderDetailLot)
         Implements ISalesOrderDetailLots
+        Friend LotsMarkedForDeletion As List(Of SalesOrderDetailLot)
+        Private m_LotsByGUIDOrderDetailLot As Dictionary(Of Guid, SalesOrderDetailLot)
+        Friend Property SalesOrderDetail As SalesOrderDetail
 
         Friend Sub New(ByVal SalesOrderDetail As SalesOrderDetail)
             LotsMarkedForDeletion = New List(Of SalesOrderDetailLot)

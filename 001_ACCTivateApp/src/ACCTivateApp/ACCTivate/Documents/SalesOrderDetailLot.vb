@@ -67,12 +67,12 @@ Namespace ACCTivateApp.ACCTivate.Documents
         Return Row.InDatabase
       End Get
     End Property
-    Public ReadOnly Property MarkedAsDeleted() As Boolean Implements IBusinessLogicObject.MarkedAsDeleted
+    Public ReadOnly Property MarkedAsDeleted() As Boolean
       Get
         Return Row.MarkedAsDeleted
       End Get
     End Property
-    Public ReadOnly Property DataRow() As DataRow Implements IBusinessLogicObject.DataRow
+    Public ReadOnly Property DataRow() As DataRow
       Get
         Return Row.DataRow
       End Get
@@ -86,7 +86,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
     ''' <summary>
     ''' Only marks the row. It is removed at save time, and the linked lot record is kept.
     ''' </summary>
-    Public Sub Delete() Implements IBusinessLogicObject.Delete
+    Public Sub Delete()
       Row.MarkAsDeleted()
 
       RaiseEvent Deleted(Me)
@@ -95,7 +95,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
     ''' Statement order matters. The lot record's statements are added before this row's statement,
     ''' so a lot record created here exists by the time the lookup prefixed below runs.
     ''' </summary>
-    Public Sub GenerateUpdateStatements(ByVal Statements As System.Collections.ArrayList) Implements IBusinessLogicObject.GenerateUpdateStatements
+    Public Sub GenerateUpdateStatements(ByVal Statements As System.Collections.ArrayList)
       Dim LotSerialRecord As InventoryLotSerial = Nothing
 
       ' Deleted rows never touch the lot record, so they add no lot statements.

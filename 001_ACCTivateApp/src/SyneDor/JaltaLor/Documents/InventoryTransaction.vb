@@ -134,13 +134,13 @@ Namespace ACCTivateApp.ACCTivate.Documents
 			End Get
 		End Property
 
-		Public ReadOnly Property MarkedAsDeleted() As Boolean Implements IBusinessLogicObject.MarkedAsDeleted
+		Public ReadOnly Property MarkedAsDeleted() As Boolean
 			Get
 				Return m_InvTransactionRow.MarkedAsDeleted
 			End Get
 		End Property
 
-		Public Sub Delete() Implements IBusinessLogicObject.Delete
+		Public Sub Delete()
 			' An unsaved transaction leaves the session's collection; a saved one stays so its
 			' delete statement is still generated.
 			If Not InDatabase Then InvSession.Transactions.Remove(Me)
@@ -168,7 +168,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
 		''' The transaction statement comes before its details. Details marked deleted are included
 		''' as well.
 		''' </summary>
-		Public Overridable Sub GenerateUpdateStatements(ByVal Statements As System.Collections.ArrayList) Implements IBusinessLogicObject.GenerateUpdateStatements
+		Public Overridable Sub GenerateUpdateStatements(ByVal Statements As System.Collections.ArrayList)
 			Statements.Add(m_InvTransactionRow.GenerateUpdateStatement(False))
 			For Each Detail As InventoryDetail In m_Details
 				Detail.GenerateUpdateStatements(Statements)
@@ -585,13 +585,13 @@ Namespace ACCTivateApp.ACCTivate.Documents
 			End Get
 		End Property
 
-		Public ReadOnly Property MarkedAsDeleted() As Boolean Implements IBusinessLogicObject.MarkedAsDeleted
+		Public ReadOnly Property MarkedAsDeleted() As Boolean
 			Get
 				Return m_InvSessionRow.MarkedAsDeleted
 			End Get
 		End Property
 
-		Public Sub Delete() Implements IBusinessLogicObject.Delete
+		Public Sub Delete()
 			m_InvSessionRow.MarkAsDeleted()
 
 			Dim i As Integer = 0
@@ -641,7 +641,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
 			End Set
 		End Property
 
-		Public Sub GenerateUpdateStatements(ByVal Statements As System.Collections.ArrayList) Implements IBusinessLogicObject.GenerateUpdateStatements, IInventorySession.GenerateUpdateStatements
+		Public Sub GenerateUpdateStatements(ByVal Statements As System.Collections.ArrayList) Implements IInventorySession.GenerateUpdateStatements
 			'Verify we have a reg number - will need for lot serial generation
 			Verify()
 			m_LotSerials.GenerateUpdateStatements(Statements)

@@ -219,7 +219,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
     ''' Display-named properties are converted against the column they are stored in, so
     ''' DisplayQtyOrdered uses the QtyOrdered column's type. A null value is ignored.
     ''' </summary>
-    Public Sub SetProperty(ByVal PropertyName As String, ByVal Value As Object, ByVal Converter As IConvert)
+    Public Sub SetProperty(ByVal PropertyName As String, ByVal Value As Object, ByVal Converter As IConvert) Implements IBusinessLogicObject.SetProperty
       If Value Is Nothing Then Return
       Dim ColumnName As String
       If PropertyName = "DisplayQtyOrdered" Then
@@ -277,7 +277,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
       Return New SalesOrderDetailLot(Me, OrderDetailLotRow)
     End Function
 
-    Public ReadOnly Property InDatabase() As Boolean
+    Public ReadOnly Property InDatabase() As Boolean Implements IBusinessLogicObject.InDatabase
       Get
         Return jb.InDatabase()
       End Get
@@ -486,8 +486,17 @@ Namespace ACCTivateApp.ACCTivate.Documents
       End Get
     End Property
 
+    Friend jb As tbOrderDetailDataRow
+    Private m_Parent As SalesOrderDetail
+    Private _SubLineCount As Integer
+    Private Const PRODUCT_COLUMNS As String = "GUIDProduct, ProductID, Description, Unit, GUIDProductClass, SalesCategory, InventoryControlType, VariableLength, VariableWeight, Length, Weight, AssemblyType, MaintainInventoryType, ProductPriceCategory, NotForResale, CostMethod, Popup, Note, HasSubstitutions, Color, Size, SalesGUIDTaxCode, Taxable"
+    Friend Enum RefreshAction
+      UpdateComponents
+      RevertComponents
+      DeleteComponents
+    End Enum
     Private pSalesOrder As SalesOrder
-    Private Subcomponents As SalesOrderDetails
+    Friend Subcomponents As SalesOrderDetails
     Private SalesOrderDetailLots As SalesOrderDetailLots
     Private m_ProductValues As ProductValuesObject
     Private m_TaxRoundDir As Decimal
