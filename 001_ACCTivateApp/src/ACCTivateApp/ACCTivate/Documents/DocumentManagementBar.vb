@@ -15,6 +15,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
 #Region "Member variables"
         Protected m_Session As Session
+        Protected m_Parent As DocumentManagementBars
         Protected m_Row As tbDocumentMgmtBarDataRow
         Protected m_MarkedAsDeleted As New List(Of DocumentManagementButton)
 #End Region

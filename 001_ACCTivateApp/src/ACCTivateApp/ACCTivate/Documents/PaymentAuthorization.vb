@@ -8,6 +8,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
         Private m_List As New List(Of PaymentAuthorization)
         Private m_Deleted As New List(Of PaymentAuthorization)
+        Private m_SalesOrder As SalesOrder
 
         Friend Sub New(ByVal Order As SalesOrder)
             Me.m_SalesOrder = Order
@@ -65,6 +66,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
         Implements IBusinessLogicObject
 
         Private m_Row As tbCreditCardAuthorizationDataRow
+        Private m_SalesOrder As SalesOrder
         ''' <summary>
         ''' A new authorization starts Authorized with a zero amount, linked to the order.
         ''' </summary>

@@ -312,6 +312,18 @@ Namespace ACCTivateApp.ACCTivate.Documents
             End Get
         End Property
 
+        ''' <summary>
+        ''' The tax service's entity use code of the order's customer type ("" when none).
+        ''' </summary>
+        Friend ReadOnly Property TaxExemptEntityUseCode As String
+            Get
+                If GUIDCustomerType = "" Then Return ""
+                Dim Comm As New SqlCommand("SELECT TaxExemptEntityUseCode FROM tbCustomerTypeInfo WHERE GUIDCustomerType = @GUIDCustomerType")
+                Comm.Parameters.Add("@GUIDCustomerType", SqlDbType.UniqueIdentifier).Value = ToAdoDotNetGuid(GUIDCustomerType)
+                Return CStr2(Session.Connections.ReturnValue(Comm, Nothing))
+            End Get
+        End Property
+
         Public Property OriginType As String
             Get
                 Return mg.OriginType

@@ -5,6 +5,7 @@ Partial Public Class SalesOrderDetailTaxDocument
     Implements ITaxableDetail
 
     Private m_Parent As SalesOrderTaxDocument
+    Private m_Detail As Documents.SalesOrderDetail
     Private ReadOnly Property Session As Session
         Get
             Return m_Detail.SalesOrder.Session
@@ -50,7 +51,7 @@ Partial Public Class SalesOrderDetailTaxDocument
                     ' old tax 0, new tax 7: Price becomes 100, and a recalculation on the same 107
                     ' gross leaves it at 100.
                     If m_Parent.TaxIncluded Then
-                        m_Detail.mf.Price -= value - m_Detail.LineTaxPrice
+                        m_Detail.jb.Price -= value - m_Detail.LineTaxPrice
                     End If
                     m_Detail.LineTaxPrice = CDec(value)
                     LineTaxPriceByTaxId = value

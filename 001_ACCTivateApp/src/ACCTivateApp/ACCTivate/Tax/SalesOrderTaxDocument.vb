@@ -8,6 +8,7 @@ Partial Public Class SalesOrderTaxDocument
     ''' Selects which quantities, bases and tax fields the detail wrappers read and write; the
     ''' details reach it through this Friend field.
     ''' </summary>
+    Friend m_Order As Documents.SalesOrder
     Friend m_Fields As FieldEnum
     Friend m_InvoiceNumber As String
     Friend m_InvoiceDate As Date

@@ -3357,7 +3357,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
       ''' Returns Nothing for a parent with no rows, and for the top level when there are no
       ''' top-level rows.
       ''' </summary>
-      Public Function GetDetails(ByVal GUIDParentOrderDetail As Guid?) As List(Of DataRow)
+      Public Function GetDetails(Optional ByVal GUIDParentOrderDetail As Guid? = Nothing) As List(Of DataRow)
         If GUIDParentOrderDetail.HasValue Then
           If ByGUIDParentOrderDetail.ContainsKey(GUIDParentOrderDetail.Value) Then
             Return ByGUIDParentOrderDetail(GUIDParentOrderDetail.Value)
