@@ -7,6 +7,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
         ''' contact table, and the session and log come from that customer.
         ''' </summary>
         Dim m_CustomerContactRow As Tables.tbCustomerContactDataRow
+        Private m_Customer As Customer
 
         Public Sub New(ByVal Customer As Customer)
             m_Customer = Customer

@@ -39,10 +39,10 @@ Public Class InventoryAssemblyProductDetail
     ''' </summary>
     Public Property AssemblyQuantity() As Decimal
         Get
-            Return CDec(Common.CDec2(m_InvDetailRow.Item("AssemblyQuantity"), 0))
+            Return CDec(Common.CDec2(m_InvDetailRow("AssemblyQuantity"), 0))
         End Get
         Set(ByVal value As Decimal)
-            m_InvDetailRow.Item("AssemblyQuantity") = value
+            m_InvDetailRow("AssemblyQuantity") = value
         End Set
     End Property
 

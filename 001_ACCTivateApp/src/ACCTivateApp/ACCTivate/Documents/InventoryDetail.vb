@@ -50,7 +50,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
             With NewRecord.m_InvDetailRow
                 Dim NewRecGUID As String = .GUIDINVTransactionDetail
                 For Each Col As DataColumn In m_InvDetailRow.DataRow.Table.Columns
-                    .Item(Col) = m_InvDetailRow.Item(Col)
+                    .m__Columns(Col) = m_InvDetailRow(Col)
                 Next
                 .GUIDINVTransactionDetail = NewRecGUID
             End With

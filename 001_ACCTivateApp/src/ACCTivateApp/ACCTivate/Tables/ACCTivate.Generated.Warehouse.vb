@@ -120,6 +120,15 @@ Namespace ACCTivateApp.ACCTivate.Tables
             Return Result
         End Function
 
+        Private Property _Row As DataRow
+            Get
+                Return m__Row
+            End Get
+            Set(value As DataRow)
+                m__Row = value
+            End Set
+        End Property
+
         'New Row Code
         Public Sub New()
             ' Gives the wrapper a private one-row table, so a standalone row still has a table for

@@ -81,11 +81,11 @@ Public Class tbCustomerInfoDataRow : Inherits TableRow
   Public Overrides Function GenerateUpdateStatement( Optional ByVal AcceptChanges As Boolean = False ) As System.Data.SqlClient.SqlCommand
     ' The WHERE clause is built from this row's GUIDCustomer, so the key must be set before an
     ' update is generated.
-    Return Tables.SQLModifyGenerator.Generate(Me, TABLE_NAME, "[GUIDCustomer]" & TableRow.SQLIsEqualTo(Tables.SQLModifyGenerator.GetDataRowValue(m__Row, "GUIDCustomer")), AcceptChanges )
+    Return SQLModifyGenerator.Generate(Me, TABLE_NAME, "[GUIDCustomer]" & TableRow.SQLIsEqualTo(SQLModifyGenerator.GetDataRowValue(m__Row, "GUIDCustomer")), AcceptChanges )
   End Function
 
   Public Shared Function GenerateUpdateStatementForRow( ByVal m__Row As DataRow, Optional ByVal AcceptChanges As Boolean = False ) As System.Data.SqlClient.SqlCommand
-    Return Tables.SQLModifyGenerator.Generate(m__Row, TABLE_NAME, "[GUIDCustomer]" & TableRow.SQLIsEqualTo(Tables.SQLModifyGenerator.GetDataRowValue(m__Row, "GUIDCustomer")), AcceptChanges )
+    Return SQLModifyGenerator.Generate(m__Row, TABLE_NAME, "[GUIDCustomer]" & TableRow.SQLIsEqualTo(SQLModifyGenerator.GetDataRowValue(m__Row, "GUIDCustomer")), AcceptChanges )
   End Function
 
   Public Shared Sub GenerateUpdateStatementsForTable(ByVal Table As DataTable, Statements As System.Collections.ArrayList, Optional ByVal AcceptChanges As Boolean = False )

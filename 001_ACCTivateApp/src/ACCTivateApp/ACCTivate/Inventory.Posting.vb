@@ -1,0 +1,139 @@
+Imports System.Data.SqlClient
+
+Namespace ACCTivateApp.ACCTivate
+Partial Public Class Inventory
+
+    ''' <summary>
+    ''' Posts an inventory session to inventory through the routine of its register's Source:
+    ''' V balance adjustment, X transfer, C count, A adjustment, I issue.
+    ''' </summary>
+    Public Shared Sub PostInventoryTransaction(ByVal Session As Session, ByVal RegNumber As Integer, ByVal Process As BackgroundProcessReporter)
+        Dim Source As String = Common.CStr2(RegisterValue(Session, RegNumber, "Source"))
+        Select Case Source
+            Case "V" : PostBalanceAdjustments(Session, RegNumber, Process)
+            Case "X" : PostTransfers(Session, RegNumber, Process)
+            Case "C" : PostCount(Session, RegNumber, Process)
+            Case "A" : PostAdjustments(Session, RegNumber, Process)
+            Case "I" : PostIssues(Session, RegNumber, Process)
+            Case Else : Throw New ACCTivateException("Inventory session " & RegNumber & " of type '" & Source & "' cannot be posted.")
+        End Select
+    End Sub
+
+    Private Shared Function RegisterValue(ByVal Session As Session, ByVal RegNumber As Integer, ByVal ColumnName As String) As Object
+        Dim Cmd As New SqlCommand("SELECT * FROM tbINVRegister WHERE RegNumber = @RegNumber")
+        Cmd.Parameters.Add("@RegNumber", SqlDbType.Int).Value = RegNumber
+        Dim Row As DataRow = Session.Connections.ReturnDataRow(Cmd, "tbINVRegister")
+        If Row Is Nothing Then Throw New ACCTivateException("Inventory session " & RegNumber & " not found.")
+        Return Row(ColumnName)
+    End Function
+
+    Friend Shared Function MultipleBinLocationsEnabled(ByVal Session As Session) As Boolean
+        Return Session.Company.IsMultipleBinLocationsEnabled
+    End Function
+
+    ''' <summary>
+    ''' Opens the register for posting, already stamped as posted to inventory by the session's
+    ''' user; the posting routine saves it with Update. A register posted before throws.
+    ''' </summary>
+    <CLSCompliant(False)>
+    Friend Shared Function INVRegister_Get(ByVal Session As Session, ByVal RegNumber As Integer) As ADODB.Recordset
+        Dim rs As ADODB.Recordset = OpenRegisterRecordset(Session, "SELECT * FROM tbINVRegister WHERE RegNumber = ?", RegNumber)
+        If rs.EOF Then Throw New ACCTivateException("Inventory session " & RegNumber & " not found.")
+        If Common.FalseIfNull(rs.Fields("PostedToINV").Value) Then Throw New ACCTivateException("Inventory session " & RegNumber & " has already been posted.")
+        rs.Fields("PostedToINV").Value = True
+        rs.Fields("PostedToINVBy").Value = Session.User.LogonID
+        rs.Fields("DatePostedToINV").Value = Now()
+        Return rs
+    End Function
+
+    ''' <summary>
+    ''' Opens the register's transactions, in transaction order, for posting. Returns False with a
+    ''' message when the register has none.
+    ''' </summary>
+    <CLSCompliant(False)>
+    Friend Shared Function INVTransaction_Get(ByVal Session As Session, ByRef rs As ADODB.Recordset, ByVal RegNumber As Integer, ByRef ErrorMessage As String) As Boolean
+        rs = OpenRegisterRecordset(Session, "SELECT * FROM tbINVTransaction WHERE RegNumber = ? ORDER BY TransactionNumber", RegNumber)
+        If rs.EOF Then
+            ErrorMessage = "Inventory session " & RegNumber & " has no transactions to post."
+            Return False
+        End If
+        Return True
+    End Function
+
+    Private Shared Function OpenRegisterRecordset(ByVal Session As Session, ByVal Sql As String, ByVal RegNumber As Integer) As ADODB.Recordset
+        Dim Cmd As New ADODB.Command
+        Cmd.CommandText = Sql
+        Cmd.Parameters.Append(Cmd.CreateParameter("RegNumber", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, , RegNumber))
+        Return Session.Connections.ReturnRS(Cmd, ADODB.CursorTypeEnum.adOpenStatic, ADODB.CursorLocationEnum.adUseClient, ADODB.LockTypeEnum.adLockOptimistic, ADODB.CommandTypeEnum.adCmdText)
+    End Function
+
+    ''' <summary>
+    ''' Every lot- or serial-controlled line ("L" or "#") must name its lot or serial. Returns False
+    ''' when one does not.
+    ''' </summary>
+    Friend Shared Function CheckLotSerials(ByVal Session As Session, ByVal RegNumber As Integer) As Boolean
+        Dim Cmd As New SqlCommand("SELECT COUNT(*) FROM tbINVTransactionDetail AS d INNER JOIN tbProduct AS p ON p.GUIDProduct = d.GUIDProduct WHERE d.RegNumber = @RegNumber AND p.InventoryControlType IN ('L', '#') AND d.GUIDINVLotSerial IS NULL")
+        Cmd.Parameters.Add("@RegNumber", SqlDbType.Int).Value = RegNumber
+        Return Common.CInt2(Session.Connections.ReturnValue(Cmd, Nothing)) = 0
+    End Function
+
+    ''' <summary>
+    ''' Lines without a location take the product's location in their warehouse. With multiple bin
+    ''' locations, a line without a bin throws.
+    ''' </summary>
+    Friend Shared Sub CheckLocations(ByVal Session As Session, ByVal RegNumber As Integer)
+        Dim Cmd As New SqlCommand("UPDATE d SET Location = pw.Location FROM tbINVTransactionDetail AS d INNER JOIN tbINVTransaction AS t ON t.RegNumber = d.RegNumber AND t.TransactionNumber = d.TransactionNumber INNER JOIN tbProductWarehouse AS pw ON pw.GUIDProduct = d.GUIDProduct AND pw.GUIDWarehouse = t.GUIDWarehouse WHERE d.RegNumber = @RegNumber AND COALESCE(d.Location, '') = ''")
+        Cmd.Parameters.Add("@RegNumber", SqlDbType.Int).Value = RegNumber
+        Session.Connections.ExecuteADODotNetCommand(Cmd)
+        If MultipleBinLocationsEnabled(Session) Then
+            Cmd = New SqlCommand("SELECT COUNT(*) FROM tbINVTransactionDetail WHERE RegNumber = @RegNumber AND GUIDWHLocation IS NULL AND NOT GUIDProduct IS NULL")
+            Cmd.Parameters.Add("@RegNumber", SqlDbType.Int).Value = RegNumber
+            If Common.CInt2(Session.Connections.ReturnValue(Cmd, Nothing)) > 0 Then Throw New ACCTivateException("Inventory session " & RegNumber & " has lines without a bin location.")
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Returns "" when the session may be voided, else the reason: it must exist, be posted to
+    ''' inventory and not be voided already.
+    ''' </summary>
+    Public Shared Function CanVoidInventorySession(ByVal Session As Session, ByVal RegNumber As Integer) As String
+        Dim Cmd As New SqlCommand("SELECT PostedToINV, VoidedBy FROM tbINVRegister WHERE RegNumber = @RegNumber")
+        Cmd.Parameters.Add("@RegNumber", SqlDbType.Int).Value = RegNumber
+        Dim Row As DataRow = Session.Connections.ReturnDataRow(Cmd, "tbINVRegister")
+        If Row Is Nothing Then Return "Inventory session " & RegNumber & " not found."
+        If Not Common.FalseIfNull(Row("PostedToINV")) Then Return "Inventory session " & RegNumber & " has not been posted."
+        If Not IsDBNull(Row("VoidedBy")) Then Return "Inventory session " & RegNumber & " has already been voided."
+        Return ""
+    End Function
+
+    ''' <summary>
+    ''' Reverses a posted session: each posted line gets a reversing line (type Z, quantity and
+    ''' amount negated, linked through GUIDAssociatedITD) and the register is stamped as voided.
+    ''' POInvoices receives the purchase invoices of the received PO lines, which are not voided
+    ''' here.
+    ''' </summary>
+    Public Shared Sub VoidInventorySession(ByVal Session As Session, ByVal RegNumber As Integer, ByRef POInvoices As List(Of Guid), ByVal Process As BackgroundProcessReporter)
+        Dim Message As String = CanVoidInventorySession(Session, RegNumber)
+        If Message <> "" Then Throw New ACCTivateWarningException(Message)
+
+        Dim Cmd As New SqlCommand("SELECT DISTINCT pid.GUIDPOInvoice FROM tbPOInvoiceDetail AS pid INNER JOIN tbINVTransactionDetail AS d ON d.GUIDPODetail = pid.GUIDPODetail WHERE d.RegNumber = @RegNumber")
+        Cmd.Parameters.Add("@RegNumber", SqlDbType.Int).Value = RegNumber
+        POInvoices = (From Row As DataRow In Session.Connections.ReturnDataTable(Cmd, "POInvoices", False).Rows Select Common.ToGuid(Row("GUIDPOInvoice"))).ToList()
+
+        Dim Statements As New ArrayList
+        Cmd = New SqlCommand("INSERT INTO tbINVTransactionDetail (GUIDINVTransactionDetail, RegNumber, TransactionNumber, TransactionType, GUIDProduct, ProductID, Description, GUIDINVLotSerial, Quantity, Unit, DisplayUnit, DisplayUnitFactor, UnitCost, Amount, Location, GUIDWHLocation, PostedToINV, TransactionDate, GUIDWarehouse, CostLayer, PostedTimestamp, TransactionLine, TransactionPeriod, TransactionYear, GUIDLayerBatch, GUIDAssociatedITD)" _
+            & " SELECT NEWID(), RegNumber, TransactionNumber, 'Z', GUIDProduct, ProductID, Description, GUIDINVLotSerial, -Quantity, Unit, DisplayUnit, DisplayUnitFactor, UnitCost, -Amount, Location, GUIDWHLocation, 1, @VoidedDate, GUIDWarehouse, CostLayer, @VoidedDate, TransactionLine, TransactionPeriod, TransactionYear, GUIDLayerBatch, GUIDINVTransactionDetail" _
+            & " FROM tbINVTransactionDetail WHERE RegNumber = @RegNumber AND PostedToINV = 1 AND TransactionType <> 'Z'")
+        Cmd.Parameters.Add("@RegNumber", SqlDbType.Int).Value = RegNumber
+        Cmd.Parameters.Add("@VoidedDate", SqlDbType.DateTime).Value = Now()
+        Statements.Add(Cmd)
+        Cmd = New SqlCommand("UPDATE tbINVRegister SET VoidedBy = @VoidedBy, VoidedDate = @VoidedDate WHERE RegNumber = @RegNumber")
+        Cmd.Parameters.Add("@RegNumber", SqlDbType.Int).Value = RegNumber
+        Cmd.Parameters.Add("@VoidedBy", SqlDbType.VarChar).Value = Session.User.LogonID
+        Cmd.Parameters.Add("@VoidedDate", SqlDbType.DateTime).Value = Now()
+        Statements.Add(Cmd)
+        Session.Connections.ExecuteADODotNetCommands(Statements, True)
+    End Sub
+
+End Class
+End Namespace
