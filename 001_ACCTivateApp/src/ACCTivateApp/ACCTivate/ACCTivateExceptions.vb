@@ -78,4 +78,80 @@ Public Class ACCTivateCriticalException : Inherits ACCTivateException
 	End Sub
 End Class
 
+''' <summary>
+''' A problem with one value that the user can correct; import logs record it as a warning.
+''' </summary>
+Public Class ACCTivateWarningException : Inherits ACCTivateException
+	Public Sub New(ByVal Message As String)
+		MyBase.New(Message)
+	End Sub
+End Class
+
+''' <summary>
+''' Base of every licence failure, so one handler for this type catches all of them.
+''' </summary>
+Public Class ACCTivateLicenseException : Inherits ACCTivateCriticalException
+	Public Sub New(ByVal Message As String)
+		MyBase.New(Message)
+	End Sub
+	Public Sub New(ByVal Message As String, ByVal HResult As Int32)
+		MyBase.New(Message)
+		MyBase.HResult = HResult
+	End Sub
+End Class
+
+Public Class ACCTivateApplicationLicenseException : Inherits ACCTivateLicenseException
+	Public Sub New(ByVal Message As String)
+		MyBase.New(Message)
+	End Sub
+	Public Sub New(ByVal Message As String, ByVal HResult As Int32)
+		MyBase.New(Message, HResult)
+	End Sub
+End Class
+
+Public Class ACCTivateUserLicenseException : Inherits ACCTivateLicenseException
+	Public Sub New(ByVal Message As String)
+		MyBase.New(Message)
+	End Sub
+	Public Sub New(ByVal Message As String, ByVal HResult As Int32)
+		MyBase.New(Message, HResult)
+	End Sub
+End Class
+
+Public Class ACCTivateMaxUserLimitReachedException : Inherits ACCTivateUserLicenseException
+	Public Sub New(ByVal Message As String)
+		MyBase.New(Message)
+	End Sub
+End Class
+
+Public Class ACCTivateLicenseRevokedException : Inherits ACCTivateLicenseException
+	Public Sub New(ByVal Message As String)
+		MyBase.New(Message)
+	End Sub
+End Class
+
+Public Class ACCTivateLicenseCheckFailedException : Inherits ACCTivateLicenseException
+	Public Sub New(ByVal Message As String)
+		MyBase.New(Message)
+	End Sub
+End Class
+
+Public Class ACCTivateNotLicensedForFeatureException : Inherits ACCTivateLicenseException
+	Public Sub New(ByVal Message As String)
+		MyBase.New(Message)
+	End Sub
+End Class
+
+Public Class ACCTivateCouldNotRegisterException : Inherits ACCTivateLicenseException
+	Public Sub New(ByVal Message As String)
+		MyBase.New(Message)
+	End Sub
+End Class
+
+Public Class ACCTivateCouldNotUnregisterException : Inherits ACCTivateLicenseException
+	Public Sub New(ByVal Message As String)
+		MyBase.New(Message)
+	End Sub
+End Class
+
 End Namespace
