@@ -118,6 +118,23 @@ Partial Public Class Common
         Return True
     End Function
 
+    Public Enum FinancialBackend
+        Quickbooks
+        VELVATRA
+        Intacct
+    End Enum
+
+    ''' <summary>
+    ''' A user's right to one permission, from the letter stored in tbAccessPermission.Option:
+    ''' y allow, v read only, m modify, anything else none.
+    ''' </summary>
+    Public Enum AccessPermissionType
+        NoPermission
+        AllowPermission
+        ReadOnlyPermission
+        ModifyPermission
+    End Enum
+
     Public Shared Function GetFinancialBackend() As Common.FinancialBackend
         Return Common.FinancialBackend.Intacct
     End Function

@@ -943,7 +943,7 @@ Public Class WebShoppingCartSync
     Private Sub ApplyXslt(ByVal State As ConnectorState, ByVal Basename As String, ByVal InFilename As String, ByVal OutFilename As String)
         ' The stylesheet name is "Import" followed by the connector's WebStoreType, the basename,
         ' and a suffix chosen by GetFinancialBackend. It needs an open m_Connector.
-        State.Transform(Me.User.Application.Configuration.GetACCTivatePath(), "Import" & m_Connector.WebStoreType & Basename & If(GetFinancialBackend() = EnumFinancialBackend.Quickbooks, "QB", "VELVATRA"), InFilename, OutFilename)
+        State.Transform(Me.User.Application.Configuration.GetACCTivatePath(), "Import" & m_Connector.WebStoreType & Basename & If(GetFinancialBackend() = Common.FinancialBackend.Quickbooks, "QB", "VELVATRA"), InFilename, OutFilename)
     End Sub
 
     ''' <summary>
