@@ -1,0 +1,32 @@
+Option Strict On
+Option Explicit On
+
+
+Namespace My
+    
+    ' The program's settings: the default address of the AspDotNetStorefront import web service, which
+    ' its proxy reads on construction (the connector then points it at the template's URL).
+    <Global.System.Runtime.CompilerServices.CompilerGeneratedAttribute(),  _
+     Global.System.CodeDom.Compiler.GeneratedCodeAttribute("Microsoft.VisualStudio.Editors.SettingsDesigner.SettingsSingleFileGenerator", "11.0.0.0"),  _
+     Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)>  _
+    Partial Friend NotInheritable Class MySettings
+        Inherits Global.System.Configuration.ApplicationSettingsBase
+        
+        Private Shared defaultInstance As MySettings = CType(Global.System.Configuration.ApplicationSettingsBase.Synchronized(New MySettings()),MySettings)
+        
+        Public Shared ReadOnly Property [Default]() As MySettings
+            Get
+                Return defaultInstance
+            End Get
+        End Property
+        
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.SpecialSettingAttribute(Global.System.Configuration.SpecialSetting.WebServiceUrl)>  _
+        Public ReadOnly Property ACCTivateApp_AspDotNetStorefront_AspDotNetStorefront_x0020_Import_x0020_WebService() As String
+            Get
+                Return CType(Me("ACCTivateApp_AspDotNetStorefront_AspDotNetStorefront_x0020_Import_x0020_WebService"),String)
+            End Get
+        End Property
+    End Class
+End Namespace
