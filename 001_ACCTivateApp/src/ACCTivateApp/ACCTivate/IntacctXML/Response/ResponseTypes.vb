@@ -250,7 +250,7 @@ Namespace ACCTivateApp.ACCTivate.IntacctXML.Response
     
     <System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"),  _
      System.SerializableAttribute(),  _
-     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.erp-schemas.example/xmlschema/intacct-response", IncludeInSchema:=false)>  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.jaltalor.com/xmlschema/intacct-response", IncludeInSchema:=false)>  _
     Public Enum ItemChoiceType2
         
         accountlabel

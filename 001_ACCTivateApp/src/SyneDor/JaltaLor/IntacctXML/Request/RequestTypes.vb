@@ -4,8 +4,8 @@ Namespace ACCTivateApp.ACCTivate.IntacctXML.Request
      System.SerializableAttribute(),  _
      System.Diagnostics.DebuggerStepThroughAttribute(),  _
      System.ComponentModel.DesignerCategoryAttribute("code"),  _
-     System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://www.jaltalor.com/xmlschema/intacct-request"),  _
-     System.Xml.Serialization.XmlRootAttribute([Namespace]:="http://www.jaltalor.com/xmlschema/intacct-request", IsNullable:=false)>  _
+     System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://www.inventory-vendor.example/xmlschema/intacct-request"),  _
+     System.Xml.Serialization.XmlRootAttribute([Namespace]:="http://www.inventory-vendor.example/xmlschema/intacct-request", IsNullable:=false)>  _
     Public Class lineitem
         
         Private ItemField As String
@@ -353,7 +353,7 @@ Namespace ACCTivateApp.ACCTivate.IntacctXML.Request
     
     <System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"),  _
      System.SerializableAttribute(),  _
-     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.jaltalor.com/xmlschema/intacct-request", IncludeInSchema:=false)>  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.softwarehouse.example/xmlschema/intacct-request", IncludeInSchema:=false)>  _
     Public Enum ItemChoiceType9
         
         accountlabel
