@@ -210,7 +210,7 @@ L5:
         End Get
     End Property
 
-    ReadOnly Property Restriction() As ApplicationLicenseInformation.TrialRestriction Implements ACCTivateApp.ACCTivateAppInterfaces.IApplication.Restriction
+    ReadOnly Property Restriction() As ACCTivateApp.ACCTivateAppInterfaces.TrialRestriction Implements ACCTivateApp.ACCTivateAppInterfaces.IApplication.Restriction
         Get
             Restriction = ApplicationLicenseInstance.Restriction
         End Get

@@ -8,5 +8,14 @@ Namespace ACCTivateApp.ACCTivate.Documents
 	''' </summary>
 	Public Interface IBusinessLogicObject
 		Sub SetProperty(ByVal PropertyName As String, ByVal Value As Object, ByVal DateTimeConverter As DataExchange.IConvert)
+		ReadOnly Property Session As Session
+		ReadOnly Property Log As DataExchange.Log
+		ReadOnly Property DataRow As DataRow
+		ReadOnly Property InDatabase As Boolean
+		ReadOnly Property MarkedAsDeleted As Boolean
+		Sub Delete()
+		Sub GenerateUpdateStatements(ByVal Statements As System.Collections.ArrayList)
+		Sub Update()
+		Sub Update(ByVal DisableJITSync As Boolean)
 	End Interface
 End Namespace

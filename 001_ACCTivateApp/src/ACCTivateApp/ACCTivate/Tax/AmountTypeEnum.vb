@@ -1,0 +1,7 @@
+Namespace ACCTivateApp.ACCTivate.Tax
+	Public Enum AmountTypeEnum
+		Other
+		Subtotal
+		Price
+	End Enum
+End Namespace

@@ -1,0 +1,7 @@
+Imports ACCTivateApp.ACCTivateAppInterfaces
+
+Namespace ACCTivateApp.ACCTivate.Tax
+	Public Interface ITaxCalculator
+		Sub CalculateTax(ByVal Session As Session, ByVal Doc As ITaxableDocument)
+	End Interface
+End Namespace

@@ -1,0 +1,7 @@
+Namespace ACCTivateApp.ACCTivateAppInterfaces
+	Public Enum ENVerificationMatch
+		NotAvailable
+		Pass
+		Fail
+	End Enum
+End Namespace

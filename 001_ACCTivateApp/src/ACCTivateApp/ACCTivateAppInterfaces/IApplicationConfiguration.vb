@@ -1,0 +1,4 @@
+Namespace ACCTivateApp.ACCTivateAppInterfaces
+	Public Interface IApplicationConfiguration
+	End Interface
+End Namespace

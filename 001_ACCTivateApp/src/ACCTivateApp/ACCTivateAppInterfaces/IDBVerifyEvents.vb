@@ -1,0 +1,4 @@
+Namespace ACCTivateApp.ACCTivateAppInterfaces
+	Public Interface IDBVerifyEvents
+	End Interface
+End Namespace

@@ -1,0 +1,5 @@
+Namespace ACCTivateApp.ACCTivateAppInterfaces
+	Public Interface IDataExchangeLog
+		Property SignalControl As ISignalControl
+	End Interface
+End Namespace

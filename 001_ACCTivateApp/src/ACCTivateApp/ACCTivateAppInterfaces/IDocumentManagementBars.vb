@@ -1,0 +1,4 @@
+Namespace ACCTivateApp.ACCTivateAppInterfaces
+	Public Interface IDocumentManagementBars
+	End Interface
+End Namespace

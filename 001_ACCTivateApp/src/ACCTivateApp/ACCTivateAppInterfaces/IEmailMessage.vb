@@ -1,0 +1,4 @@
+Namespace ACCTivateApp.ACCTivateAppInterfaces
+	Public Interface IEmailMessage
+	End Interface
+End Namespace

@@ -1,0 +1,4 @@
+Namespace ACCTivateApp.ACCTivateAppInterfaces
+	Public Interface IFieldValues
+	End Interface
+End Namespace

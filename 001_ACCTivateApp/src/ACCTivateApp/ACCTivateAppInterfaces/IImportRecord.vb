@@ -1,0 +1,4 @@
+Namespace ACCTivateApp.ACCTivateAppInterfaces
+	Public Interface IImportRecord
+	End Interface
+End Namespace

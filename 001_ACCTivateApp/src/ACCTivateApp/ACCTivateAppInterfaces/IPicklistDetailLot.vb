@@ -1,0 +1,4 @@
+Namespace ACCTivateApp.ACCTivateAppInterfaces
+	Public Interface IPicklistDetailLot
+	End Interface
+End Namespace

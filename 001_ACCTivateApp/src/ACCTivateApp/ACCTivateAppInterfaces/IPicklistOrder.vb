@@ -1,0 +1,5 @@
+Namespace ACCTivateApp.ACCTivateAppInterfaces
+	Public Interface IPicklistOrder
+		ReadOnly Property Sequence As Integer
+	End Interface
+End Namespace

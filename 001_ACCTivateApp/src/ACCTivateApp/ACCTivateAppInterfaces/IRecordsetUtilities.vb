@@ -1,0 +1,4 @@
+Namespace ACCTivateApp.ACCTivateAppInterfaces
+	Public Interface IRecordsetUtilities
+	End Interface
+End Namespace

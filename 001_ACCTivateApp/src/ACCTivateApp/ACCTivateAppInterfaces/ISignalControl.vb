@@ -1,0 +1,5 @@
+Namespace ACCTivateApp.ACCTivateAppInterfaces
+	Public Interface ISignalControl
+		Sub Signal()
+	End Interface
+End Namespace

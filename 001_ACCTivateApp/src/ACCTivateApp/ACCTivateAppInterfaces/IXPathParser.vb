@@ -1,0 +1,4 @@
+Namespace ACCTivateApp.ACCTivateAppInterfaces
+	Public Interface IXPathParser
+	End Interface
+End Namespace

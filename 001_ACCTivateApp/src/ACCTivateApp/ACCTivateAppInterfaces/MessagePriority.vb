@@ -1,0 +1,8 @@
+Namespace ACCTivateApp.ACCTivateAppInterfaces
+	Public Enum MessagePriority
+		None
+		Information
+		Warning
+		Critical
+	End Enum
+End Namespace
