@@ -4,14 +4,6 @@ Imports System.Text
 Namespace ACCTivateApp.ACCTivate
 
 ''' <summary>
-''' Implemented by the objects that can say who and where a log entry comes from: the
-''' configuration, the application and the user.
-''' </summary>
-Public Interface ILogHeader
-    ReadOnly Property LogHeader As ErrorLog.LogHeader
-End Interface
-
-''' <summary>
 ''' The shared error log. Each entry is appended to one file a day in the log directory (or a
 ''' subdirectory of it), headed by the time and the fields of the LogHeader that are known.
 ''' </summary>
