@@ -14,7 +14,7 @@ Namespace ACCTivateApp.ACCTivate
 
         Private m_CompanyIniInfo As CompanyIniInfo
 
-        Private m_Application As ACCTivateApp.Application
+        Private m_Application As Application
 
         Private m_ServerName As String
         Private m_Database As String

@@ -888,7 +888,7 @@ Namespace ACCTivateApp.ACCTivate
       Return Nothing
     End Function
 
-    Public Sub ReadXml(Reader As Xml.XmlReader) Implements IXmlSerializable.ReadXml
+    Public Sub ReadXml(Reader As System.Xml.XmlReader) Implements IXmlSerializable.ReadXml
 
       Dim Serializer As New XmlSerializer(GetType(ApplicationLicenseInformationSerializable))
       Dim Empty As Boolean = Reader.IsEmptyElement
@@ -932,7 +932,7 @@ Namespace ACCTivateApp.ACCTivate
 
     End Sub
 
-    Public Sub WriteXml(Writer As Xml.XmlWriter) Implements IXmlSerializable.WriteXml
+    Public Sub WriteXml(Writer As System.Xml.XmlWriter) Implements IXmlSerializable.WriteXml
 
       Dim Serializer As New XmlSerializer(GetType(ApplicationLicenseInformationSerializable))
 

@@ -135,6 +135,16 @@ Partial Public Class Common
         ModifyPermission
     End Enum
 
+    ''' <summary>
+    ''' How GetCodeList finds one item: by GUID, by QuickBooks list ID or by text.
+    ''' </summary>
+    Public Enum TypeID
+        idNone
+        idGUID
+        idListID
+        idText
+    End Enum
+
     Public Shared Function GetFinancialBackend() As Common.FinancialBackend
         Return Common.FinancialBackend.Intacct
     End Function

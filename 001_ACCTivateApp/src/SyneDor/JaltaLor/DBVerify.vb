@@ -560,7 +560,7 @@ Partial Public Class DBVerify
     ''' False the backup is appended as a new set. Before that, a file holding MaxSets or more sets
     ''' (10 when negative) prompts for a rename, and Cancel throws "Backup cancelled.".
     ''' </summary>
-    Public Sub BackupSQLDatabase(ByRef BackupDir As String, ByRef BackupFile As String, BackupDesc As String, Overwrite As Boolean, Optional MaxSets As Integer = -1) Implements IDBVerify.BackupSQLDatabase
+    Public Sub BackupSQLDatabase(ByRef BackupDir As String, ByRef BackupFile As String, BackupDesc As String, Overwrite As Boolean, Optional MaxSets As Integer = -1)
         Dim svr As Smo.Server
         If BackupDir = "" Then
             BackupDir = GetStandardBackupDir()
