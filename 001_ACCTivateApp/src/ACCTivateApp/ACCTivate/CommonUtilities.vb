@@ -1,4 +1,5 @@
 Imports System.Globalization
+Imports System.Runtime.InteropServices
 Imports System.Xml
 Imports System.Xml.XPath
 
@@ -142,8 +143,8 @@ Namespace ACCTivateApp.ACCTivate
         ''' Compares text with its runs of digits taken as numbers, so "A2" sorts before "A10".
         ''' </summary>
         Public Shared Function NaturalStringComparison(ByVal X As String, ByVal Y As String) As Integer
-            Dim PartsX As String() = Text.RegularExpressions.Regex.Split(If(X, ""), "(\d+)")
-            Dim PartsY As String() = Text.RegularExpressions.Regex.Split(If(Y, ""), "(\d+)")
+            Dim PartsX As String() = System.Text.RegularExpressions.Regex.Split(If(X, ""), "(\d+)")
+            Dim PartsY As String() = System.Text.RegularExpressions.Regex.Split(If(Y, ""), "(\d+)")
             For I As Integer = 0 To Math.Min(PartsX.Length, PartsY.Length) - 1
                 Dim Result As Integer
                 Dim NX, NY As Decimal
@@ -173,6 +174,93 @@ Namespace ACCTivateApp.ACCTivate
             Return String.Join(Separator, Messages)
         End Function
 
+        ''' <summary>
+        ''' Text for HTML or XML: &amp;, &lt;, &gt; and quotes escaped; with LineBreaks each line
+        ''' break becomes &lt;br /&gt;.
+        ''' </summary>
+        Public Shared Function EscapeHTML(ByVal Value As String, ByVal LineBreaks As Boolean) As String
+            Dim Text As String = Net.WebUtility.HtmlEncode(If(Value, ""))
+            If LineBreaks Then Text = Text.Replace(vbCrLf, vbLf).Replace(vbCr, vbLf).Replace(vbLf, "<br />")
+            Return Text
+        End Function
+
+        ''' <summary>
+        ''' The inside of a JSON string literal: quote, backslash and control characters escaped.
+        ''' </summary>
+        Public Shared Function EscapeJsonString(ByVal Value As String) As String
+            Dim SB As New System.Text.StringBuilder()
+            For Each C As Char In If(Value, "")
+                Select Case C
+                    Case """"c : SB.Append("\""")
+                    Case "\"c : SB.Append("\\")
+                    Case ControlChars.Cr : SB.Append("\r")
+                    Case ControlChars.Lf : SB.Append("\n")
+                    Case ControlChars.Tab : SB.Append("\t")
+                    Case Else
+                        If AscW(C) < 32 Then SB.Append("\u").Append(AscW(C).ToString("x4")) Else SB.Append(C)
+                End Select
+            Next
+            Return SB.ToString()
+        End Function
+
+        ''' <summary>
+        ''' The lines that are not empty, one per line.
+        ''' </summary>
+        Public Shared Function JoinLines(ByVal ParamArray Lines As String()) As String
+            Return String.Join(vbCrLf, Lines.Where(Function(L) Not String.IsNullOrWhiteSpace(L)).Select(Function(L) L.Trim()))
+        End Function
+
+        ''' <summary>
+        ''' Runs of white space become one space; the ends are trimmed.
+        ''' </summary>
+        Public Shared Function NormalizeSpace(ByVal Value As String) As String
+            Return System.Text.RegularExpressions.Regex.Replace(If(Value, ""), "\s+", " ").Trim()
+        End Function
+
+        ''' <summary>
+        ''' A card number with all but its last four digits masked.
+        ''' </summary>
+        Public Shared Function MaskCCNumber(ByVal Value As String) As String
+            Dim Digits As String = New String(If(Value, "").Where(Function(C) Char.IsDigit(C)).ToArray())
+            If Digits.Length <= 4 Then Return Digits
+            Return New String("X"c, Digits.Length - 4) & Digits.Substring(Digits.Length - 4)
+        End Function
+
+        ''' <summary>
+        ''' Sets the query parameter of the URL, replacing its old value or adding it.
+        ''' </summary>
+        Public Shared Sub SetHttpParameter(ByRef Url As String, ByVal Name As String, ByVal Value As Object)
+            Dim Pair As String = Uri.EscapeDataString(Name) & "=" & EscapeURL(Value)
+            Dim Pattern As String = "([?&])" & System.Text.RegularExpressions.Regex.Escape(Uri.EscapeDataString(Name)) & "=[^&#]*"
+            If System.Text.RegularExpressions.Regex.IsMatch(Url, Pattern) Then
+                Url = System.Text.RegularExpressions.Regex.Replace(Url, Pattern, "$1" & Pair.Replace("$", "$$"))
+            Else
+                Dim Hash As Integer = Url.IndexOf("#"c)
+                Dim Fragment As String = If(Hash >= 0, Url.Substring(Hash), "")
+                If Hash >= 0 Then Url = Url.Substring(0, Hash)
+                Url &= If(Url.Contains("?"), "&", "?") & Pair & Fragment
+            End If
+        End Sub
+
+        ''' <summary>
+        ''' A new, empty file in the temporary folder.
+        ''' </summary>
+        Public Shared Function MakeTempFileName() As String
+            Return IO.Path.GetTempFileName()
+        End Function
+
+        ''' <summary>
+        ''' True while the control, or a control it sits on, is being edited in a designer.
+        ''' </summary>
+        Public Shared Function IsDesignerHosted(ByVal Control As Control) As Boolean
+            If ComponentModel.LicenseManager.UsageMode = ComponentModel.LicenseUsageMode.Designtime Then Return True
+            While Control IsNot Nothing
+                If Control.Site IsNot Nothing AndAlso Control.Site.DesignMode Then Return True
+                Control = Control.Parent
+            End While
+            Return False
+        End Function
+
 #End Region
 
 #Region "Dates"
@@ -190,12 +278,42 @@ Namespace ACCTivateApp.ACCTivate
             Return Date.TryParse(Value.Trim(), Culture, DateTimeStyles.None, Result)
         End Function
 
-        ''' <summary>
-        ''' Formats that mark the time as UTC ("u", or a literal Z) are given the time in UTC.
-        ''' </summary>
         Public Shared Function FormatDate(ByVal Value As Date, ByVal Format As String, ByVal Culture As CultureInfo) As String
-            If Format = "u" OrElse Format.EndsWith("'Z'") Then Value = Value.ToUniversalTime()
             Return Value.ToString(Format, Culture)
+        End Function
+
+#End Region
+
+#Region "Code lists"
+
+        <CLSCompliant(False)>
+        Public Shared Function GetCustomerType(Session As Session, IncludeInactive As Boolean, GUID As String, CustomerType As String) As ADODB.Recordset
+            If GUID <> vbNullString Then
+                Return GetCodeList(Session, "tbCustomerType", True, , , "CustomerType", TypeID.idGUID, CustomerTypePK, GUID)
+            ElseIf CustomerType <> vbNullString Then
+                Return GetCodeList(Session, "tbCustomerType", True, , , "CustomerType", TypeID.idText, "CustomerType", CustomerType, 31)
+            Else
+                Return GetCodeList(Session, "tbCustomerType", IncludeInactive, , , "CustomerType")
+            End If
+        End Function
+
+        <CLSCompliant(False)>
+        Public Shared Function GetSalesperson(Session As Session, IncludeInactive As Boolean, GUID As String, SalespersonID As String, ReadOnlyFlag As Boolean) As ADODB.Recordset
+            If GUID <> vbNullString Then
+                Return GetCodeList(Session, "tbSalespersonInfo", True, , , "SalespersonID", TypeID.idGUID, SalespersonPK, GUID, , ReadOnlyFlag)
+            ElseIf SalespersonID <> vbNullString Then
+                Return GetCodeList(Session, "tbSalespersonInfo", True, , , "SalespersonID", TypeID.idText, "SalespersonID", SalespersonID, 31, ReadOnlyFlag)
+            Else
+                Return GetCodeList(Session, "tbSalespersonInfo", IncludeInactive, , , "SalespersonID", , , , , ReadOnlyFlag)
+            End If
+        End Function
+
+        Public Shared Function GetProductClassByGUIDProductClass(Session As Session, GUIDProductClass As String) As DataRow
+            Using Cmd As New SqlClient.SqlCommand("SELECT * FROM tbProductClass WHERE GUIDProductClass=@GUIDProductClass", Session.Connections.ConnectionADODotNet, Session.Connections.TransactionADODotNet)
+                Cmd.Parameters.Add("@GUIDProductClass", SqlDbType.UniqueIdentifier).Value = ToAdoDotNetGuid(GUIDProductClass)
+                Dim Table As DataTable = ReturnDataTable(Cmd, "tbProductClass", False)
+                Return If(Table.Rows.Count > 0, Table.Rows(0), Nothing)
+            End Using
         End Function
 
 #End Region
@@ -228,17 +346,71 @@ Namespace ACCTivateApp.ACCTivate
             Return If(Namespaces Is Nothing, Navigator.Select(XPath), Navigator.Select(XPath, Namespaces)).Count
         End Function
 
+        <StructLayout(LayoutKind.Sequential, CharSet:=CharSet.Unicode)>
+        Private Structure SHARE_INFO_2
+            Public shi2_netname As String
+            Public shi2_type As Integer
+            Public shi2_remark As String
+            Public shi2_permissions As Integer
+            Public shi2_max_uses As Integer
+            Public shi2_current_uses As Integer
+            Public shi2_path As String
+            Public shi2_passwd As String
+        End Structure
+
+        ''' <summary>
+        ''' A path on a mapped network drive as its UNC name (\\server\share\...); any other path
+        ''' unchanged.
+        ''' </summary>
+        Public Shared Function ForceUNCName(ByVal Filepath As String) As String
+            If Filepath.StartsWith("\\") Then Return Filepath
+            Const UNIVERSAL_NAME_INFO_LEVEL As Integer = 1
+            Dim Size As Integer = 1024
+            Dim Buffer As IntPtr = Marshal.AllocHGlobal(Size)
+            Try
+                If WNetGetUniversalName(Filepath, UNIVERSAL_NAME_INFO_LEVEL, Buffer, Size) = 0 Then
+                    Return Marshal.PtrToStringUni(Marshal.ReadIntPtr(Buffer))
+                End If
+            Catch ex As Exception When TypeOf ex Is DllNotFoundException OrElse TypeOf ex Is EntryPointNotFoundException
+                ' No Windows networking here, so there are no mapped drives either.
+            Finally
+                Marshal.FreeHGlobal(Buffer)
+            End Try
+            Return Filepath
+        End Function
+
+        ''' <summary>
+        ''' Splits \\server\share\rest into the server and the path that the share stands for on
+        ''' that server; LocalPath stays "" when the share cannot be read.
+        ''' </summary>
+        Public Shared Sub GetLocalPath(ByVal UNCPath As String, ByRef ServerName As String, ByRef LocalPath As String)
+            Dim Parts As String() = UNCPath.TrimStart("\"c).Split("\"c)
+            ServerName = Parts(0)
+            LocalPath = ""
+            If Parts.Length < 2 Then Return
+            Dim Buffer As IntPtr = IntPtr.Zero
+            Try
+                If NetShareGetInfoW(ServerName, Parts(1), 2, Buffer) = 0 Then
+                    Dim Info As SHARE_INFO_2 = CType(Marshal.PtrToStructure(Buffer, GetType(SHARE_INFO_2)), SHARE_INFO_2)
+                    LocalPath = IO.Path.Combine(Info.shi2_path, String.Join("\", Parts, 2, Parts.Length - 2))
+                End If
+            Catch ex As Exception When TypeOf ex Is DllNotFoundException OrElse TypeOf ex Is EntryPointNotFoundException
+            Finally
+                If Buffer <> IntPtr.Zero Then NetApiBufferFree(Buffer)
+            End Try
+        End Sub
+
         ''' <summary>
         ''' The UTF-8 text encrypted with MD5Crypt under the key, in base 64.
         ''' </summary>
         Public Shared Function EncryptPassword(ByVal Value As String, ByVal Key As String) As String
             If Value = "" Then Return ""
-            Return MD5Crypt.Encrypt(Text.Encoding.ASCII.GetBytes(Key), Text.Encoding.UTF8.GetBytes(Value))
+            Return MD5Crypt.Encrypt(System.Text.Encoding.ASCII.GetBytes(Key), System.Text.Encoding.UTF8.GetBytes(Value))
         End Function
 
         Public Shared Function DecryptPassword(ByVal Value As String, ByVal Key As String) As String
             If Value = "" Then Return ""
-            Return Text.Encoding.UTF8.GetString(MD5Crypt.DecryptAsBinary(Text.Encoding.ASCII.GetBytes(Key), Value))
+            Return System.Text.Encoding.UTF8.GetString(MD5Crypt.DecryptAsBinary(System.Text.Encoding.ASCII.GetBytes(Key), Value))
         End Function
 
 #End Region

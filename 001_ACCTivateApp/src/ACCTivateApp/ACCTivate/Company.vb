@@ -586,12 +586,12 @@ Public Class Company
 
     Public Function EncryptCreditCardNumber(ByVal Number As String) As String
         If Number = "" Then Return ""
-        Return MD5Crypt.Encrypt(CreditCardKey(), Text.Encoding.ASCII.GetBytes(Number))
+        Return MD5Crypt.Encrypt(CreditCardKey(), System.Text.Encoding.ASCII.GetBytes(Number))
     End Function
 
     Public Function DecryptCreditCardNumber(ByVal Encrypted As String) As String
         If Encrypted = "" Then Return ""
-        Return Text.Encoding.ASCII.GetString(MD5Crypt.DecryptAsBinary(CreditCardKey(), Encrypted))
+        Return System.Text.Encoding.ASCII.GetString(MD5Crypt.DecryptAsBinary(CreditCardKey(), Encrypted))
     End Function
 
 #End Region
