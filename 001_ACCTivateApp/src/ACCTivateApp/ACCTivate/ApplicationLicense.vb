@@ -913,7 +913,7 @@ Friend Class ApplicationLicense
                 Dim Command As New SqlCommand("UPDATE tbHostedCompany SET LicenseSummary = @LicenseSummary, Generation = @Generation WHERE GUIDHostedCompany = @GUIDHostedCompany OR @GUIDHostedCompany IS NULL", Connection)
                 Command.Parameters.Add("@LicenseSummary", SqlDbType.Text).Value = EncryptPassword(LicenseSummary, "LICENSE_ENCRYPTION_KEY_PLACEHOLDER")
                 Command.Parameters.Add("@Generation", SqlDbType.VarChar).Value = EncryptCounter(Counter)
-                Command.Parameters.Add("@GUIDHostedCompany", SqlDbType.UniqueIdentifier).Value = IfNull(HostedCompanyFilter, DBNull.Value, Nothing)
+                Command.Parameters.Add("@GUIDHostedCompany", SqlDbType.UniqueIdentifier).Value = Common.IfNull(HostedCompanyFilter, DBNull.Value, Nothing)
                 Command.ExecuteNonQuery()
             End Using
         End Sub

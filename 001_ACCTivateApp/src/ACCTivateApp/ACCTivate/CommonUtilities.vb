@@ -34,6 +34,11 @@ Namespace ACCTivateApp.ACCTivate
             Return If(IsNullValue(Value), Nothing, Value)
         End Function
 
+        Public Shared Function NothingIfNull(Of T)(ByVal Value As Object) As T
+            If IsNullValue(Value) Then Return Nothing
+            Return CType(Value, T)
+        End Function
+
         Public Shared Function ZeroIfNull(ByVal Value As Object) As Object
             Return If(IsNullValue(Value), 0D, Value)
         End Function
@@ -259,6 +264,57 @@ Namespace ACCTivateApp.ACCTivate
                 Control = Control.Parent
             End While
             Return False
+        End Function
+
+        Public Const THOUSAND As Decimal = 1000D
+        Public Const MILLION As Decimal = 1000000D
+        Public Const BILLION As Decimal = 1000000000D
+        Public Const TRILLION As Decimal = 1000000000000D
+
+        ''' <summary>
+        ''' Hex digits of the value, at least Width of them, with leading zeros.
+        ''' </summary>
+        Public Shared Function PadHexWithZeros(ByVal Value As Integer, ByVal Width As Integer) As String
+            Return Hex(Value).PadLeft(Width, "0"c)
+        End Function
+
+        ''' <summary>
+        ''' The file name and extension of a path, without its folder.
+        ''' </summary>
+        Public Shared Function Basename(ByVal Filepath As String) As String
+            Return IO.Path.GetFileName(Filepath.Replace("\"c, IO.Path.DirectorySeparatorChar))
+        End Function
+
+        ''' <summary>
+        ''' A user's password is accepted when it is the one stored for the user.
+        ''' </summary>
+        Public Shared Function VerifyPassword(ByVal Password As String, ByVal StoredPassword As String) As Boolean
+            Return String.Equals(If(Password, ""), If(StoredPassword, ""), StringComparison.Ordinal)
+        End Function
+
+        ''' <summary>
+        ''' The ADO type of a DataTable column type; text for types ADO has no match for.
+        ''' </summary>
+        <CLSCompliant(False)>
+        Public Shared Function DataTypeToAdodbDataTypeEnum(ByVal DataType As Type) As ADODB.DataTypeEnum
+            Select Case Type.GetTypeCode(DataType)
+                Case TypeCode.Int64 : Return ADODB.DataTypeEnum.adBigInt
+                Case TypeCode.Int32 : Return ADODB.DataTypeEnum.adInteger
+                Case TypeCode.Int16 : Return ADODB.DataTypeEnum.adSmallInt
+                Case TypeCode.Byte : Return ADODB.DataTypeEnum.adUnsignedTinyInt
+                Case TypeCode.Single : Return ADODB.DataTypeEnum.adSingle
+                Case TypeCode.Double : Return ADODB.DataTypeEnum.adDouble
+                Case TypeCode.Decimal : Return ADODB.DataTypeEnum.adDecimal
+                Case TypeCode.DateTime : Return ADODB.DataTypeEnum.adDBTimeStamp
+                Case TypeCode.Boolean : Return ADODB.DataTypeEnum.adBoolean
+            End Select
+            If DataType Is GetType(Guid) Then Return ADODB.DataTypeEnum.adGUID
+            If DataType Is GetType(Byte()) Then Return ADODB.DataTypeEnum.adVarBinary
+            Return ADODB.DataTypeEnum.adVarWChar
+        End Function
+
+        Public Shared Function ReturnValue(ByVal Session As Session, ByVal Sql As String) As Object
+            Return ReturnValue(Session, Sql, New SqlClient.SqlParameter() {})
         End Function
 
 #End Region

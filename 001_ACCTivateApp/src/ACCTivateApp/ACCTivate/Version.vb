@@ -16,7 +16,7 @@ Public Class Version
 
     DisplayFormat = DisplayFormat.ToLowerInvariant()
 
-    If Not IsIn(DisplayFormat, {"m", "h", "f"}) Then
+    If Not Common.IsIn(DisplayFormat, {"m", "h", "f"}) Then
       Throw New ArgumentException("Invalid DisplayFormat", "DisplayFormat")
     End If
 

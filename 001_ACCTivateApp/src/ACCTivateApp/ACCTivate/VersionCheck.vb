@@ -90,8 +90,8 @@ Public Class VersionCheck
         Dim DestinationFile As String = ""
         Dim PackageVersion As String
         Dim bMissing As Boolean
-        Dim FileVer As Version = Nothing
-        Dim PreferredVer As Version
+        Dim FileVer As System.Version = Nothing
+        Dim PreferredVer As System.Version
         Dim ErrMsg As String = ""
 
         bReboot = False
@@ -124,7 +124,7 @@ Public Class VersionCheck
                             ErrMsg = "Could not get version of " & DestinationFile & "."
                             bMissing = True
                         Else
-                            PreferredVer = New Version(DepList(i).MinVersion)
+                            PreferredVer = New System.Version(DepList(i).MinVersion)
                             If (FileVer < PreferredVer) Then
                                 ErrMsg = "File " & DestinationFile & " is out of date (" & FileVer.ToString & " < " & PreferredVer.ToString & ")."
                                 bMissing = True
@@ -140,7 +140,7 @@ Public Class VersionCheck
                         Case 0
 
                             bMissing = False
-                            PreferredVer = New Version(DepList(i).MinVersion)
+                            PreferredVer = New System.Version(DepList(i).MinVersion)
                             If (FileVer < PreferredVer) Then
                                 ErrMsg = "File " & DestinationFile & " is out of date (" & FileVer.ToString & " < " & PreferredVer.ToString & ")."
                                 bMissing = True
@@ -228,11 +228,11 @@ Public Class VersionCheck
         Call DLLRegister.DllRegisterServer(DLLPath)
     End Sub
 
-    Public Shared Function GetVersionByProgID(ByVal ProgID As String, ByRef Version As Version) As Integer
+    Public Shared Function GetVersionByProgID(ByVal ProgID As String, ByRef Version As System.Version) As Integer
         Return GetVersionByProgID(ProgID, Version, Nothing)
     End Function
 
-    Public Shared Function GetVersionByProgID(ByVal ProgID As String, ByRef Version As Version, ByRef Path As String) As Integer
+    Public Shared Function GetVersionByProgID(ByVal ProgID As String, ByRef Version As System.Version, ByRef Path As String) As Integer
         Dim CLSID As String = ""
 
         Using GuidKey As RegistryKey = Registry.ClassesRoot.OpenSubKey(ProgID & "\CLSID", False)
@@ -246,11 +246,11 @@ Public Class VersionCheck
         End If
     End Function
 
-    Public Shared Function GetVersionByCLSID(ByVal CLSID As String, ByRef Version As Version) As Integer
+    Public Shared Function GetVersionByCLSID(ByVal CLSID As String, ByRef Version As System.Version) As Integer
         Return GetVersionByCLSID(CLSID, Version, Nothing)
     End Function
 
-    Public Shared Function GetVersionByCLSID(ByVal CLSID As String, ByRef Version As Version, ByRef Path As String) As Integer
+    Public Shared Function GetVersionByCLSID(ByVal CLSID As String, ByRef Version As System.Version, ByRef Path As String) As Integer
         Dim FilePath As String = ""
         ' A 64-bit process reads the Wow6432Node view to find 32-bit registrations. Path is
         ' assigned only when a server path is found; otherwise 2 is returned.
@@ -271,7 +271,7 @@ Public Class VersionCheck
     ''' Returns 1 when version info cannot be read, such as for a missing file. A file without a
     ''' version resource yields 0.0.0.0.
     ''' </summary>
-    Public Shared Function GetVersionByPath(ByVal PathName As String, ByRef Version As Version) As Integer
+    Public Shared Function GetVersionByPath(ByVal PathName As String, ByRef Version As System.Version) As Integer
         Dim FVI As FileVersionInfo
         Try
             FVI = FileVersionInfo.GetVersionInfo(PathName)
@@ -279,7 +279,7 @@ Public Class VersionCheck
             Return 1
         End Try
 
-        Version = New Version(FVI.FileMajorPart, FVI.FileMinorPart, FVI.FileBuildPart, FVI.FilePrivatePart)
+        Version = New System.Version(FVI.FileMajorPart, FVI.FileMinorPart, FVI.FileBuildPart, FVI.FilePrivatePart)
 
         Return 0
     End Function

@@ -350,7 +350,7 @@ Public Class User
     ''' <param name="PermissionGroup">The permission group, e.g. "Vendors"</param>
     ''' <param name="Permission">The permission, e.g. "Add"</param>
     Public Function GetAccessPermission(ByVal PermissionGroup As String, ByVal Permission As String) As AccessPermissionType
-        Dim permissionRow As DataRow = m_AccessPermissionView.FindRow(PermissionGroup, Permission)
+        Dim permissionRow As DataRow = m_AccessPermissionView.FindRow(New Object() {PermissionGroup, Permission})
         If permissionRow Is Nothing Then
             Return AccessPermissionType.NoPermission
         Else
