@@ -103,7 +103,7 @@ Partial Public Class Common
             If IsSQLDate(SelText) Then
                 Dim f As DateTime = CDate(SelText)
                 If Columns = "" Then
-                    Sql = "DateYear = " & Year(f) & " AND DateMonth = " & Month(f) & " AND DateDay = " & Day(f)
+                    Sql = "DateYear = " & Year(f) & " AND DateMonth = " & Month(f) & " AND DateDay = " & DateAndTime.Day(f)
                 Else
                     ' Half-open range from midnight to the next midnight, so rows with any time on
                     ' that day match.
@@ -256,7 +256,7 @@ Partial Public Class Common
             ' Copied into a local because the ByRef parameter cannot be used inside the comparison
             ' lambda. Array.Sort is not stable, so equal strings may come back in any index order.
             Dim SortValues() As String = Values
-            Array.Sort(res, Function(ByVal X As Integer, ByVal Y As Integer) NaturalCompare(SortValues(X), SortValues(Y)))
+            Array.Sort(res, Function(ByVal X As Integer, ByVal Y As Integer) NaturalStringComparison(SortValues(X), SortValues(Y)))
         End If
         Return res
     End Function

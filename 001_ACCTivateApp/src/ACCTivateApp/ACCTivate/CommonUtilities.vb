@@ -11,6 +11,11 @@ Namespace ACCTivateApp.ACCTivate
     ''' </summary>
     Partial Public Class Common
 
+        ''' <summary>
+        ''' An action on one value, for a lambda that a method keeps in a local.
+        ''' </summary>
+        Public Delegate Sub [Call](Of T)(ByVal Value As T)
+
 #Region "Null handling"
 
         Private Shared Function IsNullValue(ByVal Value As Object) As Boolean

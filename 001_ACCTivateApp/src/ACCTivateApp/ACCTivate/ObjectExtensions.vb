@@ -505,7 +505,7 @@ Public Module ObjectExtensions
     Public Function IsIn(Of T)(This As T, ParamArray CheckList As T()) As Boolean
         ' Strings are compared without regard to case. Other types, and a Nothing string, use
         ' default equality.
-        If TypeOf This Is String Then Return Array.Exists(CheckList, Function(Item) (String.Compare(This, Item, True) = 0))
+        If TypeOf This Is String Then Return Array.Exists(CheckList, Function(Item) (String.Compare(CObj(This), CObj(Item), True) = 0))
         Return Array.Exists(CheckList, Function(Item) (EqualityComparer(Of T).Default.Equals(This, Item)))
     End Function
 
@@ -2977,7 +2977,7 @@ Public Module ObjectExtensions
         If Common.IsIn(Node.NodeType, XPath.XPathNodeType.Attribute, XPath.XPathNodeType.Namespace) Then Return Node.OuterXml
 
         Dim Buffer As New System.IO.StringWriter(CultureInfo.InvariantCulture)
-        Dim Setting As New Xml.XmlWriterSettings()
+        Dim Setting As New System.Xml.XmlWriterSettings()
         Setting.Indent = False
         Setting.OmitXmlDeclaration = True
         ' Auto allows a fragment as well as a full document, since the node may be any element.
