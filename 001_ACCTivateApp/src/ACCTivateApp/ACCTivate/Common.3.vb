@@ -186,8 +186,8 @@ Namespace ACCTivateApp.ACCTivate
           As IPriceInfo _
           Implements ICommon.LookupPrice2
 
-            Using session As Session = CType(User, User).OpenSession(SessionOptions.UseConnectionPool)
-                Return ComInterop_LookupPrice(session, GUIDProduct, GUIDWarehouse, IDCust, ContractID, PriceDate, PriceCode, PriceUnit, ProductPriceCategory, Quantity, Weight, Length, DontUseListAsDefault, ExchangeRate)
+            Using session As Session = CType(User, User).OpenSession()
+                Return ICommon_LookupPrice(session, GUIDProduct, GUIDWarehouse, IDCust, ContractID, PriceDate, PriceCode, PriceUnit, ProductPriceCategory, Quantity, Weight, Length, DontUseListAsDefault, ExchangeRate)
             End Using
         End Function
 
@@ -197,7 +197,7 @@ Namespace ACCTivateApp.ACCTivate
                 PrCat As String, PrWeight As Object, PrLength As Object, PriceDate As Object, ExchangeRate As Object, ByRef PriceList As IPriceList) _
         Implements ICommon.GetDisplayPriceList
 
-            Using session As Session = CType(User, User).OpenSession(SessionOptions.UseConnectionPool)
+            Using session As Session = CType(User, User).OpenSession()
 
                 Dim decimals As Integer = session.Company.GetCalculatedPriceDecimalPlaces
 

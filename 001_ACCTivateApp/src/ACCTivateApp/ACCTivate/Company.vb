@@ -14,13 +14,6 @@ Namespace ACCTivateApp.ACCTivate
 Public Class Company
     Implements ICompany
 
-    ''' <summary>
-    ''' The database a session is opened on (User.OpenSession).
-    ''' </summary>
-    Public Enum Databases
-        Current
-    End Enum
-
     Private ReadOnly m_CompanyConnectionInformation As CompanyConnectionInformation
     Private ReadOnly m_Tables As New Dictionary(Of String, DataTable)(StringComparer.OrdinalIgnoreCase)
     Private m_Options As DataTable

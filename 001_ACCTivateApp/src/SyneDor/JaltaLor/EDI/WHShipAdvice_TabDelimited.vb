@@ -211,7 +211,7 @@ Namespace ACCTivateApp.ACCTivate.EDI
             Dim updStatements As New List(Of String)  'Creating List.
 
             Try
-                Using Session As Session = m_User.OpenSession(Company.Databases.Current)
+                Using Session As Session = m_User.OpenSession()
                     ' The shared state is reset for each file. Details, counters and rows would
                     ' otherwise carry over from the previous file.
                     Shipment_Clear()    'Initialize global variables.
@@ -620,7 +620,7 @@ Namespace ACCTivateApp.ACCTivate.EDI
                 ' statements run at offsets 0, 100 and 200, with 100, 100 and 50 statements.
                 Dim InsertTable As Boolean = UpdateStatements_ToString(UpdateStatements).ContainsThis("declare @")
 
-                Using Session As Session = User.OpenSession(Company.Databases.Current)
+                Using Session As Session = User.OpenSession()
                     Using myTrans As Transaction = Session.Connections.BeginTransaction
                         Try
                             Dim batchSize As Integer = If(InsertTable, 1, 100)
@@ -717,7 +717,7 @@ Namespace ACCTivateApp.ACCTivate.EDI
                         ' Falls back to the SerialNumber column when LotNumber is empty.
                         Dim strLotNumber As String = Data(ItemColumn.LotNumber).IfEmpty(Data(ItemColumn.SerialNumber))
                         If strLotNumber.IsNotEmpty Then
-                            Using Session2 As Session = Session.User.OpenSession(Company.Databases.Current)
+                            Using Session2 As Session = Session.User.OpenSession()
                                 'Find the Lot on Partner and Item's Warehouse.
                                 Dim strWarehouseID As String = Session2.Company.GetWarehouseIDFromGUIDWarehouse(FoundItem.GUIDWarehouse)
                                 Dim dtLots As DataTable = GetLotsTable(Session, FoundItem.GUIDProduct, FoundItem.GUIDWarehouse, GetLotsCommand(Session2, False), #12/31/9999#)
