@@ -10,9 +10,10 @@ Namespace ACCTivateApp.ACCTivate
 ''' and the command line the host was started with. It opens the Application.
 ''' </summary>
 ''' <remarks>
+''' The data folder is the ACCTivateDataPath setting of Acctivate.exe.config in the Acctivate
+''' folder, else the Acctivate folder itself; the logs are kept in its Logs folder.
 ''' acct.ini lies in the Acctivate folder. Its sections:
-''' [Global] DataPath, LogPath, CustomReportPath (relative paths are taken from the Acctivate
-''' folder), OLEDBProvider, HostedMachineGUID.
+''' [Global] OLEDBProvider, HostedMachineGUID.
 ''' [Registration] SupportID, SupportPassword.
 ''' [Datasources] one line Name=DatabaseProduct for each database server, whose settings are in
 ''' [Datasource Name]: Server, UserID, Password, Path, Prefix, Provider.
@@ -217,11 +218,17 @@ Public Class ApplicationConfiguration
     End Function
 
     ''' <summary>
-    ''' The DataPath as written in acct.ini; the Acctivate folder when there is none.
+    ''' The data folder as it is written in Acctivate.exe.config; the Acctivate folder when the
+    ''' setting or the file is missing.
     ''' </summary>
     Public ReadOnly Property RawACCTivateDataPath As String
         Get
-            Return GetValue("Global", "DataPath", m_ACCTivatePath)
+            Try
+                Dim Config As System.Configuration.Configuration = System.Configuration.ConfigurationManager.OpenExeConfiguration(Path.Combine(m_ACCTivatePath, "Acctivate.exe"))
+                If Config.AppSettings.Settings("ACCTivateDataPath") IsNot Nothing Then Return Config.AppSettings.Settings("ACCTivateDataPath").Value
+            Catch ex As System.Configuration.ConfigurationErrorsException
+            End Try
+            Return m_ACCTivatePath
         End Get
     End Property
 
@@ -232,11 +239,10 @@ Public Class ApplicationConfiguration
     End Property
 
     ''' <summary>
-    ''' The log folder, created when missing: LogPath in acct.ini, else Logs in the data folder.
+    ''' The Logs folder of the data folder, created when missing.
     ''' </summary>
     Public Function GetLogDirectory() As String
-        Dim LogDirectory As String = GetValue("Global", "LogPath")
-        LogDirectory = If(LogDirectory = "", Path.Combine(ACCTivateDataPath, "Logs"), FullPath(LogDirectory))
+        Dim LogDirectory As String = Path.Combine(ACCTivateDataPath, "Logs")
         Try
             Directory.CreateDirectory(LogDirectory)
         Catch
@@ -245,8 +251,7 @@ Public Class ApplicationConfiguration
     End Function
 
     Public Function GetCustomReportDirectory() As String
-        Dim ReportDirectory As String = GetValue("Global", "CustomReportPath")
-        Return If(ReportDirectory = "", Path.Combine(ACCTivateDataPath, "Custom Reports"), FullPath(ReportDirectory))
+        Return Path.Combine(ACCTivateDataPath, "Custom Reports")
     End Function
 
     ''' <summary>
@@ -254,7 +259,7 @@ Public Class ApplicationConfiguration
     ''' folder.
     ''' </summary>
     Public Shared Function GetTemplatePath(ByVal AcctivatePath As String) As String
-        Return Path.Combine(AcctivatePath, "Data")
+        Return Path.Combine(AcctivatePath, "Database")
     End Function
 
     Public Function GetTemplatePath() As String
