@@ -440,7 +440,7 @@ L5:
           "Data Source=" & ServerName & ";Initial Catalog=" & DBName & ";" & _
            If(TrustConn, "Trusted_Connection=yes", "uid=" & DBLogin & ";pwd=" & DBPWD) & _
            ";Pooling=" & If(ACCTivateConfig.EnableConnectionPooling, "true", "false") & _
-           ";Asynchronous Processing=true;Application Name=Acctivate (.NET)"
+           ";Application Name=Acctivate (.NET)"
         Dim Cn_ADODotNet_Reader As String = JetConnStr
         Dim Cn_ADODotNet As String = ADODotNetConnStr
         Dim Cn_ADODotNet_New As String = ADODotNetConnStr

@@ -54,14 +54,14 @@ Namespace ACCTivateApp.ACCTivate
                                                ) As String
       ' Uses the same sign-in rule as the ADODB string, but always states Pooling. For example,
       ' server SRV1, database Acct, no user and pooling on give Data Source=SRV1;Initial
-      ' Catalog=Acct;Trusted_Connection=yes;Pooling=true;Asynchronous Processing=true;Application
+      ' Catalog=Acct;Trusted_Connection=yes;Pooling=true;Application
       ' Name=Acctivate (.NET).
       Return "Data Source=" & DatabaseServer & ";Initial Catalog=" & Database & ";" &
              If(DatabaseUserID = "",
                 "Trusted_Connection=yes",
                 "uid=" & DatabaseUserID & ";pwd=" & DatabasePassword) &
              ";Pooling=" & If(ConnectionPooling = True, "true", "false") &
-             ";Asynchronous Processing=true;Application Name=Acctivate (.NET)"
+             ";Application Name=Acctivate (.NET)"
     End Function
 
     Public ReadOnly Property DatasourceName As String Implements IDatasource.DatasourceName
