@@ -359,3 +359,12 @@ namespace AxXtremeReportControl
         }
     }
 }
+
+// The report control's interop namespace under its assembly's name, which Intacct.vb imports and uses
+// nothing from; the type below only makes the namespace exist.
+namespace Interop.XtremeReportControl
+{
+    internal static class ImportedNamespace
+    {
+    }
+}

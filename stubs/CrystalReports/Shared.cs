@@ -204,6 +204,18 @@ namespace CrystalDecisions.Shared
         public bool CreateBookmarksFromGroupTree { get; set; }
     }
 
+    public class ExcelDataOnlyFormatOptions : ExportFormatOptions
+    {
+        public bool ExportImages { get; set; }
+        public bool ExportObjectFormatting { get; set; }
+        public bool ExportPageHeaderAndPageFooter { get; set; }
+        public bool MaintainColumnAlignment { get; set; }
+        public bool MaintainRelativeObjectPosition { get; set; }
+        public bool ShowGroupOutlines { get; set; }
+        public bool SimplifyPageHeaders { get; set; }
+        public bool UseWorksheetFunctionsForSummaries { get; set; }
+    }
+
     public class ExportOptions
     {
         public ExportFormatType ExportFormatType { get; set; }

@@ -3,6 +3,7 @@
 namespace AxXtremeMarkup
 {
     using System;
+    using System.Collections.Generic;
     using System.ComponentModel;
     using System.Text;
     using System.Windows.Forms;
@@ -13,6 +14,7 @@ namespace AxXtremeMarkup
     {
         private readonly LinkLabel m_Label = new LinkLabel();
         private readonly MarkupContext m_Context = new MarkupContext();
+        private readonly List<LinkLabel.Link> m_Links = new List<LinkLabel.Link>();
         private string m_Caption = "";
 
         public AxMarkupLabel()
@@ -38,7 +40,7 @@ namespace AxXtremeMarkup
             set
             {
                 m_Caption = value ?? "";
-                m_Label.Links.Clear();
+                m_Links.Clear();
                 StringBuilder text = new StringBuilder();
                 try
                 {
@@ -46,18 +48,15 @@ namespace AxXtremeMarkup
                 }
                 catch (System.Xml.XmlException)
                 {
-                    // Not well-formed markup is shown as it is.
-                    m_Label.Links.Clear();
+                    // Markup that is not well-formed is shown as it is.
+                    m_Links.Clear();
                     text.Clear().Append(m_Caption);
-                    m_Pending.Clear();
                 }
+                m_Label.Links.Clear();
                 m_Label.Text = text.ToString().TrimEnd('\n');
-                foreach (LinkLabel.Link link in m_Pending) m_Label.Links.Add(link);
-                m_Pending.Clear();
+                foreach (LinkLabel.Link link in m_Links) m_Label.Links.Add(link);
             }
         }
-
-        private readonly System.Collections.Generic.List<LinkLabel.Link> m_Pending = new System.Collections.Generic.List<LinkLabel.Link>();
 
         private void AppendText(XElement element, StringBuilder text)
         {
@@ -77,7 +76,7 @@ namespace AxXtremeMarkup
                     break;
                 case "Hyperlink":
                     MarkupHyperlink link = new MarkupHyperlink { Tag = (string)element.Attribute("Tag") };
-                    m_Pending.Add(new LinkLabel.Link(start, text.Length - start, new object[] { (string)element.Attribute("Click"), link }));
+                    m_Links.Add(new LinkLabel.Link(start, text.Length - start, new object[] { (string)element.Attribute("Click"), link }));
                     break;
             }
         }

@@ -14,33 +14,33 @@ Namespace ACCTivateApp.ACCTivate
         Public Sub New(ByVal fld As DatabaseFieldDefinition)
             m_Name = fld.Name
             Select Case fld.ValueType
-                Case FieldValueType.BooleanField
+                Case CrystalDecisions.Shared.FieldValueType.BooleanField
                     m_Type = "Boolean"
                     Exit Select
-                Case FieldValueType.DateField
+                Case CrystalDecisions.Shared.FieldValueType.DateField
                     m_Type = "Date"
                     Exit Select
-                Case FieldValueType.DateTimeField
+                Case CrystalDecisions.Shared.FieldValueType.DateTimeField
                     m_Type = "Date"
                     Exit Select
-                Case FieldValueType.TimeField
+                Case CrystalDecisions.Shared.FieldValueType.TimeField
                     m_Type = "Date"
                     Exit Select
                 ' Currency and generic numbers both map to "Single". All date and time kinds
                 ' collapse to "Date".
-                Case FieldValueType.CurrencyField
+                Case CrystalDecisions.Shared.FieldValueType.CurrencyField
                     m_Type = "Single"
                     Exit Select
-                Case FieldValueType.NumberField
+                Case CrystalDecisions.Shared.FieldValueType.NumberField
                     m_Type = "Single"
                     Exit Select
-                Case FieldValueType.Int8sField, FieldValueType.Int8uField, FieldValueType.Int16sField, FieldValueType.Int16uField, FieldValueType.Int32sField, FieldValueType.Int32uField
+                Case CrystalDecisions.Shared.FieldValueType.Int8sField, CrystalDecisions.Shared.FieldValueType.Int8uField, CrystalDecisions.Shared.FieldValueType.Int16sField, CrystalDecisions.Shared.FieldValueType.Int16uField, CrystalDecisions.Shared.FieldValueType.Int32sField, CrystalDecisions.Shared.FieldValueType.Int32uField
                     m_Type = "Integer"
                     Exit Select
-                Case FieldValueType.UnknownField
+                Case CrystalDecisions.Shared.FieldValueType.UnknownField
                     m_Type = "Text"
                     Exit Select
-                Case FieldValueType.StringField
+                Case CrystalDecisions.Shared.FieldValueType.StringField
                     ' Name matching ignores case and only applies to string fields. An integer
                     ' column named ProductID stays "Integer".
                     Select Case m_Name.ToLower()

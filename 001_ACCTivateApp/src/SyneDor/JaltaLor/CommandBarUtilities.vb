@@ -842,6 +842,16 @@ Public Class CommandBarUtilities
     End Function
 
     ''' <summary>
+    ''' The icon for ID from the loaded set, or Nothing when no set is loaded or it has no icon for ID.
+    ''' </summary>
+    <CLSCompliant(False)> Public Shared Function GetIcon(ID As Integer, Optional ByVal Width As Integer = 16, Optional State As XTPImageState = XTPImageState.xtpImageNormal) As System.Drawing.Icon
+        Dim mico As XtremeCommandBars.ImageManagerIcon = ImageManagerIcon(ID, Width)
+        If mico Is Nothing Then Return Nothing
+        Dim std As stdole.StdPicture = CType(mico.CreatePicture(State), stdole.StdPicture)
+        Return CType(System.Drawing.Icon.FromHandle(New IntPtr(std.Handle)).Clone(), System.Drawing.Icon)
+    End Function
+
+    ''' <summary>
     ''' Returns Nothing when no set is loaded, when the ID is missing, or when the lookup throws;
     ''' callers treat all three the same.
     ''' </summary>
