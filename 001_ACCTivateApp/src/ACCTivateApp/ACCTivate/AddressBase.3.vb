@@ -608,7 +608,7 @@ Partial Public MustInherit Class AddressBase
     Value = ""
   End Function
 
-  Public Overridable ReadOnly Property IsEmpty() As Boolean Implements IAddressBase.IsEmpty
+  Public Overridable ReadOnly Property IsEmpty() As Boolean Implements IAddressBase.IsEmpty, IReadonlyAddress.IsEmpty
     Get
       Return Address1 = "" _
          AndAlso Address2 = "" _

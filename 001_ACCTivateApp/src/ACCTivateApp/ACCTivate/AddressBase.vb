@@ -544,7 +544,7 @@ Public MustInherit Class AddressBase
         Value = ""
     End Function
 
-    Public Overridable ReadOnly Property IsEmpty As Boolean
+    Public Overridable ReadOnly Property IsEmpty As Boolean Implements IReadonlyAddress.IsEmpty
         Get
             Return Address1.IsEmpty AndAlso Address2.IsEmpty AndAlso Address3.IsEmpty AndAlso Address4.IsEmpty AndAlso
                    City.IsEmpty AndAlso State.IsEmpty AndAlso Zip.IsEmpty AndAlso Country.IsEmpty

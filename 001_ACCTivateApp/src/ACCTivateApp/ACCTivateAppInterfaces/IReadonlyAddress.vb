@@ -8,5 +8,6 @@ Namespace ACCTivateApp.ACCTivateAppInterfaces
 		ReadOnly Property State As String
 		ReadOnly Property Zip As String
 		ReadOnly Property Country As String
+		ReadOnly Property IsEmpty As Boolean
 	End Interface
 End Namespace

@@ -9,5 +9,7 @@ Namespace ACCTivateApp.ACCTivateAppInterfaces
 		ReadOnly Property ReportSettings As IReportSettings
 		ReadOnly Property CrystalReport As Object
 		Property Criteria As IRptCriteria
+		ReadOnly Property Landscape As Boolean
+		ReadOnly Property Portrait As Boolean
 	End Interface
 End Namespace

@@ -1331,13 +1331,13 @@ Namespace ACCTivateApp.ACCTivate
         ''' <summary>
         ''' Landscape and Portrait can both be False when the layout uses the default orientation.
         ''' </summary>
-        Public ReadOnly Property Landscape As Boolean
+        Public ReadOnly Property Landscape As Boolean Implements IReport.Landscape
             Get
                 Return CrystalReport.PrintOptions.PaperOrientation = CrystalDecisions.Shared.PaperOrientation.Landscape
             End Get
         End Property
 
-        Public ReadOnly Property Portrait As Boolean
+        Public ReadOnly Property Portrait As Boolean Implements IReport.Portrait
             Get
                 Return CrystalReport.PrintOptions.PaperOrientation = CrystalDecisions.Shared.PaperOrientation.Portrait
             End Get

@@ -13,7 +13,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
         Protected m_CultureInfo As Globalization.CultureInfo
         Private disposedValue As Boolean = False
 
-        Public MustOverride ReadOnly Property WebStoreType As String
+        Public MustOverride ReadOnly Property WebStoreType As String Implements IShoppingCartConnector.WebStoreType
 
         Public Sub New(State As ConnectorState)
             m_State = State
@@ -55,12 +55,12 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
             End Get
         End Property
 
-        Public Event Progress(Percent As Integer)
+        Public Event Progress(Percent As Integer) Implements IShoppingCartConnector.Progress
 
-        Public Overridable Sub Cancel()
+        Public Overridable Sub Cancel() Implements IShoppingCartConnector.Cancel
         End Sub
 
-        Public Overridable Sub Close()
+        Public Overridable Sub Close() Implements IShoppingCartConnector.Close
         End Sub
 
         ''' <summary>

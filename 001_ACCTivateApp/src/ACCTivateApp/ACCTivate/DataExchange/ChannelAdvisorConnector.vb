@@ -14,6 +14,7 @@ Imports System.Xml
 Imports System.Xml.Serialization
 Imports System.Xml.XPath
 Imports System.Net
+Imports ACCTivateApp.ACCTivateAppInterfaces
 
 #End Region 'Imports
 

@@ -1940,7 +1940,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
             End Get
         End Property
 
-        Private ReadOnly Property IBusinessLogicObject_Session As Session Implements Common.IBusinessLogicObject.Session
+        Private ReadOnly Property IBusinessLogicObject_Session As Session Implements IBusinessLogicObject.Session
             Get
                 Return Session
             End Get

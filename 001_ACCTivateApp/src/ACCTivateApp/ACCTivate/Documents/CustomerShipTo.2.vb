@@ -75,7 +75,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
       End Get
     End Property
 
-    Public Sub SetProperty(ByVal PropertyName As String, ByVal Value As Object, Optional ByVal Converter As IConvert = Nothing) Implements IBusinessLogicObject.SetProperty
+    Public Sub SetProperty(ByVal PropertyName As String, ByVal Value As Object, ByVal Converter As IConvert) Implements IBusinessLogicObject.SetProperty
       ' Allow null properties
       Dim Column As DataColumn
 

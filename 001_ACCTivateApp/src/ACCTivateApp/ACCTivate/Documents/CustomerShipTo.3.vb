@@ -746,7 +746,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
         ''' The session comes from the owning customer, which is also where User and the database
         ''' connections come from.
         ''' </summary>
-        Private ReadOnly Property IBusinessLogicObject_Session() As ACCTivateApp.Session Implements IBusinessLogicObject.Session
+        Private ReadOnly Property IBusinessLogicObject_Session() As Session Implements IBusinessLogicObject.Session
             Get
                 Return m_Customer.Session
             End Get

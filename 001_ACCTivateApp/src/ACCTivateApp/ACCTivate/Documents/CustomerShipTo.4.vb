@@ -84,13 +84,13 @@ Partial Public Class CustomerShipTo
     ''' <summary>
     ''' Reads the ship row only. This relies on Delete always marking both rows together.
     ''' </summary>
-    Public ReadOnly Property MarkedAsDeleted() As Boolean Implements ACCTivate.IBusinessLogicObject.MarkedAsDeleted
+    Public ReadOnly Property MarkedAsDeleted() As Boolean Implements IBusinessLogicObject.MarkedAsDeleted
         Get
             Return m_CustomerShipTo.MarkedAsDeleted
         End Get
     End Property
 
-    Public ReadOnly Property InDatabase() As Boolean Implements ACCTivate.IBusinessLogicObject.InDatabase
+    Public ReadOnly Property InDatabase() As Boolean Implements IBusinessLogicObject.InDatabase
         Get
             Return m_CustomerShipTo.InDatabase
         End Get

@@ -11,7 +11,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
   Public Class CustomerShipTo
     Inherits AddressBase
-    Implements ACCTivate.DatabaseAccess.IBusinessLogicObject
+    Implements IBusinessLogicObject
     Implements System.ComponentModel.INotifyPropertyChanged
 
     ''' <summary>
@@ -84,7 +84,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
     ''' to the property type.
     ''' </summary>
     Public Sub SetProperty(ByVal PropertyName As String, ByVal Value As Object, ByVal Converter As ACCTivate.DataExchange.IConvert) _
-      Implements ACCTivate.DatabaseAccess.IBusinessLogicObject.SetProperty
+      Implements IBusinessLogicObject.SetProperty
 
       ' A Nothing value leaves the property unchanged rather than clearing it.
       If Value Is Nothing Then
@@ -116,7 +116,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
     ''' Reads only the ship-to row's flag. Delete marks the info row at the same time.
     ''' </summary>
     Public ReadOnly Property MarkedAsDeleted() As Boolean _
-    Implements ACCTivate.DatabaseAccess.IBusinessLogicObject.MarkedAsDeleted
+    Implements IBusinessLogicObject.MarkedAsDeleted
       Get
         Return m_CustomerShipTo.MarkedAsDeleted
       End Get
@@ -126,7 +126,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
     ''' Based on the ship-to row alone.
     ''' </summary>
     Public ReadOnly Property InDatabase() As Boolean _
-    Implements ACCTivate.DatabaseAccess.IBusinessLogicObject.InDatabase
+    Implements IBusinessLogicObject.InDatabase
       Get
         Return m_CustomerShipTo.InDatabase
       End Get
@@ -137,7 +137,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
     ''' statements from other objects.
     ''' </summary>
     Public Overridable Sub GenerateUpdateStatements(ByVal Statements As ArrayList) _
-    Implements ACCTivate.DatabaseAccess.IBusinessLogicObject.GenerateUpdateStatements
+    Implements IBusinessLogicObject.GenerateUpdateStatements
       Statements.Add(m_CustomerShipTo.GenerateUpdateStatement(False))
       Statements.Add(m_CustomerShipToInfo.GenerateUpdateStatement(False))
     End Sub
@@ -777,14 +777,14 @@ Namespace ACCTivateApp.ACCTivate.Documents
     ''' them.
     ''' </summary>
     Private ReadOnly Property IBusinessLogicObject_Log() As DataExchange.Log _
-    Implements ACCTivate.DatabaseAccess.IBusinessLogicObject.Log
+    Implements IBusinessLogicObject.Log
       Get
         Return m_Customer.Log
       End Get
     End Property
 
     Private ReadOnly Property IBusinessLogicObject_Session() As Session _
-    Implements ACCTivate.DatabaseAccess.IBusinessLogicObject.Session
+    Implements IBusinessLogicObject.Session
       Get
         Return m_Customer.Session
       End Get

@@ -185,7 +185,7 @@ Partial Public Class SalesOrderDetail : Implements IBusinessLogicObject, ACCTiva
     ''' <param name="Converter">If specified, a converter object used to convert the
     ''' value to the correct data type.  This is used by SharedDataController.</param>
     ''' <remarks>For information on setting properties, see ACCTivateAppInterfaces.IBusinessLogicObject.</remarks>
-    Public Sub SetProperty(ByVal PropertyName As String, ByVal Value As Object, Optional ByVal Converter As ACCTivate.DataExchange.IConvert = Nothing) Implements ACCTivateAppInterfaces.IBusinessLogicObject.SetProperty
+    Public Sub SetProperty(ByVal PropertyName As String, ByVal Value As Object, ByVal Converter As ACCTivate.DataExchange.IConvert) Implements IBusinessLogicObject.SetProperty
         Dim Property_Name As String
         ' A Nothing value is ignored and the property keeps its current value.
         If Value Is Nothing Then

@@ -1,5 +1,3 @@
-Imports ACCTivateApp.ACCTivateAppInterfaces
-
 Namespace ACCTivateApp.ACCTivate.Tax
 	Public Interface ITaxCalculator
 		Sub CalculateTax(ByVal Session As Session, ByVal Doc As ITaxableDocument)

@@ -55,7 +55,7 @@ Public Class SalesOrderDetailLot
     ''' column found is passed on with the value.
     ''' </summary>
     Public Sub SetProperty(ByVal PropertyName As String, ByVal Value As Object, _
-      Optional ByVal Converter As DataExchange.IConvert = Nothing) Implements ACCTivate.DataExchange.IDataConvertible.SetProperty
+      ByVal Converter As DataExchange.IConvert) Implements IBusinessLogicObject.SetProperty
         If Value Is Nothing Then Exit Sub
         Dim oProp As DataColumn
         With pSalesOrderDetail.SalesOrder.INVLotSerials.Columns
@@ -75,19 +75,19 @@ Public Class SalesOrderDetailLot
     ''' <summary>
     ''' Reports the parent line's state, not this row's.
     ''' </summary>
-    Public ReadOnly Property InDatabase() As Boolean Implements ACCTivate.DataExchange.IBusinessLogicObject.InDatabase
+    Public ReadOnly Property InDatabase() As Boolean Implements IBusinessLogicObject.InDatabase
         Get
             Return pSalesOrderDetail.InDatabase
         End Get
     End Property
 
-    Public ReadOnly Property MarkedAsDeleted() As Boolean Implements ACCTivate.DataExchange.IBusinessLogicObject.MarkedAsDeleted
+    Public ReadOnly Property MarkedAsDeleted() As Boolean Implements IBusinessLogicObject.MarkedAsDeleted
         Get
             Return dp.MarkedAsDeleted
         End Get
     End Property
 
-    Public Sub Delete() Implements ACCTivate.DataExchange.IBusinessLogicObject.Delete
+    Public Sub Delete() Implements IBusinessLogicObject.Delete
         dp.MarkAsDeleted()
         RaiseEvent Deleted(Me)
     End Sub
@@ -96,7 +96,7 @@ Public Class SalesOrderDetailLot
     ''' The lot record's statements are added before this row's statement. The lookup prepended
     ''' below then finds the tbINVLotSerial row by product and number.
     ''' </summary>
-    Public Sub GenerateUpdateStatements(ByVal Statements As ArrayList) Implements DataExchange.IUpdateable.GenerateUpdateStatements
+    Public Sub GenerateUpdateStatements(ByVal Statements As ArrayList) Implements IBusinessLogicObject.GenerateUpdateStatements
         Dim oSerialRow As InventoryLotSerial = Nothing
         If Not dp.MarkedAsDeleted Then
             ' Passing False means nothing is created here; a deleted row has no lot record to
@@ -379,13 +379,13 @@ Public Class SalesOrderDetailLot
         Length = Value
     End Sub
 
-    Private Shadows ReadOnly Property Log() As DataExchange.Log Implements DataExchange.IBusinessLogicObject.Log
+    Private Shadows ReadOnly Property Log() As DataExchange.Log Implements IBusinessLogicObject.Log
         Get
             Return pSalesOrderDetail.SalesOrder.Log
         End Get
     End Property
 
-    Public Shadows ReadOnly Property Session() As Session Implements DataExchange.IUpdateable.Session
+    Public Shadows ReadOnly Property Session() As Session Implements IBusinessLogicObject.Session
         Get
             Return pSalesOrderDetail.SalesOrder.Session
         End Get

@@ -1,6 +1,6 @@
-Imports ACCTivateApp.ACCTivate.Tax
+Imports ACCTivateApp.ACCTivateAppInterfaces
 
-Namespace ACCTivateApp.ACCTivateAppInterfaces
+Namespace ACCTivateApp.ACCTivate.Tax
 	Public Interface ITaxableDetail
 		ReadOnly Property Freight As Boolean
 		ReadOnly Property LineNumber As Integer

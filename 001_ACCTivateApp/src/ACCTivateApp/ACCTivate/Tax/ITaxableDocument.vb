@@ -1,6 +1,6 @@
-Imports ACCTivateApp.ACCTivate.Tax
+Imports ACCTivateApp.ACCTivateAppInterfaces
 
-Namespace ACCTivateApp.ACCTivateAppInterfaces
+Namespace ACCTivateApp.ACCTivate.Tax
 	Public Interface ITaxableDocument
 		ReadOnly Property BranchID As String
 		ReadOnly Property BranchAddress As IReadonlyAddress
