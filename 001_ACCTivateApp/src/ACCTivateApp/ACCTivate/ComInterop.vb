@@ -1,6 +1,6 @@
 Imports ACCTivateApp.ACCTivateAppInterfaces
 Imports ACCTivateApp.ACCTivate
-Imports ACCTivateApp.ACCTivateAppInterfaces.IComInterop
+Imports IComInterop = ACCTivateApp.ACCTivateAppInterfaces.IComInterop
 Imports ACCTivateApp.ACCTivate.DataExchange
 Imports ACCTivateApp.ACCTivate.DataExchange.Import
 Imports ACCTivateApp.ACCTivate.Documents
