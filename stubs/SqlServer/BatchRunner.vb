@@ -1,0 +1,400 @@
+' SQL Server stand-in: runs T-SQL batches on one PostgreSQL connection. ScriptDom parses the batch;
+' variables, IF/WHILE/BEGIN..END, EXEC, SET and transactions are carried out here, and every other
+' statement is rewritten token by token (TSqlRewriter) and run on PostgreSQL, its results sent as TDS.
+Imports System.Globalization
+Imports System.IO
+Imports Microsoft.SqlServer.TransactSql.ScriptDom
+Imports Npgsql
+Imports NpgsqlTypes
+
+Public Class BatchRunner
+    Implements IDisposable
+
+    Private ReadOnly m_Out As TdsWriter
+    Private ReadOnly m_Pg As NpgsqlConnection
+    Private m_Tx As NpgsqlTransaction
+    Private ReadOnly m_TxId As Byte() = BitConverter.GetBytes(1L)
+    Private m_NoCount As Boolean
+    Private m_InProc As Boolean
+    Private m_Vars As Dictionary(Of String, Object)
+    Private m_RowCount As Long
+    Private ReadOnly m_Prepared As New List(Of String)
+
+    Private Class ReturnSignal
+        Inherits Exception
+    End Class
+
+    Public Sub New(Out As TdsWriter, Database As String)
+        m_Out = Out
+        m_Pg = New NpgsqlConnection(Program.PgConnectionString & ";Database=" & Database)
+        m_Pg.Open()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        m_Pg.Dispose()
+    End Sub
+
+#Region "Transactions"
+
+    Public Sub BeginTransaction()
+        If m_Tx Is Nothing Then m_Tx = m_Pg.BeginTransaction()
+        m_Out.EnvChangeBytes(8, m_TxId, {})
+    End Sub
+
+    Public Sub CommitTransaction()
+        If m_Tx IsNot Nothing Then m_Tx.Commit() : m_Tx = Nothing
+        m_Out.EnvChangeBytes(9, {}, m_TxId)
+    End Sub
+
+    Public Sub RollbackTransaction()
+        If m_Tx IsNot Nothing Then m_Tx.Rollback() : m_Tx = Nothing
+        m_Out.EnvChangeBytes(10, {}, m_TxId)
+    End Sub
+
+    Public Sub Save(Name As String)
+        m_Tx.Save(Name)
+    End Sub
+
+    Public Sub RollbackTo(Name As String)
+        m_Tx.Rollback(Name)
+    End Sub
+
+#End Region
+
+    Public Function Prepare(Sql As String) As Integer
+        m_Prepared.Add(Sql)
+        Return m_Prepared.Count
+    End Function
+
+    Public Function Prepared(Handle As Integer) As String
+        Return m_Prepared(Handle - 1)
+    End Function
+
+    ' Runs a batch; Params are sp_executesql's parameters, their output values are set afterwards.
+    Public Sub Run(Sql As String, Params As List(Of RpcParam), InProc As Boolean)
+        m_InProc = InProc
+        m_Vars = New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
+        For Each P As RpcParam In Params
+            m_Vars(P.Name) = P.Value
+        Next
+        Dim Errors As IList(Of ParseError) = Nothing
+        Dim Script As TSqlScript = CType(New TSql160Parser(True).Parse(New StringReader(Sql), Errors), TSqlScript)
+        If Errors.Count > 0 Then
+            m_Out.ErrorToken(102, 1, 15, Errors(0).Message)
+            Done(0, 0, False)
+            Return
+        End If
+        Guarded(Sub()
+                    For Each B As TSqlBatch In Script.Batches
+                        RunStatements(B.Statements)
+                    Next
+                End Sub)
+        For Each P As RpcParam In Params
+            If P.IsOutput Then P.Value = m_Vars(P.Name)
+        Next
+    End Sub
+
+    ' A plain RPC call of a stored procedure by name.
+    Public Sub RunProcedure(Name As String, Params As List(Of RpcParam))
+        m_InProc = True
+        m_Vars = New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
+        Dim Args As New List(Of (Name As String, Value As Object, OutVar As String))
+        For Each P As RpcParam In Params
+            m_Vars(P.Name) = P.Value
+            Args.Add((P.Name, P.Value, If(P.IsOutput, P.Name, Nothing)))
+        Next
+        Guarded(Sub() CallProcedure(Name.Split("."c).Last().Trim("["c, "]"c), Args))
+        For Each P As RpcParam In Params
+            If P.IsOutput Then P.Value = m_Vars(P.Name)
+        Next
+        m_Out.ReturnStatus(0)
+    End Sub
+
+    ' Inside a transaction a failed batch rolls back to where it began, and the transaction stays usable.
+    Private Sub Guarded(Work As Action)
+        Dim SavePoint As Boolean = m_Tx IsNot Nothing
+        If SavePoint Then m_Tx.Save("tds_batch")
+        Try
+            Work()
+            If SavePoint AndAlso m_Tx IsNot Nothing Then m_Tx.Release("tds_batch")
+        Catch ex As ReturnSignal
+        Catch ex As PostgresException
+            If SavePoint AndAlso m_Tx IsNot Nothing Then m_Tx.Rollback("tds_batch")
+            m_Out.PgError(ex)
+            Done(0, 0, False)
+        End Try
+    End Sub
+
+    Private Sub Done(Command As Integer, Count As Long, HasCount As Boolean)
+        m_Out.Done(CByte(If(m_InProc, &HFF, &HFD)), 1 Or If(HasCount AndAlso Not m_NoCount, &H10, 0), Command, Count)
+    End Sub
+
+    Private Sub RunStatements(Statements As IEnumerable(Of TSqlStatement))
+        For Each S As TSqlStatement In Statements
+            RunStatement(S)
+        Next
+    End Sub
+
+    Private Sub RunStatement(S As TSqlStatement)
+        If TypeOf S Is BeginEndBlockStatement Then
+            RunStatements(DirectCast(S, BeginEndBlockStatement).StatementList.Statements)
+        ElseIf TypeOf S Is IfStatement Then
+            Dim I As IfStatement = DirectCast(S, IfStatement)
+            If IsTrue(I.Predicate) Then
+                RunStatement(I.ThenStatement)
+            ElseIf I.ElseStatement IsNot Nothing Then
+                RunStatement(I.ElseStatement)
+            End If
+        ElseIf TypeOf S Is WhileStatement Then
+            Dim W As WhileStatement = DirectCast(S, WhileStatement)
+            While IsTrue(W.Predicate)
+                RunStatement(W.Statement)
+            End While
+        ElseIf TypeOf S Is DeclareVariableStatement Then
+            For Each D As DeclareVariableElement In DirectCast(S, DeclareVariableStatement).Declarations
+                m_Vars(D.VariableName.Value) = If(D.Value Is Nothing, DBNull.Value, Evaluate(D.Value))
+            Next
+        ElseIf TypeOf S Is SetVariableStatement Then
+            Dim V As SetVariableStatement = DirectCast(S, SetVariableStatement)
+            m_Vars(V.Variable.Name) = Evaluate(V.Expression)
+        ElseIf TypeOf S Is PredicateSetStatement Then
+            Dim P As PredicateSetStatement = DirectCast(S, PredicateSetStatement)
+            If (P.Options And SetOptions.NoCount) <> 0 Then m_NoCount = P.IsOn
+        ElseIf TypeOf S Is SetCommandStatement OrElse TypeOf S Is SetTransactionIsolationLevelStatement OrElse TypeOf S Is PrintStatement OrElse TypeOf S Is SetIdentityInsertStatement Then
+        ElseIf TypeOf S Is BeginTransactionStatement Then
+            BeginTransaction()
+        ElseIf TypeOf S Is CommitTransactionStatement Then
+            CommitTransaction()
+        ElseIf TypeOf S Is RollbackTransactionStatement Then
+            RollbackTransaction()
+        ElseIf TypeOf S Is ReturnStatement Then
+            Throw New ReturnSignal
+        ElseIf TypeOf S Is ExecuteStatement Then
+            Execute(DirectCast(S, ExecuteStatement))
+        ElseIf TypeOf S Is SelectStatement AndAlso AssignsVariables(DirectCast(S, SelectStatement)) Then
+            SelectIntoVariables(DirectCast(S, SelectStatement))
+        Else
+            Dim R As New TSqlRewriter(S, Me)
+            Dim Command As Integer = If(TypeOf S Is SelectStatement, &HC1, If(TypeOf S Is InsertStatement, &HC3, If(TypeOf S Is UpdateStatement, &HC5, If(TypeOf S Is DeleteStatement, &HC4, 0))))
+            If TypeOf S Is SelectStatement Then
+                SendResults(R.Text(), R.Parameters)
+            Else
+                m_RowCount = NonQuery(R.Text(), R.Parameters)
+                Done(Command, m_RowCount, Command <> 0)
+            End If
+        End If
+    End Sub
+
+    ' Values are passed as $n parameters of unknown type, so PostgreSQL infers their types as it does
+    ' for literals; binary values go as bytea. An indeterminate type (a bare "$1 IS NULL") is retried as text.
+    Private Function NewCommand(Sql As String, Values As List(Of Object), Optional AsText As Boolean = False) As NpgsqlCommand
+        Dim Cmd As New NpgsqlCommand(Sql, m_Pg, m_Tx)
+        For Each Value As Object In Values
+            If TypeOf Value Is Byte() Then
+                Cmd.Parameters.Add(New NpgsqlParameter With {.NpgsqlDbType = NpgsqlDbType.Bytea, .Value = Value})
+            Else
+                Cmd.Parameters.Add(New NpgsqlParameter With {.NpgsqlDbType = If(AsText, NpgsqlDbType.Text, NpgsqlDbType.Unknown), .Value = If(TypeOf Value Is DBNull, Value, TextOf(Value))})
+            End If
+        Next
+        Return Cmd
+    End Function
+
+    Private Shared Function TextOf(Value As Object) As String
+        If TypeOf Value Is Boolean Then Return If(CBool(Value), "1", "0")
+        If TypeOf Value Is DateTime Then Return CDate(Value).ToString("yyyy-MM-dd HH:mm:ss.fffffff", CultureInfo.InvariantCulture)
+        If TypeOf Value Is Double Then Return CDbl(Value).ToString("R", CultureInfo.InvariantCulture)
+        Return Convert.ToString(Value, CultureInfo.InvariantCulture)
+    End Function
+
+    Public Function Variable(Name As String) As Object
+        Dim Value As Object = Nothing
+        If Not m_Vars.TryGetValue(Name, Value) Then Throw New PostgresException("Must declare the scalar variable """ & Name & """.", "ERROR", "ERROR", "42703")
+        Return Value
+    End Function
+
+    Public ReadOnly Property RowCount As Long
+        Get
+            Return m_RowCount
+        End Get
+    End Property
+
+    Public ReadOnly Property InTransaction As Boolean
+        Get
+            Return m_Tx IsNot Nothing
+        End Get
+    End Property
+
+    ' Reads all rows of a query.
+    Private Function Query(Sql As String, Values As List(Of Object), Optional AsText As Boolean = False) As (Names As List(Of String), Types As List(Of String), Rows As List(Of Object()))
+        Dim Result = (Names:=New List(Of String), Types:=New List(Of String), Rows:=New List(Of Object()))
+        Try
+            Using Cmd As NpgsqlCommand = NewCommand(Sql, Values, AsText), R As NpgsqlDataReader = Cmd.ExecuteReader()
+                For I As Integer = 0 To R.FieldCount - 1
+                    Result.Names.Add(R.GetName(I))
+                    Result.Types.Add(R.GetDataTypeName(I))
+                Next
+                While R.Read()
+                    Dim Row(R.FieldCount - 1) As Object
+                    For I As Integer = 0 To R.FieldCount - 1
+                        Row(I) = If(R.IsDBNull(I), DBNull.Value, ReadValue(R, I))
+                    Next
+                    Result.Rows.Add(Row)
+                End While
+            End Using
+        Catch ex As PostgresException When ex.SqlState = "42P18" AndAlso Not AsText
+            Return Query(Sql, Values, True)
+        End Try
+        Return Result
+    End Function
+
+    Private Function NonQuery(Sql As String, Values As List(Of Object), Optional AsText As Boolean = False) As Long
+        Try
+            Using Cmd As NpgsqlCommand = NewCommand(Sql, Values, AsText)
+                Return Math.Max(Cmd.ExecuteNonQuery(), 0)
+            End Using
+        Catch ex As PostgresException When ex.SqlState = "42P18" AndAlso Not AsText
+            Return NonQuery(Sql, Values, True)
+        End Try
+    End Function
+
+    Private Shared Function ReadValue(R As NpgsqlDataReader, I As Integer) As Object
+        Dim T As Type = R.GetFieldType(I)
+        If T Is GetType(String) OrElse T Is GetType(Integer) OrElse T Is GetType(Long) OrElse T Is GetType(Short) OrElse T Is GetType(Boolean) OrElse
+           T Is GetType(Decimal) OrElse T Is GetType(Double) OrElse T Is GetType(Single) OrElse T Is GetType(DateTime) OrElse T Is GetType(Guid) OrElse T Is GetType(Byte()) Then
+            Return R.GetValue(I)
+        End If
+        Return Convert.ToString(R.GetValue(I), CultureInfo.InvariantCulture)
+    End Function
+
+    Private Sub SendResults(Sql As String, Values As List(Of Object))
+        SendResults(Query(Sql, Values))
+    End Sub
+
+    Private Sub SendResults(Result As (Names As List(Of String), Types As List(Of String), Rows As List(Of Object())))
+        Dim Types As New List(Of ColumnType)
+        For I As Integer = 0 To Result.Names.Count - 1
+            Types.Add(TdsTypeOf(Result.Types(I), Result.Rows, I))
+        Next
+        m_Out.ColMetadata(Result.Names.Select(Function(N) TSqlRewriter.Spelling(N)).ToList(), Types)
+        For Each Row As Object() In Result.Rows
+            m_Out.Row(Types, Row)
+        Next
+        m_RowCount = Result.Rows.Count
+        Done(&HC1, m_RowCount, True)
+    End Sub
+
+    ' The TDS type for a PostgreSQL type name such as "numeric(19,4)" or "character varying(50)".
+    Private Shared Function TdsTypeOf(PgType As String, Rows As List(Of Object()), Column As Integer) As ColumnType
+        Dim Base As String = PgType.Split("("c)(0).Trim()
+        Dim Facets As String() = If(PgType.Contains("("), PgType.Split("("c)(1).TrimEnd(")"c).Split(","c), New String() {})
+        Select Case Base
+            Case "integer" : Return New ColumnType(&H26, 4)
+            Case "smallint" : Return New ColumnType(&H26, 2)
+            Case "bigint" : Return New ColumnType(&H26, 8)
+            Case "boolean" : Return New ColumnType(&H68, 1)
+            Case "double precision" : Return New ColumnType(&H6D, 8)
+            Case "real" : Return New ColumnType(&H6D, 4)
+            Case "uuid" : Return New ColumnType(&H24, 16)
+            Case "bytea" : Return New ColumnType(&HA5, &HFFFF)
+            Case "timestamp without time zone", "timestamp with time zone", "date" : Return New ColumnType(&H6F, 8)
+            Case "numeric"
+                Dim Scale As Integer = 0
+                If Facets.Length = 2 Then
+                    Scale = CInt(Facets(1))
+                Else
+                    For Each Row As Object() In Rows
+                        If TypeOf Row(Column) Is Decimal Then Scale = Math.Max(Scale, (Decimal.GetBits(CDec(Row(Column)))(3) >> 16) And 255)
+                    Next
+                End If
+                Return New ColumnType(&H6A, 17, Scale)
+            Case Else
+                If (Base = "character varying" OrElse Base = "character") AndAlso Facets.Length = 1 AndAlso CInt(Facets(0)) <= 4000 Then
+                    Return New ColumnType(&HE7, CInt(Facets(0)) * 2)
+                End If
+                Return New ColumnType(&HE7, &HFFFF)
+        End Select
+    End Function
+
+    ' The value of one expression, computed by PostgreSQL.
+    Private Function Evaluate(E As ScalarExpression) As Object
+        Dim R As New TSqlRewriter(E, Me)
+        Dim Result = Query("SELECT " & R.Text(), R.Parameters)
+        Return Result.Rows(0)(0)
+    End Function
+
+    Private Function IsTrue(P As BooleanExpression) As Boolean
+        Dim R As New TSqlRewriter(P, Me)
+        Dim Result = Query("SELECT CASE WHEN " & R.Text() & " THEN 1 ELSE 0 END", R.Parameters)
+        Return CInt(Result.Rows(0)(0)) = 1
+    End Function
+
+    Private Shared Function AssignsVariables(S As SelectStatement) As Boolean
+        Dim Q As QuerySpecification = TryCast(S.QueryExpression, QuerySpecification)
+        Return Q IsNot Nothing AndAlso Q.SelectElements.Count > 0 AndAlso TypeOf Q.SelectElements(0) Is SelectSetVariable
+    End Function
+
+    ' SELECT @a = x, @b = y FROM ...: the last row's values go into the variables.
+    Private Sub SelectIntoVariables(S As SelectStatement)
+        Dim Q As QuerySpecification = DirectCast(S.QueryExpression, QuerySpecification)
+        Dim R As New TSqlRewriter(S, Me)
+        Dim Targets As New List(Of String)
+        For Each E As SelectSetVariable In Q.SelectElements
+            R.Drop(E.FirstTokenIndex, E.Expression.FirstTokenIndex - 1)
+            Targets.Add(E.Variable.Name)
+        Next
+        Dim Result = Query(R.Text(), R.Parameters)
+        If Result.Rows.Count > 0 Then
+            For I As Integer = 0 To Targets.Count - 1
+                m_Vars(Targets(I)) = Result.Rows.Last()(I)
+            Next
+        End If
+        m_RowCount = Result.Rows.Count
+        Done(&HC1, m_RowCount, True)
+    End Sub
+
+    ' EXEC proc args: the procedure is a PostgreSQL function with the same parameters in the same order;
+    ' its OUT parameters come back as the columns of its one row.
+    Private Sub Execute(S As ExecuteStatement)
+        Dim P As ExecutableProcedureReference = TryCast(S.ExecuteSpecification.ExecutableEntity, ExecutableProcedureReference)
+        If P Is Nothing OrElse P.ProcedureReference.ProcedureReference Is Nothing Then Throw New PostgresException("Only EXEC of a named procedure is supported", "ERROR", "ERROR", "0A000")
+        Dim Args As New List(Of (Name As String, Value As Object, OutVar As String))
+        For Each A As ExecuteParameter In P.Parameters
+            Dim Value As Object = If(TypeOf A.ParameterValue Is VariableReference, Variable(DirectCast(A.ParameterValue, VariableReference).Name), Evaluate(A.ParameterValue))
+            Args.Add((If(A.Variable Is Nothing, Nothing, A.Variable.Name), Value, If(A.IsOutput, DirectCast(A.ParameterValue, VariableReference).Name, Nothing)))
+        Next
+        CallProcedure(P.ProcedureReference.ProcedureReference.Name.BaseIdentifier.Value, Args)
+    End Sub
+
+    Private Sub CallProcedure(Name As String, Args As List(Of (Name As String, Value As Object, OutVar As String)))
+        Dim Info = Query("SELECT COALESCE(array_to_string(proargnames, ','), ''), COALESCE(array_to_string(proargmodes, ','), '') FROM pg_proc WHERE proname = lower($1)", New List(Of Object) From {Name})
+        If Info.Rows.Count = 0 Then Throw New PostgresException("Could not find stored procedure '" & Name & "'.", "ERROR", "ERROR", "42883")
+        Dim ArgNames As String() = CStr(Info.Rows(0)(0)).Split(","c)
+        Dim Modes As String() = CStr(Info.Rows(0)(1)).Split(","c)
+        Dim ModeOf = Function(I As Integer) If(Modes(0) = "", "i", Modes(I))
+        Dim Sql As New Text.StringBuilder("SELECT * FROM " & Name & "(")
+        Dim Values As New List(Of Object)
+        Dim Outputs As New List(Of (Column As String, OutVar As String))
+        For K As Integer = 0 To Args.Count - 1
+            Dim ArgName As String = Args(K).Name
+            Dim Index As Integer = If(ArgName Is Nothing, K, Array.FindIndex(ArgNames, Function(N) String.Equals(N, ArgName.TrimStart("@"c), StringComparison.OrdinalIgnoreCase)))
+            If Index < 0 Then Throw New PostgresException("Procedure " & Name & " has no parameter named " & ArgName & ".", "ERROR", "ERROR", "42883")
+            If ModeOf(Index) = "i" OrElse ModeOf(Index) = "b" Then
+                Values.Add(Args(K).Value)
+                Sql.Append(If(Values.Count > 1, ", ", "") & ArgNames(Index) & " => $" & Values.Count)
+            End If
+            If Args(K).OutVar IsNot Nothing AndAlso (ModeOf(Index) = "o" OrElse ModeOf(Index) = "b") Then Outputs.Add((ArgNames(Index), Args(K).OutVar))
+        Next
+        Dim Result = Query(Sql.Append(")").ToString(), Values)
+        If Modes.Contains("o") OrElse Modes.Contains("b") Then
+            For Each O In Outputs
+                m_Vars(O.OutVar) = Result.Rows(0)(Result.Names.IndexOf(O.Column))
+            Next
+            Done(0, 0, False)
+        ElseIf Result.Types.Count = 1 AndAlso Result.Types(0) = "void" Then
+            Done(0, 0, False)
+        Else
+            SendResults(Result)
+        End If
+    End Sub
+
+End Class

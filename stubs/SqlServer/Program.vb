@@ -1,0 +1,29 @@
+' SQL Server stand-in: listens on 127.0.0.1 and speaks the part of TDS that System.Data.SqlClient uses,
+' running each batch on PostgreSQL (the database named at login is the PostgreSQL database).
+' Settings: port = first argument or SQLSERVER_PORT (default 14330); PostgreSQL connection =
+' PG_CONNECTION (an Npgsql connection string without Database, default Host=127.0.0.1;Port=5433;Username=postgres).
+Imports System.Net
+Imports System.Net.Sockets
+Imports System.Threading
+
+Module Program
+
+    Public PgConnectionString As String
+
+    Function Main(args As String()) As Integer
+        Dim PortText As String = If(args.Length > 0, args(0), Environment.GetEnvironmentVariable("SQLSERVER_PORT"))
+        Dim Port As Integer = If(String.IsNullOrEmpty(PortText), 14330, CInt(PortText))
+        PgConnectionString = If(Environment.GetEnvironmentVariable("PG_CONNECTION"), "Host=127.0.0.1;Port=5433;Username=postgres")
+        Dim Listener As New TcpListener(IPAddress.Loopback, Port)
+        Listener.Start()
+        Console.WriteLine("SQL Server stand-in listening on 127.0.0.1:" & Port)
+        Do
+            Dim Client As TcpClient = Listener.AcceptTcpClient()
+            Dim Session As New TdsSession(Client)
+            Dim T As New Thread(AddressOf Session.Run)
+            T.IsBackground = True
+            T.Start()
+        Loop
+    End Function
+
+End Module

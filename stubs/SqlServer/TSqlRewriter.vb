@@ -1,0 +1,275 @@
+' SQL Server stand-in: rewrites one T-SQL statement or expression into PostgreSQL, token by token:
+' [names] and "names" -> plain (folded) names, dbo. dropped, N'' -> '', @variables -> $n parameters,
+' @@IDENTITY/@@ROWCOUNT/@@SERVERNAME..., ISNULL -> COALESCE, LIKE -> ILIKE, table hints dropped,
+' TOP n -> LIMIT n, CONVERT -> CAST/to_char, T-SQL type names in CAST, DATEADD(day,...) -> DATEADD('day',...),
+' alias = expr -> expr AS alias. Functions such as GETDATE, NEWID, LEN, DATEADD, DATEDIFF and the
+' string + operator are PostgreSQL functions and operators (Compat.sql), so they need no rewriting.
+Imports System.Collections.Concurrent
+Imports System.Text
+Imports System.Text.RegularExpressions
+Imports Microsoft.SqlServer.TransactSql.ScriptDom
+
+Public Class TSqlRewriter
+
+    ' Names as the T-SQL spells them, by their folded form: result columns keep the program's spelling.
+    Private Shared ReadOnly Spellings As New ConcurrentDictionary(Of String, String)
+    Private Shared ReadOnly PgReserved As New HashSet(Of String)(("all analyse analyze and any array as asc asymmetric both case check collate column constraint create " &
+        "current_catalog current_date current_role current_time current_timestamp current_user default deferrable desc distinct do else end " &
+        "except false fetch for foreign from grant group having in initially intersect into lateral leading limit localtime localtimestamp " &
+        "not null offset on only or order placing primary references returning select session_user some symmetric table then to trailing " &
+        "true union unique user using variadic when where window with").Split(" "c))
+    Private Shared ReadOnly TableHints As New HashSet(Of String)("nolock rowlock updlock holdlock readpast xlock paglock tablock tablockx readuncommitted readcommitted repeatableread serializable nowait".Split(" "c), StringComparer.OrdinalIgnoreCase)
+
+    Private ReadOnly m_Tokens As IList(Of TSqlParserToken)
+    Private ReadOnly m_First As Integer, m_Last As Integer
+    Private ReadOnly m_Runner As BatchRunner
+    Private ReadOnly m_Replace As New Dictionary(Of Integer, String)
+    Private ReadOnly m_After As New Dictionary(Of Integer, List(Of Object))
+    Private ReadOnly m_Moved As New HashSet(Of Integer)
+    Private ReadOnly m_ParamIndex As New Dictionary(Of String, Integer)(StringComparer.OrdinalIgnoreCase)
+    Public ReadOnly Parameters As New List(Of Object)
+
+    Public Sub New(Fragment As TSqlFragment, Runner As BatchRunner)
+        m_Tokens = Fragment.ScriptTokenStream
+        m_First = Fragment.FirstTokenIndex : m_Last = Fragment.LastTokenIndex
+        m_Runner = Runner
+        TokenPass()
+        Fragment.Accept(New Visitor(Me))
+    End Sub
+
+    Public Shared Function Spelling(Name As String) As String
+        Dim Original As String = Nothing
+        Return If(Spellings.TryGetValue(Name, Original), Original, Name)
+    End Function
+
+    Public Sub Drop(First As Integer, Last As Integer)
+        For I As Integer = First To Last
+            m_Replace(I) = ""
+        Next
+    End Sub
+
+    Private Sub Append(Index As Integer, Piece As Object)
+        If Not m_After.ContainsKey(Index) Then m_After(Index) = New List(Of Object)
+        m_After(Index).Add(Piece)
+    End Sub
+
+    Private Function NextToken(I As Integer) As Integer
+        I += 1
+        While I <= m_Last AndAlso (m_Tokens(I).TokenType = TSqlTokenType.WhiteSpace OrElse m_Tokens(I).TokenType = TSqlTokenType.SingleLineComment OrElse m_Tokens(I).TokenType = TSqlTokenType.MultilineComment)
+            I += 1
+        End While
+        Return I
+    End Function
+
+    Private Function IsToken(I As Integer, Type As TSqlTokenType) As Boolean
+        Return I <= m_Last AndAlso m_Tokens(I).TokenType = Type
+    End Function
+
+    Private Shared Function Name(Text As String) As String
+        Dim Folded As String = Text.ToLowerInvariant()
+        If Regex.IsMatch(Text, "^[A-Za-z_][A-Za-z0-9_]*$") Then
+            Spellings(Folded) = Text
+            Return If(PgReserved.Contains(Folded), """" & Folded & """", Text)
+        End If
+        Return """" & Text.Replace("""", """""") & """"
+    End Function
+
+    Private Sub TokenPass()
+        For I As Integer = m_First To m_Last
+            Dim T As TSqlParserToken = m_Tokens(I)
+            Select Case T.TokenType
+                Case TSqlTokenType.QuotedIdentifier
+                    Dim Inner As String = T.Text.Substring(1, T.Text.Length - 2)
+                    m_Replace(I) = Name(If(T.Text(0) = "["c, Inner.Replace("]]", "]"), Inner.Replace("""""", """")))
+                Case TSqlTokenType.Identifier
+                    Dim Upper As String = T.Text.ToUpperInvariant()
+                    Dim N As Integer = NextToken(I)
+                    If Upper = "DBO" AndAlso IsToken(N, TSqlTokenType.Dot) Then
+                        Drop(I, N)
+                    ElseIf Upper = "ISNULL" AndAlso IsToken(N, TSqlTokenType.LeftParenthesis) Then
+                        m_Replace(I) = "COALESCE"
+                    ElseIf Not IsToken(N, TSqlTokenType.LeftParenthesis) Then
+                        m_Replace(I) = Name(T.Text)
+                    End If
+                Case TSqlTokenType.UnicodeStringLiteral
+                    m_Replace(I) = T.Text.Substring(1)
+                Case TSqlTokenType.Like
+                    m_Replace(I) = "ILIKE"
+                Case TSqlTokenType.With, TSqlTokenType.LeftParenthesis
+                    ' table hints: WITH (NOLOCK, ...) or (NOLOCK)
+                    Dim Open As Integer = If(T.TokenType = TSqlTokenType.With, NextToken(I), I)
+                    Dim Hint As Integer = NextToken(Open)
+                    If IsToken(Open, TSqlTokenType.LeftParenthesis) AndAlso Hint <= m_Last AndAlso TableHints.Contains(m_Tokens(Hint).Text) Then
+                        Dim Close As Integer = Hint
+                        While Close < m_Last AndAlso m_Tokens(Close).TokenType <> TSqlTokenType.RightParenthesis
+                            Close += 1
+                        End While
+                        Drop(I, Close)
+                        I = Close
+                    End If
+            End Select
+        Next
+    End Sub
+
+    ' The rewritten text; variables become $n parameters as they are emitted.
+    Public Function Text() As String
+        Dim Sb As New StringBuilder
+        Emit(Sb, m_First, m_Last, False)
+        Return Sb.ToString()
+    End Function
+
+    Private Sub Emit(Sb As StringBuilder, First As Integer, Last As Integer, Moving As Boolean)
+        For I As Integer = First To Last
+            If Not m_Moved.Contains(I) OrElse Moving Then
+                Dim R As String = Nothing
+                If m_Replace.TryGetValue(I, R) AndAlso R IsNot Nothing Then
+                    Sb.Append(R)
+                ElseIf m_Tokens(I).TokenType = TSqlTokenType.Variable Then
+                    Sb.Append(VariableText(m_Tokens(I).Text))
+                Else
+                    Sb.Append(m_Tokens(I).Text)
+                End If
+            End If
+            Dim Pieces As List(Of Object) = Nothing
+            If m_After.TryGetValue(I, Pieces) Then
+                For Each P As Object In Pieces
+                    If TypeOf P Is String Then
+                        Sb.Append(CStr(P))
+                    Else
+                        Dim Range As Tuple(Of Integer, Integer) = DirectCast(P, Tuple(Of Integer, Integer))
+                        Emit(Sb, Range.Item1, Range.Item2, True)
+                    End If
+                Next
+            End If
+        Next
+    End Sub
+
+    Private Function VariableText(Name As String) As String
+        Select Case Name.ToUpperInvariant()
+            Case "@@IDENTITY" : Return "scope_identity()"
+            Case "@@ROWCOUNT" : Return m_Runner.RowCount.ToString()
+            Case "@@TRANCOUNT" : Return If(m_Runner.InTransaction, "1", "0")
+            Case "@@ERROR" : Return "0"
+            Case "@@SPID" : Return "pg_backend_pid()"
+            Case "@@VERSION" : Return "version()"
+            Case "@@SERVERNAME" : Return "'" & Net.Dns.GetHostName().ToUpperInvariant().Replace("'", "''") & "'"
+        End Select
+        Dim Index As Integer
+        If Not m_ParamIndex.TryGetValue(Name, Index) Then
+            Parameters.Add(m_Runner.Variable(Name))
+            Index = Parameters.Count
+            m_ParamIndex(Name) = Index
+        End If
+        Return "$" & Index
+    End Function
+
+    ' The PostgreSQL type for a T-SQL type.
+    Private Shared Function PgType(T As DataTypeReference) As String
+        Dim S As SqlDataTypeReference = TryCast(T, SqlDataTypeReference)
+        If S Is Nothing Then Return T.Name.BaseIdentifier.Value
+        Dim Args As String = If(S.Parameters.Count > 0 AndAlso Not TypeOf S.Parameters(0) Is MaxLiteral, "(" & String.Join(",", S.Parameters.Select(Function(P) P.Value)) & ")", "")
+        Select Case S.SqlDataTypeOption
+            Case SqlDataTypeOption.Int : Return "integer"
+            Case SqlDataTypeOption.BigInt : Return "bigint"
+            Case SqlDataTypeOption.SmallInt, SqlDataTypeOption.TinyInt : Return "smallint"
+            Case SqlDataTypeOption.Bit : Return "boolean"
+            Case SqlDataTypeOption.Decimal, SqlDataTypeOption.Numeric : Return "numeric" & Args
+            Case SqlDataTypeOption.Money : Return "numeric(19,4)"
+            Case SqlDataTypeOption.SmallMoney : Return "numeric(10,4)"
+            Case SqlDataTypeOption.Float : Return "double precision"
+            Case SqlDataTypeOption.Real : Return "real"
+            Case SqlDataTypeOption.DateTime, SqlDataTypeOption.SmallDateTime, SqlDataTypeOption.DateTime2 : Return "timestamp"
+            Case SqlDataTypeOption.Date : Return "date"
+            Case SqlDataTypeOption.Time : Return "time"
+            Case SqlDataTypeOption.VarChar, SqlDataTypeOption.NVarChar : Return "varchar" & Args
+            Case SqlDataTypeOption.Char, SqlDataTypeOption.NChar : Return "char" & Args
+            Case SqlDataTypeOption.Text, SqlDataTypeOption.NText : Return "text"
+            Case SqlDataTypeOption.UniqueIdentifier : Return "uuid"
+            Case SqlDataTypeOption.VarBinary, SqlDataTypeOption.Binary, SqlDataTypeOption.Image : Return "bytea"
+        End Select
+        Return S.SqlDataTypeOption.ToString().ToLowerInvariant() & Args
+    End Function
+
+    ' CONVERT date styles as to_char formats.
+    Private Shared Function StyleFormat(Style As Integer) As String
+        Select Case Style
+            Case 1 : Return "MM/DD/YY"
+            Case 101 : Return "MM/DD/YYYY"
+            Case 103 : Return "DD/MM/YYYY"
+            Case 108 : Return "HH24:MI:SS"
+            Case 110 : Return "MM-DD-YYYY"
+            Case 112 : Return "YYYYMMDD"
+            Case 120 : Return "YYYY-MM-DD HH24:MI:SS"
+            Case 121 : Return "YYYY-MM-DD HH24:MI:SS.MS"
+            Case 23 : Return "YYYY-MM-DD"
+        End Select
+        Return Nothing
+    End Function
+
+    Private Class Visitor
+        Inherits TSqlFragmentVisitor
+        Private ReadOnly R As TSqlRewriter
+
+        Public Sub New(Rewriter As TSqlRewriter)
+            R = Rewriter
+        End Sub
+
+        Public Overrides Sub Visit(Node As QuerySpecification)
+            If Node.TopRowFilter IsNot Nothing AndAlso Not Node.TopRowFilter.Percent Then
+                Dim E As ScalarExpression = Node.TopRowFilter.Expression
+                R.Drop(Node.TopRowFilter.FirstTokenIndex, Node.TopRowFilter.LastTokenIndex)
+                For I As Integer = E.FirstTokenIndex To E.LastTokenIndex
+                    R.m_Moved.Add(I)
+                Next
+                R.Append(Node.LastTokenIndex, " LIMIT ")
+                R.Append(Node.LastTokenIndex, Tuple.Create(E.FirstTokenIndex, E.LastTokenIndex))
+                For I As Integer = E.FirstTokenIndex To E.LastTokenIndex
+                    If R.m_Replace.ContainsKey(I) AndAlso R.m_Replace(I) = "" Then R.m_Replace.Remove(I)
+                Next
+            End If
+        End Sub
+
+        Public Overrides Sub Visit(Node As ConvertCall)
+            Dim Open As Integer = R.NextToken(Node.FirstTokenIndex)
+            Dim Format As String = If(TypeOf Node.Style Is IntegerLiteral, StyleFormat(CInt(DirectCast(Node.Style, IntegerLiteral).Value)), Nothing)
+            Dim IsText As Boolean = PgType(Node.DataType).StartsWith("varchar") OrElse PgType(Node.DataType).StartsWith("char")
+            R.Drop(Open + 1, Node.Parameter.FirstTokenIndex - 1)
+            If Node.Style IsNot Nothing Then R.Drop(Node.Parameter.LastTokenIndex + 1, Node.LastTokenIndex - 1)
+            If Format IsNot Nothing AndAlso IsText Then
+                R.m_Replace(Node.FirstTokenIndex) = "to_char"
+                R.Append(Node.Parameter.LastTokenIndex, ", '" & Format & "'")
+            Else
+                R.m_Replace(Node.FirstTokenIndex) = "CAST"
+                R.Append(Node.Parameter.LastTokenIndex, " AS " & PgType(Node.DataType))
+            End If
+        End Sub
+
+        Public Overrides Sub Visit(Node As CastCall)
+            R.Drop(Node.DataType.FirstTokenIndex, Node.DataType.LastTokenIndex)
+            R.m_Replace(Node.DataType.FirstTokenIndex) = PgType(Node.DataType)
+        End Sub
+
+        Public Overrides Sub Visit(Node As FunctionCall)
+            Select Case Node.FunctionName.Value.ToUpperInvariant()
+                Case "DATEADD", "DATEDIFF", "DATEPART", "DATENAME"
+                    Dim Part As ScalarExpression = Node.Parameters(0)
+                    R.Drop(Part.FirstTokenIndex, Part.LastTokenIndex)
+                    R.m_Replace(Part.FirstTokenIndex) = "'" & R.m_Tokens(Part.FirstTokenIndex).Text.ToLowerInvariant() & "'"
+            End Select
+        End Sub
+
+        ' alias = expr, and 'alias' as a string
+        Public Overrides Sub Visit(Node As SelectScalarExpression)
+            If Node.ColumnName Is Nothing Then Return
+            Dim AliasText As String = Name(Node.ColumnName.Value)
+            If Node.ColumnName.FirstTokenIndex < Node.Expression.FirstTokenIndex Then
+                R.Drop(Node.ColumnName.FirstTokenIndex, Node.Expression.FirstTokenIndex - 1)
+                R.Append(Node.Expression.LastTokenIndex, " AS " & AliasText)
+            Else
+                R.Drop(Node.ColumnName.FirstTokenIndex, Node.ColumnName.LastTokenIndex)
+                R.m_Replace(Node.ColumnName.FirstTokenIndex) = AliasText
+            End If
+        End Sub
+    End Class
+
+End Class
