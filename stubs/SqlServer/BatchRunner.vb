@@ -26,7 +26,7 @@ Public Class BatchRunner
 
     Public Sub New(Out As TdsWriter, Database As String)
         m_Out = Out
-        m_Pg = New NpgsqlConnection(Program.PgConnectionString & ";Database=" & Database)
+        m_Pg = New NpgsqlConnection(Program.PgConnectionString & ";Include Error Detail=true;Database=" & Database)
         m_Pg.Open()
     End Sub
 
@@ -275,7 +275,7 @@ Public Class BatchRunner
         For I As Integer = 0 To Result.Names.Count - 1
             Types.Add(TdsTypeOf(Result.Types(I), Result.Rows, I))
         Next
-        m_Out.ColMetadata(Result.Names.Select(Function(N) TSqlRewriter.Spelling(N)).ToList(), Types)
+        m_Out.ColMetadata(Result.Names.Select(Function(N) If(N = "?column?", "", TSqlRewriter.Spelling(N))).ToList(), Types)
         For Each Row As Object() In Result.Rows
             m_Out.Row(Types, Row)
         Next

@@ -1,6 +1,6 @@
 ' SQL Server stand-in: listens on 127.0.0.1 and speaks the part of TDS that System.Data.SqlClient uses,
 ' running each batch on PostgreSQL (the database named at login is the PostgreSQL database).
-' Settings: port = first argument or SQLSERVER_PORT (default 14330); PostgreSQL connection =
+' Settings: port = first argument (further arguments: database templates, see SchemaFromIni.vb) or SQLSERVER_PORT (default 14330); PostgreSQL connection =
 ' PG_CONNECTION (an Npgsql connection string without Database, default Host=127.0.0.1;Port=5433;Username=postgres).
 Imports System.Net
 Imports System.Net.Sockets
@@ -11,6 +11,14 @@ Module Program
     Public PgConnectionString As String
 
     Function Main(args As String()) As Integer
+        If args.Length = 2 AndAlso args(0) = "--ddl" Then
+            Console.Write(SchemaFromIni.Ddl(args(1)))
+            Return 0
+        End If
+        ' further arguments: database templates, whose column spellings the result sets keep
+        For Each Template As String In args.Skip(1)
+            SchemaFromIni.Ddl(Template)
+        Next
         Dim PortText As String = If(args.Length > 0, args(0), Environment.GetEnvironmentVariable("SQLSERVER_PORT"))
         Dim Port As Integer = If(String.IsNullOrEmpty(PortText), 14330, CInt(PortText))
         PgConnectionString = If(Environment.GetEnvironmentVariable("PG_CONNECTION"), "Host=127.0.0.1;Port=5433;Username=postgres")

@@ -65,7 +65,7 @@ Public Class TSqlRewriter
         Return I <= m_Last AndAlso m_Tokens(I).TokenType = Type
     End Function
 
-    Private Shared Function Name(Text As String) As String
+    Public Shared Function FoldedName(Text As String) As String
         Dim Folded As String = Text.ToLowerInvariant()
         If Regex.IsMatch(Text, "^[A-Za-z_][A-Za-z0-9_]*$") Then
             Spellings(Folded) = Text
@@ -80,7 +80,7 @@ Public Class TSqlRewriter
             Select Case T.TokenType
                 Case TSqlTokenType.QuotedIdentifier
                     Dim Inner As String = T.Text.Substring(1, T.Text.Length - 2)
-                    m_Replace(I) = Name(If(T.Text(0) = "["c, Inner.Replace("]]", "]"), Inner.Replace("""""", """")))
+                    m_Replace(I) = FoldedName(If(T.Text(0) = "["c, Inner.Replace("]]", "]"), Inner.Replace("""""", """")))
                 Case TSqlTokenType.Identifier
                     Dim Upper As String = T.Text.ToUpperInvariant()
                     Dim N As Integer = NextToken(I)
@@ -89,7 +89,7 @@ Public Class TSqlRewriter
                     ElseIf Upper = "ISNULL" AndAlso IsToken(N, TSqlTokenType.LeftParenthesis) Then
                         m_Replace(I) = "COALESCE"
                     ElseIf Not IsToken(N, TSqlTokenType.LeftParenthesis) Then
-                        m_Replace(I) = Name(T.Text)
+                        m_Replace(I) = FoldedName(T.Text)
                     End If
                 Case TSqlTokenType.UnicodeStringLiteral
                     m_Replace(I) = T.Text.Substring(1)
@@ -261,7 +261,7 @@ Public Class TSqlRewriter
         ' alias = expr, and 'alias' as a string
         Public Overrides Sub Visit(Node As SelectScalarExpression)
             If Node.ColumnName Is Nothing Then Return
-            Dim AliasText As String = Name(Node.ColumnName.Value)
+            Dim AliasText As String = FoldedName(Node.ColumnName.Value)
             If Node.ColumnName.FirstTokenIndex < Node.Expression.FirstTokenIndex Then
                 R.Drop(Node.ColumnName.FirstTokenIndex, Node.Expression.FirstTokenIndex - 1)
                 R.Append(Node.Expression.LastTokenIndex, " AS " & AliasText)

@@ -1,0 +1,18 @@
+-- Company database procedures, in PostgreSQL form for the SQL Server stand-in (stubs/SqlServer);
+-- the tables are in _AcctIntacct.ini. A T-SQL procedure is a function here with its parameters in
+-- the same order, its OUTPUT parameters as OUT parameters.
+-- GetNextNumber @NumberType, @NextNumber OUTPUT: hands out the next number of a type, as
+-- Prefix + NextNumber padded with zeros to the digit count of HighNumber + Suffix, and advances
+-- the counter (back to LowNumber after HighNumber unless NoWrap).
+CREATE FUNCTION GetNextNumber(NumberType varchar, OUT NextNumber varchar) LANGUAGE plpgsql AS $$
+DECLARE
+  n tbNumbers%ROWTYPE;
+  width integer;
+BEGIN
+  SELECT * INTO n FROM tbNumbers t WHERE t.NumberType = GetNextNumber.NumberType FOR UPDATE;
+  IF NOT FOUND THEN RETURN; END IF;
+  width := floor(log10(n.HighNumber) + 1);
+  NextNumber := COALESCE(n.Prefix, '') || COALESCE(right(repeat('0', width) || n.NextNumber, width), n.NextNumber::text) || COALESCE(n.Suffix, '');
+  UPDATE tbNumbers t SET NextNumber = CASE WHEN n.NextNumber >= n.HighNumber AND NOT COALESCE(n.NoWrap, false) THEN n.LowNumber ELSE n.NextNumber + 1 END
+    WHERE t.NumberType = n.NumberType;
+END$$;
