@@ -18,6 +18,8 @@ Public Class BatchRunner
     Private m_InProc As Boolean
     Private m_Vars As Dictionary(Of String, Object)
     Private m_RowCount As Long
+    Private m_Browse As Boolean
+    Private m_FmtOnly As Boolean
     Private ReadOnly m_Prepared As New List(Of String)
 
     Private Class ReturnSignal
@@ -73,6 +75,7 @@ Public Class BatchRunner
     ' Runs a batch; Params are sp_executesql's parameters, their output values are set afterwards.
     Public Sub Run(Sql As String, Params As List(Of RpcParam), InProc As Boolean)
         m_InProc = InProc
+        If Environment.GetEnvironmentVariable("SQLSERVER_TRACE") = "1" Then Console.WriteLine(Sql)
         m_Vars = New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
         For Each P As RpcParam In Params
             m_Vars(P.Name) = P.Value
@@ -122,6 +125,10 @@ Public Class BatchRunner
             If SavePoint AndAlso m_Tx IsNot Nothing Then m_Tx.Rollback("tds_batch")
             m_Out.PgError(ex)
             Done(0, 0, False)
+        Catch ex As Exception When TypeOf ex Is NpgsqlException OrElse TypeOf ex Is InvalidOperationException OrElse TypeOf ex Is FormatException OrElse TypeOf ex Is InvalidCastException
+            If SavePoint AndAlso m_Tx IsNot Nothing Then m_Tx.Rollback("tds_batch")
+            m_Out.ErrorToken(50000, 1, 16, ex.Message)
+            Done(0, 0, False)
         End Try
     End Sub
 
@@ -160,6 +167,8 @@ Public Class BatchRunner
         ElseIf TypeOf S Is PredicateSetStatement Then
             Dim P As PredicateSetStatement = DirectCast(S, PredicateSetStatement)
             If (P.Options And SetOptions.NoCount) <> 0 Then m_NoCount = P.IsOn
+            If (P.Options And SetOptions.NoBrowsetable) <> 0 Then m_Browse = P.IsOn
+            If (P.Options And SetOptions.FmtOnly) <> 0 Then m_FmtOnly = P.IsOn
         ElseIf TypeOf S Is SetCommandStatement OrElse TypeOf S Is SetTransactionIsolationLevelStatement OrElse TypeOf S Is PrintStatement OrElse TypeOf S Is SetIdentityInsertStatement Then
         ElseIf TypeOf S Is BeginTransactionStatement Then
             BeginTransaction()
@@ -225,14 +234,16 @@ Public Class BatchRunner
     End Property
 
     ' Reads all rows of a query.
-    Private Function Query(Sql As String, Values As List(Of Object), Optional AsText As Boolean = False) As (Names As List(Of String), Types As List(Of String), Rows As List(Of Object()))
-        Dim Result = (Names:=New List(Of String), Types:=New List(Of String), Rows:=New List(Of Object()))
+    Private Function Query(Sql As String, Values As List(Of Object), Optional AsText As Boolean = False) As QueryResult
+        Dim Result As New QueryResult
         Try
-            Using Cmd As NpgsqlCommand = NewCommand(Sql, Values, AsText), R As NpgsqlDataReader = Cmd.ExecuteReader()
+            Using Cmd As NpgsqlCommand = NewCommand(Sql, Values, AsText), R As NpgsqlDataReader = Cmd.ExecuteReader(If(m_Browse, Data.CommandBehavior.KeyInfo, Data.CommandBehavior.Default))
                 For I As Integer = 0 To R.FieldCount - 1
                     Result.Names.Add(R.GetName(I))
                     Result.Types.Add(R.GetDataTypeName(I))
                 Next
+                ' browse mode (CommandBehavior.KeyInfo): each column's table, base name and key flag
+                If m_Browse Then Result.Schema = R.GetColumnSchema()
                 While R.Read()
                     Dim Row(R.FieldCount - 1) As Object
                     For I As Integer = 0 To R.FieldCount - 1
@@ -257,6 +268,11 @@ Public Class BatchRunner
         End Try
     End Function
 
+    Public Class QueryResult
+        Public Names As New List(Of String), Types As New List(Of String), Rows As New List(Of Object())
+        Public Schema As ObjectModel.ReadOnlyCollection(Of Schema.NpgsqlDbColumn)
+    End Class
+
     Private Shared Function ReadValue(R As NpgsqlDataReader, I As Integer) As Object
         Dim T As Type = R.GetFieldType(I)
         If T Is GetType(String) OrElse T Is GetType(Integer) OrElse T Is GetType(Long) OrElse T Is GetType(Short) OrElse T Is GetType(Boolean) OrElse
@@ -270,12 +286,13 @@ Public Class BatchRunner
         SendResults(Query(Sql, Values))
     End Sub
 
-    Private Sub SendResults(Result As (Names As List(Of String), Types As List(Of String), Rows As List(Of Object())))
+    Private Sub SendResults(Result As QueryResult)
         Dim Types As New List(Of ColumnType)
         For I As Integer = 0 To Result.Names.Count - 1
             Types.Add(TdsTypeOf(Result.Types(I), Result.Rows, I))
         Next
-        m_Out.ColMetadata(Result.Names.Select(Function(N) If(N = "?column?", "", TSqlRewriter.Spelling(N))).ToList(), Types)
+        m_Out.ColMetadata(Result.Names.Select(Function(N) If(N = "?column?", "", TSqlRewriter.Spelling(N))).ToList(), Types, Result.Schema)
+        If m_FmtOnly Then Result.Rows.Clear()
         For Each Row As Object() In Result.Rows
             m_Out.Row(Types, Row)
         Next

@@ -339,13 +339,41 @@ Public Class TdsWriter
         ErrorToken(Number, 1, 16, ex.MessageText & If(ex.Detail IsNot Nothing, " " & ex.Detail, ""))
     End Sub
 
-    Public Sub ColMetadata(Names As IList(Of String), Types As IList(Of ColumnType))
+    ' Schema, in browse mode, adds each column's table (TABNAME), base name and key flag (COLINFO).
+    Public Sub ColMetadata(Names As IList(Of String), Types As IList(Of ColumnType), Schema As IList(Of Npgsql.Schema.NpgsqlDbColumn))
         m_W.Write(CByte(&H81)) : m_W.Write(CUShort(Names.Count))
         For I As Integer = 0 To Names.Count - 1
-            m_W.Write(0) : m_W.Write(CUShort(1)) ' user type, flags: nullable
+            ' user type; flags: nullable, updatable, key
+            Dim IsKey As Boolean = Schema IsNot Nothing AndAlso Schema(I).IsKey.GetValueOrDefault()
+            m_W.Write(0) : m_W.Write(CUShort(If(IsKey, &H4008, &H9)))
             Types(I).WriteTypeInfo(m_W)
             WriteBVarChar(m_W, Names(I))
         Next
+        If Schema Is Nothing Then Return
+        Dim Tables As New List(Of String)
+        Dim Info As New MemoryStream, W As New BinaryWriter(Info)
+        For I As Integer = 0 To Names.Count - 1
+            Dim C As Npgsql.Schema.NpgsqlDbColumn = Schema(I)
+            Dim TableNumber As Integer = 0, Status As Integer = 0
+            If C.BaseTableName Is Nothing Then
+                Status = 4
+            Else
+                Dim Table As String = TSqlRewriter.Spelling(C.BaseTableName)
+                If Not Tables.Contains(Table) Then Tables.Add(Table)
+                TableNumber = Tables.IndexOf(Table) + 1
+                If C.IsKey.GetValueOrDefault() Then Status = 8
+            End If
+            Dim BaseName As String = If(C.BaseColumnName Is Nothing, Nothing, TSqlRewriter.Spelling(C.BaseColumnName))
+            If BaseName IsNot Nothing AndAlso BaseName <> Names(I) Then Status = Status Or &H20
+            W.Write(CByte(I + 1)) : W.Write(CByte(TableNumber)) : W.Write(CByte(Status))
+            If (Status And &H20) <> 0 Then WriteBVarChar(W, BaseName)
+        Next
+        Dim TabName As New MemoryStream, T As New BinaryWriter(TabName)
+        For Each Table As String In Tables
+            T.Write(CByte(1)) : T.Write(CUShort(Table.Length)) : T.Write(Encoding.Unicode.GetBytes(Table))
+        Next
+        Token(&HA4, TabName.ToArray())
+        Token(&HA5, Info.ToArray())
     End Sub
 
     Public Sub Row(Types As IList(Of ColumnType), Values As Object())
