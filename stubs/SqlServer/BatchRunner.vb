@@ -63,6 +63,12 @@ Public Class BatchRunner
 
 #End Region
 
+    ' A pooled connection opened again starts without a transaction and with the default settings.
+    Public Sub Reset()
+        If m_Tx IsNot Nothing Then m_Tx.Rollback() : m_Tx = Nothing
+        m_NoCount = False : m_Browse = False : m_FmtOnly = False
+    End Sub
+
     Public Function Prepare(Sql As String) As Integer
         m_Prepared.Add(Sql)
         Return m_Prepared.Count
@@ -195,12 +201,17 @@ Public Class BatchRunner
     End Sub
 
     ' Values are passed as $n parameters of unknown type, so PostgreSQL infers their types as it does
-    ' for literals; binary values go as bytea. An indeterminate type (a bare "$1 IS NULL") is retried as text.
+    ' for literals; numbers and dates go with their own type, binary values as bytea. An indeterminate type (a bare "$1 IS NULL") is retried as text.
     Private Function NewCommand(Sql As String, Values As List(Of Object), Optional AsText As Boolean = False) As NpgsqlCommand
+        If Environment.GetEnvironmentVariable("SQLSERVER_TRACE") = "1" Then Console.WriteLine("  -> " & Sql)
         Dim Cmd As New NpgsqlCommand(Sql, m_Pg, m_Tx)
         For Each Value As Object In Values
             If TypeOf Value Is Byte() Then
                 Cmd.Parameters.Add(New NpgsqlParameter With {.NpgsqlDbType = NpgsqlDbType.Bytea, .Value = Value})
+            ElseIf TypeOf Value Is Integer OrElse TypeOf Value Is Long OrElse TypeOf Value Is Decimal OrElse TypeOf Value Is Double Then
+                Cmd.Parameters.Add(New NpgsqlParameter With {.Value = Value})
+            ElseIf TypeOf Value Is DateTime Then
+                Cmd.Parameters.Add(New NpgsqlParameter With {.NpgsqlDbType = NpgsqlDbType.Timestamp, .Value = DateTime.SpecifyKind(CDate(Value), DateTimeKind.Unspecified)})
             Else
                 Cmd.Parameters.Add(New NpgsqlParameter With {.NpgsqlDbType = If(AsText, NpgsqlDbType.Text, NpgsqlDbType.Unknown), .Value = If(TypeOf Value Is DBNull, Value, TextOf(Value))})
             End If
@@ -341,7 +352,10 @@ Public Class BatchRunner
 
     Private Function IsTrue(P As BooleanExpression) As Boolean
         Dim R As New TSqlRewriter(P, Me)
-        Dim Result = Query("SELECT CASE WHEN " & R.Text() & " THEN 1 ELSE 0 END", R.Parameters)
+        Dim Text As String = R.Text()
+        ' ScriptDom starts an EXISTS predicate at its parenthesis
+        If TypeOf P Is ExistsPredicate AndAlso Not Text.TrimStart().StartsWith("EXISTS", StringComparison.OrdinalIgnoreCase) Then Text = "EXISTS " & Text
+        Dim Result = Query("SELECT CASE WHEN " & Text & " THEN 1 ELSE 0 END", R.Parameters)
         Return CInt(Result.Rows(0)(0)) = 1
     End Function
 

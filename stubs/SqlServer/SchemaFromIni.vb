@@ -42,8 +42,13 @@ Module SchemaFromIni
                     End If
                 Next
             End If
-            Sb.Append("CREATE TABLE " & Table & " (" & vbLf & String.Join("," & vbLf, Lines) & vbLf & ");" & vbLf)
+            Sb.Append("CREATE TABLE " & TSqlRewriter.FoldedName(Table) & " (" & vbLf & String.Join("," & vbLf, Lines) & vbLf & ");" & vbLf)
         Next
+        ' a database made from the template is at the template's version
+        If Sections.ContainsKey("[T:~Version]") Then
+            Dim Version As String = Sections("[Global]").First(Function(L) L(0) = "Version")(1)
+            Sb.Append("INSERT INTO ""~Version"" (RecordID, CurrentVersion, UpgradeDate) VALUES (1, '" & Version.Replace("'", "''") & "', localtimestamp);" & vbLf)
+        End If
         Return Sb.ToString()
     End Function
 

@@ -230,7 +230,7 @@ Public Class TdsReader
                 Dim Units As Long = If(N = 4, BitConverter.ToInt32(B, 0), (CLng(BitConverter.ToInt32(B, 0)) << 32) Or BitConverter.ToUInt32(B, 4))
                 Return Units / 10000D
             Case &H6A, &H6C
-                Dim Magnitude(N - 1) As Byte
+                Dim Magnitude(N - 1) As Byte ' the value's N - 1 bytes and a zero byte, so it reads as positive
                 Array.Copy(B, 1, Magnitude, 0, N - 1)
                 Dim D As Decimal = CDec(New BigInteger(Magnitude)) / CDec(BigInteger.Pow(10, T.Scale))
                 Return If(B(0) = 0, -D, D)

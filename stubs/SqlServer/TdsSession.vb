@@ -22,8 +22,10 @@ Public Class TdsSession
         Try
             Do
                 Dim Type As Byte
-                Dim Msg As Byte() = ReadMessage(Type)
+                Dim Reset As Boolean
+                Dim Msg As Byte() = ReadMessage(Type, Reset)
                 If Msg Is Nothing Then Exit Do
+                If Reset AndAlso m_Runner IsNot Nothing Then m_Runner.Reset()
                 Select Case Type
                     Case 18 : PreLogin()
                     Case 16 : Login(Msg)
@@ -44,13 +46,15 @@ Public Class TdsSession
         End Try
     End Sub
 
-    ' A message is one or more packets; the last one has status bit 1 (end of message).
-    Private Function ReadMessage(ByRef Type As Byte) As Byte()
+    ' A message is one or more packets; the last one has status bit 1 (end of message). Status bit 8
+    ' asks to reset the session (a pooled connection opened again).
+    Private Function ReadMessage(ByRef Type As Byte, ByRef Reset As Boolean) As Byte()
         Dim Body As New MemoryStream
         Dim Header(7) As Byte
         Do
             If Not ReadFull(Header, 8) Then Return Nothing
             Type = Header(0)
+            Reset = Reset OrElse (Header(1) And 8) <> 0
             Dim Length As Integer = (CInt(Header(2)) << 8) Or Header(3)
             Dim Payload(Length - 9) As Byte
             If Not ReadFull(Payload, Length - 8) Then Return Nothing
