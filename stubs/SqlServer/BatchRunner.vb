@@ -11,8 +11,14 @@ Public Class BatchRunner
     Implements IDisposable
 
     Private ReadOnly m_Out As TdsWriter
-    Private ReadOnly m_Pg As NpgsqlConnection
-    Private m_Tx As NpgsqlTransaction
+    ' The PostgreSQL connection and its transaction; sp_bindsession shares another session's.
+    Private Class PgSession
+        Public Pg As NpgsqlConnection
+        Public Tx As NpgsqlTransaction
+    End Class
+    Private m_S As New PgSession
+    Private ReadOnly m_Own As PgSession = m_S
+    Private Shared ReadOnly BindTokens As New Concurrent.ConcurrentDictionary(Of String, PgSession)
     Private ReadOnly m_TxId As Byte() = BitConverter.GetBytes(1L)
     Private m_NoCount As Boolean
     Private m_InProc As Boolean
@@ -28,44 +34,45 @@ Public Class BatchRunner
 
     Public Sub New(Out As TdsWriter, Database As String)
         m_Out = Out
-        m_Pg = New NpgsqlConnection(Program.PgConnectionString & ";Include Error Detail=true;Database=" & Database)
-        m_Pg.Open()
+        m_S.Pg = New NpgsqlConnection(Program.PgConnectionString & ";Include Error Detail=true;Database=" & Database)
+        m_S.Pg.Open()
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        m_Pg.Dispose()
+        m_Own.Pg.Dispose()
     End Sub
 
 #Region "Transactions"
 
     Public Sub BeginTransaction()
-        If m_Tx Is Nothing Then m_Tx = m_Pg.BeginTransaction()
+        If m_S.Tx Is Nothing Then m_S.Tx = m_S.Pg.BeginTransaction()
         m_Out.EnvChangeBytes(8, m_TxId, {})
     End Sub
 
     Public Sub CommitTransaction()
-        If m_Tx IsNot Nothing Then m_Tx.Commit() : m_Tx = Nothing
+        If m_S.Tx IsNot Nothing Then m_S.Tx.Commit() : m_S.Tx = Nothing
         m_Out.EnvChangeBytes(9, {}, m_TxId)
     End Sub
 
     Public Sub RollbackTransaction()
-        If m_Tx IsNot Nothing Then m_Tx.Rollback() : m_Tx = Nothing
+        If m_S.Tx IsNot Nothing Then m_S.Tx.Rollback() : m_S.Tx = Nothing
         m_Out.EnvChangeBytes(10, {}, m_TxId)
     End Sub
 
     Public Sub Save(Name As String)
-        m_Tx.Save(Name)
+        m_S.Tx.Save(Name)
     End Sub
 
     Public Sub RollbackTo(Name As String)
-        m_Tx.Rollback(Name)
+        m_S.Tx.Rollback(Name)
     End Sub
 
 #End Region
 
     ' A pooled connection opened again starts without a transaction and with the default settings.
     Public Sub Reset()
-        If m_Tx IsNot Nothing Then m_Tx.Rollback() : m_Tx = Nothing
+        m_S = m_Own
+        If m_S.Tx IsNot Nothing Then m_S.Tx.Rollback() : m_S.Tx = Nothing
         m_NoCount = False : m_Browse = False : m_FmtOnly = False
     End Sub
 
@@ -121,18 +128,18 @@ Public Class BatchRunner
 
     ' Inside a transaction a failed batch rolls back to where it began, and the transaction stays usable.
     Private Sub Guarded(Work As Action)
-        Dim SavePoint As Boolean = m_Tx IsNot Nothing
-        If SavePoint Then m_Tx.Save("tds_batch")
+        Dim SavePoint As Boolean = m_S.Tx IsNot Nothing
+        If SavePoint Then m_S.Tx.Save("tds_batch")
         Try
             Work()
-            If SavePoint AndAlso m_Tx IsNot Nothing Then m_Tx.Release("tds_batch")
+            If SavePoint AndAlso m_S.Tx IsNot Nothing Then m_S.Tx.Release("tds_batch")
         Catch ex As ReturnSignal
         Catch ex As PostgresException
-            If SavePoint AndAlso m_Tx IsNot Nothing Then m_Tx.Rollback("tds_batch")
+            If SavePoint AndAlso m_S.Tx IsNot Nothing Then m_S.Tx.Rollback("tds_batch")
             m_Out.PgError(ex)
             Done(0, 0, False)
         Catch ex As Exception When TypeOf ex Is NpgsqlException OrElse TypeOf ex Is InvalidOperationException OrElse TypeOf ex Is FormatException OrElse TypeOf ex Is InvalidCastException
-            If SavePoint AndAlso m_Tx IsNot Nothing Then m_Tx.Rollback("tds_batch")
+            If SavePoint AndAlso m_S.Tx IsNot Nothing Then m_S.Tx.Rollback("tds_batch")
             m_Out.ErrorToken(50000, 1, 16, ex.Message)
             Done(0, 0, False)
         End Try
@@ -204,7 +211,7 @@ Public Class BatchRunner
     ' for literals; numbers and dates go with their own type, binary values as bytea. An indeterminate type (a bare "$1 IS NULL") is retried as text.
     Private Function NewCommand(Sql As String, Values As List(Of Object), Optional AsText As Boolean = False) As NpgsqlCommand
         If Environment.GetEnvironmentVariable("SQLSERVER_TRACE") = "1" Then Console.WriteLine("  -> " & Sql)
-        Dim Cmd As New NpgsqlCommand(Sql, m_Pg, m_Tx)
+        Dim Cmd As New NpgsqlCommand(Sql, m_S.Pg, m_S.Tx)
         For Each Value As Object In Values
             If TypeOf Value Is Byte() Then
                 Cmd.Parameters.Add(New NpgsqlParameter With {.NpgsqlDbType = NpgsqlDbType.Bytea, .Value = Value})
@@ -240,7 +247,7 @@ Public Class BatchRunner
 
     Public ReadOnly Property InTransaction As Boolean
         Get
-            Return m_Tx IsNot Nothing
+            Return m_S.Tx IsNot Nothing
         End Get
     End Property
 
@@ -397,6 +404,18 @@ Public Class BatchRunner
     End Sub
 
     Private Sub CallProcedure(Name As String, Args As List(Of (Name As String, Value As Object, OutVar As String)))
+        Select Case Name.ToLowerInvariant()
+            Case "sp_getbindtoken"
+                Dim Token As String = Guid.NewGuid().ToString("N")
+                BindTokens(Token) = m_S
+                m_Vars(Args(0).OutVar) = Token
+                Done(0, 0, False)
+                Return
+            Case "sp_bindsession"
+                m_S = If(IsDBNull(Args(0).Value) OrElse CStr(Args(0).Value) = "", m_Own, BindTokens(CStr(Args(0).Value)))
+                Done(0, 0, False)
+                Return
+        End Select
         Dim Info = Query("SELECT COALESCE(array_to_string(proargnames, ','), ''), COALESCE(array_to_string(proargmodes, ','), '') FROM pg_proc WHERE proname = lower($1)", New List(Of Object) From {Name})
         If Info.Rows.Count = 0 Then Throw New PostgresException("Could not find stored procedure '" & Name & "'.", "ERROR", "ERROR", "42883")
         Dim ArgNames As String() = CStr(Info.Rows(0)(0)).Split(","c)
