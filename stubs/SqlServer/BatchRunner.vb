@@ -193,6 +193,8 @@ Public Class BatchRunner
             Throw New ReturnSignal
         ElseIf TypeOf S Is ExecuteStatement Then
             Execute(DirectCast(S, ExecuteStatement))
+        ElseIf TypeOf S Is UpdateStatement AndAlso DirectCast(S, UpdateStatement).UpdateSpecification.SetClauses.OfType(Of AssignmentSetClause).Any(Function(A) A.Variable IsNot Nothing) Then
+            UpdateWithVariables(DirectCast(S, UpdateStatement))
         ElseIf TypeOf S Is SelectStatement AndAlso AssignsVariables(DirectCast(S, SelectStatement)) Then
             SelectIntoVariables(DirectCast(S, SelectStatement))
         Else
@@ -324,7 +326,7 @@ Public Class BatchRunner
         Dim Facets As String() = If(PgType.Contains("("), PgType.Split("("c)(1).TrimEnd(")"c).Split(","c), New String() {})
         Select Case Base
             Case "integer" : Return New ColumnType(&H26, 4)
-            Case "smallint" : Return New ColumnType(&H26, 2)
+            Case "smallint" : Return New ColumnType(&H68, 1) ' bit columns are smallint (SchemaFromIni)
             Case "bigint" : Return New ColumnType(&H26, 8)
             Case "boolean" : Return New ColumnType(&H68, 1)
             Case "double precision" : Return New ColumnType(&H6D, 8)
@@ -388,6 +390,62 @@ Public Class BatchRunner
         End If
         m_RowCount = Result.Rows.Count
         Done(&HC1, m_RowCount, True)
+    End Sub
+
+    ' UPDATE ... SET @v = Column = expr, @w = expr: "@v = Column = expr" takes the new value
+    ' (RETURNING); "@w = expr" takes the value before the update, read first with FOR UPDATE.
+    Private Sub UpdateWithVariables(S As UpdateStatement)
+        Dim U As UpdateSpecification = S.UpdateSpecification
+        Dim Before As New TSqlRewriter(S, Me), Main As New TSqlRewriter(S, Me)
+        Dim BeforeVars As New List(Of String), AfterVars As New List(Of String), Returning As New List(Of String)
+        Before.Append(S.FirstTokenIndex, " SELECT ")
+        For Each A As AssignmentSetClause In U.SetClauses.OfType(Of AssignmentSetClause)
+            If A.Variable Is Nothing Then Continue For
+            If A.Column IsNot Nothing Then
+                Main.Drop(A.Variable.FirstTokenIndex, A.Column.FirstTokenIndex - 1)
+                AfterVars.Add(A.Variable.Name)
+                Returning.Add(String.Join(".", A.Column.MultiPartIdentifier.Identifiers.Select(Function(I) TSqlRewriter.FoldedName(I.Value))))
+            Else
+                If BeforeVars.Count > 0 Then Before.Append(S.FirstTokenIndex, ", ")
+                Before.Move(S.FirstTokenIndex, A.NewValue)
+                BeforeVars.Add(A.Variable.Name)
+                ' the clause goes with the comma after it, or else the one before it
+                Dim After As Integer = Main.NextToken(A.LastTokenIndex)
+                If Main.IsToken(After, TSqlTokenType.Comma) Then
+                    Main.Drop(A.FirstTokenIndex, After)
+                Else
+                    Dim Comma As Integer = A.FirstTokenIndex - 1
+                    While Not Main.IsToken(Comma, TSqlTokenType.Comma)
+                        Comma -= 1
+                    End While
+                    Main.Drop(Comma, A.LastTokenIndex)
+                End If
+            End If
+        Next
+        If BeforeVars.Count > 0 Then
+            Before.Append(S.FirstTokenIndex, " FROM ")
+            Before.Move(S.FirstTokenIndex, U.Target)
+            Before.Append(S.FirstTokenIndex, " ")
+            Before.Drop(S.FirstTokenIndex, If(U.WhereClause Is Nothing, S.LastTokenIndex, U.WhereClause.FirstTokenIndex - 1))
+            Before.Append(S.LastTokenIndex, " FOR UPDATE")
+            Dim Old = Query(Before.Text(), Before.Parameters)
+            For I As Integer = 0 To BeforeVars.Count - 1
+                If Old.Rows.Count > 0 Then m_Vars(BeforeVars(I)) = Old.Rows.Last()(I)
+            Next
+        End If
+        If U.SetClauses.OfType(Of AssignmentSetClause).All(Function(A) A.Column Is Nothing) Then
+            m_RowCount = 0 ' nothing but variables: no column changes
+        ElseIf Returning.Count > 0 Then
+            Main.Append(S.LastTokenIndex, " RETURNING " & String.Join(", ", Returning))
+            Dim Result = Query(Main.Text(), Main.Parameters)
+            For I As Integer = 0 To AfterVars.Count - 1
+                If Result.Rows.Count > 0 Then m_Vars(AfterVars(I)) = Result.Rows.Last()(I)
+            Next
+            m_RowCount = Result.Rows.Count
+        Else
+            m_RowCount = NonQuery(Main.Text(), Main.Parameters)
+        End If
+        Done(&HC5, m_RowCount, True)
     End Sub
 
     ' EXEC proc args: the procedure is a PostgreSQL function with the same parameters in the same order;

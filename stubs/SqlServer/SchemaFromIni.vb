@@ -58,9 +58,9 @@ Module SchemaFromIni
             Case "varchar", "nvarchar", "char", "nchar", "text", "ntext"
                 ' strings compare case-insensitively, as under SQL Server's default collation
                 Return "citext"
-            Case "int" : Return "integer"
-            Case "tinyint" : Return "smallint"
-            Case "bit" : Return "boolean"
+            Case "int", "smallint", "tinyint" : Return "integer"
+            ' bit is the one smallint type, and smallint results go to the client as bit
+            Case "bit" : Return "smallint"
             Case "datetime", "smalldatetime", "datetime2" : Return "timestamp"
             Case "money" : Return "numeric(19,4)"
             Case "float" : Return "double precision"

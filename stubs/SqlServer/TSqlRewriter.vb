@@ -42,18 +42,27 @@ Public Class TSqlRewriter
         Return If(Spellings.TryGetValue(Name, Original), Original, Name)
     End Function
 
+    ' Drops tokens, except those moved elsewhere.
     Public Sub Drop(First As Integer, Last As Integer)
         For I As Integer = First To Last
-            m_Replace(I) = ""
+            If Not m_Moved.Contains(I) Then m_Replace(I) = ""
         Next
     End Sub
 
-    Private Sub Append(Index As Integer, Piece As Object)
+    ' Emits a fragment's tokens after token Target instead of where they stand.
+    Public Sub Move(Target As Integer, F As TSqlFragment)
+        For I As Integer = F.FirstTokenIndex To F.LastTokenIndex
+            m_Moved.Add(I)
+        Next
+        Append(Target, Tuple.Create(F.FirstTokenIndex, F.LastTokenIndex))
+    End Sub
+
+    Public Sub Append(Index As Integer, Piece As Object)
         If Not m_After.ContainsKey(Index) Then m_After(Index) = New List(Of Object)
         m_After(Index).Add(Piece)
     End Sub
 
-    Private Function NextToken(I As Integer) As Integer
+    Public Function NextToken(I As Integer) As Integer
         I += 1
         While I <= m_Last AndAlso (m_Tokens(I).TokenType = TSqlTokenType.WhiteSpace OrElse m_Tokens(I).TokenType = TSqlTokenType.SingleLineComment OrElse m_Tokens(I).TokenType = TSqlTokenType.MultilineComment)
             I += 1
@@ -61,7 +70,7 @@ Public Class TSqlRewriter
         Return I
     End Function
 
-    Private Function IsToken(I As Integer, Type As TSqlTokenType) As Boolean
+    Public Function IsToken(I As Integer, Type As TSqlTokenType) As Boolean
         Return I <= m_Last AndAlso m_Tokens(I).TokenType = Type
     End Function
 
@@ -95,6 +104,8 @@ Public Class TSqlRewriter
                     m_Replace(I) = T.Text.Substring(1)
                 Case TSqlTokenType.Like
                     m_Replace(I) = "ILIKE"
+                Case TSqlTokenType.Insert
+                    If Not IsToken(NextToken(I), TSqlTokenType.Into) Then m_Replace(I) = T.Text & " INTO"
                 Case TSqlTokenType.With, TSqlTokenType.LeftParenthesis
                     ' table hints: WITH (NOLOCK, ...) or (NOLOCK)
                     Dim Open As Integer = If(T.TokenType = TSqlTokenType.With, NextToken(I), I)
@@ -171,8 +182,8 @@ Public Class TSqlRewriter
         Select Case S.SqlDataTypeOption
             Case SqlDataTypeOption.Int : Return "integer"
             Case SqlDataTypeOption.BigInt : Return "bigint"
-            Case SqlDataTypeOption.SmallInt, SqlDataTypeOption.TinyInt : Return "smallint"
-            Case SqlDataTypeOption.Bit : Return "boolean"
+            Case SqlDataTypeOption.SmallInt, SqlDataTypeOption.TinyInt : Return "integer"
+            Case SqlDataTypeOption.Bit : Return "smallint"
             Case SqlDataTypeOption.Decimal, SqlDataTypeOption.Numeric : Return "numeric" & Args
             Case SqlDataTypeOption.Money : Return "numeric(19,4)"
             Case SqlDataTypeOption.SmallMoney : Return "numeric(10,4)"
@@ -216,16 +227,9 @@ Public Class TSqlRewriter
 
         Public Overrides Sub Visit(Node As QuerySpecification)
             If Node.TopRowFilter IsNot Nothing AndAlso Not Node.TopRowFilter.Percent Then
-                Dim E As ScalarExpression = Node.TopRowFilter.Expression
-                R.Drop(Node.TopRowFilter.FirstTokenIndex, Node.TopRowFilter.LastTokenIndex)
-                For I As Integer = E.FirstTokenIndex To E.LastTokenIndex
-                    R.m_Moved.Add(I)
-                Next
                 R.Append(Node.LastTokenIndex, " LIMIT ")
-                R.Append(Node.LastTokenIndex, Tuple.Create(E.FirstTokenIndex, E.LastTokenIndex))
-                For I As Integer = E.FirstTokenIndex To E.LastTokenIndex
-                    If R.m_Replace.ContainsKey(I) AndAlso R.m_Replace(I) = "" Then R.m_Replace.Remove(I)
-                Next
+                R.Move(Node.LastTokenIndex, Node.TopRowFilter.Expression)
+                R.Drop(Node.TopRowFilter.FirstTokenIndex, Node.TopRowFilter.LastTokenIndex)
             End If
         End Sub
 
@@ -256,6 +260,17 @@ Public Class TSqlRewriter
                     R.Drop(Part.FirstTokenIndex, Part.LastTokenIndex)
                     R.m_Replace(Part.FirstTokenIndex) = "'" & R.m_Tokens(Part.FirstTokenIndex).Text.ToLowerInvariant() & "'"
             End Select
+        End Sub
+
+        ' CROSS APPLY -> CROSS JOIN LATERAL, OUTER APPLY -> LEFT JOIN LATERAL ... ON true
+        Public Overrides Sub Visit(Node As UnqualifiedJoin)
+            If Node.UnqualifiedJoinType = UnqualifiedJoinType.CrossApply OrElse Node.UnqualifiedJoinType = UnqualifiedJoinType.OuterApply Then
+                Dim Outer As Boolean = Node.UnqualifiedJoinType = UnqualifiedJoinType.OuterApply
+                Dim First As Integer = R.NextToken(Node.FirstTableReference.LastTokenIndex)
+                R.Drop(First, Node.SecondTableReference.FirstTokenIndex - 1)
+                R.m_Replace(First) = If(Outer, "LEFT JOIN LATERAL ", "CROSS JOIN LATERAL ")
+                If Outer Then R.Append(Node.SecondTableReference.LastTokenIndex, " ON true")
+            End If
         End Sub
 
         ' alias = expr, and 'alias' as a string

@@ -13,6 +13,6 @@ BEGIN
   IF NOT FOUND THEN RETURN; END IF;
   width := floor(log10(n.HighNumber) + 1);
   NextNumber := COALESCE(n.Prefix, '') || COALESCE(right(repeat('0', width) || n.NextNumber, width), n.NextNumber::text) || COALESCE(n.Suffix, '');
-  UPDATE tbNumbers t SET NextNumber = CASE WHEN n.NextNumber >= n.HighNumber AND NOT COALESCE(n.NoWrap, false) THEN n.LowNumber ELSE n.NextNumber + 1 END
+  UPDATE tbNumbers t SET NextNumber = CASE WHEN n.NextNumber >= n.HighNumber AND COALESCE(n.NoWrap, 0) = 0 THEN n.LowNumber ELSE n.NextNumber + 1 END
     WHERE t.NumberType = n.NumberType;
 END$$;
