@@ -69,6 +69,16 @@ Public Class BatchRunner
 
 #End Region
 
+    ' Attention: cancels the statement that runs (called from the session's reading thread).
+    Public Sub Cancel()
+        Using C As New NpgsqlConnection(m_S.Pg.ConnectionString)
+            C.Open()
+            Using Cmd As New NpgsqlCommand("SELECT pg_cancel_backend(" & m_S.Pg.ProcessID & ")", C)
+                Cmd.ExecuteNonQuery()
+            End Using
+        End Using
+    End Sub
+
     ' A pooled connection opened again starts without a transaction and with the default settings.
     Public Sub Reset()
         m_S = m_Own
@@ -212,7 +222,7 @@ Public Class BatchRunner
     ' Values are passed as $n parameters of unknown type, so PostgreSQL infers their types as it does
     ' for literals; numbers and dates go with their own type, binary values as bytea. An indeterminate type (a bare "$1 IS NULL") is retried as text.
     Private Function NewCommand(Sql As String, Values As List(Of Object), Optional AsText As Boolean = False) As NpgsqlCommand
-        If Environment.GetEnvironmentVariable("SQLSERVER_TRACE") = "1" Then Console.WriteLine("  -> " & Sql)
+        If Environment.GetEnvironmentVariable("SQLSERVER_TRACE") = "1" Then Console.WriteLine(DateTime.Now.ToString("ss.fff") & "  -> " & Sql)
         Dim Cmd As New NpgsqlCommand(Sql, m_S.Pg, m_S.Tx)
         For Each Value As Object In Values
             If TypeOf Value Is Byte() Then

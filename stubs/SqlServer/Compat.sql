@@ -4,6 +4,7 @@ CREATE EXTENSION IF NOT EXISTS citext;
 -- 'a' + 'b' concatenates strings
 CREATE OPERATOR + (LEFTARG = text, RIGHTARG = text, FUNCTION = textcat);
 CREATE FUNCTION getdate() RETURNS timestamp LANGUAGE sql AS 'SELECT localtimestamp';
+CREATE FUNCTION getutcdate() RETURNS timestamp LANGUAGE sql AS $$SELECT now() AT TIME ZONE 'UTC'$$;
 CREATE FUNCTION newid() RETURNS uuid LANGUAGE sql AS 'SELECT gen_random_uuid()';
 CREATE FUNCTION len(s text) RETURNS integer LANGUAGE sql IMMUTABLE AS 'SELECT length(rtrim(s))';
 CREATE FUNCTION replicate(s text, n double precision) RETURNS text LANGUAGE sql IMMUTABLE AS 'SELECT repeat(s, n::integer)';

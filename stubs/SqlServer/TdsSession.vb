@@ -18,14 +18,33 @@ Public Class TdsSession
         m_Stream = Client.GetStream()
     End Sub
 
-    Public Sub Run()
+    ' Messages are read on their own thread, so an attention can cancel the statement that runs.
+    Private ReadOnly m_Messages As New Concurrent.BlockingCollection(Of (Type As Byte, Msg As Byte(), Reset As Boolean))
+
+    Private Sub ReadMessages()
         Try
             Do
                 Dim Type As Byte
                 Dim Reset As Boolean
                 Dim Msg As Byte() = ReadMessage(Type, Reset)
                 If Msg Is Nothing Then Exit Do
-                If Reset AndAlso m_Runner IsNot Nothing Then m_Runner.Reset()
+                If Environment.GetEnvironmentVariable("SQLSERVER_TRACE") = "1" Then Console.WriteLine(DateTime.Now.ToString("ss.fff") & " message " & Type)
+                If Type = 6 AndAlso m_Runner IsNot Nothing Then m_Runner.Cancel()
+                m_Messages.Add((Type, Msg, Reset))
+            Loop
+        Catch ex As Exception When TypeOf ex Is IOException OrElse TypeOf ex Is SocketException OrElse TypeOf ex Is ObjectDisposedException
+        Finally
+            m_Messages.CompleteAdding()
+        End Try
+    End Sub
+
+    Public Sub Run()
+        Dim Reader As New Threading.Thread(AddressOf ReadMessages) With {.IsBackground = True}
+        Reader.Start()
+        Try
+            For Each Item In m_Messages.GetConsumingEnumerable()
+                Dim Type As Byte = Item.Type, Msg As Byte() = Item.Msg
+                If Item.Reset AndAlso m_Runner IsNot Nothing Then m_Runner.Reset()
                 Select Case Type
                     Case 18 : PreLogin()
                     Case 16 : Login(Msg)
@@ -36,7 +55,7 @@ Public Class TdsSession
                     Case Else : Throw New InvalidDataException("TDS message type " & Type & " is not handled")
                 End Select
                 Send()
-            Loop
+            Next
         Catch ex As Exception When TypeOf ex Is IOException OrElse TypeOf ex Is SocketException
         Catch ex As Exception
             Console.Error.WriteLine(ex.ToString())
