@@ -205,6 +205,11 @@ Public Class BatchRunner
             Execute(DirectCast(S, ExecuteStatement))
         ElseIf TypeOf S Is UpdateStatement AndAlso DirectCast(S, UpdateStatement).UpdateSpecification.SetClauses.OfType(Of AssignmentSetClause).Any(Function(A) A.Variable IsNot Nothing) Then
             UpdateWithVariables(DirectCast(S, UpdateStatement))
+        ElseIf TypeOf S Is UpdateStatement AndAlso DirectCast(S, UpdateStatement).UpdateSpecification.FromClause IsNot Nothing Then
+            Dim R As New TSqlRewriter(S, Me)
+            UpdateFrom(DirectCast(S, UpdateStatement), R)
+            m_RowCount = NonQuery(R.Text(), R.Parameters)
+            Done(&HC5, m_RowCount, True)
         ElseIf TypeOf S Is SelectStatement AndAlso AssignsVariables(DirectCast(S, SelectStatement)) Then
             SelectIntoVariables(DirectCast(S, SelectStatement))
         Else
@@ -457,6 +462,45 @@ Public Class BatchRunner
         End If
         Done(&HC5, m_RowCount, True)
     End Sub
+
+    ' UPDATE t SET c = e FROM tbX t JOIN ... WHERE w becomes
+    ' UPDATE tbX SET c = __u.__v1 FROM (SELECT t.ctid AS __ctid, e AS __v1 FROM tbX t JOIN ... WHERE w) __u WHERE tbX.ctid = __u.__ctid.
+    Private Sub UpdateFrom(S As UpdateStatement, R As TSqlRewriter)
+        Dim U As UpdateSpecification = S.UpdateSpecification
+        Dim TargetName As String = DirectCast(U.Target, NamedTableReference).SchemaObject.BaseIdentifier.Value
+        Dim Table As String = TargetName
+        For Each T As NamedTableReference In NamedTables(U.FromClause)
+            If T.Alias IsNot Nothing AndAlso String.Equals(T.Alias.Value, TargetName, StringComparison.OrdinalIgnoreCase) Then Table = T.SchemaObject.BaseIdentifier.Value
+        Next
+        R.Drop(U.Target.FirstTokenIndex, U.Target.LastTokenIndex)
+        R.Append(U.Target.FirstTokenIndex, TSqlRewriter.FoldedName(Table))
+        Dim At As Integer = U.FromClause.FirstTokenIndex - 1
+        R.Append(At, " FROM (SELECT " & TSqlRewriter.FoldedName(TargetName) & ".ctid AS __ctid")
+        Dim K As Integer = 0
+        For Each A As AssignmentSetClause In U.SetClauses.OfType(Of AssignmentSetClause)
+            K += 1
+            R.Append(A.NewValue.FirstTokenIndex - 1, " __u.__v" & K)
+            R.Append(At, ", ")
+            R.Move(At, A.NewValue)
+            R.Append(At, " AS __v" & K)
+        Next
+        R.Append(At, " ")
+        R.Append(S.LastTokenIndex, ") __u WHERE " & TSqlRewriter.FoldedName(Table) & ".ctid = __u.__ctid")
+    End Sub
+
+    Private Shared Function NamedTables(F As TSqlFragment) As List(Of NamedTableReference)
+        Dim V As New NamedTableCollector
+        F.Accept(V)
+        Return V.Tables
+    End Function
+
+    Private Class NamedTableCollector
+        Inherits TSqlFragmentVisitor
+        Public Tables As New List(Of NamedTableReference)
+        Public Overrides Sub Visit(Node As NamedTableReference)
+            Tables.Add(Node)
+        End Sub
+    End Class
 
     ' EXEC proc args: the procedure is a PostgreSQL function with the same parameters in the same order;
     ' its OUT parameters come back as the columns of its one row.
