@@ -1,7 +1,10 @@
 ' SQL Server stand-in: listens on 127.0.0.1 and speaks the part of TDS that System.Data.SqlClient uses,
 ' running each batch on PostgreSQL (the database named at login is the PostgreSQL database).
-' Settings: port = first argument (further arguments: database templates, see SchemaFromIni.vb) or SQLSERVER_PORT (default 14330); PostgreSQL connection =
-' PG_CONNECTION (an Npgsql connection string without Database, default Host=127.0.0.1;Port=5433;Username=postgres).
+' Settings: the port is the first argument or SQLSERVER_PORT (default 14330); further arguments are
+' database templates (SchemaFromIni.vb), whose column spellings the result sets keep.
+' PG_CONNECTION: an Npgsql connection string without Database (default Host=127.0.0.1;Port=5433;Username=postgres).
+' SQLSERVER_TRACE=1 prints each batch and the PostgreSQL statements made from it.
+' "--ddl template.ini" prints the template's tables as PostgreSQL CREATE TABLE statements.
 Imports System.Net
 Imports System.Net.Sockets
 Imports System.Threading
@@ -15,7 +18,6 @@ Module Program
             Console.Write(SchemaFromIni.Ddl(args(1)))
             Return 0
         End If
-        ' further arguments: database templates, whose column spellings the result sets keep
         For Each Template As String In args.Skip(1)
             SchemaFromIni.Ddl(Template)
         Next

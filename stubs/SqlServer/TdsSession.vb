@@ -202,7 +202,7 @@ Public Class TdsSession
         Out.FinishBatch(True)
     End Sub
 
-    ' Transaction manager: 5 begin, 7 commit, 8 rollback, 9 save.
+    ' Transaction manager: 5 begin, 7 commit, 8 rollback, 9 save; a name's length is given in bytes.
     Private Sub TransactionRequest(Msg As Byte())
         Dim R As New TdsReader(Msg, SkipHeaders(Msg))
         Dim RequestType As Integer = R.UInt16()
@@ -211,9 +211,9 @@ Public Class TdsSession
                 Case 5 : R.Byte1() : m_Runner.BeginTransaction()
                 Case 7 : m_Runner.CommitTransaction()
                 Case 8
-                    Dim Name As String = R.BVarChar()
+                    Dim Name As String = R.Chars(R.Byte1() \ 2)
                     If Name = "" Then m_Runner.RollbackTransaction() Else m_Runner.RollbackTo(Name)
-                Case 9 : m_Runner.Save(R.BVarChar())
+                Case 9 : m_Runner.Save(R.Chars(R.Byte1() \ 2))
             End Select
             Out.Done(&HFD, 0, 0, 0)
         Catch ex As PostgresException
