@@ -115,6 +115,10 @@ Public Class BatchRunner
                         RunStatements(B.Statements)
                     Next
                 End Sub)
+        For Each Name As String In m_TableVars
+            NonQuery("DROP TABLE IF EXISTS " & TSqlRewriter.FoldedName(Name), New List(Of Object))
+        Next
+        m_TableVars.Clear()
         For Each P As RpcParam In Params
             If P.IsOutput Then P.Value = m_Vars(P.Name)
         Next
@@ -180,6 +184,14 @@ Public Class BatchRunner
             While IsTrue(W.Predicate)
                 RunStatement(W.Statement)
             End While
+        ElseIf TypeOf S Is DeclareTableVariableStatement Then
+            ' a table variable is a temporary table for the rest of the batch
+            Dim Body As DeclareTableVariableBody = DirectCast(S, DeclareTableVariableStatement).Body
+            Dim R As New TSqlRewriter(S, Me)
+            R.Drop(S.FirstTokenIndex, Body.Definition.FirstTokenIndex - 1)
+            R.Append(S.FirstTokenIndex, "CREATE TEMP TABLE " & TSqlRewriter.FoldedName(Body.VariableName.Value) & " (")
+            NonQuery(R.Text(), R.Parameters)
+            m_TableVars.Add(Body.VariableName.Value)
         ElseIf TypeOf S Is DeclareVariableStatement Then
             For Each D As DeclareVariableElement In DirectCast(S, DeclareVariableStatement).Declarations
                 m_Vars(D.VariableName.Value) = If(D.Value Is Nothing, DBNull.Value, Evaluate(D.Value))
@@ -248,6 +260,12 @@ Public Class BatchRunner
         If TypeOf Value Is DateTime Then Return CDate(Value).ToString("yyyy-MM-dd HH:mm:ss.fffffff", CultureInfo.InvariantCulture)
         If TypeOf Value Is Double Then Return CDbl(Value).ToString("R", CultureInfo.InvariantCulture)
         Return Convert.ToString(Value, CultureInfo.InvariantCulture)
+    End Function
+
+    Private ReadOnly m_TableVars As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
+
+    Public Function IsTableVariable(Name As String) As Boolean
+        Return m_TableVars.Contains(Name)
     End Function
 
     Public Function Variable(Name As String) As Object
