@@ -544,7 +544,7 @@ Public MustInherit Class AddressBase
         Value = ""
     End Function
 
-    Public Overridable ReadOnly Property IsEmpty As Boolean Implements IReadonlyAddress.IsEmpty
+    Public Overridable ReadOnly Property IsEmpty As Boolean Implements IAddressBase.IsEmpty, IReadonlyAddress.IsEmpty
         Get
             Return Address1.IsEmpty AndAlso Address2.IsEmpty AndAlso Address3.IsEmpty AndAlso Address4.IsEmpty AndAlso
                    City.IsEmpty AndAlso State.IsEmpty AndAlso Zip.IsEmpty AndAlso Country.IsEmpty
@@ -556,7 +556,7 @@ Public MustInherit Class AddressBase
     ''' still accounts for the input. Lines are worked from the last upward, because country, zip,
     ''' city and state sit at the bottom of a written address and street lines sit above them.
     ''' </summary>
-    Public Overridable Function Parse(ByVal AddressToParse As String) As Boolean
+    Public Overridable Function Parse(ByVal AddressToParse As String) As Boolean Implements IAddress.Parse
         Const NumSplit As Integer = 5
         Dim FullSplit(-1) As String
         Dim FullIndex As Integer = 0

@@ -9,6 +9,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
     ''' </summary>
     Public MustInherit Class DocumentManagementBars
         Inherits ObservableCollection(Of DocumentManagementBar)
+        Implements ACCTivateAppInterfaces.IDocumentManagementBars
 
         Protected m_Table As DataTable
         Private m_Session As Session

@@ -124,7 +124,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
     ''' Gets the order's contract ID
     ''' </summary>
     ''' <value>The contract ID, as a string</value>
-    Public Property ContractID As String
+    Public Property ContractID As String Implements ISalesOrder.ContractID
       Get
         Return mg.ContractID
       End Get
@@ -247,7 +247,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
     ''' </summary>
     ''' <value>The discount type (" " or "%"), as a string</value>
     ''' <returns>The discount type (" " or "%"), as a string</returns>
-    Public Property DiscountType As String
+    Public Property DiscountType As String Implements ISalesOrder.DiscountType
       Get
         Return mg.DiscountType
       End Get
@@ -299,7 +299,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
     ''' Gets the order's next invoice number to be assigned (parent, if child order)
     ''' </summary>
     ''' <value>The next invoice to be assigned, as a string</value>
-    Public Property NextInvoiceNumber As String
+    Public Property NextInvoiceNumber As String Implements ISalesOrder.NextInvoiceNumber
       Get
         Return mg.NextInvoiceNumber
       End Get
@@ -312,7 +312,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
     ''' Gets or sets the order's next shipment number.
     ''' </summary>
     ''' <value>The next shipment number, as a long</value>
-    Public Property NextShipmentNumber As Integer
+    Public Property NextShipmentNumber As Integer Implements ISalesOrder.NextShipmentNumber
       Get
         Return mg.NextShipmentNumber
       End Get
@@ -424,7 +424,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
     ''' </summary>
     ''' <value>The class guid string</value>
     ''' <returns>The class guid as a string</returns>
-    Public Property GUIDClass As String
+    Public Property GUIDClass As String Implements ISalesOrder.GUIDClass
       Get
         Return mg.GUIDClass
       End Get
@@ -438,7 +438,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
     ''' </summary>
     ''' <value>The class identifier as a string</value>
     ''' <returns>The class identifier as a string</returns>
-    Public Property ClassID As String
+    Public Property ClassID As String Implements ISalesOrder.ClassID
       Get
         If mg.GUIDClass = "" Then Return ""
         ' With class tracking off, the getter returns "" even when a class guid is stored.

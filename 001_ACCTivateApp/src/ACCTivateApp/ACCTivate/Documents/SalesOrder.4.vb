@@ -189,7 +189,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
 #Region "Hold Info"
 
-        Public Property ManualHold() As Boolean
+        Public Property ManualHold() As Boolean Implements ISalesOrder.ManualHold
             Get
                 Return mg.ManualHold
             End Get
@@ -198,7 +198,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
             End Set
         End Property
 
-        Public Property HoldReleasedBy() As String
+        Public Property HoldReleasedBy() As String Implements ISalesOrder.HoldReleasedBy
             Get
                 Return mg.HoldReleasedBy
             End Get

@@ -194,7 +194,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
         ' 1 oatmeal cookie            @stock item, no discount percent
         ' Sales (10%)                - subtotal percent
         ' Promotional item            (15%)
-        Public Sub Recompute(Optional ByVal NoWebserviceCalls As Boolean = False)
+        Public Sub Recompute(Optional ByVal NoWebserviceCalls As Boolean = False) Implements ISalesOrder.Recompute
             ' The Finally block still refreshes totals, terms, display values and taxable flags
             ' when subtotal, discount or tax computation throws.
             Dim TaxCalculator As ITaxCalculator = Operations.OpenTaxCalculator(Session, Me.TaxCategoryID, NoWebserviceCalls)

@@ -164,7 +164,7 @@ Partial Public Class SalesOrderDetails
         RaiseEvent Changed(Detail)
     End Sub
 
-    Private ReadOnly Property Item(ByVal DetailIndex As Integer) As ISalesOrderDetail Implements ACCTivateAppInterfaces.ISalesOrderDetails.Item
+    Private ReadOnly Property Item(ByVal DetailIndex As Integer) As ISalesOrderDetail Implements ACCTivateAppInterfaces.ISalesOrderDetails.Item, ACCTivateAppInterfaces.ISalesOrderDetails.Index
         Get
             Return MyBase.Item(DetailIndex)
         End Get

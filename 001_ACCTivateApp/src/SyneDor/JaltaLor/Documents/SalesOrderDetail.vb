@@ -277,7 +277,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
       Return New SalesOrderDetailLot(Me, OrderDetailLotRow)
     End Function
 
-    Public ReadOnly Property InDatabase() As Boolean Implements IBusinessLogicObject.InDatabase
+    Public ReadOnly Property InDatabase() As Boolean Implements IBusinessLogicObject.InDatabase, ISalesOrderDetail.InDatabase
       Get
         Return jb.InDatabase()
       End Get
@@ -351,7 +351,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
     ''' <summary>
     ''' Lines on an issue are unlinked from the order instead of deleted, and their rows stay.
     ''' </summary>
-    Public Sub Delete()
+    Public Sub Delete() Implements ISalesOrderDetail.Delete
       Dim ErrorMessage As String = CanDelete()
       If ErrorMessage <> "" Then Throw New ACCTivateException(ErrorMessage)
       If GUIDIssue <> "" Then
@@ -697,7 +697,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
       End Set
     End Property
 
-    Public Property WarehouseID As String
+    Public Property WarehouseID As String Implements ISalesOrderDetail.WarehouseID
       Get
         Return SalesOrder.Session.Company.GetWarehouseIDFromGUIDWarehouse(Common.DefaultIfNull(Of Guid)(Common.StringToDBGUID(jb.GUIDWarehouse), Guid.Empty))
       End Get
@@ -845,7 +845,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
 #Region "Product"
 
-    Public Function IsWarehouseRequired() As Boolean
+    Public Function IsWarehouseRequired() As Boolean Implements ISalesOrderDetail.IsWarehouseRequired
       Return IsWarehouseRequired(LineType, ProductValues.CostMethod, ProductValues.MaintainInventoryType, AssemblyType)
     End Function
 
@@ -1067,7 +1067,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
       End Set
     End Property
 
-    Public Property Taxable() As Boolean
+    Public Property Taxable() As Boolean Implements ISalesOrderDetail.Taxable
       Get
         ' A line with no tax code reads as not taxable.
         If jb.GUIDTaxCode = "" Then Return False
@@ -1492,7 +1492,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
       End Set
     End Property
 
-    Public Property Discountable() As Boolean
+    Public Property Discountable() As Boolean Implements ISalesOrderDetail.Discountable
       Get
         Return jb.Discountable
       End Get
@@ -1524,7 +1524,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
 #End Region
 
-    Public Property InventoryControlType() As String
+    Public Property InventoryControlType() As String Implements ISalesOrderDetail.InventoryControlType
       Get
         Return jb.InventoryControlType
       End Get
@@ -1901,7 +1901,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
 #Region "Qty"
 
-    Public Property DisplayUnit() As String
+    Public Property DisplayUnit() As String Implements ISalesOrderDetail.DisplayUnit
       Get
         Return jb.DisplayUnit
       End Get
@@ -2434,7 +2434,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
       End Set
     End Property
 
-    Public Property ProductClassID() As String
+    Public Property ProductClassID() As String Implements ISalesOrderDetail.ProductClassID
       Get
         If jb.GUIDProductClass = "" Then Return ""
         Return Product.GetProductClassIDFromGUIDProductClass(SalesOrder.Session, CType(Common.StringToDBGUID(jb.GUIDProductClass), Guid))
@@ -2454,7 +2454,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
       End Set
     End Property
 
-    Public Property Exported940 As Boolean
+    Public Property Exported940 As Boolean Implements ISalesOrderDetail.Exported940
       Get
         Return jb.Exported940
       End Get
@@ -2464,7 +2464,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
       End Set
     End Property
 
-    Public Property Exported940Date As Object
+    Public Property Exported940Date As Object Implements ISalesOrderDetail.Exported940Date
       Get
         Return jb.Exported940Date
       End Get
@@ -3047,7 +3047,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
       End Get
     End Property
 
-    Public ReadOnly Property MarkedAsDeleted As Boolean
+    Public ReadOnly Property MarkedAsDeleted As Boolean Implements ISalesOrderDetail.MarkedAsDeleted
       Get
         Return jb.MarkedAsDeleted
       End Get
