@@ -185,11 +185,11 @@ Namespace ACCTivateApp.ACCTivate.Tables
         ''' VoidDate is untyped, so a date or a string can be passed and is handed to SQLIsEqualTo
         ''' unchanged.
         ''' </summary>
-        Public Shared Function OpenDataTableByVoidDate(Connections As Connections, Columns As String, VoidDate) As DataTable
+        Public Shared Function OpenDataTableByVoidDate(Connections As Connections, Columns As String, VoidDate As Object) As DataTable
             Return Connections.ReturnDataTable(GetOpenByVoidDateQuery(Connections, Columns, VoidDate), TABLE_NAME, False)
         End Function
 
-        Public Shared Function GetOpenByVoidDateQuery(Connections As Connections, Columns As String, VoidDate) As String
+        Public Shared Function GetOpenByVoidDateQuery(Connections As Connections, Columns As String, VoidDate As Object) As String
             Return "Select " & Columns & " From [tbShipmentPack] Where [VoidDate]" & SQLIsEqualTo(VoidDate) & ""
         End Function
 

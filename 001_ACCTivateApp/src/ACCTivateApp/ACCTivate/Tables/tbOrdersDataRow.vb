@@ -350,11 +350,11 @@ Namespace ACCTivateApp.ACCTivate.Tables
     ''' OrderDate has no declared type, so a DateTime or a string reaches SQLIsEqualTo unconverted.
     ''' The match is whatever equality that call renders for the value.
     ''' </summary>
-    Public Shared Function OpenDataTableByOrderDate(Connections As Connections, Columns As String, OrderDate) As DataTable
+    Public Shared Function OpenDataTableByOrderDate(Connections As Connections, Columns As String, OrderDate As Object) As DataTable
       Return Connections.ReturnDataTable(GetOpenByOrderDateQuery(Connections, Columns, OrderDate), TABLE_NAME, False)
     End Function
 
-    Public Shared Function GetOpenByOrderDateQuery(Connections As Connections, Columns As String, OrderDate) As String
+    Public Shared Function GetOpenByOrderDateQuery(Connections As Connections, Columns As String, OrderDate As Object) As String
       Return "Select " + Columns + " From [tbOrders] Where [OrderDate]" & SQLIsEqualTo(OrderDate) & ""
     End Function
   
@@ -443,11 +443,11 @@ Namespace ACCTivateApp.ACCTivate.Tables
     ''' untyped, while ExchangeRate is Decimal. Arguments must be passed in this parameter order,
     ''' because each one is bound to its column only by position.
     ''' </summary>
-    Public Shared Function OpenDataTableByGUIDOrderWorkFlowStatusOrderStatusTypeSchedSubTotalSubTotalExchangeRateGUIDOrder(Connections As Connections, Columns As String, GUIDOrderWorkFlowStatus As String, OrderStatus As String, Type As String, SchedSubTotal, SubTotal, ExchangeRate As Decimal, GUIDOrder As String) As DataTable
+    Public Shared Function OpenDataTableByGUIDOrderWorkFlowStatusOrderStatusTypeSchedSubTotalSubTotalExchangeRateGUIDOrder(Connections As Connections, Columns As String, GUIDOrderWorkFlowStatus As String, OrderStatus As String, Type As String, SchedSubTotal As Object, SubTotal As Object, ExchangeRate As Decimal, GUIDOrder As String) As DataTable
       Return Connections.ReturnDataTable(GetOpenByGUIDOrderWorkFlowStatusOrderStatusTypeSchedSubTotalSubTotalExchangeRateGUIDOrderQuery(Connections, Columns, GUIDOrderWorkFlowStatus, OrderStatus, Type, SchedSubTotal, SubTotal, ExchangeRate, GUIDOrder), TABLE_NAME, False)
     End Function
 
-    Public Shared Function GetOpenByGUIDOrderWorkFlowStatusOrderStatusTypeSchedSubTotalSubTotalExchangeRateGUIDOrderQuery(Connections As Connections, Columns As String, GUIDOrderWorkFlowStatus As String, OrderStatus As String, Type As String, SchedSubTotal, SubTotal, ExchangeRate As Decimal, GUIDOrder As String) As String
+    Public Shared Function GetOpenByGUIDOrderWorkFlowStatusOrderStatusTypeSchedSubTotalSubTotalExchangeRateGUIDOrderQuery(Connections As Connections, Columns As String, GUIDOrderWorkFlowStatus As String, OrderStatus As String, Type As String, SchedSubTotal As Object, SubTotal As Object, ExchangeRate As Decimal, GUIDOrder As String) As String
       Return "Select " + Columns + " From [tbOrders] Where [GUIDOrderWorkFlowStatus]" & SQLIsEqualTo(GUIDOrderWorkFlowStatus) & " And [OrderStatus]" & SQLIsEqualTo(OrderStatus) & " And [Type]" & SQLIsEqualTo(Type) & " And [SchedSubTotal]" & SQLIsEqualTo(SchedSubTotal) & " And [SubTotal]" & SQLIsEqualTo(SubTotal) & " And [ExchangeRate]" & SQLIsEqualTo(ExchangeRate) & " And [GUIDOrder]" & SQLIsEqualTo(GUIDOrder) & ""
     End Function
   
