@@ -46,6 +46,29 @@ Public Module VATRates
         Return Common.SymArithRound(VAT, Rounding)
     End Function
 
+    ''' <summary>
+    ''' The amount with the tax of the code's sales (Sales True) or purchase category added,
+    ''' rounded as a price. A code without a category adds nothing.
+    ''' </summary>
+    Public Function AddTaxToAmount(ByVal Session As Session, ByVal Amount As Decimal, ByVal GUIDTaxCode As String, ByVal Sales As Boolean) As Decimal
+        Return Amount + TaxOfAmount(Session, Amount, GUIDTaxCode, Sales, False)
+    End Function
+
+    ''' <summary>
+    ''' The amount with that tax backed out: 108 at 8% gives 100.
+    ''' </summary>
+    Public Function RemoveTaxFromAmount(ByVal Session As Session, ByVal Amount As Decimal, ByVal GUIDTaxCode As String, ByVal Sales As Boolean) As Decimal
+        Return Amount - TaxOfAmount(Session, Amount, GUIDTaxCode, Sales, True)
+    End Function
+
+    Private Function TaxOfAmount(ByVal Session As Session, ByVal Amount As Decimal, ByVal GUIDTaxCode As String, ByVal Sales As Boolean, ByVal AmountIncludesTax As Boolean) As Decimal
+        If GUIDTaxCode = "" Then Return 0D
+        Dim TaxCode As DataRow = Session.Company.GetTaxCodeFromGUIDTaxCode(GUIDTaxCode)
+        If TaxCode Is Nothing OrElse IsDBNull(TaxCode(If(Sales, "SalesGUIDTaxCategory", "PurchaseGUIDTaxCategory"))) Then Return 0D
+        Dim Category As String = Common.ToStringGuid(TaxCode(If(Sales, "SalesGUIDTaxCategory", "PurchaseGUIDTaxCategory")))
+        Return New Tax.CategoryData(Session, Category).CalculateTax(False, Amount, Tax.AmountTypeEnum.Price, AmountIncludesTax)
+    End Function
+
 End Module
 
 End Namespace

@@ -497,7 +497,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
     End Enum
     Private pSalesOrder As SalesOrder
     Friend Subcomponents As SalesOrderDetails
-    Private SalesOrderDetailLots As SalesOrderDetailLots
+    Friend SalesOrderDetailLots As SalesOrderDetailLots
     Private m_ProductValues As ProductValuesObject
     Private m_TaxRoundDir As Decimal
     Private m_SchedTaxRoundDir As Decimal
