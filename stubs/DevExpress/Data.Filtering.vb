@@ -726,7 +726,7 @@ Namespace DevExpress.Data.Filtering
                     Case FunctionOperatorType.Custom, FunctionOperatorType.CustomNonDeterministic
                         Dim fn = TryCast(CriteriaOperator.GetCustomFunction(f.CustomName), ICustomFunctionOperatorFormattable)
                         If fn Is Nothing Then Throw New NotSupportedException("The function " & f.CustomName & " has no SQL form.")
-                        Return fn.Format(GetType(CriteriaToWhereClauseHelper), a.Select(Function(o) Sql(o)).ToArray())
+                        Return "(" & fn.Format(GetType(CriteriaToWhereClauseHelper), a.Select(Function(o) Sql(o)).ToArray()) & ")"
                     Case FunctionOperatorType.StartsWith : Return "(" & Sql(a(0)) & " like " & LikeText(a(1), "", "%") & ")"
                     Case FunctionOperatorType.EndsWith : Return "(" & Sql(a(0)) & " like " & LikeText(a(1), "%", "") & ")"
                     Case FunctionOperatorType.Contains : Return "(" & Sql(a(0)) & " like " & LikeText(a(1), "%", "%") & ")"

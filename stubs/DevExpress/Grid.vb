@@ -533,7 +533,7 @@ Namespace DevExpress.XtraGrid.Columns
             m_View.ColumnsChanged()
         End Sub
         Private Function GetTypedEnumerator() As IEnumerator(Of GridColumn) Implements IEnumerable(Of GridColumn).GetEnumerator
-            Return List.Cast(Of GridColumn)().GetEnumerator()
+            Return InnerList.Cast(Of GridColumn)().GetEnumerator()
         End Function
     End Class
 
@@ -625,7 +625,7 @@ Namespace DevExpress.XtraGrid.Columns
             If m_Lock = 0 Then m_View.SortChanged()
         End Sub
         Private Function GetTypedEnumerator() As IEnumerator(Of GridColumnSortInfo) Implements IEnumerable(Of GridColumnSortInfo).GetEnumerator
-            Return List.Cast(Of GridColumnSortInfo)().GetEnumerator()
+            Return InnerList.Cast(Of GridColumnSortInfo)().GetEnumerator()
         End Function
     End Class
 

@@ -2189,7 +2189,7 @@ Namespace DevExpress.XtraGrid.Views.BandedGrid
             Return DirectCast(MyBase.AddField(fieldName), BandedGridColumn)
         End Function
         Public Shadows Function GetEnumerator() As IEnumerator(Of BandedGridColumn) Implements IEnumerable(Of BandedGridColumn).GetEnumerator
-            Return List.Cast(Of BandedGridColumn)().GetEnumerator()
+            Return InnerList.Cast(Of BandedGridColumn)().GetEnumerator()
         End Function
     End Class
 

@@ -202,7 +202,7 @@ Namespace DevExpress.XtraPivotGrid
             Return List.Contains(field)
         End Function
         Private Function GetTypedEnumerator() As IEnumerator(Of PivotGridField) Implements IEnumerable(Of PivotGridField).GetEnumerator
-            Return List.Cast(Of PivotGridField)().GetEnumerator()
+            Return InnerList.Cast(Of PivotGridField)().GetEnumerator()
         End Function
     End Class
 
