@@ -937,7 +937,7 @@ Namespace DevExpress.XtraGrid.Views.Base
 
         ' ---- columns in the table ----
 
-        Public ReadOnly Property VisibleColumns As List(Of GridColumn)
+        Public Overridable ReadOnly Property VisibleColumns As List(Of GridColumn)
             Get
                 Return Columns.Cast(Of GridColumn)().Where(Function(c) c.Visible).OrderBy(Function(c) c.VisibleIndex).ToList()
             End Get
@@ -2058,7 +2058,10 @@ Namespace DevExpress.XtraGrid.Views.BandedGrid
         Public Property RowCount As Integer = 1
         Public ReadOnly Property AppearanceHeader As New AppearanceObject()
         Public ReadOnly Property OptionsBand As New OptionsBand()
-        Public ReadOnly Property Columns As New GridBandColumnCollection()
+        Public ReadOnly Property Columns As GridBandColumnCollection
+        Public Sub New()
+            Columns = New GridBandColumnCollection(Me)
+        End Sub
         Public ReadOnly Property Children As New GridBandCollection()
         Public Property ParentBand As GridBand
         Friend m_View As BandedGridView
@@ -2089,6 +2092,20 @@ Namespace DevExpress.XtraGrid.Views.BandedGrid
 
     Public Class GridBandColumnCollection
         Inherits List(Of BandedGridColumn)
+        Private ReadOnly m_Band As GridBand
+        Public Sub New(band As GridBand)
+            m_Band = band
+        End Sub
+        Public Overloads Sub Add(column As BandedGridColumn)
+            If Contains(column) Then Return
+            MyBase.Add(column)
+            If column.OwnerBand IsNot m_Band Then column.OwnerBand = m_Band
+            m_Band.View?.ColumnsChanged()
+        End Sub
+        Public Overloads Sub Remove(column As BandedGridColumn)
+            MyBase.Remove(column)
+            m_Band.View?.ColumnsChanged()
+        End Sub
     End Class
 
     Public Class GridBandCollection
@@ -2154,6 +2171,17 @@ Namespace DevExpress.XtraGrid.Views.BandedGrid
         Friend Overrides Function CreateColumnCollection() As GridColumnCollection
             Return New BandedGridColumnCollection(Me)
         End Function
+        ''' <summary>Only columns in visible bands show: band by band, then by row and place in the band.</summary>
+        Public Overrides ReadOnly Property VisibleColumns As List(Of GridColumn)
+            Get
+                If Bands.Count = 0 Then Return MyBase.VisibleColumns
+                Dim result As New List(Of GridColumn)
+                For Each b In Bands.Where(Function(x) x.Visible).OrderBy(Function(x) x.VisibleIndex)
+                    result.AddRange(b.Columns.Where(Function(c) c.Visible AndAlso MyBase.Columns.Contains(c)).OrderBy(Function(c) c.RowIndex).ThenBy(Function(c) c.VisibleIndex))
+                Next
+                Return result
+            End Get
+        End Property
         Public Shadows ReadOnly Property Columns As BandedGridColumnCollection
             Get
                 Return DirectCast(MyBase.Columns, BandedGridColumnCollection)

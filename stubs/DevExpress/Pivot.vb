@@ -463,14 +463,17 @@ Namespace DevExpress.XtraPivotGrid
             Dim rowGroups = items.GroupBy(Function(r) rowFields.Select(Function(f) FieldValue(r, f, props)).ToArray(), New ValuesComparer()).OrderBy(Function(g) g.Key, New ValuesComparer()).ToList()
             Dim colGroups = items.GroupBy(Function(r) colFields.Select(Function(f) FieldValue(r, f, props)).ToArray(), New ValuesComparer()).OrderBy(Function(g) g.Key, New ValuesComparer()).ToList()
             Dim t As New DataTable()
+            Dim heads As New List(Of String)
             For Each f In If(rowFields.Count = 0, New List(Of PivotGridField) From {New PivotGridField("", PivotArea.RowArea)}, rowFields)
-                t.Columns.Add(New DataColumn(If(f.Caption = "", f.FieldName, f.Caption), GetType(String)) With {.ColumnName = "r" & t.Columns.Count})
+                heads.Add(f.ToString())
             Next
             For Each cg In colGroups
                 For Each df In dataFields
-                    Dim title = String.Join(" | ", cg.Key.Select(Function(v, i) colFields(i).ValueFormat.GetDisplayText(v)).Concat({df.ToString()}).Where(Function(s) s <> ""))
-                    t.Columns.Add(New DataColumn("c" & t.Columns.Count, GetType(String)) With {.Caption = title})
+                    heads.Add(String.Join(" | ", cg.Key.Select(Function(v, i) colFields(i).ValueFormat.GetDisplayText(v)).Concat({If(dataFields.Count > 1 OrElse colFields.Count = 0, df.ToString(), "")}).Where(Function(x) x <> "")))
                 Next
+            Next
+            For i = 0 To heads.Count - 1
+                t.Columns.Add(New DataColumn("c" & i, GetType(String)) With {.Caption = heads(i)})
             Next
             m_Drill.Clear()
             For ri = 0 To rowGroups.Count - 1
@@ -483,7 +486,7 @@ Namespace DevExpress.XtraPivotGrid
                 For Each cg In colGroups
                     Dim cell = rg.Intersect(cg).ToList()
                     For Each df In dataFields
-                        dr(ci) = df.CellFormat.GetDisplayText(Summarise(df, cell, props))
+                        dr(ci) = If(cell.Count = 0, "", df.CellFormat.GetDisplayText(Summarise(df, cell, props)))
                         m_Drill(Tuple.Create(ri, ci)) = cell
                         ci += 1
                     Next
@@ -491,11 +494,14 @@ Namespace DevExpress.XtraPivotGrid
                 t.Rows.Add(dr)
             Next
             m_Result = t
-            Table.DataSource = t
-            For Each c As DataGridViewColumn In Table.Columns
-                Dim dc = t.Columns(c.DataPropertyName)
-                c.HeaderText = dc.Caption
-                If c.Index >= RowFieldCount Then c.DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
+            Table.Columns.Clear()
+            For Each dc As DataColumn In t.Columns
+                Dim c = Table.Columns(Table.Columns.Add(dc.ColumnName, dc.Caption))
+                c.SortMode = DataGridViewColumnSortMode.NotSortable
+                If dc.Ordinal >= RowFieldCount Then c.DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
+            Next
+            For Each r As DataRow In t.Rows
+                Table.Rows.Add(r.ItemArray)
             Next
         End Sub
 
