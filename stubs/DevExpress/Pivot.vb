@@ -472,6 +472,12 @@ Namespace DevExpress.XtraPivotGrid
                     heads.Add(String.Join(" | ", cg.Key.Select(Function(v, i) colFields(i).ValueFormat.GetDisplayText(v)).Concat({If(dataFields.Count > 1 OrElse colFields.Count = 0, df.ToString(), "")}).Where(Function(x) x <> "")))
                 Next
             Next
+            Dim colTotals = OptionsView.ShowColumnGrandTotals AndAlso colFields.Count > 0
+            If colTotals Then
+                For Each df In dataFields
+                    heads.Add("Grand Total" & If(dataFields.Count > 1, " | " & df.ToString(), ""))
+                Next
+            End If
             For i = 0 To heads.Count - 1
                 t.Columns.Add(New DataColumn("c" & i, GetType(String)) With {.Caption = heads(i)})
             Next
@@ -491,8 +497,28 @@ Namespace DevExpress.XtraPivotGrid
                         ci += 1
                     Next
                 Next
+                If colTotals Then
+                    For Each df In dataFields
+                        dr(ci) = df.CellFormat.GetDisplayText(Summarise(df, rg.ToList(), props))
+                        m_Drill(Tuple.Create(ri, ci)) = rg.ToList()
+                        ci += 1
+                    Next
+                End If
                 t.Rows.Add(dr)
             Next
+            If OptionsView.ShowRowGrandTotals AndAlso rowFields.Count > 0 AndAlso items.Count > 0 Then
+                Dim dr = t.NewRow()
+                dr(0) = "Grand Total"
+                Dim ci = RowFieldCount
+                For Each group In colGroups.Select(Function(g) g.ToList()).Concat(If(colTotals, {items}, {}))
+                    For Each df In dataFields
+                        dr(ci) = df.CellFormat.GetDisplayText(Summarise(df, group, props))
+                        m_Drill(Tuple.Create(rowGroups.Count, ci)) = group
+                        ci += 1
+                    Next
+                Next
+                t.Rows.Add(dr)
+            End If
             m_Result = t
             Table.Columns.Clear()
             For Each dc As DataColumn In t.Columns
