@@ -279,8 +279,32 @@ Namespace DevExpress.XtraGrid.Views.Base
 
         ' ---- data ----
 
+        ''' <summary>Follows the list's changes: rows added, removed or reset rebuild the view; a changed row repaints.</summary>
+        Private Sub OnListChanged(sender As Object, e As ListChangedEventArgs)
+            If e.ListChangedType = ListChangedType.ItemChanged Then
+                Table?.Invalidate()
+            ElseIf e.ListChangedType <> ListChangedType.PropertyDescriptorAdded AndAlso e.ListChangedType <> ListChangedType.PropertyDescriptorChanged AndAlso e.ListChangedType <> ListChangedType.PropertyDescriptorDeleted Then
+                RefreshData()
+            End If
+        End Sub
+
+        Private Sub OnCollectionChanged(sender As Object, e As Specialized.NotifyCollectionChangedEventArgs)
+            RefreshData()
+        End Sub
+
         Friend Sub OnDataSourceChanged()
+            Dim oldBinding = TryCast(m_Source, IBindingList)
+            If oldBinding IsNot Nothing Then RemoveHandler oldBinding.ListChanged, AddressOf OnListChanged
+            Dim oldNotify = TryCast(m_Source, Specialized.INotifyCollectionChanged)
+            If oldNotify IsNot Nothing Then RemoveHandler oldNotify.CollectionChanged, AddressOf OnCollectionChanged
             m_Source = GridControl?.DataList()
+            Dim binding = TryCast(m_Source, IBindingList)
+            Dim notify = TryCast(m_Source, Specialized.INotifyCollectionChanged)
+            If binding IsNot Nothing Then
+                AddHandler binding.ListChanged, AddressOf OnListChanged
+            ElseIf notify IsNot Nothing Then
+                AddHandler notify.CollectionChanged, AddressOf OnCollectionChanged
+            End If
             m_Props = If(m_Source Is Nothing, Nothing, ListBindingHelper.GetListItemProperties(m_Source))
             If m_Props IsNot Nothing AndAlso Columns.Count = 0 AndAlso AutoPopulate Then PopulateColumns()
             RefreshData()
