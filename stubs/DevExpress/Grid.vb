@@ -25,7 +25,7 @@ Namespace DevExpress.XtraGrid
         Public Const NewItemRowHandle As Integer = -2147483647
         Public Const InvalidRowHandle As Integer = -2147483648
         Public Const AutoFilterRowHandle As Integer = -2147483646
-        Friend ReadOnly Table As New DataGridView()
+        Friend ReadOnly Table As New GridTable()
         Private m_MainView As BaseView
         Private m_DataSource As Object
         Private m_DataMember As String = ""
@@ -145,6 +145,30 @@ Namespace DevExpress.XtraGrid
 
         Public Sub ExportToXls(path As String)
             DirectCast(m_MainView, ColumnView).ExportToXlsx(path)
+        End Sub
+    End Class
+
+    ''' <summary>The DataGridView inside the grid; creating its handle must not move the view's focused row.</summary>
+    Friend Class GridTable
+        Inherits DataGridView
+        Friend Property Rebinding As Boolean
+        Protected Overrides Sub OnHandleCreated(e As EventArgs)
+            Rebind(Sub() MyBase.OnHandleCreated(e))
+        End Sub
+        Protected Overrides Sub OnBindingContextChanged(e As EventArgs)
+            Rebind(Sub() MyBase.OnBindingContextChanged(e))
+        End Sub
+        ''' <summary>Runs a base step that rebinds the table, then puts the view's focused row back.</summary>
+        Private Sub Rebind(baseStep As Action)
+            Rebinding = True
+            Try
+                baseStep()
+            Finally
+                Rebinding = False
+            End Try
+            Dim g = TryCast(Parent, GridControl)
+            Dim v = TryCast(g?.MainView, ColumnView)
+            If v IsNot Nothing Then v.RestoreFocus()
         End Sub
     End Class
 

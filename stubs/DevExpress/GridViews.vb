@@ -705,6 +705,10 @@ Namespace DevExpress.XtraGrid.Views.Base
             End Set
         End Property
 
+        Friend Sub RestoreFocus()
+            SetFocus(m_Focused, True)
+        End Sub
+
         Private Sub SetFocus(value As Integer, force As Boolean)
             If value = m_Focused AndAlso Not force Then Return
             If value <> m_Focused Then
@@ -1133,7 +1137,7 @@ Namespace DevExpress.XtraGrid.Views.Base
         End Sub
 
         Private Sub OnCurrentCellChanged(sender As Object, e As EventArgs)
-            If m_Filling Then Return
+            If m_Filling OrElse GridControl.Table.Rebinding Then Return
             Dim cell = Table.CurrentCell
             If cell Is Nothing Then Return
             m_Filling = True
