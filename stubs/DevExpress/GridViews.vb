@@ -884,10 +884,13 @@ Namespace DevExpress.XtraGrid.Views.Base
         End Property
 
         Public Overridable Sub ShowEditor()
+            If Table IsNot Nothing Then
+                Table.BeginEdit(True)
+                Return
+            End If
             Dim e As New CancelEventArgs()
             RaiseEvent ShowingEditor(Me, e)
             If e.Cancel Then Return
-            Table?.BeginEdit(True)
             m_Editor = If(m_FocusedColumn Is Nothing, Nothing, m_FocusedColumn.RealColumnEdit.CreateEditor())
             If m_Editor IsNot Nothing Then m_Editor.EditValue = FocusedValue
             RaiseEvent ShownEditor(Me, EventArgs.Empty)
@@ -1066,6 +1069,8 @@ Namespace DevExpress.XtraGrid.Views.Base
             AddHandler t.ColumnWidthChanged, AddressOf OnColumnWidthChanged
             AddHandler t.ColumnDisplayIndexChanged, AddressOf OnColumnDisplayIndexChanged
             AddHandler t.CellBeginEdit, AddressOf OnCellBeginEdit
+            AddHandler t.CellEndEdit, AddressOf OnCellEndEdit
+            AddHandler t.EditingControlShowing, AddressOf OnEditingControlShowing
             AddHandler t.CellPainting, AddressOf OnCellPainting
             AddHandler t.RowPostPaint, AddressOf OnRowPostPaint
             OnDataSourceChanged()
@@ -1083,6 +1088,8 @@ Namespace DevExpress.XtraGrid.Views.Base
             RemoveHandler t.ColumnWidthChanged, AddressOf OnColumnWidthChanged
             RemoveHandler t.ColumnDisplayIndexChanged, AddressOf OnColumnDisplayIndexChanged
             RemoveHandler t.CellBeginEdit, AddressOf OnCellBeginEdit
+            RemoveHandler t.CellEndEdit, AddressOf OnCellEndEdit
+            RemoveHandler t.EditingControlShowing, AddressOf OnEditingControlShowing
             RemoveHandler t.CellPainting, AddressOf OnCellPainting
             RemoveHandler t.RowPostPaint, AddressOf OnRowPostPaint
             t.RowCount = 0
@@ -1183,11 +1190,33 @@ Namespace DevExpress.XtraGrid.Views.Base
             RaiseEvent ColumnPositionChanged(Me, EventArgs.Empty)
         End Sub
 
+        ''' <summary>Editing a cell: ShowingEditor may cancel; the column's editor becomes ActiveEditor and follows the typing.</summary>
         Private Sub OnCellBeginEdit(sender As Object, e As DataGridViewCellCancelEventArgs)
             Dim c As New CancelEventArgs()
             RaiseEvent ShowingEditor(Me, c)
             e.Cancel = c.Cancel
+            If e.Cancel Then Return
+            Dim col = ColumnAt(e.ColumnIndex)
+            m_Editor = If(col Is Nothing, Nothing, col.RealColumnEdit.CreateEditor())
+            If m_Editor IsNot Nothing Then m_Editor.EditValue = GetRowCellValue(e.RowIndex, col)
+            RaiseEvent ShownEditor(Me, EventArgs.Empty)
         End Sub
+
+        Private Sub OnEditingControlShowing(sender As Object, e As DataGridViewEditingControlShowingEventArgs)
+            RemoveHandler e.Control.TextChanged, AddressOf OnEditingTextChanged
+            AddHandler e.Control.TextChanged, AddressOf OnEditingTextChanged
+        End Sub
+
+        Private Sub OnEditingTextChanged(sender As Object, e As EventArgs)
+            If m_Editor IsNot Nothing AndAlso Table IsNot Nothing AndAlso Table.IsCurrentCellInEditMode Then m_Editor.EditValue = DirectCast(sender, Control).Text
+        End Sub
+
+        Private Sub OnCellEndEdit(sender As Object, e As DataGridViewCellEventArgs)
+            If m_Editor Is Nothing Then Return
+            m_Editor = Nothing
+            RaiseEvent HiddenEditor(Me, EventArgs.Empty)
+        End Sub
+
 
         Friend Overridable Sub BestFitColumn(c As GridColumn)
             Dim t = Table, i = TableColumn(c)
