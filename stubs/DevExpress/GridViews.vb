@@ -237,6 +237,7 @@ Namespace DevExpress.XtraGrid.Views.Base
         Private m_Filling As Boolean
         Private ReadOnly m_ColumnErrors As New Dictionary(Of GridColumn, String)
         Private m_Editor As DevExpress.XtraEditors.BaseEdit
+        Private m_EditorTyped As Boolean
         Public ReadOnly Property Columns As GridColumnCollection
         Public ReadOnly Property SortInfo As GridColumnSortInfoCollection
         Public ReadOnly Property GroupSummary As New GridGroupSummaryItemCollection()
@@ -910,10 +911,12 @@ Namespace DevExpress.XtraGrid.Views.Base
             HideEditor()
         End Sub
 
+        ''' <summary>Writes the edited value: typing goes through the table; a value set on ActiveEditor by code is written here.</summary>
         Public Function PostEditor() As Boolean
             Dim t = Table
+            Dim ed = m_Editor, typed = m_EditorTyped
             If t IsNot Nothing AndAlso t.IsCurrentCellInEditMode Then t.EndEdit()
-            If m_Editor IsNot Nothing AndAlso Not Equals(m_Editor.EditValue, FocusedValue) Then SetFocusedValue(m_Editor.EditValue)
+            If ed IsNot Nothing AndAlso Not typed AndAlso Not Equals(ed.EditValue, FocusedValue) Then SetFocusedValue(ed.EditValue)
             Return True
         End Function
 
@@ -1127,6 +1130,9 @@ Namespace DevExpress.XtraGrid.Views.Base
                     If ic IsNot Nothing AndAlso ic.Description = CStr(v) Then v = ic.Value
                 Next
             End If
+            Dim current = GetRowCellValue(e.RowIndex, c)
+            If Equals(current, v) OrElse (current IsNot Nothing AndAlso v IsNot Nothing AndAlso Convert.ToString(current) = Convert.ToString(v)) Then Return
+            If current Is Nothing AndAlso (v Is Nothing OrElse Convert.ToString(v) = "") Then Return
             SetRowCellValue(e.RowIndex, c, v)
         End Sub
 
@@ -1199,6 +1205,7 @@ Namespace DevExpress.XtraGrid.Views.Base
             Dim col = ColumnAt(e.ColumnIndex)
             m_Editor = If(col Is Nothing, Nothing, col.RealColumnEdit.CreateEditor())
             If m_Editor IsNot Nothing Then m_Editor.EditValue = GetRowCellValue(e.RowIndex, col)
+            m_EditorTyped = False
             RaiseEvent ShownEditor(Me, EventArgs.Empty)
         End Sub
 
@@ -1208,7 +1215,10 @@ Namespace DevExpress.XtraGrid.Views.Base
         End Sub
 
         Private Sub OnEditingTextChanged(sender As Object, e As EventArgs)
-            If m_Editor IsNot Nothing AndAlso Table IsNot Nothing AndAlso Table.IsCurrentCellInEditMode Then m_Editor.EditValue = DirectCast(sender, Control).Text
+            If m_Editor IsNot Nothing AndAlso Table IsNot Nothing AndAlso Table.IsCurrentCellInEditMode Then
+                m_Editor.EditValue = DirectCast(sender, Control).Text
+                m_EditorTyped = True
+            End If
         End Sub
 
         Private Sub OnCellEndEdit(sender As Object, e As DataGridViewCellEventArgs)
