@@ -103,6 +103,19 @@ Namespace DevExpress.XtraGrid
             Return TryCast(l, IList)
         End Function
 
+        Private m_MouseDownPassed As Boolean
+
+        Friend Function PassMouseDown(e As MouseEventArgs) As Boolean
+            m_MouseDownPassed = False
+            OnMouseDown(e)
+            Return m_MouseDownPassed
+        End Function
+
+        Protected Overrides Sub OnMouseDown(e As MouseEventArgs)
+            m_MouseDownPassed = True
+            MyBase.OnMouseDown(e)
+        End Sub
+
         Public Sub RefreshDataSource()
             For Each v In ViewCollection
                 Dim cv = TryCast(v, ColumnView)
@@ -152,6 +165,11 @@ Namespace DevExpress.XtraGrid
     Friend Class GridTable
         Inherits DataGridView
         Friend Property Rebinding As Boolean
+        ''' <summary>A mouse-down goes to the grid control first (OnMouseDown may be overridden); the table handles it when the grid passes it on.</summary>
+        Protected Overrides Sub OnMouseDown(e As MouseEventArgs)
+            Dim g = TryCast(Parent, GridControl)
+            If g Is Nothing OrElse g.PassMouseDown(e) Then MyBase.OnMouseDown(e)
+        End Sub
         Protected Overrides Sub OnHandleCreated(e As EventArgs)
             Rebind(Sub() MyBase.OnHandleCreated(e))
         End Sub

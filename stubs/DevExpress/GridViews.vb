@@ -1193,7 +1193,7 @@ Namespace DevExpress.XtraGrid.Views.Base
                 If c IsNot Nothing Then c.VisibleIndex = tc.DisplayIndex
             Next
             m_Filling = False
-            RaiseEvent ColumnPositionChanged(Me, EventArgs.Empty)
+            RaiseEvent ColumnPositionChanged(If(e.Column.Tag, Me), EventArgs.Empty)
         End Sub
 
         ''' <summary>Editing a cell: ShowingEditor may cancel; the column's editor becomes ActiveEditor and follows the typing.</summary>
