@@ -227,6 +227,10 @@ Namespace DevExpress.XtraGrid
             MyBase.New(summaryType, fieldName, displayFormat)
             Me.ShowInGroupColumnFooter = showInGroupColumnFooter
         End Sub
+        Public Sub New(summaryType As SummaryItemType, fieldName As String, showInGroupColumnFooter As GridColumn, displayFormat As String, tag As Object)
+            Me.New(summaryType, fieldName, showInGroupColumnFooter, displayFormat)
+            Me.Tag = tag
+        End Sub
     End Class
 
     Public Class GridColumnSummaryItem

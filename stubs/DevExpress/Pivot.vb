@@ -583,8 +583,15 @@ Namespace DevExpress.XtraPivotGrid
             RefreshData()
         End Sub
 
-        Public Sub FieldsCustomization()
+        ''' <summary>Shows the field list (name, area) in the given parent, where the user can look the fields over.</summary>
+        Public Sub FieldsCustomization(parent As Control)
             RaiseEvent ShowingCustomizationForm(Me, EventArgs.Empty)
+            Dim list As New ListBox With {.Dock = DockStyle.Fill}
+            For Each f As PivotGridField In Fields
+                list.Items.Add(f.ToString() & " (" & f.Area.ToString() & ")")
+            Next
+            parent.Controls.Clear()
+            parent.Controls.Add(list)
         End Sub
 
         Public Sub BestFit()

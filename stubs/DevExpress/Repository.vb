@@ -819,20 +819,14 @@ Namespace DevExpress.XtraEditors.Controls
         Public Property Alignment As HorzAlignment
         Public Sub New()
         End Sub
-        Public Sub New(fieldName As String)
-            Me.New(fieldName, fieldName)
-        End Sub
         Public Sub New(fieldName As String, caption As String)
             Me.FieldName = fieldName : Me.Caption = caption
         End Sub
-        Public Sub New(fieldName As String, caption As String, width As Integer)
-            Me.New(fieldName, caption) : Me.Width = width
-        End Sub
         Public Sub New(fieldName As String, caption As String, width As Integer, formatType As FormatType, formatString As String, visible As Boolean, alignment As HorzAlignment)
-            Me.New(fieldName, caption, width)
-            Me.FormatType = formatType : Me.FormatString = formatString : Me.Visible = visible : Me.Alignment = alignment
+            Me.New(fieldName, caption)
+            Me.Width = width : Me.FormatType = formatType : Me.FormatString = formatString : Me.Visible = visible : Me.Alignment = alignment
         End Sub
-        Public Sub New(fieldName As String, caption As String, width As Integer, formatType As FormatType, formatString As String, visible As Boolean, alignment As HorzAlignment, sortOrder As DevExpress.Data.ColumnSortOrder)
+        Public Sub New(fieldName As String, caption As String, width As Integer, formatType As FormatType, formatString As String, visible As Boolean, alignment As HorzAlignment, sortOrder As DevExpress.Data.ColumnSortOrder, allowSort As DefaultBoolean)
             Me.New(fieldName, caption, width, formatType, formatString, visible, alignment)
         End Sub
     End Class

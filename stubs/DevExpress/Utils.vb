@@ -329,9 +329,12 @@ Namespace DevExpress.Utils.Menu
             Next
             Return t
         End Function
+        Public Event CloseUp As EventHandler
+
         ''' <summary>Shows the items as a context menu.</summary>
         Public Sub Show(control As Control, location As Point)
             Dim menu As New ContextMenuStrip()
+            AddHandler menu.Closed, Sub() RaiseEvent CloseUp(Me, EventArgs.Empty)
             For Each i In Items
                 If Not i.Visible Then Continue For
                 If i.BeginGroup AndAlso menu.Items.Count > 0 Then menu.Items.Add(New ToolStripSeparator())
