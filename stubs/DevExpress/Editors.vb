@@ -74,6 +74,13 @@ Namespace DevExpress.XtraEditors
             End Get
         End Property
 
+        ''' <summary>An in-place editor works on its column's repository item itself, so the item's events fire for it.</summary>
+        Friend Sub UseProperties(item As RepositoryItem)
+            m_Properties = item
+            item.OwnerEdit = Me
+            item.Attach(Me)
+        End Sub
+
         Protected Sub SetInner(c As Control)
             Inner = c
             c.Dock = DockStyle.Fill

@@ -1072,6 +1072,7 @@ Namespace DevExpress.XtraGrid.Views.Base
             AddHandler t.ColumnWidthChanged, AddressOf OnColumnWidthChanged
             AddHandler t.ColumnDisplayIndexChanged, AddressOf OnColumnDisplayIndexChanged
             AddHandler t.CellBeginEdit, AddressOf OnCellBeginEdit
+            AddHandler t.CellDoubleClick, AddressOf OnCellDoubleClick
             AddHandler t.CellEndEdit, AddressOf OnCellEndEdit
             AddHandler t.EditingControlShowing, AddressOf OnEditingControlShowing
             AddHandler t.CellPainting, AddressOf OnCellPainting
@@ -1091,6 +1092,7 @@ Namespace DevExpress.XtraGrid.Views.Base
             RemoveHandler t.ColumnWidthChanged, AddressOf OnColumnWidthChanged
             RemoveHandler t.ColumnDisplayIndexChanged, AddressOf OnColumnDisplayIndexChanged
             RemoveHandler t.CellBeginEdit, AddressOf OnCellBeginEdit
+            RemoveHandler t.CellDoubleClick, AddressOf OnCellDoubleClick
             RemoveHandler t.CellEndEdit, AddressOf OnCellEndEdit
             RemoveHandler t.EditingControlShowing, AddressOf OnEditingControlShowing
             RemoveHandler t.CellPainting, AddressOf OnCellPainting
@@ -1207,6 +1209,18 @@ Namespace DevExpress.XtraGrid.Views.Base
             If m_Editor IsNot Nothing Then m_Editor.EditValue = GetRowCellValue(e.RowIndex, col)
             m_EditorTyped = False
             RaiseEvent ShownEditor(Me, EventArgs.Empty)
+        End Sub
+
+        ''' <summary>Double-clicking a cell whose editor has buttons presses the first one, as a click on the cell's button would.</summary>
+        Private Sub OnCellDoubleClick(sender As Object, e As DataGridViewCellEventArgs)
+            Dim col = ColumnAt(e.ColumnIndex)
+            Dim item = TryCast(col?.ColumnEdit, RepositoryItemButtonEdit)
+            If item Is Nothing OrElse TypeOf item Is RepositoryItemPopupBase OrElse item.Buttons.Count = 0 OrElse Not IsValidRowHandle(e.RowIndex) Then Return
+            FocusedRowHandle = e.RowIndex
+            FocusedColumn = col
+            ShowEditor()
+            Dim ed = TryCast(m_Editor, DevExpress.XtraEditors.ButtonEdit)
+            If ed IsNot Nothing Then ed.PerformClick(item.Buttons(0))
         End Sub
 
         Private Sub OnEditingControlShowing(sender As Object, e As DataGridViewEditingControlShowingEventArgs)

@@ -148,7 +148,7 @@ Namespace DevExpress.XtraEditors.Repository
         Public Function CreateEditor() As BaseEdit
             Dim info = EditorRegistrationInfo.Default.Editors(EditorTypeName)
             Dim e = DirectCast(Activator.CreateInstance(If(info Is Nothing, GetType(TextEdit), info.EditorType)), BaseEdit)
-            e.Properties.Assign(Me)
+            e.UseProperties(Me)
             Return e
         End Function
     End Class
