@@ -20,7 +20,12 @@ Namespace DevExpress.XtraCharts
     End Class
 
     Public Class SeriesLabelBase
+        Implements ISupportInitialize
         Public Property LineVisibility As DefaultBoolean
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
+        End Sub
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
+        End Sub
         Public Property ResolveOverlappingMode As ResolveOverlappingMode
     End Class
 

@@ -9,6 +9,7 @@ Namespace DevExpress.XtraEditors.Repository
     ''' <summary>An editor's settings, shared by the stand-alone editor and grid columns.</summary>
     Public Class RepositoryItem
         Inherits Component
+        Implements ISupportInitialize
         Private m_Update As Integer
         Private ReadOnly m_Editors As New List(Of BaseEdit)
         Public Property Name As String
@@ -122,10 +123,10 @@ Namespace DevExpress.XtraEditors.Repository
             m_Update -= 1
         End Sub
 
-        Public Sub BeginInit()
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
         End Sub
 
-        Public Sub EndInit()
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
         End Sub
 
         Public ReadOnly Property IsLockUpdate As Boolean
