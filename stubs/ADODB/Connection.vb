@@ -129,3 +129,28 @@ Namespace ADODB
     End Class
 
 End Namespace
+
+Namespace ADODB
+
+    ''' <summary>Dynamic properties of a recordset; "Unique Table" names the table that changes go to.</summary>
+    Public Class Properties
+        Private ReadOnly m_Items As New Dictionary(Of String, [Property])(StringComparer.OrdinalIgnoreCase)
+
+        Default Public ReadOnly Property Item(ByVal Index As Object) As [Property]
+            Get
+                Dim P As [Property] = Nothing
+                If Not m_Items.TryGetValue(CStr(Index), P) Then
+                    P = New [Property] With {.Name = CStr(Index)}
+                    m_Items.Add(P.Name, P)
+                End If
+                Return P
+            End Get
+        End Property
+    End Class
+
+    Public Class [Property]
+        Public Property Name As String
+        Public Property Value As Object
+    End Class
+
+End Namespace

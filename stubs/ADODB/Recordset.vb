@@ -44,6 +44,7 @@ Namespace ADODB
         Private m_Filter As Object = FilterGroupEnum.adFilterNone
         Private m_Sort As String = ""
         Private m_EditMode As EditModeEnum = EditModeEnum.adEditNone
+        Private ReadOnly m_Properties As New Properties
 
         Public Property CursorLocation As CursorLocationEnum = CursorLocationEnum.adUseServer
         Public Property CursorType As CursorTypeEnum = CursorTypeEnum.adOpenForwardOnly
@@ -56,6 +57,12 @@ Namespace ADODB
         Public ReadOnly Property Fields As Fields
             Get
                 Return m_Fields
+            End Get
+        End Property
+
+        Public ReadOnly Property Properties As Properties
+            Get
+                Return m_Properties
             End Get
         End Property
 
@@ -429,14 +436,15 @@ Namespace ADODB
         End Sub
 
         ''' <summary>
-        ''' Finds, once, the table that the recordset's columns come from: the first table after FROM
-        ''' in the query, its columns and its primary key, read from the database.
+        ''' Finds, once, the table that the recordset's columns come from: the "Unique Table" property,
+        ''' or else the first table after FROM in the query; then its columns and primary key.
         ''' </summary>
         Private Sub ResolveBase()
             If Data.BaseResolved Then Return
             Dim Text As String = m_Command.CommandText
-            Dim Table As String = Text.Trim
-            If m_Command.CommandType <> CommandTypeEnum.adCmdTable Then
+            Dim Table As String = CStr(m_Properties("Unique Table").Value)
+            If Table = "" AndAlso m_Command.CommandType = CommandTypeEnum.adCmdTable Then Table = Text.Trim
+            If Table = "" Then
                 Dim M As Match = Regex.Match(Text, "\bFROM\s+((?:\[[^\]]+\]|[\w#@$]+)(?:\.(?:\[[^\]]+\]|[\w#@$]+))*)", RegexOptions.IgnoreCase)
                 If Not M.Success Then Throw New InvalidOperationException("Insufficient base table information for updating or refreshing.")
                 Table = M.Groups(1).Value
