@@ -60,6 +60,13 @@ Namespace ADODB
             End Get
         End Property
 
+        ''' <summary>rs!Name and rs("Name") are rs.Fields("Name").</summary>
+        Default Public ReadOnly Property Item(ByVal Index As Object) As Field
+            Get
+                Return m_Fields(Index)
+            End Get
+        End Property
+
         Public ReadOnly Property Properties As Properties
             Get
                 Return m_Properties

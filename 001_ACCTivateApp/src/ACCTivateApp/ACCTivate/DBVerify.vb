@@ -144,7 +144,7 @@ Partial Public Class DBVerify
             ConnectString = m_DBConnect
         End If
 
-        Return New Server(New ServerConnection(New SqlConnection(ConnectString)))
+        Return New Server(New ServerConnection(New Microsoft.Data.SqlClient.SqlConnection(ConnectString)))
     End Function
 
     Private Function GetSmoServer(ByVal ServerID As String) As Server
