@@ -353,7 +353,7 @@ Partial Public Class DBVerify
             Dim boAlreadyFixed As Boolean = False
             ' With no tbOrders table there is nothing to renumber. If the table exists but
             ' tbOrders_OrderNumber is missing or not unique, the renumbering runs.
-            If DirectCast(m_oDB.Tables, Microsoft.SqlServer.Management.Smo.SchemaCollectionBase).Contains("tbOrders") Then
+            If DirectCast(m_oDB.Tables, Microsoft.SqlServer.Management.Smo.SchemaCollectionBase(Of Microsoft.SqlServer.Management.Smo.Table, Microsoft.SqlServer.Management.Smo.Database)).Contains("tbOrders") Then
                 oTable = m_oDB.Tables("tbOrders")
                 If oTable.Indexes.Contains("tbOrders_OrderNumber") Then
                     Dim oIndex1 As Microsoft.SqlServer.Management.Smo.Index = oTable.Indexes("tbOrders_OrderNumber")
