@@ -86,7 +86,7 @@ End Namespace
 
 Namespace MarketplaceWebServiceOrders.Model
 
-    Public MustInherit Class Response
+    Public MustInherit Class OrdersResponseBase
         Friend XML As String
 
         Public Function ToXML() As String
@@ -100,7 +100,7 @@ Namespace MarketplaceWebServiceOrders.Model
     End Class
 
     Public Class GetOrderResponse
-        Inherits Response
+        Inherits OrdersResponseBase
     End Class
 
     Public Class ListOrdersRequest
@@ -111,7 +111,7 @@ Namespace MarketplaceWebServiceOrders.Model
     End Class
 
     Public Class ListOrdersResponse
-        Inherits Response
+        Inherits OrdersResponseBase
     End Class
 
     Public Class ListOrdersByNextTokenRequest
@@ -120,7 +120,7 @@ Namespace MarketplaceWebServiceOrders.Model
     End Class
 
     Public Class ListOrdersByNextTokenResponse
-        Inherits Response
+        Inherits OrdersResponseBase
     End Class
 
     Public Class ListOrderItemsRequest
@@ -129,7 +129,7 @@ Namespace MarketplaceWebServiceOrders.Model
     End Class
 
     Public Class ListOrderItemsResponse
-        Inherits Response
+        Inherits OrdersResponseBase
     End Class
 
     Public Class ListOrderItemsByNextTokenRequest
@@ -138,7 +138,7 @@ Namespace MarketplaceWebServiceOrders.Model
     End Class
 
     Public Class ListOrderItemsByNextTokenResponse
-        Inherits Response
+        Inherits OrdersResponseBase
     End Class
 
 End Namespace
