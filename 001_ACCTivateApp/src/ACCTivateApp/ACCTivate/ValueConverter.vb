@@ -19,13 +19,13 @@ Namespace ACCTivateApp.ACCTivate
             m_Mixed = Mixed
         End Sub
 
-        Public ReadOnly Property CultureInfo As CultureInfo
+        Public ReadOnly Property CultureInfo As CultureInfo Implements DataExchange.IConvert.CultureInfo
             Get
                 Return m_CultureInfo
             End Get
         End Property
 
-        Public ReadOnly Property DateTimeFormat As String
+        Public ReadOnly Property DateTimeFormat As String Implements DataExchange.IConvert.DateTimeFormat
             Get
                 Return m_DateTimeFormat
             End Get

@@ -12,8 +12,14 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
         Protected m_DateTimeFormat As String
         Protected m_CultureInfo As Globalization.CultureInfo
         Private disposedValue As Boolean = False
+        Protected XmlRpc As XmlRpc
+        Protected m_XmlRpc As XmlRpc
+        Protected MonitorObject As String
+        Protected m_Cancel As Boolean
+        Protected CustomerDownloaded As Boolean
+        Protected OrderDownloaded As Boolean
 
-        Public MustOverride ReadOnly Property WebStoreType As String
+        Public MustOverride ReadOnly Property WebStoreType As String Implements IShoppingCartConnector.WebStoreType
 
         Public Sub New(State As ConnectorState)
             m_State = State
@@ -55,12 +61,12 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
             End Get
         End Property
 
-        Public Event Progress(Percent As Integer)
+        Public Event Progress(Percent As Integer) Implements IShoppingCartConnector.Progress
 
-        Public Overridable Sub Cancel()
+        Public Overridable Sub Cancel() Implements IShoppingCartConnector.Cancel
         End Sub
 
-        Public Overridable Sub Close()
+        Public Overridable Sub Close() Implements IShoppingCartConnector.Close
         End Sub
 
         ''' <summary>
@@ -85,7 +91,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
 
 #End Region
 
-        Public Overridable ReadOnly Property CultureInfo As Globalization.CultureInfo
+        Public Overridable ReadOnly Property CultureInfo As Globalization.CultureInfo Implements IConvert.CultureInfo
             Get
                 ' The culture is read from the template once and cached, so later template changes
                 ' are not seen. If the template gives Nothing, it is read again on each access.
@@ -97,7 +103,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
             End Get
         End Property
 
-        Public Overridable ReadOnly Property DateTimeFormat As String
+        Public Overridable ReadOnly Property DateTimeFormat As String Implements IConvert.DateTimeFormat
             Get
                 If m_DateTimeFormat Is Nothing Then
                     m_DateTimeFormat = m_State.Template.GetOption("Localization", "DateTimeFormat")

@@ -16,5 +16,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
 		''' The date is nullable, so implementations must accept Nothing.
 		''' </summary>
 		Function FormatDate(ByVal Value As Nullable(Of Date)) As String
+		ReadOnly Property CultureInfo As Globalization.CultureInfo
+		ReadOnly Property DateTimeFormat As String
 	End Interface
 End Namespace

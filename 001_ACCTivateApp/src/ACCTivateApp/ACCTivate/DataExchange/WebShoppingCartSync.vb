@@ -802,7 +802,7 @@ Public Class WebShoppingCartSync
         ' UTF-8 without a byte order mark is used for the output file.
         Dim UTF8Enc As New System.Text.UTF8Encoding(False)
         Dim xml = System.IO.File.ReadAllText(TempDirectory & "\" & InFilename, UTF8Enc)
-        Dim outxml = ShoppingCartTemplate.ComputeXmlValues.tn(Template, SubdocumentID, xml)
+        Dim outxml = ShoppingCartTemplate.ComputeXmlValues.Compute(Template, SubdocumentID, xml)
         System.IO.File.WriteAllText(TempDirectory & "\" & OutFilename, outxml, UTF8Enc)
     End Sub
 
@@ -943,7 +943,7 @@ Public Class WebShoppingCartSync
     Private Sub ApplyXslt(ByVal State As ConnectorState, ByVal Basename As String, ByVal InFilename As String, ByVal OutFilename As String)
         ' The stylesheet name is "Import" followed by the connector's WebStoreType, the basename,
         ' and a suffix chosen by GetFinancialBackend. It needs an open m_Connector.
-        State.Transform(Me.User.Application.Configuration.GetACCTivatePath(), "Import" & m_Connector.WebStoreType & Basename & If(GetFinancialBackend() = Common.FinancialBackend.Quickbooks, "QB", "VELVATRA"), InFilename, OutFilename)
+        State.Transform(Me.User.Application.Configuration.GetACCTivatePath(), "Import" & m_Connector.WebStoreType & Basename & If(GetFinancialBackend() = Common.FinancialBackend.Quickbooks, "QB", "VELVATRA") & ".xslt", InFilename, OutFilename)
     End Sub
 
     ''' <summary>

@@ -53,7 +53,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
             m_TransformArgs = New XsltArgumentList
             ' Style sheets get the same extension functions, under the same URI, as the XPath
             ' context.
-            m_TransformArgs.AddExtensionObject("http://www.jaltalor.com/xmlschema/", New CustomXPathFunctions)
+            m_TransformArgs.AddExtensionObject("http://www.acctivate.com/xmlschema/", New CustomXPathFunctions)
         End Sub
 
         ReadOnly Property Session As Session

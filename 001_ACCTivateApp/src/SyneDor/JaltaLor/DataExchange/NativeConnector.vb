@@ -17,7 +17,7 @@ Public Class NativeConnector
   Private XmlRpc As New XmlRpc
   Private m_Cancel As Boolean
 
-  Public Sub New(ByVal State As ShoppingCartConnector.ConnectorState)
+  Public Sub New(ByVal State As ConnectorState)
     Session = State.Session
     Template = State.Template
     TempDirectory = State.TempDirectory

@@ -2,7 +2,7 @@ Imports ACCTivateApp.ACCTivate.DataExchange.XmlSchema
 Imports System.Xml.Serialization
 
 Namespace ACCTivateApp.ACCTivate.DataExchange
-<XmlRoot(ElementName:="Envelope",Namespace:="http://www.jaltalor.com/xmlschema/")> _
+<XmlRoot(ElementName:="Envelope",Namespace:="http://www.acctivate.com/xmlschema/")> _
 Public Class ShipmentsFromXML
   Public Shipments As List(Of XmlSchema.Shipment)
   

@@ -32,7 +32,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
         ''' Loads empty tables with the schema only ("1 = 0"), so the main constructor creates a new
         ''' template row and its default options. File types are loaded for the whole document.
         ''' </summary>
-        Public Sub New(ByVal Session As Acctivate.Automation.Session, ByVal TemplateID As String, ByVal DocumentID As String)
+        Public Sub New(ByVal Session As Session, ByVal TemplateID As String, ByVal DocumentID As String)
             Me.New(Session, TemplateID, DocumentID, Session.Connections.ReturnDataTable("SELECT * FROM tbImport WHERE 1 = 0", "tbImport", False), Session.Connections.ReturnDataTable("SELECT * FROM tbImportSourceFile WHERE 1 = 0", "tbImportSourceFile", False), Session.Connections.ReturnDataTable("SELECT * FROM tbImportSourceFields WHERE 1 = 0", "tbImportSourceFields", False), Session.Connections.ReturnDataTable("SELECT * FROM tbImportTemplateOptions WHERE 1 = 0", "tbImportTemplateOptions", False), Session.Connections.ReturnDataTable("SELECT * FROM tbImportMap WHERE 1 = 0", "tbImportMap", False), Session.Connections.ReturnDataTable("SELECT * FROM tbImportConversion WHERE 1 = 0", "tbImportConversion", False), Session.Connections.ReturnDataTable("SELECT * FROM tbImportNamespace WHERE 1 = 0", "tbImportNamespace", False), Session.Connections.ReturnDataTable("SELECT * FROM tbImportTable WHERE 1 = 0", "tbImportTable", False), Session.Connections.ReturnDataTable("SELECT * FROM tbImportCodeConversion WHERE 1 = 0", "tbImportCodeConversion", False), Session.Connections.ReturnDataTable("SELECT * FROM tbImportSku WHERE 1 = 0", "tbImportSku", False), Session.Connections.ReturnDataTable("SELECT * FROM tbImpExpFileType WHERE DocumentID = '" + PrepLIKEString(DocumentID) + "'", "tbImpExpFileType", False))
         End Sub
 
@@ -41,14 +41,14 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
         ''' SetSource find no other file types on an instance built this way. Load gets every type
         ''' of the document.
         ''' </summary>
-        Public Sub New(ByVal Session As Acctivate.Automation.Session, ByVal TemplateID As String)
+        Public Sub New(ByVal Session As Session, ByVal TemplateID As String)
             Me.New(Session, "", "", Session.Connections.ReturnDataTable("SELECT * FROM tbImport WHERE TemplateID = '" + PrepLIKEString(TemplateID) + "'", "tbImport", False), Session.Connections.ReturnDataTable("SELECT * FROM tbImportSourceFile WHERE TemplateID = '" + PrepLIKEString(TemplateID) + "'", "tbImportSourceFile", False), Session.Connections.ReturnDataTable("SELECT * FROM tbImportSourceFields WHERE TemplateID = '" + PrepLIKEString(TemplateID) + "'", "tbImportSourceFields", False), Session.Connections.ReturnDataTable("SELECT * FROM tbImportTemplateOptions WHERE TemplateID = '" + PrepLIKEString(TemplateID) + "'", "tbImportTemplateOptions", False), Session.Connections.ReturnDataTable("SELECT * FROM tbImportMap WHERE TemplateID = '" + PrepLIKEString(TemplateID) + "'", "tbImportMap", False), Session.Connections.ReturnDataTable("SELECT * FROM tbImportConversion WHERE TemplateID = '" + PrepLIKEString(TemplateID) + "'", "tbImportConversion", False), Session.Connections.ReturnDataTable("SELECT * FROM tbImportNamespace WHERE TemplateID = '" + PrepLIKEString(TemplateID) + "'", "tbImportNamespace", False), Session.Connections.ReturnDataTable("SELECT * FROM tbImportTable WHERE TemplateID = '" + PrepLIKEString(TemplateID) + "'", "tbImportTable", False), Session.Connections.ReturnDataTable("SELECT * FROM tbImportCodeConversion WHERE TemplateID = '" + PrepLIKEString(TemplateID) + "' ORDER BY JaltalorID, WebID", "tbImportCodeConversion", False), Session.Connections.ReturnDataTable("SELECT * FROM tbImportSku WHERE TemplateID = '" + PrepLIKEString(TemplateID) + "'", "tbImportSku", False), Session.Connections.ReturnDataTable("SELECT ft.* FROM tbImport i INNER JOIN tbImportSourceFile isf ON isf.TemplateID = i.TemplateID AND isf.Source = '0' INNER JOIN tbImpExpFileType ft ON ft.DocumentID = i.DocumentID AND ft.FileType = isf.FileType WHERE i.TemplateID = '" + PrepLIKEString(TemplateID) + "'", "tbImpExpFileType", False))
             ' The chained constructor got an empty DocumentID, so no template is created. An
             ' unknown TemplateID ends up here instead.
             If Me.ImportTable.Rows.Count = 0 Then Throw New ACCTivateException("Import template '" + TemplateID + "' not found")
         End Sub
 
-        <CLSCompliant(False)> Public Sub New(ByVal Session As Automation.Session, ByVal ImportRS As ADODB.Recordset, ByVal ImportSourceFileRS As ADODB.Recordset, ByVal ImportSourceFieldsRS As ADODB.Recordset, ByVal TemplateOptionsRS As ADODB.Recordset, ByVal ImportMapRS As ADODB.Recordset, ByVal ImportConversionRS As ADODB.Recordset, ByVal NamespaceRS As ADODB.Recordset, ByVal TableMapRS As ADODB.Recordset, ByVal CodeConversionRS As ADODB.Recordset, ByVal SkuRS As ADODB.Recordset, ByVal ImpExpFileTypeRS As ADODB.Recordset, ByVal RecordsetUtilities As IRecordsetUtilities)
+        <CLSCompliant(False)> Public Sub New(ByVal Session As Session, ByVal ImportRS As ADODB.Recordset, ByVal ImportSourceFileRS As ADODB.Recordset, ByVal ImportSourceFieldsRS As ADODB.Recordset, ByVal TemplateOptionsRS As ADODB.Recordset, ByVal ImportMapRS As ADODB.Recordset, ByVal ImportConversionRS As ADODB.Recordset, ByVal NamespaceRS As ADODB.Recordset, ByVal TableMapRS As ADODB.Recordset, ByVal CodeConversionRS As ADODB.Recordset, ByVal SkuRS As ADODB.Recordset, ByVal ImpExpFileTypeRS As ADODB.Recordset, ByVal RecordsetUtilities As IRecordsetUtilities)
             Me.New(Session, New AdoBridge(ImportRS, RecordsetUtilities), New AdoBridge(ImportSourceFileRS, RecordsetUtilities), New AdoBridge(ImportSourceFieldsRS, RecordsetUtilities), New AdoBridge(TemplateOptionsRS, RecordsetUtilities), New AdoBridge(ImportMapRS, RecordsetUtilities), New AdoBridge(ImportConversionRS, RecordsetUtilities), New AdoBridge(NamespaceRS, RecordsetUtilities), New AdoBridge(TableMapRS, RecordsetUtilities), New AdoBridge(CodeConversionRS, RecordsetUtilities), New AdoBridge(SkuRS, RecordsetUtilities), New AdoBridge(ImpExpFileTypeRS, RecordsetUtilities))
         End Sub
 
@@ -56,7 +56,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
         ''' The bridge fields are set only after the chained constructor returns, so they are
         ''' Nothing while it runs.
         ''' </summary>
-        <CLSCompliant(False)> Public Sub New(ByVal Session As Automation.Session, ByVal ImportBridge As AdoBridge, ByVal ImportSourceFileBridge As AdoBridge, ByVal ImportSourceFieldsBridge As AdoBridge, ByVal TemplateOptionsBridge As AdoBridge, ByVal ImportMapBridge As AdoBridge, ByVal ImportConversionBridge As AdoBridge, ByVal NamespaceBridge As AdoBridge, ByVal TableMapBridge As AdoBridge, ByVal CodeConversionBridge As AdoBridge, ByVal SkuBridge As AdoBridge, ByVal ImpExpFileTypeBridge As AdoBridge)
+        <CLSCompliant(False)> Public Sub New(ByVal Session As Session, ByVal ImportBridge As AdoBridge, ByVal ImportSourceFileBridge As AdoBridge, ByVal ImportSourceFieldsBridge As AdoBridge, ByVal TemplateOptionsBridge As AdoBridge, ByVal ImportMapBridge As AdoBridge, ByVal ImportConversionBridge As AdoBridge, ByVal NamespaceBridge As AdoBridge, ByVal TableMapBridge As AdoBridge, ByVal CodeConversionBridge As AdoBridge, ByVal SkuBridge As AdoBridge, ByVal ImpExpFileTypeBridge As AdoBridge)
             Me.New(Session, "", "", ImportBridge.DataTable, ImportSourceFileBridge.DataTable, ImportSourceFieldsBridge.DataTable, TemplateOptionsBridge.DataTable, ImportMapBridge.DataTable, ImportConversionBridge.DataTable, NamespaceBridge.DataTable, TableMapBridge.DataTable, CodeConversionBridge.DataTable, SkuBridge.DataTable, ImpExpFileTypeBridge.DataTable)
             Me.ImportBridge = ImportBridge
             Me.ImportSourceFileBridge = ImportSourceFileBridge
@@ -75,7 +75,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
         ''' Views are built before any row is added. They are live, so rows added below and later
         ''' show up in lookups.
         ''' </summary>
-        Friend Sub New(ByVal Session As Acctivate.Automation.Session, ByVal TemplateID As String, ByVal DocumentID As String, ByVal ImportTable As DataTable, ByVal ImportSourceFileTable As DataTable, ByVal ImportSourceFieldsTable As DataTable, ByVal TemplateOptionsTable As DataTable, ByVal ImportMapTable As DataTable, ByVal ImportConversionTable As DataTable, ByVal NamespaceTable As DataTable, ByVal TableMapTable As DataTable, ByVal CodeConversionTable As DataTable, ByVal SkuTable As DataTable, ByVal ImpExpFileTypeTable As DataTable)
+        Friend Sub New(ByVal Session As Session, ByVal TemplateID As String, ByVal DocumentID As String, ByVal ImportTable As DataTable, ByVal ImportSourceFileTable As DataTable, ByVal ImportSourceFieldsTable As DataTable, ByVal TemplateOptionsTable As DataTable, ByVal ImportMapTable As DataTable, ByVal ImportConversionTable As DataTable, ByVal NamespaceTable As DataTable, ByVal TableMapTable As DataTable, ByVal CodeConversionTable As DataTable, ByVal SkuTable As DataTable, ByVal ImpExpFileTypeTable As DataTable)
             Me.ImportTable = ImportTable
             Me.ImportSourceFileTable = ImportSourceFileTable
             Me.ImportSourceFieldsTable = ImportSourceFieldsTable
@@ -143,7 +143,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
         ''' <summary>
         ''' Returns Nothing for an unknown template, where the TemplateID constructor throws.
         ''' </summary>
-        Public Shared Function Load(ByVal Session As Acctivate.Automation.Session, ByVal TemplateID As String) As ShoppingCartTemplate
+        Public Shared Function Load(ByVal Session As Session, ByVal TemplateID As String) As ShoppingCartTemplate
             Dim ds As DataSet = GetTemplateDataSet(Session, TemplateID)
             Dim dt As DataTable = ds.Tables("tbImport")
             Dim ImportSourceFileTable As DataTable = ds.Tables("tbImportSourceFile")
@@ -165,7 +165,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
         ''' One batch of eleven SELECTs. The table name array must keep the same order as the
         ''' statements.
         ''' </summary>
-        Protected Shared Function GetTemplateDataSet(ByVal Session As Automation.Session, ByVal TemplateID As String) As DataSet
+        Protected Shared Function GetTemplateDataSet(ByVal Session As Session, ByVal TemplateID As String) As DataSet
             Dim cmdText As String = _
                    "SELECT * FROM tbImport WHERE TemplateID = '" + PrepLIKEString(TemplateID) + "' " + _
                    "SELECT * FROM tbImportSourceFile WHERE TemplateID = '" + PrepLIKEString(TemplateID) + "' " + _
@@ -187,7 +187,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
         ''' Replaces every table with fresh data, dropping unsaved changes. The views must be
         ''' rebuilt because they point at the old tables. Document is not reloaded.
         ''' </summary>
-        Public Sub Reload(ByVal Session As Automation.Session)
+        Public Sub Reload(ByVal Session As Session)
             Dim ds As DataSet = GetTemplateDataSet(Session, Me.TemplateID)
             Me.ImportTable = ds.Tables("tbImport")
             Me.ImportSourceFileTable = ds.Tables("tbImportSourceFile")
@@ -203,7 +203,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
             Me.BuildViews()
         End Sub
 
-        Public Sub ReloadShippingWorkstationChanges(ByVal Session As Automation.Session)
+        Public Sub ReloadShippingWorkstationChanges(ByVal Session As Session)
             Reload(Session)
         End Sub
 
@@ -583,12 +583,12 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
         ''' </summary>
         Private Sub AddCodeConversionsForCode(ByVal Connector As ShoppingCartConnector, ByVal ImportCode As DataTable, ByVal Codes As List(Of Code), ByVal Code As String)
             For Each c As Code In Codes
-                If Not String.Equals(c.bpa, Code, StringComparison.InvariantCultureIgnoreCase) Then Continue For
+                If Not String.Equals(c.CodeValue, Code, StringComparison.InvariantCultureIgnoreCase) Then Continue For
 
                 Dim AcctivateBaseID As String = ""
                 Dim AcctivateID As String = ""
 
-                Select Case LCase(c.bpa)
+                Select Case LCase(c.CodeValue)
                     Case "carrier"
                         ' Use magic mapping of carrier descriptions to standard carriers
                         AcctivateID = Connector.State.Session.Company.ConvertCarrier(c.Description, "")
@@ -606,13 +606,13 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
                         If AcctivateID = "" Then AcctivateID = Connector.State.Session.Company.ConvertCarrierService(AcctivateBaseID, c.ID, "")
                 End Select
 
-                If AcctivateID <> "" Then Me.SetCodeConversion(c.bpa, c.BaseID, c.ID, AcctivateBaseID, AcctivateID, False)
+                If AcctivateID <> "" Then Me.SetCodeConversion(c.CodeValue, c.BaseID, c.ID, AcctivateBaseID, AcctivateID, False)
 
                 Dim drNew As DataRow = ImportCode.NewRow
                 With New Tables.tbImportCodeDataRow(drNew)
                     .GUIDImportCode = GetGUID()
                     .TemplateID = Connector.State.Template.TemplateID
-                    .Code = c.bpa
+                    .Code = c.CodeValue
                     .WebBaseID = c.BaseID
                     .WebID = c.ID
                     .Description = c.Description
@@ -652,8 +652,8 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
         ''' succeeds. File types are never written. Row states are not reset here; AcceptChanges is
         ''' separate.
         ''' </summary>
-        Public Sub Update(ByVal Session As Acctivate.Automation.Session)
-            Using tr As Automation.Transaction = Session.Connections.BeginTransaction()
+        Public Sub Update(ByVal Session As Session)
+            Using tr As Transaction = Session.Connections.BeginTransaction()
 
                 Dim cmds As New List(Of Data.SqlClient.SqlCommand)
 
@@ -730,7 +730,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
         ''' <summary>
         ''' Writes one option at once, outside the transaction used by Update.
         ''' </summary>
-        Public Sub UpdateTemplateOption(ByVal Session As Acctivate.Automation.Session, ByVal OptionGroup As String, ByVal OptionName As String, ByVal AcceptChanges As Boolean)
+        Public Sub UpdateTemplateOption(ByVal Session As Session, ByVal OptionGroup As String, ByVal OptionName As String, ByVal AcceptChanges As Boolean)
             Dim dr As Tables.tbImportTemplateOptionsDataRow = Me.FindTemplateOptionRow(OptionGroup, OptionName)
             If dr IsNot Nothing Then
                 dr.UpdateDatabase(Session.Connections)
@@ -756,7 +756,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
         End Sub
 
         Private Sub Update(ByVal Session As ACCTivateAppInterfaces.ISession) Implements IShoppingCartTemplate.Update
-            Me.Update(CType(Session, Automation.Session))
+            Me.Update(CType(Session, Session))
         End Sub
 
         Public ReadOnly Property WriteLog() As Boolean
@@ -1152,7 +1152,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
             Dim args As New System.Xml.Xsl.XsltArgumentList
             ' Registered under the schema URI, so that stylesheets call the custom functions
             ' through a prefix bound to it.
-            args.AddExtensionObject("http://www.jaltalor.com/xmlschema/", New CustomXPathFunctions)
+            args.AddExtensionObject("http://www.acctivate.com/xmlschema/", New CustomXPathFunctions)
             Dim xslt As New System.Xml.Xsl.XslCompiledTransform()
             ' Enables document() and embedded script in the stylesheets.
             Dim Settings As New System.Xml.Xsl.XsltSettings(True, True)
@@ -1257,7 +1257,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
                 Dim NamespaceMgr As New XmlNamespaceManager(Names)
                 ' "a" is bound before any scope is pushed, so it survives every PopScope and the
                 ' prefix generator always reuses "a" for this namespace.
-                NamespaceMgr.AddNamespace("a", "http://www.jaltalor.com/xmlschema/")
+                NamespaceMgr.AddNamespace("a", "http://www.acctivate.com/xmlschema/")
                 Dim OurWriter As New OurXmlWriter(Writer, NamespaceMgr)
                 Dim Nav As XPath.XPathNavigator = Parser.Nav.Clone
                 ' Each top-level node of the fragment is copied with IsTopLevel set, so every one
@@ -1346,7 +1346,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
                                             End If
                                             Throw New ACCTivateException("The select expression """ + Import.Select + """ for the xml value named " + Import.Name + " in the " + Import.SubdocumentID + " document is invalid: " + ex.Message)
                                         End Try
-                                        Writer.WriteStartElement("http://www.jaltalor.com/xmlschema/", "Field")
+                                        Writer.WriteStartElement("http://www.acctivate.com/xmlschema/", "Field")
                                         Writer.WriteAttribute("", "Name", Import.Name)
                                         Writer.WriteAttribute("", "Value", Value)
                                         Writer.WriteEndElement()
@@ -1502,7 +1502,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
         ''' from the file type row. Only a change of type, compared without case, resets the URL and
         ''' all defaults.
         ''' </summary>
-        Public Sub SetSource(ByVal Session As Acctivate.Automation.Session, ByVal FileType As String)
+        Public Sub SetSource(ByVal Session As Session, ByVal FileType As String)
             Dim InsertingRow As Boolean = False
             Dim ResetSource As Boolean = False
 
@@ -1540,7 +1540,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
         End Sub
 
         Private Sub SetSource(ByVal Session As ACCTivateAppInterfaces.ISession, ByVal FileType As String) Implements IShoppingCartTemplate.SetSource
-            Me.SetSource(CType(Session, Acctivate.Automation.Session), FileType)
+            Me.SetSource(CType(Session, Session), FileType)
         End Sub
 
         ''' <summary>
@@ -1549,7 +1549,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
         ''' for this file type or for no file type. A per-file-type default wins over the document
         ''' default. Changes stay in memory until Update.
         ''' </summary>
-        Public Sub ResetSource(ByVal Session As Acctivate.Automation.Session, ByVal ResetURL As Boolean, ByVal ResetXmlValues As Boolean, ByVal ResetOptions As Boolean, ByVal ResetMapping As Boolean, ByVal ResetConversions As Boolean)
+        Public Sub ResetSource(ByVal Session As Session, ByVal ResetURL As Boolean, ByVal ResetXmlValues As Boolean, ByVal ResetOptions As Boolean, ByVal ResetMapping As Boolean, ByVal ResetConversions As Boolean)
             Dim cmds As String = _
             " DECLARE @TemplateID VARCHAR(MAX) DECLARE @DocumentID VARCHAR(MAX) DECLARE @FileType VARCHAR(MAX) SELECT @TemplateID = '" + PrepLIKEString(Me.TemplateID) + "' SELECT @DocumentID = '" + PrepLIKEString(Me.DocumentID) + "' SELECT @FileType = '" + PrepLIKEString(Me.FileType) + "'" + _
             " SELECT @TemplateID AS TemplateID, 0 AS Source, * FROM tbImportDefaultNamespace WHERE DocumentID = @DocumentID AND FileType = @FileType" + _
@@ -1624,7 +1624,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
         End Sub
 
         Private Sub ResetSource(ByVal Session As ACCTivateAppInterfaces.ISession, ByVal ResetURL As Boolean, ByVal ResetXmlValues As Boolean, ByVal ResetOptions As Boolean, ByVal ResetMapping As Boolean, ByVal ResetConversions As Boolean) Implements IShoppingCartTemplate.ResetSource
-            Me.ResetSource(CType(Session, Acctivate.Automation.Session), ResetURL, ResetXmlValues, ResetOptions, ResetMapping, ResetConversions)
+            Me.ResetSource(CType(Session, Session), ResetURL, ResetXmlValues, ResetOptions, ResetMapping, ResetConversions)
         End Sub
 
         ''' <summary>
@@ -1632,7 +1632,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
         ''' </summary>
         Private Sub ResetSource2(ByVal User As IUser, ByVal ResetURL As Boolean, ByVal ResetXmlValues As Boolean, ByVal ResetOptions As Boolean, ByVal ResetMapping As Boolean, ByVal ResetConversions As Boolean) Implements IShoppingCartTemplate.ResetSource2
 
-            Using Session As Automation.Session = CType(User, Acctivate.Automation.User).OpenSession(15)
+            Using Session As Session = CType(User, User).OpenSession(15)
 
                 Me.ResetSource(Session, ResetURL, ResetXmlValues, ResetOptions, ResetMapping, ResetConversions)
             End Using
@@ -1649,7 +1649,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
         ''' <summary>
         ''' Removes only this template's rows of DocumentType "O".
         ''' </summary>
-        Public Sub DeleteImportSkippedByWebOrderID(ByVal Session As Automation.Session, ByVal WebOrderID As String)
+        Public Sub DeleteImportSkippedByWebOrderID(ByVal Session As Session, ByVal WebOrderID As String)
             Dim cmd As New System.Data.SqlClient.SqlCommand
 
             cmd.CommandText = "DELETE FROM tbImportSkipped WHERE GUIDTemplate = @GUIDTemplate AND DocumentType = @DocumentType AND WebInternalId = @WebInternalId"
@@ -1660,7 +1660,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
             Session.Connections.ExecuteADODotNetCommand(cmd)
         End Sub
 
-        Public Sub DeleteImportSkippedByWebOrderNumber(ByVal Session As Automation.Session, ByVal WebOrderNumber As String)
+        Public Sub DeleteImportSkippedByWebOrderNumber(ByVal Session As Session, ByVal WebOrderNumber As String)
             Dim cmd As New System.Data.SqlClient.SqlCommand
 
             cmd.CommandText = "DELETE FROM tbImportSkipped WHERE GUIDTemplate = @GUIDTemplate AND DocumentType = @DocumentType AND WebId = @WebId"
@@ -1672,7 +1672,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
         End Sub
 
         ' We need to know what kind of web service this store uses
-        Public Sub DeleteImportSkipped(ByVal Session As Automation.Session, ByVal WebOrderNumber As String, ByVal WebOrderID As String)
+        Public Sub DeleteImportSkipped(ByVal Session As Session, ByVal WebOrderNumber As String, ByVal WebOrderID As String)
             ' Order number ranges take precedence over order IDs. With neither flag set, nothing
             ' is deleted.
             Dim drft As DataRow = Me.FileTypeRow()

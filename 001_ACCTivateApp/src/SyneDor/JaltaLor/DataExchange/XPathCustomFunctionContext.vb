@@ -126,8 +126,8 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
             Dim Context As New XPathCustomFunctionContext()
             ' The prefix "a" and the extension object share one URI, so a:Name(...) resolves to
             ' CustomXPathFunctions.
-            Context.AddNamespace("a", "http://www.jaltalor.com/xmlschema/")
-            Context.AddExtensionObject("http://www.jaltalor.com/xmlschema/", New CustomXPathFunctions())
+            Context.AddNamespace("a", "http://www.acctivate.com/xmlschema/")
+            Context.AddExtensionObject("http://www.acctivate.com/xmlschema/", New CustomXPathFunctions())
             Return Context
         End Function
 

@@ -284,7 +284,7 @@ Public MustInherit Class ImportInventory : Inherits Import
           ImportState.SetProperty(InventoryTransaction, m_Converter, "tbINVTransaction", "Document", Row("tbINVTransaction|Document"), "", False)
 
           ' Validate transaction
-          If IsIn(DocumentID, "receipt", "balanceadj") Then
+          If Common.IsIn(DocumentID, "receipt", "balanceadj") Then
             If InventoryTransaction.GUIDWarehouse = "" Then
               ImportDocument.AddError(Errors, "Warehouse", Row("tbINVTransactionDetail|GUIDWarehouse"), "Warehouse is required")
             End If
@@ -387,7 +387,7 @@ Public MustInherit Class ImportInventory : Inherits Import
           ImportState.SetProperty(InventoryDetail, m_Converter, "tbINVTransactionDetail", "Description", Row("tbINVTransactionDetail|Description"), "", False)
 
           If bLotSerialNumbers And InventoryDetail.GUIDProduct <> "" Then
-            If IsIn(InventoryDetail.InventoryControlType, "#", "L") Then
+            If Common.IsIn(InventoryDetail.InventoryControlType, "#", "L") Then
               ImportState.SetProperty(InventoryDetail, m_Converter, "tbINVTransactionDetail", "LotNumber", Row("tbINVTransactionDetail|LotNumber"), "", False)
               ' A missing lot number on a lot or serial product adds an error, which discards the
               ' detail.
@@ -440,7 +440,7 @@ Public MustInherit Class ImportInventory : Inherits Import
             ImportState.SetProperty(InventoryDetail, m_Converter, "tbINVTransactionDetail", "Unit", Row("tbINVTransactionDetail|Unit"), "DisplayUnit", False)
             ImportState.SetProperty(InventoryDetail, m_Converter, "tbINVTransactionDetail", "Quantity", If(Row("tbINVTransactionDetail|Quantity") = "", "1", Row("tbINVTransactionDetail|Quantity")), "DisplayQuantity", False)
             ' ToLocation is only read when bins are on or the product is lot or serial controlled.
-            If bMultipleBinLocations OrElse IsIn(InventoryDetail.InventoryControlType, "#", "L") Then
+            If bMultipleBinLocations OrElse Common.IsIn(InventoryDetail.InventoryControlType, "#", "L") Then
               ImportState.SetProperty(InventoryDetail, m_Converter, "tbINVTransactionDetail", "ToLocation", Row("tbINVTransactionDetail|ToLocation"), "", False)
             End If
             If InventoryDetail.Quantity Is Nothing OrElse InventoryDetail.Quantity = 0 Then
@@ -458,7 +458,7 @@ Public MustInherit Class ImportInventory : Inherits Import
             End If
           End If
 
-          If bMultipleBinLocations OrElse IsIn(InventoryDetail.InventoryControlType, "#", "L") Then
+          If bMultipleBinLocations OrElse Common.IsIn(InventoryDetail.InventoryControlType, "#", "L") Then
             ImportState.SetProperty(InventoryDetail, m_Converter, "tbINVTransactionDetail", "Location", Row("tbINVTransactionDetail|Location"), "", False)
           End If
 

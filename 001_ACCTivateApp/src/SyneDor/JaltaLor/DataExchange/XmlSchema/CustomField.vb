@@ -1,7 +1,7 @@
 Imports System.Xml.Serialization
 
 Namespace ACCTivateApp.ACCTivate.DataExchange.XmlSchema
-<XmlRoot(ElementName:="CustomField",Namespace:="http://www.jaltalor.com/xmlschema/")> _
+<XmlRoot(ElementName:="CustomField",Namespace:="http://www.acctivate.com/xmlschema/")> _
 Public Class CustomField
   ''' <summary>
   ''' This is written as a CustomField element with Name as an attribute and Value as its text.

@@ -5,7 +5,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange.XmlSchema
 ''' The root element must be Customer in this namespace. Each public field maps to a child element
 ''' of the same name, so renaming a field changes the XML format.
 ''' </summary>
-<XmlRoot(ElementName:="Customer",Namespace:="http://www.jaltalor.com/xmlschema/")> _
+<XmlRoot(ElementName:="Customer",Namespace:="http://www.acctivate.com/xmlschema/")> _
 Public Class Customer
   Public TemplateID As String
   Public WebCustomerID As String
@@ -108,7 +108,7 @@ Public Class Customer
     Public PagerDesc As String
     Public Status As String 
 
-    Public Function ApplyConversions(ByVal State As XmlSchema.ImportState, ByVal InDatabase As Boolean) As Contact
+    Public Function ApplyConversions(ByVal State As ImportState, ByVal InDatabase As Boolean) As Contact
       ' Conversions run on a copy, so the deserialized Contact keeps its field values as read.
       Dim Obj As Contact = MemberwiseClone()
       State.ApplyConversions(InDatabase, "tbCustomerContact", Obj)
@@ -166,7 +166,7 @@ Public Class Customer
     Public Route As String 
     Public StopNumber As String 
 
-    Public Function ApplyConversions(ByVal State As XmlSchema.ImportState, ByVal InDatabase As Boolean) As ShipTo
+    Public Function ApplyConversions(ByVal State As ImportState, ByVal InDatabase As Boolean) As ShipTo
       Dim Obj As ShipTo = MemberwiseClone()
       ' Both table conversions run on the same copy in this order, so the second sees the values
       ' the first produced.

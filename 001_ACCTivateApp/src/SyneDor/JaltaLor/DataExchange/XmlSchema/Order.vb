@@ -5,7 +5,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange.XmlSchema
 ''' Every field is a String, so XmlSerializer accepts any text for dates, amounts and flags without
 ''' a parse error.
 ''' </summary>
-<XmlRoot(ElementName:="Order",Namespace:="http://www.jaltalor.com/xmlschema/")> _
+<XmlRoot(ElementName:="Order",Namespace:="http://www.acctivate.com/xmlschema/")> _
 Public Class Order
   Public TemplateID As String
   Public WebOrderNumber As String
@@ -108,7 +108,7 @@ Public Class Order
     Public CCTransID As String
     Public CCAuthorizationCode As String
 
-    Public Function ApplyConversions(ByVal State As XmlSchema.ImportState, ByVal InDatabase As Boolean) As Payment
+    Public Function ApplyConversions(ByVal State As ImportState, ByVal InDatabase As Boolean) As Payment
       Dim Obj As Payment = MemberwiseClone()
       State.ApplyConversions(InDatabase, "tbCreditCardAuthorization", Obj)
       Return Obj
@@ -147,7 +147,7 @@ Public Class Order
     Public TaxCode As String
     Public Taxable As String
 
-    Public Function ApplyConversions(ByVal State As XmlSchema.ImportState, ByVal InDatabase As Boolean, ByVal TableName As String) As DiscountOrCharge
+    Public Function ApplyConversions(ByVal State As ImportState, ByVal InDatabase As Boolean, ByVal TableName As String) As DiscountOrCharge
       ' MemberwiseClone keeps the runtime type, so a Charge or Discount copy can be cast back from
       ' the DiscountOrCharge result.
       Dim Obj As DiscountOrCharge = MemberwiseClone()
@@ -277,7 +277,7 @@ Public Class Order
     ''' </summary>
     Public LotSerials As list(Of LotSerial) 
 
-    Public Function ApplyConversions(ByVal State As XmlSchema.ImportState, ByVal InDatabase As Boolean) As OrderLine
+    Public Function ApplyConversions(ByVal State As ImportState, ByVal InDatabase As Boolean) As OrderLine
       ' The copy's ParentLine and BundleParent still reference the original lines, not their
       ' copies. Its charge, discount and custom-field lists are shared with the original. Only
       ' tbOrderDetail conversions apply here.
@@ -302,7 +302,7 @@ Public Class Order
   ''' </summary>
   <XmlIgnore> Public GUIDEDITransactionSet As String
 
-  Public Function ApplyConversions(ByVal State As XmlSchema.ImportState, ByVal InDatabase As Boolean) As Order
+  Public Function ApplyConversions(ByVal State As ImportState, ByVal InDatabase As Boolean) As Order
     ' Only tbOrders conversions run here. The lines, charges, discounts and payments in the copy
     ' are the original, unconverted objects.
     Dim Obj As Order = MemberwiseClone()

@@ -6,7 +6,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange.XmlSchema
   ''' XML exchange record; field names become element names, so renaming a field changes the XML.
   ''' Every value is a string and is passed as text without parsing.
   ''' </summary>
-  <XmlRoot(ElementName:="Shipment", Namespace:="http://www.jaltalor.com/xmlschema/")>
+  <XmlRoot(ElementName:="Shipment", Namespace:="http://www.acctivate.com/xmlschema/")>
   Public Class Shipment
 
     ''' <summary>
@@ -32,14 +32,14 @@ Namespace ACCTivateApp.ACCTivate.DataExchange.XmlSchema
   ''' This root name and namespace apply only when serialized on its own. Inside Shipment the array
   ''' item name is used.
   ''' </summary>
-  <XmlRoot(ElementName:="Order", Namespace:="http://www.jaltalor.com/xmlschema/")>
+  <XmlRoot(ElementName:="Order", Namespace:="http://www.acctivate.com/xmlschema/")>
   Public Class ShipmentOrder
     Public WebOrderNumber As String
     Public WebOrderID As String
     Public OrderNumber As String
   End Class
 
-  <XmlRoot(ElementName:="Package", Namespace:="http://www.jaltalor.com/xmlschema/")>
+  <XmlRoot(ElementName:="Package", Namespace:="http://www.acctivate.com/xmlschema/")>
   Public Class ShipmentPackage
     <XmlArrayItemAttribute(ElementName:="Item")>
     Public Items As List(Of ShipmentItem)
@@ -58,7 +58,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange.XmlSchema
 
   End Class
 
-  <XmlRoot(ElementName:="Item", Namespace:="http://www.jaltalor.com/xmlschema/")>
+  <XmlRoot(ElementName:="Item", Namespace:="http://www.acctivate.com/xmlschema/")>
   Public Class ShipmentItem
     Public WebOrderNumber As String
     Public WebOrderID As String
