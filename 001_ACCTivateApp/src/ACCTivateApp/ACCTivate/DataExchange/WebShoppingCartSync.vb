@@ -764,19 +764,19 @@ Public Class WebShoppingCartSync
     End Property
 
     Private Sub TransformOrdersToACCTivate(ByVal State As ConnectorState, ByVal OrdersTempFileBasename As String, ByVal ApplyXslt As Boolean)
-        TransformToACCTivate(State, "order", "Order", OrdersTempFileBasename, ApplyXslt)
+        TransformToACCTivate(State, "order", OrdersBasename, OrdersTempFileBasename, ApplyXslt)
     End Sub
 
     Private Sub TransformCustomersToACCTivate(ByVal State As ConnectorState, ByVal CustomersTempFileBasename As String, ByVal ApplyXslt As Boolean)
-        TransformToACCTivate(State, "customer", "Customer", CustomersTempFileBasename, ApplyXslt)
+        TransformToACCTivate(State, "customer", CustomersBasename, CustomersTempFileBasename, ApplyXslt)
     End Sub
 
     Private Sub TransformShipmentsToACCTivate(ByVal State As ConnectorState, ByVal ShipmentsTempFileBasename As String)
-        TransformToACCTivate(State, "shipment", "Shipment", ShipmentsTempFileBasename, False)
+        TransformToACCTivate(State, "shipment", ShipmentsBasename, ShipmentsTempFileBasename, False)
     End Sub
 
     Private Sub TransformFulfillmentsToACCTivate(ByVal State As ConnectorState, ByVal FulfillmentTempFileBasename As String)
-        TransformToACCTivate(State, "fulfillment", "Fulfillment", FulfillmentTempFileBasename, False)
+        TransformToACCTivate(State, "fulfillment", FulfillmentsBasename, FulfillmentTempFileBasename, False)
     End Sub
 
     Private Sub TransformToACCTivate(ByVal State As ConnectorState, ByVal SubdocumentID As String, ByVal Basename As String, ByVal TempFileBasename As String, ByVal ApplyXslt As Boolean)
