@@ -61,6 +61,22 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
             End Get
         End Property
 
+        ''' <summary>
+        ''' The store XSLTs a connector applies to its own download, named as the sync names them:
+        ''' "Import", the store type, the basename and the back-end suffix.
+        ''' </summary>
+        Protected ReadOnly Property ImportOrdersXslt As String
+            Get
+                Return "Import" & WebStoreType & WebShoppingCartSync.OrdersBasename & If(GetFinancialBackend() = Common.FinancialBackend.Quickbooks, "QB", "VELVATRA") & ".xslt"
+            End Get
+        End Property
+
+        Protected ReadOnly Property ImportCustomersXslt As String
+            Get
+                Return "Import" & WebStoreType & WebShoppingCartSync.CustomersBasename & If(GetFinancialBackend() = Common.FinancialBackend.Quickbooks, "QB", "VELVATRA") & ".xslt"
+            End Get
+        End Property
+
         Public Event Progress(Percent As Integer) Implements IShoppingCartConnector.Progress
 
         Public Overridable Sub Cancel() Implements IShoppingCartConnector.Cancel

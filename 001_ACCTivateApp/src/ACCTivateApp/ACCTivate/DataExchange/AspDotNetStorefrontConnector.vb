@@ -22,6 +22,9 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
 		''' contain a declaration.
 		''' </summary>
 		Private Shared ReadOnly XmlDeclarationExp As Regex = New Regex("<[?]xml[^>]*[?]>")
+		Private Completed As Boolean
+		Private Canceled As Boolean
+		Private AsyncResult As DoItUsernamePwdCompletedEventArgs
 
 		''' <summary>Cancels the current operation.</summary>
 		Public Overrides Sub Cancel()

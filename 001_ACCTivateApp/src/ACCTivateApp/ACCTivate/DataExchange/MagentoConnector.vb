@@ -12,6 +12,8 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
 Public Class MagentoConnector
     Inherits ShoppingCartConnector
     Implements IGenericDownload, IUploadInventory, IUploadShipments, IUploadOrderStatusChanges, IDecryptCCNumbers, IDownloadCodes
+    Private WriteLog As Boolean
+    Private m_CCDecryptor As MagentoCCNumberDecryptor
 
     Public Overrides ReadOnly Property WebStoreType() As String
         Get

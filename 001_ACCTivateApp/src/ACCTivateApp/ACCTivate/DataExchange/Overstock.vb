@@ -15,6 +15,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
         Implements IUploadInventory
         Implements IUploadShipments
         Implements IUploadOrderAcknowledgments
+        Private m_Canceled As Boolean
 
         Public Sub New(State As ConnectorState)
             MyBase.New(State)

@@ -52,7 +52,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
                             ' untouched on later start-ups.
                             If String.Equals(m_Template.DocumentID, "shipworkstation", StringComparison.InvariantCultureIgnoreCase) Then
                                 If m_Template.NamespaceTable.DefaultView.Count = 0 Then
-                                    m_Template.ResetSource(Session, False, True, True, True)
+                                    m_Template.ResetSource(Session, False, True, True, True, True)
                                     ' The reset is saved before AcceptChanges marks the template
                                     ' as unchanged.
                                     m_Template.Update(Session)
@@ -284,7 +284,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
                                 MkDir(LogDirectory)
                             End If
                             If Common.DirExists(LogDirectory) Then
-                                CopyFiles(OrderConnector.State.TempDirectory, LogDirectory, True)
+                                CopyFiles(OrderConnector.State.TempDirectory, LogDirectory, True, False)
                             End If
 
                             'copy error log
@@ -295,7 +295,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
                             If Common.FileExists(ErrorLogFullPath) Then
                                 Dim destFile As String = System.IO.Path.Combine(LogDirectory, ErrorLogFilename)
                                 Try
-                                    CopyFiles(ErrorLogFullPath, destFile, False)
+                                    CopyFiles(ErrorLogFullPath, destFile, False, False)
                                 Catch ex As Exception
                                     'ignore exceptions, continue
                                 End Try
@@ -408,7 +408,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
                             ' Example: "Order 1001 sent to the shipping workstation.  Could not
                             ' send 2 orders to the shipping workstation." The note becomes a
                             ' warning whenever any order was not sent.
-                            Log.LogNote(ExportedStr & If(ExportedStr = "" OrElse NotExportedStr = "", "", "  ") & NotExportedStr, If(NotExportedCount > 0, Log.EntryType.WarningFlag, Log.EntryType.InformationNote))
+                            Log.LogNote(ExportedStr & If(ExportedStr = "" OrElse NotExportedStr = "", "", "  ") & NotExportedStr, If(NotExportedCount > 0, Log.EntryType.WarningNote, Log.EntryType.InformationNote))
                         End If
                     Catch ex As Exception
                         Log.LogException(ex)

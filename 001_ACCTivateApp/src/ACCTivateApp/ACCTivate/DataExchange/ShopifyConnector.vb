@@ -91,6 +91,7 @@ Public Class ShopifyConnector
   End Sub
 
   Dim m_XmlRpc As New XmlRpc
+  Private m_Cancelled As Boolean
   Private m_Headers As Dictionary(Of String, String)
   Public Function Url(Filepath As String) As String
     Dim _Url As New Uri(m_State.Template.Url)

@@ -43,7 +43,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
             ' quantities for order lines that have not been packed.
             Dim ExportByAlternateProductID As Boolean = CBoolean(Template.GetOption("Inventory", "ExportByAlternateProductID"), False, False)
             ' Any other or missing setting falls back to invoiced quantities.
-            If Not IsIn(ItemSource, "1", "2", "3") Then ItemSource = "1"
+            If Not Common.IsIn(ItemSource, "1", "2", "3") Then ItemSource = "1"
 
             'set up names for the columns that will contain the item description and the quantity to export
             Dim GetInvoiced As Boolean = (ItemSource = "1")
@@ -323,7 +323,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
         Public Function WebOrderLineCount(ByVal Package As DataRow) As Integer
             Dim Items As DataRowView() = FindItemsByPackage(Package)
             If Items IsNot Nothing Then
-                For Each Item In Items
+                For Each Item As DataRowView In Items
                     If CStr2(Item("WebOrderLineID")) <> "" Then
                         WebOrderLineCount += 1
                     End If
@@ -428,7 +428,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
             Next
 
             'hide items not having orders
-            For Each Item In m_Items.Rows
+            For Each Item As DataRow In m_Items.Rows
                 Dim Package As DataRow = FindPackageByItem(CType(Item, DataRow))
                 If Package IsNot Nothing AndAlso FalseIfNull(Package("Hidden")) Then Item("Hidden") = True
             Next

@@ -3,6 +3,7 @@ Imports System.Text
 
 Namespace ACCTivateApp.ACCTivate.DataExchange
 Public Class WooCommerceConnector : Inherits ShoppingCartConnector : Implements IAuthorization, IDownloadOrders, IDownloadOrdersByDateRange, IDownloadCustomers, IUploadInventory, IUploadShipments
+  Private Const ProductsPerPage As Integer = 100
 
 #Region "Constructors"
 
@@ -410,7 +411,7 @@ Public Class WooCommerceConnector : Inherits ShoppingCartConnector : Implements 
     ' The query string is appended only when both the URL and the query string are non-empty.
     Url &= If(Url <> "" And QueryString <> "", "?" & QueryString, "")
     ' A JSON content type is sent only with a PUT or POST body.
-    Return m_XmlRpc.PerformRequest(Url, Method, Request, m_State.TempDirectory, Name, m_State.Template.WriteLog, If(IsIn(Method, New String() {"PUT", "POST"}), "application/json", ""), Nothing, If(IsHttps, m_State.Template.Username, ""), If(IsHttps, m_State.Template.Password, ""), True, StatusCode, Nothing)
+    Return m_XmlRpc.PerformRequest(Url, Method, Request, m_State.TempDirectory, Name, m_State.Template.WriteLog, If(Common.IsIn(Method, New String() {"PUT", "POST"}), "application/json", ""), Nothing, If(IsHttps, m_State.Template.Username, ""), If(IsHttps, m_State.Template.Password, ""), True, StatusCode, Nothing)
   End Function
 
   Protected Function PerformRequest(ByVal RelativeUrl As String, ByVal Parameters As List(Of Parameter), ByVal Method As String, ByVal Request As String, ByVal Name As String) As JsonParser

@@ -18,6 +18,7 @@ Public Class NativeConnector
   Private m_Cancel As Boolean
 
   Public Sub New(ByVal State As ConnectorState)
+    MyBase.New(State)
     Session = State.Session
     Template = State.Template
     TempDirectory = State.TempDirectory
@@ -356,7 +357,7 @@ Public Class NativeConnector
   End Sub
 
   Private cfg_ShouldDiscover As Boolean
-  Public Function ImplementsInterface(InterfaceType As Type) As Boolean
+  Public Function ImplementsInterface(InterfaceType As Type) As Boolean Implements IConfiguration.ImplementsInterface
     ' A Static local in an instance method lives per instance, so the discovered list is kept
     ' across calls on this connector.
     Static List As New List(Of String)
@@ -411,7 +412,7 @@ Public Class NativeConnector
     ' An empty list falls back to the five basic requests. The list is empty when discovery is
     ' off, when the response is empty, or when no request name was recognised.
     If List.Count = 0 Then
-      Return IsIn(InterfaceType.Name, "IConfiguration", "IDownloadOrder", "IDownloadCustomer", "IUploadInventory", "IUploadShipments")
+      Return Common.IsIn(InterfaceType.Name, "IConfiguration", "IDownloadOrder", "IDownloadCustomer", "IUploadInventory", "IUploadShipments")
     Else
       Return List.Contains(InterfaceType.Name)
     End If
@@ -464,8 +465,8 @@ Public Class NativeConnector
     Dim url As String
 
     url = Template.Url & "?Request=QueryOrdersByDateRange" & _
-    If(StartOrderDate.HasValue, "&Start=" & FormatDate(StartOrderDate, "Z"), "") & _
-    If(EndOrderDate.HasValue, "&End=" & FormatDate(EndOrderDate, "Z"), "") & _
+    If(StartOrderDate.HasValue, "&Start=" & Common.FormatDate(StartOrderDate, "Z"), "") & _
+    If(EndOrderDate.HasValue, "&End=" & Common.FormatDate(EndOrderDate, "Z"), "") & _
     "&Username=" & EscapeURL(Template.Username) & _
     "&Password=" & EscapeURL(Template.Password)
 
