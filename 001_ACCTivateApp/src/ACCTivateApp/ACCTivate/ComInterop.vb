@@ -263,7 +263,7 @@ Namespace ACCTivateApp.ACCTivate
         End Function
         <CLSCompliant(False)>
         Public Function NewWebShoppingCartSync4(ByVal User As ACCTivateAppInterfaces.IUser, ByVal Template As IShoppingCartTemplate) As IWebShoppingCartSync Implements IComInterop.NewWebShoppingCartSync4
-            Return New WebShoppingCartSync(User, Template)
+            Return New WebShoppingCartSync(DirectCast(User, User), DirectCast(Template, ShoppingCartTemplate))
         End Function
         <CLSCompliant(False)>
         Public Function NewCommon() As ACCTivateAppInterfaces.ICommon Implements IComInterop.NewCommon
