@@ -174,7 +174,7 @@ Public Class Log
         ' A column missing from the table returns Nothing instead of throwing.
         If Not ContainsColumn(ColumnName) Then Return Nothing
         Dim ThisRow As DataRow = Rows(RowIndex)
-        Return IfNull(ThisRow.Item(ColumnName))
+        Return Common.IfNull(ThisRow.Item(ColumnName))
     End Function
 
     Default Public ReadOnly Property Rows(ByVal Index As Integer) As DataRow

@@ -25,7 +25,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
             cmm.Parameters.Add("GUIDTemplate", SqlDbType.UniqueIdentifier).Value = Common.ToAdoDotNetGuid(Template.GUIDTemplate)
             ' If there is no last sync date, DBNull makes "@CreatedDate IS NULL" true, so every
             ' order for the template is returned.
-            cmm.Parameters.Add("CreatedDate", SqlDbType.DateTime).Value = IfNull(Template.GetLastSyncDate(), DBNull.Value)
+            cmm.Parameters.Add("CreatedDate", SqlDbType.DateTime).Value = Common.IfNull(Template.GetLastSyncDate(), DBNull.Value)
             ds = Session.Connections.ReturnDataSet(cmm, {"Orders", "Details"}, False)
             m_Orders = ds.Tables("Orders")
             m_Details = ds.Tables("Details")
@@ -67,7 +67,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
             cmm.CommandText = oSQL
             cmm.CommandType = CommandType.Text
             cmm.Parameters.Add("GUIDTemplate", SqlDbType.UniqueIdentifier).Value = Common.ToAdoDotNetGuid(Template.GUIDTemplate)
-            cmm.Parameters.Add("UpdatedDate", SqlDbType.DateTime).Value = IfNull(Template.GetLastSyncDate(), DBNull.Value)
+            cmm.Parameters.Add("UpdatedDate", SqlDbType.DateTime).Value = Common.IfNull(Template.GetLastSyncDate(), DBNull.Value)
             ds = Session.Connections.ReturnDataSet(cmm, {"Orders"}, False)
             m_Orders = ds.Tables("Orders")
         End Sub
