@@ -14,13 +14,6 @@ Namespace ACCTivateApp.ACCTivate
 Public Class Company
     Implements ICompany
 
-    ''' <summary>
-    ''' The database a session is opened on (User.OpenSession).
-    ''' </summary>
-    Public Enum Databases
-        Current
-    End Enum
-
     Private ReadOnly m_CompanyConnectionInformation As CompanyConnectionInformation
     Private ReadOnly m_Tables As New Dictionary(Of String, DataTable)(StringComparer.OrdinalIgnoreCase)
     Private m_Options As DataTable
@@ -586,12 +579,12 @@ Public Class Company
 
     Public Function EncryptCreditCardNumber(ByVal Number As String) As String
         If Number = "" Then Return ""
-        Return MD5Crypt.Encrypt(CreditCardKey(), Text.Encoding.ASCII.GetBytes(Number))
+        Return MD5Crypt.Encrypt(CreditCardKey(), System.Text.Encoding.ASCII.GetBytes(Number))
     End Function
 
     Public Function DecryptCreditCardNumber(ByVal Encrypted As String) As String
         If Encrypted = "" Then Return ""
-        Return Text.Encoding.ASCII.GetString(MD5Crypt.DecryptAsBinary(CreditCardKey(), Encrypted))
+        Return System.Text.Encoding.ASCII.GetString(MD5Crypt.DecryptAsBinary(CreditCardKey(), Encrypted))
     End Function
 
 #End Region

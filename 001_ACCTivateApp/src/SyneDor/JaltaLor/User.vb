@@ -246,13 +246,6 @@ Public Class User
         Return New Session(Me, ConnectionTimeout)
     End Function
 
-    ''' <summary>
-    ''' A session on the company's current database, with the default connection timeout.
-    ''' </summary>
-    Public Function OpenSession(ByVal Database As Company.Databases) As Session
-        Return New Session(Me)
-    End Function
-
     Private Function OpenSession_ComInterop(Optional ByVal ConnectionTimeout As Integer = 15) As ISession Implements IUser.OpenSession
         Return OpenSession(ConnectionTimeout)
     End Function
@@ -350,7 +343,7 @@ Public Class User
     ''' <param name="PermissionGroup">The permission group, e.g. "Vendors"</param>
     ''' <param name="Permission">The permission, e.g. "Add"</param>
     Public Function GetAccessPermission(ByVal PermissionGroup As String, ByVal Permission As String) As AccessPermissionType
-        Dim permissionRow As DataRow = m_AccessPermissionView.FindRow(PermissionGroup, Permission)
+        Dim permissionRow As DataRow = m_AccessPermissionView.FindRow(New Object() {PermissionGroup, Permission})
         If permissionRow Is Nothing Then
             Return AccessPermissionType.NoPermission
         Else
