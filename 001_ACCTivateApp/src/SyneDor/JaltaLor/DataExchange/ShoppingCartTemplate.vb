@@ -1609,7 +1609,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
 
                 ' Only when the template has a LastOrderTimestamp option, it restarts at the reset
                 ' moment in UTC. The format is "yyyy-MM-ddTHH:mm:ss" followed by "Z".
-                If Me.TemplateOptionsByOptionGroupOption.Find(New Object() {"Source", "LastOrderTimestamp"}) >= 0 Then Me.SetOption("Source", "LastOrderTimestamp", FormatDate(DateTime.UtcNow, "s") & "Z")
+                If Me.TemplateOptionsByOptionGroupOption.Find(New Object() {"Source", "LastOrderTimestamp"}) >= 0 Then Me.SetOption("Source", "LastOrderTimestamp", FormatDate(DateTime.UtcNow, "s", Globalization.CultureInfo.InvariantCulture) & "Z")
             End If
 
             If ResetMapping Then
