@@ -188,7 +188,7 @@ Namespace ACCTivateApp.ACCTivate
         ''' Text for HTML or XML: &amp;, &lt;, &gt; and quotes escaped; with LineBreaks each line
         ''' break becomes &lt;br /&gt;.
         ''' </summary>
-        Public Shared Function EscapeHTML(ByVal Value As String, ByVal LineBreaks As Boolean) As String
+        Public Shared Function EscapeHTML(ByVal Value As String, Optional ByVal LineBreaks As Boolean = False) As String
             Dim Text As String = Net.WebUtility.HtmlEncode(If(Value, ""))
             If LineBreaks Then Text = Text.Replace(vbCrLf, vbLf).Replace(vbCr, vbLf).Replace(vbLf, "<br />")
             Return Text
@@ -339,7 +339,7 @@ Namespace ACCTivateApp.ACCTivate
             Return Date.TryParse(Value.Trim(), Culture, DateTimeStyles.None, Result)
         End Function
 
-        Public Shared Function FormatDate(ByVal Value As Date, ByVal Format As String, ByVal Culture As CultureInfo) As String
+        Public Shared Function FormatDate(ByVal Value As Date, ByVal Format As String, Optional ByVal Culture As CultureInfo = Nothing) As String
             Return Value.ToString(Format, Culture)
         End Function
 
@@ -394,7 +394,7 @@ Namespace ACCTivateApp.ACCTivate
         ''' <summary>
         ''' The text of the first node the XPath selects; "" when there is none.
         ''' </summary>
-        Public Shared Function GetXPathValue(ByVal Navigator As XPathNavigator, ByVal XPath As String, ByVal Namespaces As IXmlNamespaceResolver) As String
+        Public Shared Function GetXPathValue(ByVal Navigator As XPathNavigator, ByVal XPath As String, Optional ByVal Namespaces As IXmlNamespaceResolver = Nothing) As String
             Dim Node As XPathNavigator = If(Namespaces Is Nothing, Navigator.SelectSingleNode(XPath), Navigator.SelectSingleNode(XPath, Namespaces))
             Return If(Node Is Nothing, "", Node.Value)
         End Function
