@@ -12,7 +12,7 @@ Namespace ACCTivateApp.ACCTivate.EDI
             MyBase.New(User, EDIShared)
         End Sub
 
-        Public Overrides Function ProcessMailBox(ByVal Totals As DataExchange.Summary) As Boolean
+        Public Overrides Function ProcessMailBox(ByVal Totals As Summary) As Boolean
             Dim OKToContinue As Boolean
 
             ' Note:  Totals is used in this function.  m_Totals is only shared among
@@ -31,7 +31,7 @@ Namespace ACCTivateApp.ACCTivate.EDI
             '        retrieve the fullname from the enumerator.
             Return ProcessFile("", Nothing)
         End Function
-        Public Overloads Overrides Function ProcessFile(ByVal FullName As String, Optional ByVal Totals As ACCTivate.DataExchange.Summary = Nothing) As Boolean
+        Public Overloads Overrides Function ProcessFile(ByVal FullName As String, Optional ByVal Totals As Summary = Nothing) As Boolean
             If Not MyBase.ProcessFile(FullName, Totals) Then
                 RaiseLogEvent("failure", ACCTivate.DataExchange.Log.EntryType.InformationNote)
                 Return False

@@ -8,7 +8,7 @@ Namespace ACCTivateApp.ACCTivate.EDI
   ''' </summary>
   Public Class WHOrders_TabDelimited
     Inherits EDI.WHOrders
-    Public Sub New(ByVal User As Classes.User, ByVal EDIShared As EDIShared)
+    Public Sub New(ByVal User As User, ByVal EDIShared As EDIShared)
       MyBase.New(User, EDIShared)
     End Sub
     Overrides Function ProcessMailBox(ByVal Totals As ACCTivate.EDI.Summary) As Boolean
@@ -237,7 +237,7 @@ Namespace ACCTivateApp.ACCTivate.EDI
     ''' Returns False with Message set instead of throwing. Files are only written, trailed, queued
     ''' for upload and flagged when WriteToDatabase is True.
     ''' </summary>
-    Public Function Export940(ByVal User As ACCTivate.Classes.User,
+    Public Function Export940(ByVal User As User,
                            ByVal GUIDPartner As Guid,
                            ByRef Message As String,
                            Optional ByVal FullName As String = "",
