@@ -91,6 +91,11 @@ Namespace ADODB
         End Sub
     End Class
 
+    ''' <summary>The interop assembly's creatable class for Command.</summary>
+    Public Class CommandClass
+        Inherits Command
+    End Class
+
     Public Class Parameters
         Implements IEnumerable
         Private m_List As New List(Of Parameter)

@@ -607,7 +607,7 @@ Partial Public Class Common
         End Using
     End Function
 
-    Public Shared Function ReturnValue(ByVal Session As Session, ByVal SQL As String, ByVal Params() As SqlParameter) As Object
+    Public Shared Function ReturnValue(ByVal Session As Session, ByVal SQL As String, ByVal ParamArray Params() As SqlParameter) As Object
         Using Cmd As SqlCommand = SQLCommand_CreateWithParameters(SQL, Params)
             Cmd.Connection = Session.Connections.ConnectionADODotNet
             Cmd.Transaction = Session.Connections.TransactionADODotNet

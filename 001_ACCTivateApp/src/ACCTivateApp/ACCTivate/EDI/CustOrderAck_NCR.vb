@@ -82,7 +82,7 @@ Namespace ACCTivateApp.ACCTivate.EDI
           m_rsPODetail.MoveNext()
         End While
         ' Only first-time selections mark orders as sent. Resubmissions leave the flags unchanged.
-        If IsIn(m_Totals.Box.SelectionMethod(), SelectionType.NotSubmitted, SelectionType.SubmitDate) Then
+        If Common.IsIn(m_Totals.Box.SelectionMethod(), SelectionType.NotSubmitted, SelectionType.SubmitDate) Then
           cmd.Execute(, {m_rsPOHeader!GUIDOrder.Value}, ExecuteOptionEnum.adExecuteNoRecords)
         End If
         m_Totals.ItemCount += 1

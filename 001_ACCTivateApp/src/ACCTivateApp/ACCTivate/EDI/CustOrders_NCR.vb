@@ -183,7 +183,7 @@ Namespace ACCTivateApp.ACCTivate.EDI
 
             ' Required before anything is read. Missing products and warehouse records are created
             ' in this warehouse.
-            EDIOrderWarehouse = m_Transaction.Item("EDIOrderWarehouse")
+            EDIOrderWarehouse = m_Transaction("EDIOrderWarehouse")
             If EDIOrderWarehouse.IsEmpty Then
                 RaiseLogEvent("EDIOrderWarehouse Transaction Option must be set before processing Customer Order transactions.", Log.EntryType.ErrorNote)
                 RaiseLogEvent("failure", Log.EntryType.InformationNote)

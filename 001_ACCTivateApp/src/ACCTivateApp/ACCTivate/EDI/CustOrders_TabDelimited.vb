@@ -30,6 +30,16 @@ Partial Public Class CustOrders_TabDelimited
     Public Class SalesOrderTabDelim
         Inherits SalesOrder
 
+        ' Header fields of the tab-delimited 850 that Update writes beside the order.
+        Public GUIDTransactionSet As String = ""
+        Public DepartmentNumber As String = ""
+        Public ProductGroup As String = ""
+        Public MarkForCode As String = ""
+        Public CancelDate As String = ""
+        Public MerchandiseTypeCode As String = ""
+        Public AllowancePercent() As Decimal
+        Public AllowanceAmount() As Decimal
+
         Sub New(ByVal Session As ACCTivate.Session, ByVal SalesOrderTable As DataTable)
             MyBase.New(Session, SalesOrderTable)
             ' ReDim takes the upper bound, so each array holds three slots (0 to 2), matching the
@@ -148,6 +158,12 @@ Partial Public Class CustOrders_TabDelimited
     '''-----------------------------------------------------------------------------
     Public Class SalesOrderDetailTabDelim
         Inherits SalesOrderDetail
+
+        ' Line fields of the tab-delimited 850; POLineNumber is DBNull when the file gives none.
+        Public POLineNumber As Object = DBNull.Value
+        Public ListPrice As String = ""
+        Public POLineAllowancePercent As Decimal
+        Public POLineAllowanceAmount As Decimal
 
         Protected Friend Sub New(ByVal SalesOrder As SalesOrderTabDelim, ByVal ParentSalesOrderDetail As SalesOrderDetail)
             MyBase.New(SalesOrder, ParentSalesOrderDetail)

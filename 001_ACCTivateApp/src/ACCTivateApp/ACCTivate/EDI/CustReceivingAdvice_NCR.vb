@@ -78,7 +78,7 @@ Friend Class CustReceivingAdvice_NCR
         Try
             ' Flag updates run in one transaction. Commit is reached only after every row has been
             ' written, and an exception skips it.
-            Using ts As DBConnectionACCTivate.Transaction = m_Session.Connections.BeginTransaction
+            Using ts As Transaction = m_Session.Connections.BeginTransaction
                 ' One command is reused for every row; only its @GUIDIssue value changes.
                 Dim objUpdateExportField As SqlCommand = GetExportedCMD()
                 With objUpdateExportField

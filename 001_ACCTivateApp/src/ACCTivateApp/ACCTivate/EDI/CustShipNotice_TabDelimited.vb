@@ -152,7 +152,7 @@ Namespace ACCTivateApp.ACCTivate.EDI
                         WriteOrderLine(tw, rsShipmentOrder)
 
                         If ShipmentHasItems Then
-                            If m_ShipmentStructure = EDIShared.StructureType.PickAndPack Then
+                            If m_ShipmentStructure = StructureType.PickAndPack Then
                                 rsShipmentPack = ShipmentPacksFromShipmentOrderRS(rsShipmentOrder("GUIDShipmentOrder").AsGUIDString, False)
 
                                 Do While rsShipmentPack.EOF = False
@@ -202,7 +202,7 @@ Namespace ACCTivateApp.ACCTivate.EDI
                             ' Without shipment items, pick and pack writes only the first pack
                             ' row, before the items. Standard pack writes all packs after the
                             ' items. Any other structure writes no pack lines.
-                            If m_ShipmentStructure.IsEqual(EDIShared.StructureType.PickAndPack, True) Then
+                            If m_ShipmentStructure.IsEqual(StructureType.PickAndPack, True) Then
                                 rsShipmentPack = ShipmentPacksFromShipmentOrderRS(rsShipmentOrder("GUIDShipmentOrder").AsGUIDString, True)
 
                                 If Not rsShipmentPack.EOF Then
@@ -219,7 +219,7 @@ Namespace ACCTivateApp.ACCTivate.EDI
                             Loop
                             Common.ResetRS(rsShipmentItem)
 
-                            If m_ShipmentStructure.IsEqual(EDIShared.StructureType.StandardPack, True) Then
+                            If m_ShipmentStructure.IsEqual(StructureType.StandardPack, True) Then
                                 rsShipmentPack = ShipmentPacksFromShipmentOrderRS(rsShipmentOrder("GUIDShipmentOrder").AsGUIDString, True)
                                 Do While rsShipmentPack.EOF.IsFalse()
                                     WritePackLine(tw, rsShipmentPack)
@@ -263,7 +263,7 @@ Namespace ACCTivateApp.ACCTivate.EDI
                 ' Closing flushes the writer before EDIFile_Cleanup gets the path, the error text
                 ' and whether the run succeeded.
                 tw.Close()
-                EDIFile_Cleanup(ExportPath, EDIErrorMessage, EDIErrorMessage.IsEmpty())
+                EDIShared.EDIFile_Cleanup(ExportPath, EDIErrorMessage, EDIErrorMessage.IsEmpty())
                 If EDIErrorMessage.IsNotEmpty Then
                     RaiseLogEvent(EDIErrorMessage, ACCTivateApp.ACCTivate.DataExchange.Log.EntryType.ErrorNote)
                 End If
@@ -626,7 +626,7 @@ Namespace ACCTivateApp.ACCTivate.EDI
 
             sLine(0) = "S"
             ' StandardPack gets one structure code and every other structure gets the other.
-            If ShipmentStructure = EDIShared.StructureType.StandardPack Then
+            If ShipmentStructure = StructureType.StandardPack Then
                 sLine(1) = "856SOIP"        'hard coded for custom
             Else
                 sLine(1) = "856SOPI"

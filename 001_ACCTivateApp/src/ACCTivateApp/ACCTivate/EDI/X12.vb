@@ -315,7 +315,7 @@ Namespace ACCTivateApp.ACCTivate.EDI
             End If
         End Function
 
-        Public Overridable Sub WriteLine(Line() As String)
+        Public Overridable Sub WriteLine(ParamArray Line() As String)
             Dim i As Integer
             Dim bstartFound As Boolean
 

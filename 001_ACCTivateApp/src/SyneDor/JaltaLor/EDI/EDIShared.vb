@@ -369,7 +369,7 @@ Public Class EDIShared
             End If
             Dim rs As ADODB.Recordset = Nothing
             Try
-                rs = Session.Connections.ReturnRS(sSQL)
+                rs = Session.Connections.ReturnRS_FwdRO(sSQL)
                 Do While Not rs.EOF
                     Dim key As String = rs.Fields("OptionLabel").AsString()
                     ' The first row read for a label wins, and keys compare without case. For

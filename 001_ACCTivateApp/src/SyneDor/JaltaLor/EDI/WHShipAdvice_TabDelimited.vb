@@ -720,7 +720,7 @@ Namespace ACCTivateApp.ACCTivate.EDI
                             Using Session2 As Session = Session.User.OpenSession(Company.Databases.Current)
                                 'Find the Lot on Partner and Item's Warehouse.
                                 Dim strWarehouseID As String = Session2.Company.GetWarehouseIDFromGUIDWarehouse(FoundItem.GUIDWarehouse)
-                                Dim dtLots As DataTable = GetLotsTable(Session, FoundItem.GUIDProduct, FoundItem.GUIDWarehouse, GetLotsCommand(Session2, False), #12/31/9999#)
+                                Dim dtLots As DataTable = Inventory.GetLotsTable(Session, FoundItem.GUIDProduct, FoundItem.GUIDWarehouse, Inventory.GetLotsCommand(Session2, False), #12/31/9999#)
                                 If dtLots.HasRows.IsFalse Then
                                     Message = "Could not find Lot/Serial {0} in warehouse {1}.".FormatWith(strLotNumber.QuotedText, strWarehouseID.QuotedText)
                                     Return False
