@@ -405,7 +405,7 @@ Public Class FTP
 			Dim SimpleEntries As String() = Split(SimpleDirectory, vbCrLf)
 			Dim DetailEntries As String() = Split(DetailedDirectory.Trim, vbCrLf)
 
-			For Each Item In DetailEntries
+			For Each Item As String In DetailEntries
 				' Skips "." and ".." and the "total N" header some servers put at the top of
 				' detailed listings.
 				If Item.EndsWithThis(" .", True) OrElse Item.EndsWithThis(" ..", True) OrElse Item.StartsWith("total") Then

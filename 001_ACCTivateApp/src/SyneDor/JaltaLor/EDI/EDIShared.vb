@@ -562,6 +562,129 @@ Public Class EDIShared
 
 #End Region
 
+#Region "Process Mailboxes"
+    Private m_Totals As Summary
+    Private m_Summaries As List(Of Summary)
+
+    ''' <summary>
+    ''' Runs the enabled mailboxes of the active partners, or those of one transaction type, and
+    ''' returns a summary for each mailbox and each file found in it.
+    ''' </summary>
+    Public Function ProcessMailBoxes(Optional TransactionID As String = "", Optional WriteToDatabase As Boolean = True) As List(Of Summary)
+        Dim Summaries As New List(Of Summary)
+        For Each Box As MailBox In MailBoxList(m_User, TransactionID).Values
+            Summaries.AddRange(ProcessMailBox(Box, WriteToDatabase))
+        Next
+        Return Summaries
+    End Function
+
+    ''' <summary>
+    ''' Runs one mailbox through the processor of its transaction and file format. Where the
+    ''' partner has FTP, incoming files are first fetched from its server, and files written are
+    ''' sent to it. Format variants with no processor give only the mailbox's summary.
+    ''' </summary>
+    Public Function ProcessMailBox(Box As MailBox, Optional WriteToDatabase As Boolean = True) As List(Of Summary)
+        m_Totals = New Summary(Box, "", TransactionTypeName.Item(Box.TransactionID), WriteToDatabase)
+        m_Summaries = New List(Of Summary) From {m_Totals}
+        Try
+            If Box.TransactionID.IsIn(TransactionType.IncomingTypes) AndAlso WriteToDatabase AndAlso FTPEnabled(Box.PartnerID) Then
+                For Each Message As String In FTPClient(Box.PartnerID).RetrieveFiles(Box.MailBoxPath, FTPPathOut(Box.PartnerID), "", True)
+                    Process_LogInfo(Message, DataExchange.Log.EntryType.InformationNote)
+                Next
+            End If
+            Dim NCR As Boolean = (Box.FileFormat = "NCR")
+            Dim Processor As Object = Nothing
+            Select Case Box.TransactionID
+                Case TransactionType.EDI850 : Processor = If(NCR, Join(New CustOrders_NCR(m_User, Me)), Join(New CustOrders_TabDelimited(m_User, Me)))
+                Case TransactionType.EDI855 : Processor = If(NCR, Join(New CustOrderAck_NCR(m_User, Me)), Join(New CustOrderAck_TabDelimited(m_User, Me)))
+                Case TransactionType.EDI856 : Processor = If(NCR, Join(New CustShipNotice_NCR(m_User, Me)), Join(New CustShipNotice_TabDelimited(m_User, Me)))
+                Case TransactionType.EDI810 : If NCR Then Processor = Join(New CustInvoice_NCR(m_User, Me))
+                Case TransactionType.EDI861 : Processor = If(NCR, Join(New CustReceivingAdvice_NCR(m_User, Me)), Join(New CustReceivingAdvice_TabDelimited(m_User, Me)))
+                Case TransactionType.EDI940 : Processor = If(NCR, Join(New WHOrders_NCR(m_User, Me)), Join(New WHOrders_TabDelimited(m_User, Me)))
+                Case TransactionType.EDI945 : Processor = If(NCR, Join(New WHShipAdvice_NCR(m_User, Me)), Join(New WHShipAdvice_TabDelimited(m_User, Me)))
+            End Select
+            If Processor IsNot Nothing Then Processor.ProcessMailBox(m_Totals)
+        Catch ex As Exception
+            Process_LogInfo(ex.SimpleStack, DataExchange.Log.EntryType.CrashNote)
+        End Try
+        Return m_Summaries
+    End Function
+
+    Private Function Join(Processor As CustOrders) As Object
+        AddHandler Processor.FoundItem, AddressOf Process_FoundItem
+        AddHandler Processor.LogInfo, AddressOf Process_LogInfo
+        Return Processor
+    End Function
+    Private Function Join(Processor As CustOrderAck) As Object
+        AddHandler Processor.FoundItem, AddressOf Process_FoundItem
+        AddHandler Processor.LogInfo, AddressOf Process_LogInfo
+        Return Processor
+    End Function
+    Private Function Join(Processor As CustShipNotice) As Object
+        AddHandler Processor.FoundItem, AddressOf Process_FoundItem
+        AddHandler Processor.LogInfo, AddressOf Process_LogInfo
+        AddHandler Processor.FTPUpload, AddressOf Process_FTPUpload
+        Return Processor
+    End Function
+    Private Function Join(Processor As CustInvoice) As Object
+        AddHandler Processor.FoundItem, AddressOf Process_FoundItem
+        AddHandler Processor.LogInfo, AddressOf Process_LogInfo
+        AddHandler Processor.FTPUpload, AddressOf Process_FTPUpload
+        Return Processor
+    End Function
+    Private Function Join(Processor As CustReceivingAdvice) As Object
+        AddHandler Processor.FoundItem, AddressOf Process_FoundItem
+        AddHandler Processor.LogInfo, AddressOf Process_LogInfo
+        AddHandler Processor.FTPUpload, AddressOf Process_FTPUpload
+        Return Processor
+    End Function
+    Private Function Join(Processor As WHOrders) As Object
+        AddHandler Processor.FoundItem, AddressOf Process_FoundItem
+        AddHandler Processor.LogInfo, AddressOf Process_LogInfo
+        AddHandler Processor.FTPUpload, AddressOf Process_FTPUpload
+        Return Processor
+    End Function
+    Private Function Join(Processor As WHShipAdvice) As Object
+        AddHandler Processor.FoundItem, AddressOf Process_FoundItem
+        AddHandler Processor.LogInfo, AddressOf Process_LogInfo
+        Return Processor
+    End Function
+
+    ''' <summary>
+    ''' A processor names the summary of each file it takes up; later notes count against it.
+    ''' </summary>
+    Private Sub Process_FoundItem(Totals As Summary)
+        m_Totals = Totals
+        If Not m_Summaries.Contains(Totals) Then m_Summaries.Add(Totals)
+    End Sub
+
+    Private Sub Process_LogInfo(Message As String, EntryType As DataExchange.Log.EntryType)
+        Select Case EntryType
+            Case DataExchange.Log.EntryType.InformationNote : m_Totals.InformationCount += 1
+            Case DataExchange.Log.EntryType.WarningNote : m_Totals.WarningCount += 1
+            Case DataExchange.Log.EntryType.ErrorNote : m_Totals.ErrorCount += 1
+            Case DataExchange.Log.EntryType.CrashNote : m_Totals.CrashCount += 1
+        End Select
+        If Message.IsNotEmpty Then m_Totals.NodeMessage &= Message & Environment.NewLine
+    End Sub
+
+    Private Sub Process_FTPUpload(FullName As String)
+        If Not FTPEnabled(m_Totals.Box.PartnerID) Then Return
+        For Each Message As String In FTPClient(m_Totals.Box.PartnerID).UploadFile(IO.Path.GetFileName(FullName), IO.Path.GetDirectoryName(FullName), FTPPathIn(m_Totals.Box.PartnerID))
+            Process_LogInfo(Message, DataExchange.Log.EntryType.InformationNote)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' An FTP client with the partner's login; its error messages count as errors of the run.
+    ''' </summary>
+    Private Function FTPClient(PartnerID As String) As FTP
+        Dim Client As New FTP(FTPUser(PartnerID), FTPPass(PartnerID))
+        AddHandler Client.Message, Sub(Message As String) Process_LogInfo(Message, DataExchange.Log.EntryType.ErrorNote)
+        Return Client
+    End Function
+#End Region
+
 #Region "Static Shared Utility Functions"
     Public Shared Function EDIFile_AddMatches(ByVal Path As String, ByVal Pattern As String, ByVal TransactionID As String, Optional FileList As List(Of String) = Nothing) As List(Of String)
         If FileList Is Nothing Then FileList = New List(Of String)
