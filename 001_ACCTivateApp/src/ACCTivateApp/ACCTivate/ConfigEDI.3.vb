@@ -157,6 +157,147 @@ Partial Public Class ConfigEDI
 
     End Sub
 
+    Private Sub ConfigEDI_Load(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Load
+        ' The advanced settings start folded away; the two labels act as links.
+        pnlAdvanced.Visible = False
+        lblAdvancedShow.Visible = True
+        lblAdvancedShow.Cursor = Cursors.Hand
+        lblAdvancedHide.Cursor = Cursors.Hand
+    End Sub
+
+    Private Sub lblAdvanced_Click(ByVal sender As Object, ByVal e As EventArgs) _
+    Handles lblAdvancedShow.Click, lblAdvancedHide.Click
+        pnlAdvanced.Visible = (sender Is lblAdvancedShow)
+        lblAdvancedShow.Visible = Not pnlAdvanced.Visible
+    End Sub
+
+    Private Sub lblAdvanced_MouseEnter(ByVal sender As Object, ByVal e As EventArgs) _
+    Handles lblAdvancedShow.MouseEnter, lblAdvancedHide.MouseEnter
+        Dim Link = DirectCast(sender, Label)
+        Link.Font = New Font(Link.Font, FontStyle.Underline)
+    End Sub
+
+    Private Sub lblAdvanced_MouseLeave(ByVal sender As Object, ByVal e As EventArgs) _
+    Handles lblAdvancedShow.MouseLeave, lblAdvancedHide.MouseLeave
+        Dim Link = DirectCast(sender, Label)
+        Link.Font = New Font(Link.Font, FontStyle.Regular)
+    End Sub
+
+    Private Sub lstPartners_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles lstPartners.SelectedIndexChanged
+        Dim Selected = TryCast(lstPartners.SelectedItem, EDIPartner)
+        If Selected Is Nothing OrElse Selected Is m_CurrentPartner Then Exit Sub
+        ' The partner being left keeps what was entered for it; all are written on Save.
+        If InEditMode() Then Partner_FromScreen(m_CurrentPartner)
+        m_CurrentPartner = Selected
+        Partner_Load(m_CurrentPartner)
+    End Sub
+
+    Private Sub txtPartner_TextChanged(ByVal sender As Object, ByVal e As EventArgs) _
+    Handles txtPartnerID.TextChanged, txtPartnerName.TextChanged
+        If m_LoadingPartner Then Exit Sub
+        txtSelectedPartner.Text = txtPartnerID.Text & " - " & txtPartnerName.Text
+    End Sub
+
+    ''' <summary>
+    ''' A partner ID must be given and be unique.
+    ''' </summary>
+    Private Sub txtPartnerID_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txtPartnerID.Validating
+        If m_SkipPartnerValidation OrElse Not InEditMode() OrElse m_CurrentPartner Is Nothing Then Exit Sub
+        Dim ID As String = txtPartnerID.Text.Trim
+        Dim Message As String = ""
+        If ID.IsEmpty Then
+            Message = "A Partner ID is required."
+        ElseIf m_PartnerList.Any(Function(p) p IsNot m_CurrentPartner AndAlso p.PartnerID.IsEqual(ID, True)) Then
+            Message = "The Partner ID {0} is already in use.".FormatWith(ID.QuotedText)
+        End If
+        If Message.IsNotEmpty Then
+            MessageBox.Show(Message, TITLE_EDI_CONFIG, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            e.Cancel = True
+        Else
+            Field_Validating(sender, e)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' An edited field goes into the current partner at once, so the samples and the list show it.
+    ''' </summary>
+    Private Sub Field_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) _
+    Handles chkFTPEnabled.Validating, txtPartnerName.Validating,
+            txtFTPPassword.Validating, txtFTPServerIn.Validating, txtFTPServerOut.Validating, txtFTPServiceProvider.Validating, txtFTPUser.Validating,
+            txtPartnerMailBoxInExt.Validating, txtPartnerMailBoxInMask.Validating, txtPartnerMailBoxInPath.Validating,
+            txtPartnerMailBoxOutExt.Validating, txtPartnerMailBoxOutMask.Validating, txtPartnerMailBoxOutPath.Validating,
+            txtCustOrdersMailBoxExt.Validating, txtCustOrdersMailBoxMask.Validating, txtCustOrdersMailBoxPath.Validating,
+            txtCustFAMailBoxExt.Validating, txtCustFAMailBoxMask.Validating, txtCustFAMailBoxPath.Validating,
+            txtASNMailBoxEXT.Validating, txtASNMailBoxMask.Validating, txtASNMailBoxPath.Validating,
+            txtCustInvoiceMailBoxExt.Validating, txtCustInvoiceMailBoxMask.Validating, txtCustInvoiceMailBoxPath.Validating,
+            txtCustReceivingAdviceExt.Validating, txtCustReceivingAdviceMask.Validating, txtCustReceivingAdvicePath.Validating,
+            txtWarehouseOrderMailboxExt.Validating, txtWarehouseOrderMailboxMask.Validating, txtWarehouseOrderMailboxPath.Validating,
+            txtWHShipmentMailBoxExt.Validating, txtWHShipmentMailBoxMask.Validating, txtWHShipmentMailBoxPath.Validating
+        If m_LoadingPartner OrElse Not InEditMode() OrElse m_CurrentPartner Is Nothing Then Exit Sub
+        Partner_FromScreen(m_CurrentPartner)
+        Partner_ShowSamples(m_CurrentPartner)
+        FTP_ShowGhosts()
+        If lstPartners.SelectedIndex >= 0 Then lstPartners.Items(lstPartners.SelectedIndex) = m_CurrentPartner
+    End Sub
+
+    Private Sub txtFTP_KeyUp(ByVal sender As Object, ByVal e As KeyEventArgs) _
+    Handles txtFTPPassword.KeyUp, txtFTPServerIn.KeyUp, txtFTPServerOut.KeyUp, txtFTPServiceProvider.KeyUp, txtFTPUser.KeyUp
+        FTP_ShowGhosts()
+    End Sub
+
+    Private m_TokenTarget As TextBoxBase
+
+    ''' <summary>
+    ''' A double-click on a mailbox path or mask offers the tokens it may hold.
+    ''' </summary>
+    Private Sub MailBox_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs) _
+    Handles txtPartnerMailBoxInMask.MouseDown, txtPartnerMailBoxInPath.MouseDown, txtPartnerMailBoxOutMask.MouseDown, txtPartnerMailBoxOutPath.MouseDown,
+            txtCustOrdersMailBoxMask.MouseDown, txtCustOrdersMailBoxPath.MouseDown, txtCustFAMailBoxMask.MouseDown, txtCustFAMailBoxPath.MouseDown,
+            txtCustOrderAckMask.MouseDown, txtCustOrderAckPath.MouseDown, txtASNMailBoxMask.MouseDown, txtASNMailBoxPath.MouseDown,
+            txtCustInvoiceMailBoxMask.MouseDown, txtCustInvoiceMailBoxPath.MouseDown, txtCustReceivingAdviceMask.MouseDown, txtCustReceivingAdvicePath.MouseDown,
+            txtWarehouseOrderMailboxMask.MouseDown, txtWarehouseOrderMailboxPath.MouseDown, txtWHShipmentMailBoxMask.MouseDown, txtWHShipmentMailBoxPath.MouseDown
+        If e.Clicks = 2 Then MailBox_TokenMenu(DirectCast(sender, TextBoxBase))
+    End Sub
+
+    ''' <summary>
+    ''' F4 offers the same tokens from the keyboard.
+    ''' </summary>
+    Private Sub MailBox_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) _
+    Handles txtPartnerMailBoxInMask.KeyDown, txtPartnerMailBoxInPath.KeyDown, txtPartnerMailBoxOutMask.KeyDown, txtPartnerMailBoxOutPath.KeyDown,
+            txtCustOrdersMailBoxMask.KeyDown, txtCustOrdersMailBoxPath.KeyDown, txtCustFAMailBoxMask.KeyDown, txtCustFAMailBoxPath.KeyDown,
+            txtCustOrderAckMask.KeyDown, txtCustOrderAckPath.KeyDown, txtASNMailBoxMask.KeyDown, txtASNMailBoxPath.KeyDown,
+            txtCustInvoiceMailBoxMask.KeyDown, txtCustInvoiceMailBoxPath.KeyDown, txtCustReceivingAdviceMask.KeyDown, txtCustReceivingAdvicePath.KeyDown,
+            txtWarehouseOrderMailboxMask.KeyDown, txtWarehouseOrderMailboxPath.KeyDown, txtWHShipmentMailBoxMask.KeyDown, txtWHShipmentMailBoxPath.KeyDown
+        If e.KeyCode = Keys.F4 Then
+            MailBox_TokenMenu(DirectCast(sender, TextBoxBase))
+            e.Handled = True
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Paths take the system paths; masks the partner, transaction and branch, and outgoing masks
+    ''' also the file and time stamps, as their tips list.
+    ''' </summary>
+    Private Sub MailBox_TokenMenu(ByVal Field As TextBoxBase)
+        If Not InEditMode() OrElse Field.ReadOnly Then Exit Sub
+        Dim Tokens As New List(Of String)
+        If Field.Name.EndsWith("Path") Then
+            Tokens.AddRange({FileMaskDef.SystemInPath, FileMaskDef.SystemOutPath})
+        Else
+            Tokens.AddRange({FileMaskDef.PartnerID, FileMaskDef.TransactionID, FileMaskDef.BranchID})
+            If Tip.GetToolTip(Field) = TIP_MAILBOXOUTMASK Then Tokens.AddRange({FileMaskDef.FileStamp, FileMaskDef.TimeStamp})
+        End If
+        m_TokenTarget = Field
+        PopupMenu(Field, Tokens.ToArray, Field, 0, Field.Height, AddressOf MailBox_TokenSelect)
+    End Sub
+
+    Private Sub MailBox_TokenSelect(ByVal sender As Object, ByVal e As EventArgs)
+        Dim ToolItem As ToolStripMenuItem = TryCast(sender, ToolStripMenuItem)
+        If ToolItem Is Nothing OrElse m_TokenTarget Is Nothing Then Exit Sub
+        m_TokenTarget.SelectedText = CStr(ToolItem.Tag)
+        m_TokenTarget.Focus()
+    End Sub
+
 #Region "Grid-View Events"
 
     Private Sub dgv_CellDoubleClick(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) _

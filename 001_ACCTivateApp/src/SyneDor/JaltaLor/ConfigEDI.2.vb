@@ -135,7 +135,7 @@ Partial Public Class ConfigEDI : Inherits Acctivate.ConfigControl
         Dim IsWarehouse = (Partner.PartnerType = "W")
         Dim Include = False
 
-        For Each Item In TransactionType.SupportedTypes
+        For Each Item As String In TransactionType.SupportedTypes
             Include = False
 
             ' The removal list applies no NCR or warehouse filter, so any type already on the
@@ -418,6 +418,401 @@ Partial Public Class ConfigEDI : Inherits Acctivate.ConfigControl
         Return Common.ReturnDataTable(CMD, "Data", False)
 
     End Function
+
+#End Region
+
+#Region "EDI Partners - Load & Save"
+
+    ' =================================================================================================
+    ' CONFIG - LOAD ALL: partners, look-up lists and the logging level, then the first partner
+    ' =================================================================================================
+    Private Sub Config_LoadAll()
+        Dim Session As ACCTivate.Session = m_EDI.Session
+
+        m_EDIHasSalesLicense = Session.Application.IsAuthorized(ACCTivateAppInterfaces.LicenseOption.EDISales)
+        m_EDIHasWarehouseLicense = Session.Application.IsAuthorized(ACCTivateAppInterfaces.LicenseOption.EDIWarehouse)
+
+        m_System = m_EDI.PartnerRecord_System()
+        m_Partners = m_EDI.PartnerInfo("PartnerID", True)
+        m_PartnerList = New ObservableCollection(Of EDIPartner)(m_Partners.Values)
+
+        m_WarehouseKV = KVList_Warehouse(Session)
+        m_CustomerKV = KVList_Customer(Session)
+        m_ProductClassKV = KVList_ProductClass(Session)
+        m_ProductTypeKV = KVList_ProductType(Session)
+        m_OrderWorkFlowStatus = KVList_OrderWorkFlowStatus(Session)
+        m_CarrierKV = KVList_DefaultCarrier(Session)
+        m_IssueTypeKV = KVList_IssueType(Session)
+        m_IssueStatusKV = KVList_IssueStatus(Session)
+
+        ' Only the licensed kinds of partner may be chosen.
+        Dim PartnerTypes As New List(Of String)
+        If m_EDIHasSalesLicense Then PartnerTypes.Add("Customer=C")
+        If m_EDIHasWarehouseLicense Then PartnerTypes.Add("Warehouse=W")
+        Combo_Fill(cboTradingPartnerType, PartnerTypes.ToArray)
+        Combo_Fill(cboUsage, {"Production=P", "Test=T"})
+        Combo_Fill(cboErrorLoggingLevel, {"Information=0", "Warnings=1", "Errors=2", "Crashes=3"})
+        m_ErrOption = Session.Company.GetOptionStr("EDI", "LoggingLevel")
+        cboErrorLoggingLevel.SelectedValue = m_ErrOption
+
+        m_CurrentPartner = Nothing
+        lstPartners.DisplayMember = "PartnerID"
+        lstPartners.Items.Clear()
+        For Each Item As EDIPartner In m_PartnerList
+            lstPartners.Items.Add(Item)
+        Next
+        If lstPartners.Items.Count > 0 Then lstPartners.SelectedIndex = 0
+
+    End Sub
+
+    Private Sub Combo_Fill(ByVal Combo As ComboBox, ByVal Pairs() As String)
+        Combo.DataSource = (New DataTable).FromKeyValues(Pairs, "="c)
+        Combo.DisplayMember = "Key"
+        Combo.ValueMember = "Value"
+    End Sub
+
+    ' =================================================================================================
+    ' CONFIG - SAVE ALL
+    ' =================================================================================================
+    Private Sub Config_SaveAll()
+        Partner_FromScreen(m_CurrentPartner)
+        Partner_SaveList(m_EDI.Session)
+        Config_LoadAll()
+    End Sub
+
+    ' =================================================================================================
+    ' CONFIG - WHAT MAY BE CHANGED WHILE EDITING: a transaction's page only when the partner has it
+    ' =================================================================================================
+    Private Sub Config_EditModeOverrides()
+        Dim Editing As Boolean = InEditMode()
+        btnAddTran.Enabled = Editing
+        btnRemoveTran.Enabled = Editing
+        btnAddAssignment.Enabled = Editing
+        btnRemoveAssignment.Enabled = Editing
+        btnRemovePartner.Enabled = Editing
+        cboErrorLoggingLevel.Enabled = Editing
+        cboUsage.Enabled = Editing
+        cboTradingPartnerType_SetEnabled()
+        For Each Sample As TextBoxBase In {txtSelectedPartner, txtSampleIn, txtSampleOut, txtSampleCustOrder, txtSampleCustFA, txtSampleCustOrderAck, txtSampleASN, txtSampleCustInvoice, txtSampleCustReceivingAdvice, txtSampleWarehouseOrder, txtSampleWarehouseShipment}
+            Sample.ReadOnly = True
+        Next
+        If m_CurrentPartner Is Nothing Then Exit Sub
+        For Each TransactionID As String In TransactionType.SupportedTypes
+            Dim Has As Boolean = Editing AndAlso m_CurrentPartner.TransactionInfo.ContainsKey(TransactionID)
+            Dim C() As Control = Transaction_Controls(TransactionID)
+            C(1).Enabled = Has
+            For i As Integer = 2 To 4
+                DirectCast(C(i), TextBoxBase).ReadOnly = Not Has
+            Next
+            DirectCast(C(6), DataGridView).ReadOnly = Not Has
+        Next
+    End Sub
+
+    ' =================================================================================================
+    ' PARTNER - SHOW ON SCREEN
+    ' =================================================================================================
+    Private Sub Partner_Load(ByVal Partner As EDIPartner)
+        m_LoadingPartner = True
+        Try
+            With Partner
+                txtSelectedPartner.Text = .PartnerID & " - " & .PartnerName
+                txtPartnerID.Text = .PartnerID
+                txtPartnerName.Text = .PartnerName
+                txtPartnerIDQualifier.Text = .PartnerIDQualifier
+                txtPartnerVendorID.Text = .PartnerVendorID
+                txtOurID.Text = .OurID
+                txtOurIDQualifier.Text = .OurIDQualifier
+                cboTradingPartnerType.SelectedValue = .PartnerType
+                cboUsage.SelectedValue = .Usage
+                chkConsolidateShipments.Checked = .ConsolidateShipments
+                txtICN.Text = CStr2(.ICN)
+                txtPartnerMailBoxInPath.Text = .MailBoxInPath
+                txtPartnerMailBoxInMask.Text = .MailBoxInFileMask
+                txtPartnerMailBoxInExt.Text = .MailBoxInFileExt
+                txtPartnerMailBoxOutPath.Text = .MailBoxOutPath
+                txtPartnerMailBoxOutMask.Text = .MailBoxOutFileMask
+                txtPartnerMailBoxOutExt.Text = .MailBoxOutFileExt
+                chkFTPEnabled.Checked = .FTPEnabled
+                txtFTPServiceProvider.Text = .FTPServiceProvider
+                txtFTPUser.Text = .FTPUser
+                txtFTPPassword.Text = .FTPPassword
+                txtFTPServerIn.Text = .FTPServerIn
+                txtFTPServerOut.Text = .FTPServerOut
+            End With
+            dgv_Fill(dgvPartner)
+            For Each TransactionID As String In TransactionType.SupportedTypes
+                Transaction_Load(Partner, TransactionID)
+            Next
+            Partner_ShowSamples(Partner)
+            Partner_ShowTips(Partner)
+            lvwAssignments_Fill()
+        Finally
+            m_LoadingPartner = False
+        End Try
+        Config_EditModeOverrides()
+    End Sub
+
+    ' =================================================================================================
+    ' PARTNER - TAKE FROM SCREEN
+    ' =================================================================================================
+    Private Sub Partner_FromScreen(ByVal Partner As EDIPartner)
+        If Partner Is Nothing OrElse m_LoadingPartner Then Exit Sub
+        With Partner
+            .PartnerID = txtPartnerID.Text.Trim
+            .PartnerName = txtPartnerName.Text.Trim
+            .PartnerIDQualifier = txtPartnerIDQualifier.Text.Trim
+            .PartnerVendorID = txtPartnerVendorID.Text.Trim
+            .OurID = txtOurID.Text.Trim
+            .OurIDQualifier = txtOurIDQualifier.Text.Trim
+            If cboTradingPartnerType.SelectedValue IsNot Nothing Then .PartnerType = CStr2(cboTradingPartnerType.SelectedValue)
+            If cboUsage.SelectedValue IsNot Nothing Then .Usage = CStr2(cboUsage.SelectedValue)
+            .ConsolidateShipments = chkConsolidateShipments.Checked
+            .MailBoxInPath = txtPartnerMailBoxInPath.Text.Trim
+            .MailBoxInFileMask = txtPartnerMailBoxInMask.Text.Trim
+            .MailBoxInFileExt = txtPartnerMailBoxInExt.Text.Trim
+            .MailBoxOutPath = txtPartnerMailBoxOutPath.Text.Trim
+            .MailBoxOutFileMask = txtPartnerMailBoxOutMask.Text.Trim
+            .MailBoxOutFileExt = txtPartnerMailBoxOutExt.Text.Trim
+            .FTPEnabled = chkFTPEnabled.Checked
+            .FTPServiceProvider = txtFTPServiceProvider.Text.Trim
+            .FTPUser = txtFTPUser.Text.Trim
+            .FTPPassword = txtFTPPassword.Text
+            .FTPServerIn = txtFTPServerIn.Text.Trim
+            .FTPServerOut = txtFTPServerOut.Text.Trim
+        End With
+        For Each TransactionID As String In Partner.TransactionInfo.Keys
+            Dim C() As Control = Transaction_Controls(TransactionID)
+            With Partner.TransactionInfo(TransactionID)
+                .Enabled = DirectCast(C(1), CheckBox).Checked
+                .MailBoxPath = C(2).Text.Trim
+                .MailBoxFileMask = C(3).Text.Trim
+                .MailBoxFileExt = C(4).Text.Trim
+            End With
+        Next
+        Partner_SaveOptions(Partner)
+    End Sub
+
+    Private Sub Partner_ShowSamples(ByVal Partner As EDIPartner)
+        txtSampleIn.Text = Partner.MailBoxInExpanded(m_EDI, m_System)
+        txtSampleOut.Text = Partner.MailBoxOutExpanded(m_EDI, "00000000", m_System)
+        For Each TransactionID As String In Partner.TransactionInfo.Keys
+            Transaction_Controls(TransactionID)(5).Text = Partner.TransactionInfo(TransactionID).MailBoxExpanded(m_EDI, Partner, m_System, True)
+        Next
+    End Sub
+
+    ' =================================================================================================
+    ' PARTNER - TIPS: the system partner holds the defaults, the others may leave fields to it
+    ' =================================================================================================
+    Private Sub Partner_ShowTips(ByVal Partner As EDIPartner)
+        Dim IsSystem As Boolean = Partner.IsSystemPartner
+        Tip.SetToolTip(chkFTPEnabled, If(IsSystem, TIP_ENABLEFTP_SYSTEM, TIP_ENABLEFTP_PARTNER))
+        For Each Path As Control In {txtPartnerMailBoxInPath, txtPartnerMailBoxOutPath, txtCustOrdersMailBoxPath, txtCustFAMailBoxPath, txtCustOrderAckPath, txtASNMailBoxPath, txtCustInvoiceMailBoxPath, txtCustReceivingAdvicePath, txtWarehouseOrderMailboxPath, txtWHShipmentMailBoxPath}
+            Tip.SetToolTip(Path, If(IsSystem, TIP_MAILBOXPATH_SYSTEM, TIP_MAILBOXPATH))
+        Next
+        For Each Mask As Control In {txtPartnerMailBoxInMask, txtCustOrdersMailBoxMask, txtWHShipmentMailBoxMask}
+            Tip.SetToolTip(Mask, TIP_MAILBOXINMASK)
+        Next
+        For Each Mask As Control In {txtPartnerMailBoxOutMask, txtCustFAMailBoxMask, txtCustOrderAckMask, txtASNMailBoxMask, txtCustInvoiceMailBoxMask, txtCustReceivingAdviceMask, txtWarehouseOrderMailboxMask}
+            Tip.SetToolTip(Mask, TIP_MAILBOXOUTMASK)
+        Next
+        FTP_ShowGhosts()
+    End Sub
+
+    ' =================================================================================================
+    ' FTP - an empty field of a partner uses the <system> value, which its tip then shows
+    ' =================================================================================================
+    Private Sub FTP_ShowGhosts()
+        If m_CurrentPartner Is Nothing Then Exit Sub
+        Dim IsSystem As Boolean = m_CurrentPartner.IsSystemPartner
+        Tip.SetToolTip(txtFTPServiceProvider, If(IsSystem OrElse txtFTPServiceProvider.Text.IsNotEmpty, GHOST_FTPPROVIDER, GHOST_USING.FormatWith(m_System.FTPServiceProvider)))
+        Tip.SetToolTip(txtFTPUser, If(IsSystem OrElse txtFTPUser.Text.IsNotEmpty, "", GHOST_USING.FormatWith(m_System.FTPUser)))
+        Tip.SetToolTip(txtFTPPassword, If(IsSystem OrElse txtFTPPassword.Text.IsNotEmpty, "", GHOST_USING.FormatWith(New String("*"c, m_System.FTPPassword.Length))))
+        Tip.SetToolTip(txtFTPServerIn, If(IsSystem OrElse txtFTPServerIn.Text.IsNotEmpty, TIP_FTPSERVER.FormatWith("In"), GHOST_USING.FormatWith(m_System.FTPServerIn)))
+        Tip.SetToolTip(txtFTPServerOut, If(IsSystem OrElse txtFTPServerOut.Text.IsNotEmpty, TIP_FTPSERVER.FormatWith("Out"), GHOST_USING.FormatWith(m_System.FTPServerOut)))
+    End Sub
+
+    Private Sub FTPMessage(ByVal Message As String)
+        MessageBox.Show(Message, TITLE_EDI_CONFIG, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+    End Sub
+
+    ' =================================================================================================
+    ' PARTNER - NEW OR COPY
+    ' =================================================================================================
+    Private Sub Partner_CreateNew(ByVal IsCopy As Boolean)
+        Partner_FromScreen(m_CurrentPartner)
+        Dim Partner As EDIPartner = If(IsCopy AndAlso m_CurrentPartner IsNot Nothing AndAlso Not m_CurrentPartner.IsSystemPartner,
+                                       New EDIPartner(m_System, m_CurrentPartner, m_EDI.Session.User.CompanyID),
+                                       New EDIPartner(m_System))
+        If Not m_EDIHasSalesLicense AndAlso m_EDIHasWarehouseLicense Then Partner.PartnerType = "W"
+        m_PartnerList.Add(Partner)
+        lstPartners.SelectedIndex = lstPartners.Items.Add(Partner)
+    End Sub
+
+    ' =================================================================================================
+    ' PARTNER - REMOVE: only a partner that no customer, warehouse or document uses
+    ' =================================================================================================
+    Private Sub Partner_Remove()
+        If m_CurrentPartner.HasTransactions Then
+            MessageBox.Show("{0} is in use and cannot be removed.".FormatWith(m_CurrentPartner.PartnerID), TITLE_EDI_CONFIG, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            Exit Sub
+        End If
+        If DialogResult.OK <> MessageBox.Show(MSG_SETTING_WILLUPDATENOW, TITLE_EDI_CONFIG, MessageBoxButtons.OKCancel, MessageBoxIcon.Exclamation) Then Exit Sub
+
+        If Not m_CurrentPartner.GUIDPartner.Equals(Guid.Empty) Then
+            Dim SQLText As String = (
+                "DELETE FROM [dbo].[tbEDIPartnerTransactionOption] WHERE [GUIDPartnerTransaction] IN(SELECT [GUIDPartnerTransaction] FROM [dbo].[tbEDIPartnerTransaction] WHERE [GUIDPartner]=@GUIDPartner);" &
+                "DELETE FROM [dbo].[tbEDIPartnerTransaction] WHERE [GUIDPartner]=@GUIDPartner;" &
+                "DELETE FROM [dbo].[tbEDIPartnerOption] WHERE [GUIDPartner]=@GUIDPartner;" &
+                "DELETE FROM [dbo].[tbEDIPartner] WHERE [GUIDPartner]=@GUIDPartner;")
+            Using CMD As SqlCommand = Common.SQLCommand_CreateWithParameters(SQLText, New SqlParameter() {New SqlParameter("@GUIDPartner", m_CurrentPartner.GUIDPartner)}, False)
+                CMD.Connection = m_EDI.Session.Connections.ConnectionADODotNet
+                CMD.ExecuteNonQuery()
+            End Using
+        End If
+
+        Dim Removed As EDIPartner = m_CurrentPartner
+        m_CurrentPartner = Nothing
+        m_PartnerList.Remove(Removed)
+        If m_Partners.ContainsKey(Removed.PartnerID) Then m_Partners.Remove(Removed.PartnerID)
+        lstPartners.Items.Remove(Removed)
+        If lstPartners.Items.Count > 0 Then lstPartners.SelectedIndex = 0
+    End Sub
+
+#End Region
+
+#Region "EDI Transactions - Pages"
+
+    ''' <summary>
+    ''' A transaction's page, its Enabled box, path, mask and extension fields, sample and grid.
+    ''' </summary>
+    Private Function Transaction_Controls(ByVal TransactionID As String) As Control()
+        Select Case TransactionID
+            Case "850" : Return {page850PO, chkCustOrdersEnabled, txtCustOrdersMailBoxPath, txtCustOrdersMailBoxMask, txtCustOrdersMailBoxExt, txtSampleCustOrder, dgv850}
+            Case "997" : Return {page997FA, chkCustFAEnabled, txtCustFAMailBoxPath, txtCustFAMailBoxMask, txtCustFAMailBoxExt, txtSampleCustFA, dgv997}
+            Case "855" : Return {page855CustOrderAck, chkCustOrderAckEnabled, txtCustOrderAckPath, txtCustOrderAckMask, txtCustOrderAckExt, txtSampleCustOrderAck, dgv855}
+            Case "856" : Return {page856Shipment, chkASNEnabled, txtASNMailBoxPath, txtASNMailBoxMask, txtASNMailBoxEXT, txtSampleASN, dgv856}
+            Case "810" : Return {page810Invoice, chkCustInvoiceEnabled, txtCustInvoiceMailBoxPath, txtCustInvoiceMailBoxMask, txtCustInvoiceMailBoxExt, txtSampleCustInvoice, dgv810}
+            Case "861" : Return {page861CustReceivingAdvice, chkCustReceivingAdviceEnabled, txtCustReceivingAdvicePath, txtCustReceivingAdviceMask, txtCustReceivingAdviceExt, txtSampleCustReceivingAdvice, dgv861}
+            Case "940" : Return {page940Order, chkWarehouseOrderEnabled, txtWarehouseOrderMailboxPath, txtWarehouseOrderMailboxMask, txtWarehouseOrderMailboxExt, txtSampleWarehouseOrder, dgv940}
+            Case Else : Return {page945Shipment, chkWarehouseShipEnabled, txtWHShipmentMailBoxPath, txtWHShipmentMailBoxMask, txtWHShipmentMailBoxExt, txtSampleWarehouseShipment, dgv945}
+        End Select
+    End Function
+
+    ''' <summary>
+    ''' Shows the partner's settings of one transaction; a transaction it lacks shows empty.
+    ''' </summary>
+    Private Sub Transaction_Load(ByVal Partner As EDIPartner, ByVal TransactionID As String)
+        Dim C() As Control = Transaction_Controls(TransactionID)
+        Dim Has As Boolean = Partner.TransactionInfo.ContainsKey(TransactionID)
+        Dim WasLoading As Boolean = m_LoadingPartner
+        m_LoadingPartner = True
+        DirectCast(C(1), CheckBox).Checked = Has AndAlso Partner.TransactionInfo(TransactionID).Enabled
+        C(2).Text = If(Has, Partner.TransactionInfo(TransactionID).MailBoxPath, "")
+        C(3).Text = If(Has, Partner.TransactionInfo(TransactionID).MailBoxFileMask, "")
+        C(4).Text = If(Has, Partner.TransactionInfo(TransactionID).MailBoxFileExt, "")
+        C(5).Text = If(Has, Partner.TransactionInfo(TransactionID).MailBoxExpanded(m_EDI, Partner, m_System, True), "")
+        If Has Then
+            dgv_Fill(DirectCast(C(6), DataGridViewAcct), TransactionID)
+        Else
+            DirectCast(C(6), DataGridView).Columns.Clear()
+        End If
+        m_LoadingPartner = WasLoading
+        If Not WasLoading Then Config_EditModeOverrides()
+    End Sub
+
+    Private Sub page810Invoice_Load(ByVal Partner As EDIPartner)
+        Transaction_Load(Partner, "810")
+    End Sub
+
+    Private Sub page850PO_Load(ByVal Partner As EDIPartner)
+        Transaction_Load(Partner, "850")
+    End Sub
+
+    Private Sub page855CustOrderAck_Load(ByVal Partner As EDIPartner)
+        Transaction_Load(Partner, "855")
+    End Sub
+
+    Private Sub page856Shipment_Load(ByVal Partner As EDIPartner)
+        Transaction_Load(Partner, "856")
+    End Sub
+
+    Private Sub page861CustReceivingAdvice_Load(ByVal Partner As EDIPartner)
+        Transaction_Load(Partner, "861")
+    End Sub
+
+    Private Sub page940Order_Load(ByVal Partner As EDIPartner)
+        Transaction_Load(Partner, "940")
+    End Sub
+
+    Private Sub page945Shipment_Load(ByVal Partner As EDIPartner)
+        Transaction_Load(Partner, "945")
+    End Sub
+
+    Private Sub page997FA_Load(ByVal Partner As EDIPartner)
+        Transaction_Load(Partner, "997")
+    End Sub
+
+    ''' <summary>
+    ''' Writes a grid's rows into the options of the partner, or of one of its transactions. Rows
+    ''' without a key are left out.
+    ''' </summary>
+    Private Sub dgv_Save(ByVal Grid As DataGridView, ByVal Partner As EDIPartner, ByVal TransactionID As String)
+        If TransactionID.IsNotEmpty AndAlso Not Partner.TransactionInfo.ContainsKey(TransactionID) Then Exit Sub
+        If TransactionID.IsEmpty AndAlso Partner.IsSystemPartner Then Exit Sub
+        If Grid.Columns.Count < 2 Then Exit Sub
+        Grid.EndEdit()
+        Dim HT As Hashtable = If(TransactionID.IsEmpty, Partner.Options, Partner.TransactionInfo(TransactionID).Options)
+        For Each Row As DataGridViewRow In Grid.Rows
+            Dim Key As String = CStr2(Row.Cells(0).Value)
+            If Row.IsNewRow OrElse Key.IsEmpty Then Continue For
+            HT(Key) = CStr2(Row.Cells(1).Value)
+        Next
+    End Sub
+
+#End Region
+
+#Region "EDI Assignments - List"
+
+    ' =================================================================================================
+    ' PARTNER - ADD OR REMOVE A CUSTOMER (WAREHOUSE FOR A WAREHOUSE PARTNER)
+    ' =================================================================================================
+    Private Sub Partner_Assignment(ByVal sender As Object, ByVal Partner As EDIPartner)
+        Dim IsWarehouse As Boolean = (Partner.PartnerType = "W")
+        If Partner.GUIDPartner.Equals(Guid.Empty) Then
+            MessageBox.Show("The partner must first be saved.", TITLE_EDI_CONFIG, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+        ElseIf sender Is btnAddAssignment Then
+            Common.PopupMenu(sender, If(IsWarehouse, m_WarehouseKV, m_CustomerKV), btnAddAssignment, 0, btnAddAssignment.Size.Height,
+                             If(IsWarehouse, New EventHandler(AddressOf Partner_WarehouseSelect), New EventHandler(AddressOf Partner_CustomerSelect)))
+        ElseIf lvwAssignments.SelectedItems.Count > 0 Then
+            Dim GUID As String = CStr2(lvwAssignments.SelectedItems(0).Tag)
+            If IsWarehouse Then Partner_WarehouseAssign("", GUID) Else Partner_CustomerAssign("", GUID)
+        End If
+    End Sub
+
+    ' =================================================================================================
+    ' PARTNER - LIST ITS CUSTOMERS (WAREHOUSES)
+    ' =================================================================================================
+    Private Sub lvwAssignments_Fill()
+        lvwAssignments.Items.Clear()
+        lvwAssignments.Columns.Clear()
+        If m_CurrentPartner Is Nothing OrElse m_CurrentPartner.GUIDPartner.Equals(Guid.Empty) Then Exit Sub
+
+        Dim Data As DataTable = If(m_CurrentPartner.PartnerType = "W",
+                                   PartnerWarehouseDT(m_EDI.Session, m_CurrentPartner.GUIDPartnerAsString),
+                                   PartnerCustomerDT(m_EDI.Session, m_CurrentPartner.GUIDPartnerAsString))
+        lvwAssignments.View = View.Details
+        For i As Integer = 1 To Data.Columns.Count - 1
+            lvwAssignments.Columns.Add(Data.Columns(i).ColumnName, 90)
+        Next
+        For Each Row As DataRow In Data.Rows
+            Dim Item As New ListViewItem(CStr2(Row(1)))
+            For i As Integer = 2 To Data.Columns.Count - 1
+                Item.SubItems.Add(CStr2(Row(i)))
+            Next
+            Item.Tag = CStr2(Row(0))
+            lvwAssignments.Items.Add(Item)
+        Next
+    End Sub
 
 #End Region
 
