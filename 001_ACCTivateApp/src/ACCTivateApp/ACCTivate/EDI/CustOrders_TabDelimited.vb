@@ -30,7 +30,8 @@ Partial Public Class CustOrders_TabDelimited
     Public Class SalesOrderTabDelim
         Inherits SalesOrder
 
-        ' Header fields of the tab-delimited 850 that Update writes beside the order.
+        ' Header fields of the tab-delimited 850 that are written beside the order's own.
+        Public StoreLocation As String = ""
         Public GUIDTransactionSet As String = ""
         Public DepartmentNumber As String = ""
         Public ProductGroup As String = ""
