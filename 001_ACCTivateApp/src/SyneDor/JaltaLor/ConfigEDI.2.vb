@@ -477,7 +477,12 @@ Partial Public Class ConfigEDI : Inherits Acctivate.ConfigControl
     Private Sub Config_SaveAll()
         Partner_FromScreen(m_CurrentPartner)
         Partner_SaveList(m_EDI.Session)
+        ' The partner on screen stays selected after the reload.
+        Dim PartnerID As String = If(m_CurrentPartner Is Nothing, "", m_CurrentPartner.PartnerID)
         Config_LoadAll()
+        For i As Integer = 0 To lstPartners.Items.Count - 1
+            If DirectCast(lstPartners.Items(i), EDIPartner).PartnerID = PartnerID Then lstPartners.SelectedIndex = i
+        Next
     End Sub
 
     ' =================================================================================================
