@@ -31,7 +31,7 @@ Public MustInherit Class CanvasItem
     ''' <summary>
     ''' The base item has no vertices, and setting a point is ignored.
     ''' </summary>
-    Public Overridable Property [Point](ByVal Index As Integer) As PointF
+    Default Public Overridable Property [Point](ByVal Index As Integer) As PointF
         Get
             Return PointF.Empty
         End Get

@@ -1,5 +1,5 @@
 Imports System.Runtime.CompilerServices
-Imports WarehouseLayoutCalculator
+Imports ACCTivateApp.ACCTivate.WarehouseLayoutCalculator
 Namespace ACCTivateApp.ACCTivate
 Public Module Extensions
 

@@ -128,7 +128,7 @@ Public MustInherit Class LineCanvasItem
     ''' <summary>
     ''' Any index other than 0 maps to EndPoint.
     ''' </summary>
-    Public Overrides Property Point(ByVal Index As Integer) As System.Drawing.PointF
+    Default Public Overrides Property Point(ByVal Index As Integer) As System.Drawing.PointF
         Get
             Return If(Index = 0, BeginPoint, EndPoint)
         End Get

@@ -147,7 +147,7 @@ Public Class WHLocationCanvasItem
         End Get
     End Property
 
-    Public Overrides Property [Point](ByVal Index As Integer) As System.Drawing.PointF
+    Default Public Overrides Property [Point](ByVal Index As Integer) As System.Drawing.PointF
         Get
             Return Location
         End Get

@@ -839,7 +839,7 @@ Namespace ACCTivateApp.ACCTivate
                     End If
                 End Sub)
 
-            For Each Loc In Locations
+            For Each Loc As Guid In Locations
                 AddLocation(Loc)
             Next
 

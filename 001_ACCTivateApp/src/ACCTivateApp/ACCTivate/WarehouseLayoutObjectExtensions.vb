@@ -47,7 +47,13 @@ Namespace ACCTivateApp.ACCTivate
                                  Math.Max(Math.Min(Math.Ceiling(Rect.Y + Rect.Height) - Math.Floor(Rect.Y), Integer.MaxValue), Integer.MinValue))
         End Function
 
-        Private Function Sqr(ByVal Value As Single) As Single
+        <System.Runtime.CompilerServices.Extension()>
+        Public Function IsNearEqual(ByVal Value1 As Single, ByVal Value2 As Single) As Boolean
+            Return Optimization.FloatBits.IsNearEqual(Value1, Value2)
+        End Function
+
+        <System.Runtime.CompilerServices.Extension()>
+        Public Function Sqr(ByVal Value As Single) As Single
             Return Value * Value
         End Function
 
@@ -126,6 +132,7 @@ Namespace ACCTivateApp.ACCTivate
             Return New RectangleF(Location.X, Location.Y, Corner.X - Location.X, Corner.Y - Location.Y)
         End Function
 
+        <System.Runtime.CompilerServices.Extension()>
         Public Function IntersectionOf(ByVal Line1 As ILineF, ByVal Line2 As ILineF, ByRef Result As PointF, Optional ByVal VirtualIntersection As Boolean = False) As Boolean
 
             Dim Line1VX As Single = Line1.Point2.X - Line1.Point1.X
@@ -237,6 +244,7 @@ Namespace ACCTivateApp.ACCTivate
             Return Convert.ToBase64String(Bytes)
         End Function
 
+        <System.Runtime.CompilerServices.Extension()>
         Public Function Base64ToPointF(ByVal Value As String) As PointF
             ' Nothing compares equal to "" here, so it also returns PointF.Empty; text decoding to
             ' fewer than 8 bytes throws.
@@ -251,6 +259,7 @@ Namespace ACCTivateApp.ACCTivate
             Return Result
         End Function
 
+        <System.Runtime.CompilerServices.Extension()>
         Public Function Base64ToSingle(ByVal Value As String) As Single
             ' Returns 0 for Nothing or ""; text decoding to fewer than 4 bytes throws.
             If Value = "" Then Return 0
@@ -259,6 +268,7 @@ Namespace ACCTivateApp.ACCTivate
 
             Return BitConverter.ToSingle(Bytes, 0)
         End Function
+        <System.Runtime.CompilerServices.Extension()>
         Public Function Base64ToSingle(ByVal Value As String, ByVal DefaultValue As Single) As Single
             If Value = "" Then Return DefaultValue
 

@@ -265,7 +265,7 @@ Public Class WarehouseLayoutPanel
     Public Function GetBounds(ByRef Bounds As RectangleF) As Boolean
         Dim FirstCanvasItem As Boolean = True
 
-        For Each Item In WHLayout.Arrows
+        For Each Item As ArrowCanvasItem In WHLayout.Arrows
             If Not FirstCanvasItem Then
                 Bounds = Bounds.Union(Item.GetBounds)
             Else
@@ -273,7 +273,7 @@ Public Class WarehouseLayoutPanel
                 FirstCanvasItem = False
             End If
         Next
-        For Each Item In WHLayout.Boundaries
+        For Each Item As BoundaryCanvasItem In WHLayout.Boundaries
             If Not FirstCanvasItem Then
                 Bounds = Bounds.Union(Item.GetBounds)
             Else
@@ -281,7 +281,7 @@ Public Class WarehouseLayoutPanel
                 FirstCanvasItem = False
             End If
         Next
-        For Each Item In WHLayout.Locations
+        For Each Item As WHLocationCanvasItem In WHLayout.Locations
             If Not FirstCanvasItem Then
                 Bounds = Bounds.Union(Item.GetBounds)
             Else
@@ -456,25 +456,25 @@ Public Class WarehouseLayoutPanel
     End Sub
 
     Protected Sub PaintArrows(Context As GraphicsContext)
-        For Each Item In WHLayout.Arrows
+        For Each Item As ArrowCanvasItem In WHLayout.Arrows
             Item.Draw(Context)
         Next
     End Sub
 
     Protected Sub PaintBoundaries(Context As GraphicsContext)
-        For Each Item In WHLayout.Boundaries
+        For Each Item As BoundaryCanvasItem In WHLayout.Boundaries
             Item.Draw(Context)
         Next
     End Sub
 
     Protected Sub PaintLocations(Context As GraphicsContext)
-        For Each Item In WHLayout.Locations
+        For Each Item As WHLocationCanvasItem In WHLayout.Locations
             Item.Draw(Context)
         Next
     End Sub
 
     Protected Sub PaintLocationsAndPath(Context As GraphicsContext)
-        For Each Item In WHLayout.Locations
+        For Each Item As WHLocationCanvasItem In WHLayout.Locations
             If Item.PathIndex = 0 Then
                 Item.Draw(Context)
             End If
@@ -497,7 +497,7 @@ Public Class WarehouseLayoutPanel
         ' Route stops are drawn after the lines so the lines do not cover them. Other locations
         ' are drawn before the lines.
         If Path IsNot Nothing Then
-            For Each Item In WHLayout.Locations
+            For Each Item As WHLocationCanvasItem In WHLayout.Locations
                 If Item.PathIndex <> 0 Then
                     Item.Draw(Context)
                 End If

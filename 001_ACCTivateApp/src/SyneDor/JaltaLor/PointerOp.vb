@@ -216,7 +216,7 @@ Namespace ACCTivateApp.ACCTivate
 					Parent.SnapTo(Point, Parent.SnapRadiusInDesignUnits, Parent.Selection.Items, -100, NewPoint, SelectType Is GetType(ArrowCanvasItem), SelectType Is GetType(BoundaryCanvasItem), SelectType Is GetType(WHLocationCanvasItem), True, True)
 					MovePoint(NewPoint)
 
-					For Each Item In Parent.Selection.Items.Keys
+					For Each Item As CanvasItem In Parent.Selection.Items.Keys
 						If TypeOf Item Is LineCanvasItem Then
 							Dim lci = CType(Item, LineCanvasItem)
 							' A length label is shown only when the line is at least 75 pixels
@@ -235,7 +235,7 @@ Namespace ACCTivateApp.ACCTivate
 			MouseMove(Point)
 			Parent.Selection.MoveDone()
 
-			For Each Item In Parent.Selection.Items.Keys
+			For Each Item As CanvasItem In Parent.Selection.Items.Keys
 				If TypeOf Item Is LineCanvasItem Then
 					Dim LineCanvasItem = CType(Item, LineCanvasItem)
 					LineCanvasItem.ShowLength = False
@@ -288,13 +288,13 @@ Namespace ACCTivateApp.ACCTivate
 
 		Public Sub Delete()
 			Dim ItemList As New List(Of CanvasItem)
-			For Each Item In Parent.Selection.Items.Keys
+			For Each Item As CanvasItem In Parent.Selection.Items.Keys
 				ItemList.Add(Item)
 			Next
 			' Keeps NotifyDeleted from changing the selection while these items are being removed.
 			m_IgnoreDeleteEvents = True
 			Try
-				For Each Item In ItemList
+				For Each Item As CanvasItem In ItemList
 					If TypeOf Item Is WHLocationCanvasItem Then
 						Dim Loc = CType(Item, WHLocationCanvasItem)
 						' Locations are detached from their path before they are removed.

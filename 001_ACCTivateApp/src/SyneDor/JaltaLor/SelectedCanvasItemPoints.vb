@@ -116,7 +116,7 @@ Namespace ACCTivateApp.ACCTivate
 		End Sub
 
 		Private Sub InvalidateItems()
-			For Each Item In Items.Keys
+			For Each Item As CanvasItem In Items.Keys
 				Parent.WHLayout.Invalidate(Item)
 			Next
 		End Sub
@@ -137,12 +137,12 @@ Namespace ACCTivateApp.ACCTivate
 			' Keys are copied because validation can change Items through the Layout_ handlers,
 			' which act only while m_UpdateSelection is set.
 			Dim ItemsList As New List(Of CanvasItem)
-			For Each Item In Items.Keys
+			For Each Item As CanvasItem In Items.Keys
 				ItemsList.Add(Item)
 			Next
 			m_UpdateSelection = True
 			Try
-				For Each Item In ItemsList
+				For Each Item As CanvasItem In ItemsList
 					Parent.WHLayout.ValidateItem(Item)
 				Next
 			Finally
@@ -161,7 +161,7 @@ Namespace ACCTivateApp.ACCTivate
 		Public Sub BreakConnection(FromItem As CanvasItem)
 			If FromItem IsNot Nothing Then
 				Dim ItemsList As New List(Of CanvasItem)
-				For Each Item In Items.Keys
+				For Each Item As CanvasItem In Items.Keys
 					Parent.WHLayout.Invalidate(Item)
 					If Item IsNot FromItem Then
 						ItemsList.Add(Item)
@@ -172,7 +172,7 @@ Namespace ACCTivateApp.ACCTivate
 					Parent.WHLayout.Invalidate(ItemPoint.Item)
 				Next
 				' Removal waits until the loops over Items and ItemPoints are finished.
-				For Each Item In ItemsList
+				For Each Item As CanvasItem In ItemsList
 					Remove(Item)
 				Next
 			End If
@@ -180,7 +180,7 @@ Namespace ACCTivateApp.ACCTivate
 
 		Public Overridable Sub Layout_Add(Items As List(Of CanvasItem))
 			If Not m_UpdateSelection Then Exit Sub
-			For Each Item In Items
+			For Each Item As CanvasItem In Items
 				Add(Item)
 			Next
 		End Sub
@@ -192,7 +192,7 @@ Namespace ACCTivateApp.ACCTivate
 
 		Public Overridable Sub Layout_Remove(Items As List(Of CanvasItem))
 			If Not m_UpdateSelection Then Exit Sub
-			For Each Item In Items
+			For Each Item As CanvasItem In Items
 				Remove(Item)
 			Next
 		End Sub
