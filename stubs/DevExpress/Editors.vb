@@ -176,7 +176,16 @@ Namespace DevExpress.XtraEditors
         Public Property ErrorText As String
         Public Property EnterMoveNextControl As Boolean
         Public Property ToolTip As String
+        Private m_ToolTips As ToolTipController
         Public Property ToolTipController As ToolTipController
+            Get
+                Return m_ToolTips
+            End Get
+            Set(value As ToolTipController)
+                m_ToolTips = value
+                value?.Attach(If(Inner, CType(Me, Control)), Me)
+            End Set
+        End Property
         Public ReadOnly Property LookAndFeel As New DevExpress.LookAndFeel.UserLookAndFeel()
         Public Property BorderStyle As BorderStyles
 

@@ -34,7 +34,16 @@ Namespace DevExpress.XtraGrid
         Public ReadOnly Property LookAndFeel As New DevExpress.LookAndFeel.UserLookAndFeel()
         Public Property UseEmbeddedNavigator As Boolean
         Public Property ShowOnlyPredefinedDetails As Boolean
+        Private m_ToolTips As ToolTipController
         Public Property ToolTipController As ToolTipController
+            Get
+                Return m_ToolTips
+            End Get
+            Set(value As ToolTipController)
+                m_ToolTips = value
+                value?.Attach(Table, Me)
+            End Set
+        End Property
         Public ReadOnly Property EmbeddedNavigator As New Control()
 
         Public Sub New()

@@ -1302,6 +1302,23 @@ Namespace DevExpress.XtraGrid.Views.Base
         End Sub
     End Class
 
+    ''' <summary>Names a grid cell as the object a tool tip belongs to; equal cells keep the same tip.</summary>
+    Public Class CellToolTipInfo
+        Public ReadOnly Property RowHandle As Integer
+        Public ReadOnly Property Column As GridColumn
+        Public ReadOnly Property CellName As String
+        Public Sub New(rowHandle As Integer, column As GridColumn, cellName As String)
+            Me.RowHandle = rowHandle : Me.Column = column : Me.CellName = cellName
+        End Sub
+        Public Overrides Function Equals(obj As Object) As Boolean
+            Dim o = TryCast(obj, CellToolTipInfo)
+            Return o IsNot Nothing AndAlso o.RowHandle = RowHandle AndAlso o.Column Is Column AndAlso o.CellName = CellName
+        End Function
+        Public Overrides Function GetHashCode() As Integer
+            Return RowHandle Xor If(Column Is Nothing, 0, Column.GetHashCode())
+        End Function
+    End Class
+
     Public Class FocusedRowChangedEventArgs
         Inherits EventArgs
         Public ReadOnly Property PrevFocusedRowHandle As Integer

@@ -224,12 +224,13 @@ Namespace DevExpress.Utils
         Public Sub New(container As IContainer)
             container.Add(Me)
         End Sub
-        Friend Sub Attach(c As Control)
+        ''' <summary>Asks GetActiveObjectInfo as the mouse moves over C; the event names Owner as the control.</summary>
+        Friend Sub Attach(c As Control, owner As Control)
             If m_Controls.Contains(c) Then Return
             m_Controls.Add(c)
             Dim last As Object = Nothing
             AddHandler c.MouseMove, Sub(s, e)
-                                        Dim args As New ToolTipControllerGetActiveObjectInfoEventArgs(c, Nothing, Nothing, e.Location)
+                                        Dim args As New ToolTipControllerGetActiveObjectInfoEventArgs(owner, Nothing, Nothing, e.Location)
                                         RaiseEvent GetActiveObjectInfo(Me, args)
                                         Dim key = If(args.Info Is Nothing, Nothing, args.Info.Object)
                                         If Equals(key, last) Then Return
