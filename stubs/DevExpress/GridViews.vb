@@ -1007,16 +1007,16 @@ Namespace DevExpress.XtraGrid.Views.Base
             m_Filling = True
             Try
                 Dim cols = VisibleColumns
-                Dim same = t.Columns.Count = cols.Count AndAlso Enumerable.Range(0, cols.Count).All(Function(i) t.Columns(i).Tag Is cols(i))
+                Dim same = t.Columns.Count = cols.Count AndAlso Enumerable.Range(0, cols.Count).All(Function(i) t.Columns(i).Tag Is cols(i) AndAlso t.Columns(i).GetType() Is TableColumnType(cols(i)))
                 If Not same Then
                     t.RowCount = 0
                     t.Columns.Clear()
                     For Each c In cols
-                        Dim tc As DataGridViewColumn
-                        If TypeOf c.ColumnEdit Is RepositoryItemCheckEdit OrElse (c.ColumnEdit Is Nothing AndAlso ColumnType(c) Is GetType(Boolean)) Then
-                            tc = New DataGridViewCheckBoxColumn()
-                        Else
-                            tc = New DataGridViewTextBoxColumn()
+                        Dim tc = DirectCast(Activator.CreateInstance(TableColumnType(c)), DataGridViewColumn)
+                        Dim list = TryCast(tc, DataGridViewComboBoxColumn)
+                        If list IsNot Nothing Then
+                            list.DisplayStyle = DataGridViewComboBoxDisplayStyle.Nothing
+                            list.FlatStyle = FlatStyle.Flat
                         End If
                         tc.Tag = c
                         tc.SortMode = DataGridViewColumnSortMode.Programmatic
@@ -1042,6 +1042,13 @@ Namespace DevExpress.XtraGrid.Views.Base
                 m_Filling = False
             End Try
         End Sub
+
+        ''' <summary>Check boxes for check editors and Boolean fields, lists for lookups and combo boxes, text otherwise.</summary>
+        Private Function TableColumnType(c As GridColumn) As Type
+            If TypeOf c.ColumnEdit Is RepositoryItemCheckEdit OrElse (c.ColumnEdit Is Nothing AndAlso ColumnType(c) Is GetType(Boolean)) Then Return GetType(DataGridViewCheckBoxColumn)
+            If TypeOf c.ColumnEdit Is RepositoryItemLookUpEditBase OrElse TypeOf c.ColumnEdit Is RepositoryItemComboBox Then Return GetType(DataGridViewComboBoxColumn)
+            Return GetType(DataGridViewTextBoxColumn)
+        End Function
 
         Friend Shared Function Align(h As HorzAlignment) As DataGridViewContentAlignment
             Select Case h
@@ -1072,6 +1079,7 @@ Namespace DevExpress.XtraGrid.Views.Base
             AddHandler t.ColumnWidthChanged, AddressOf OnColumnWidthChanged
             AddHandler t.ColumnDisplayIndexChanged, AddressOf OnColumnDisplayIndexChanged
             AddHandler t.CellBeginEdit, AddressOf OnCellBeginEdit
+            AddHandler t.DataError, AddressOf OnDataError
             AddHandler t.CellDoubleClick, AddressOf OnCellDoubleClick
             AddHandler t.CellEndEdit, AddressOf OnCellEndEdit
             AddHandler t.EditingControlShowing, AddressOf OnEditingControlShowing
@@ -1092,6 +1100,7 @@ Namespace DevExpress.XtraGrid.Views.Base
             RemoveHandler t.ColumnWidthChanged, AddressOf OnColumnWidthChanged
             RemoveHandler t.ColumnDisplayIndexChanged, AddressOf OnColumnDisplayIndexChanged
             RemoveHandler t.CellBeginEdit, AddressOf OnCellBeginEdit
+            RemoveHandler t.DataError, AddressOf OnDataError
             RemoveHandler t.CellDoubleClick, AddressOf OnCellDoubleClick
             RemoveHandler t.CellEndEdit, AddressOf OnCellEndEdit
             RemoveHandler t.EditingControlShowing, AddressOf OnEditingControlShowing
@@ -1139,6 +1148,8 @@ Namespace DevExpress.XtraGrid.Views.Base
         End Sub
 
         Friend Overridable Sub OnCellFormatting(sender As Object, e As DataGridViewCellFormattingEventArgs)
+            Dim list = TryCast(DirectCast(sender, DataGridView).Columns(e.ColumnIndex), DataGridViewComboBoxColumn)
+            If list IsNot Nothing AndAlso e.Value IsNot Nothing AndAlso Not list.Items.Contains(e.Value) Then list.Items.Add(e.Value)
             If e.RowIndex Mod 2 = 1 AndAlso Not Appearance.EvenRow.BackColor.IsEmpty Then e.CellStyle.BackColor = Appearance.EvenRow.BackColor
             If Not Appearance.Row.BackColor.IsEmpty AndAlso e.RowIndex Mod 2 = 0 Then e.CellStyle.BackColor = Appearance.Row.BackColor
             Dim c = ColumnAt(e.ColumnIndex)
@@ -1205,6 +1216,8 @@ Namespace DevExpress.XtraGrid.Views.Base
             e.Cancel = c.Cancel
             If e.Cancel Then Return
             Dim col = ColumnAt(e.ColumnIndex)
+            Dim combo = TryCast(Table.Columns(e.ColumnIndex), DataGridViewComboBoxColumn)
+            If combo IsNot Nothing Then FillChoices(combo, col, e.RowIndex)
             m_Editor = If(col Is Nothing, Nothing, col.RealColumnEdit.CreateEditor())
             If m_Editor IsNot Nothing Then m_Editor.EditValue = GetRowCellValue(e.RowIndex, col)
             m_EditorTyped = False
@@ -1221,6 +1234,29 @@ Namespace DevExpress.XtraGrid.Views.Base
             ShowEditor()
             Dim ed = TryCast(m_Editor, DevExpress.XtraEditors.ButtonEdit)
             If ed IsNot Nothing Then ed.PerformClick(item.Buttons(0))
+        End Sub
+
+        ''' <summary>A list column offers its editor's rows or items, by their display text.</summary>
+        Private Sub FillChoices(combo As DataGridViewComboBoxColumn, col As GridColumn, rowHandle As Integer)
+            Dim texts As New List(Of String)
+            Dim lookup = TryCast(col.ColumnEdit, RepositoryItemLookUpEditBase)
+            Dim items = TryCast(col.ColumnEdit, RepositoryItemComboBox)
+            If lookup IsNot Nothing Then
+                texts.AddRange(lookup.ListRows().Select(Function(r) lookup.RowText(r)))
+            ElseIf items IsNot Nothing Then
+                For Each i In items.Items
+                    texts.Add(items.GetDisplayText(i))
+                Next
+            End If
+            Dim current = GetRowCellDisplayText(rowHandle, col)
+            If Not texts.Contains(current) Then texts.Insert(0, current)
+            combo.Items.Clear()
+            combo.Items.AddRange(texts.Distinct().Cast(Of Object)().ToArray())
+        End Sub
+
+        ''' <summary>A shown value that a list column does not hold is not an error here.</summary>
+        Private Sub OnDataError(sender As Object, e As DataGridViewDataErrorEventArgs)
+            e.ThrowException = False
         End Sub
 
         Private Sub OnEditingControlShowing(sender As Object, e As DataGridViewEditingControlShowingEventArgs)

@@ -793,17 +793,8 @@ Namespace DevExpress.XtraEditors.Controls
         Public Property ImageIndex As Integer = -1
         Public Sub New()
         End Sub
-        Public Sub New(value As Object)
-            Me.Value = value : Description = Convert.ToString(value)
-        End Sub
-        Public Sub New(description As String, value As Object)
-            Me.Description = description : Me.Value = value
-        End Sub
         Public Sub New(description As String, value As Object, imageIndex As Integer)
-            Me.New(description, value) : Me.ImageIndex = imageIndex
-        End Sub
-        Public Sub New(description As String, imageIndex As Integer)
-            Me.New(description, CObj(description), imageIndex)
+            Me.Description = description : Me.Value = value : Me.ImageIndex = imageIndex
         End Sub
         Public Overrides Function ToString() As String
             Return Description
