@@ -246,15 +246,6 @@ Public Class User
         Return New Session(Me, ConnectionTimeout)
     End Function
 
-<<<<<<< HEAD
-=======
-    ''' <summary>
-    ''' A session on the company's current database, with the default connection timeout.
-    ''' </summary>
-    Public Function OpenSession(ByVal Database As Company.Databases) As Session
-        Return New Session(Me)
-    End Function
-
     ''' <summary>
     ''' A session for one of the program's modules, with the default connection timeout.
     ''' </summary>
@@ -262,7 +253,6 @@ Public Class User
         Return New Session(Me)
     End Function
 
->>>>>>> edi
     Private Function OpenSession_ComInterop(Optional ByVal ConnectionTimeout As Integer = 15) As ISession Implements IUser.OpenSession
         Return OpenSession(ConnectionTimeout)
     End Function
