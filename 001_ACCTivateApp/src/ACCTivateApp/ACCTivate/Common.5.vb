@@ -183,7 +183,7 @@ Namespace ACCTivateApp.ACCTivate
             ' Return any split values in an array
             SplitCSV = CType(arr.ToArray(GetType(String)), String())
         End Function
-        Public Shared Function JoinCSV(Values As String()) As String
+        Public Shared Function JoinCSV(ParamArray Values As String()) As String
             Return Common.JoinDataRow(Values, ",", """", False)
         End Function
         Public Shared Function JoinCSV(Row As DataRow) As String

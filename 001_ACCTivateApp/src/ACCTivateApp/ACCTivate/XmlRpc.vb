@@ -156,7 +156,7 @@ Public Class XmlRpc
     End Sub
 
 
-    Public Shared Function Request(ByVal MethodName As String, Optional ByVal Parameters() As Object = Nothing) As String
+    Public Shared Function Request(ByVal MethodName As String, ByVal ParamArray Parameters() As Object) As String
         Dim Result As New StringBuilder
         Dim I As Integer
         Result.Append("<?xml version=""1.0"" encoding=""UTF-8""?>" & "<methodCall>" & "<methodName>")

@@ -330,7 +330,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
             ' AssumeUniversal reads the text as UTC, and because AdjustToUniversal is not set the
             ' result comes back as local time. Text in any other format falls back to the base
             ' class parser.
-            Dim Success As Boolean = Date.TryParseExact(Value, BIGCOMMERCE_DATETIME_FORMAT, Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.AssumeUniversal, Result)
+            Dim Success As Boolean = Date.TryParseExact(Value, BIGCOMMERCE_DATETIME_FORMAT, System.Globalization.CultureInfo.InvariantCulture, System.Globalization.DateTimeStyles.AssumeUniversal, Result)
             If Not Success Then Success = MyBase.TryParseDate(Value, Result)
 
             Return Success

@@ -104,7 +104,7 @@ Public Class WooCommerceConnector : Inherits ShoppingCartConnector : Implements 
 
 #Region "Inventory"
 
-  Private Sub AddSKU(ByVal SKUsBySKU As DataView, ByVal ProductAvailabilityBySKU As DataView, ByVal Parser As JsonParser, ByVal Nav As Xml.XPath.XPathNavigator, ByVal ParentID As String)
+  Private Sub AddSKU(ByVal SKUsBySKU As DataView, ByVal ProductAvailabilityBySKU As DataView, ByVal Parser As JsonParser, ByVal Nav As System.Xml.XPath.XPathNavigator, ByVal ParentID As String)
     Dim SKU As String = Parser.GetXPathValue(Nav, "sku")
     Dim ID As String = Parser.GetXPathValue(Nav, "id")
     Dim LocalQty As String = Parser.GetXPathValue(Nav, "stock_quantity")
@@ -289,14 +289,14 @@ Public Class WooCommerceConnector : Inherits ShoppingCartConnector : Implements 
     If (Not Parser.Exists("/root/item")) Then
       Exit Sub
     End If
-    Dim Items As Xml.XPath.XPathNodeIterator = Parser.Select("/root/item")
+    Dim Items As System.Xml.XPath.XPathNodeIterator = Parser.Select("/root/item")
     While (Items.MoveNext)
-      Dim SKUVariations As Xml.XPath.XPathNodeIterator
-      Dim Nav As Xml.XPath.XPathNavigator = Items.Current.CreateNavigator
+      Dim SKUVariations As System.Xml.XPath.XPathNodeIterator
+      Dim Nav As System.Xml.XPath.XPathNavigator = Items.Current.CreateNavigator
       AddSKU(SKUsBySKU, ProductAvailabilityBySKU, Parser, Nav, "")
       Dim ParentID As String = Parser.GetXPathValue(Nav, "id")
       SKUVariations = Parser.Select(Nav, "variations/item")
-      Dim VariationNode As Xml.XPath.XPathNavigator
+      Dim VariationNode As System.Xml.XPath.XPathNavigator
       While (SKUVariations.MoveNext)
         VariationNode = SKUVariations.Current.CreateNavigator
         AddSKU(SKUsBySKU, ProductAvailabilityBySKU, Parser, VariationNode, ParentID)
