@@ -121,7 +121,7 @@ Public Class MagentoConnector
     ''' Math.Min keeps the displayed count from exceeding Total.
     ''' </summary>
     Private Sub SetProgress(ByVal Description As String, ByVal Count As Integer, ByVal Total As Integer)
-        State.Progress.SetProgress(Description & " " & Math.Min(Count, Total) & " / " & Total)
+        State.Progress.SetProgress(Description & " " & Math.Min(Count, Total) & " / " & Total, Math.Min(Count, Total), Total)
     End Sub
 
     ''' <summary>
