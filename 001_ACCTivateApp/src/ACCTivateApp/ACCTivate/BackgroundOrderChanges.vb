@@ -97,7 +97,7 @@ Partial Public Class BackgroundOrderChanges
                 ' Picklists starts as an empty list, so the query after the session closes has
                 ' something to enumerate when creation is skipped.
                 If Process.User.Company.IsAdvancedPickingEnabled AndAlso GUIDOrdersForPicklists.Count > 0 Then
-                    Picklists = Documents.Picklist.CreateAndUpdatePicklists(Session, GUIDOrdersForPicklists, GroupPicklists:=GroupPicklists)
+                    Picklists = Documents.Picklist.CreateAndUpdatePicklists(Session, GUIDOrdersForPicklists, Description:="", GroupPicklists:=GroupPicklists)
                     If Picklists IsNot Nothing Then CreatedPicklists += Picklists.Count
                 End If
             End Using

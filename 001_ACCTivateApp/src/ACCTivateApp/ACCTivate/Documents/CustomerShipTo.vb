@@ -115,8 +115,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
     ''' <summary>
     ''' Reads only the ship-to row's flag. Delete marks the info row at the same time.
     ''' </summary>
-    Public ReadOnly Property MarkedAsDeleted() As Boolean _
-    Implements IBusinessLogicObject.MarkedAsDeleted
+    Public ReadOnly Property MarkedAsDeleted() As Boolean
       Get
         Return m_CustomerShipTo.MarkedAsDeleted
       End Get
@@ -136,8 +135,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
     ''' Adds two statements, ship-to row first, then info row. The same list may also collect
     ''' statements from other objects.
     ''' </summary>
-    Public Overridable Sub GenerateUpdateStatements(ByVal Statements As ArrayList) _
-    Implements IBusinessLogicObject.GenerateUpdateStatements
+    Public Overridable Sub GenerateUpdateStatements(ByVal Statements As ArrayList)
       Statements.Add(m_CustomerShipTo.GenerateUpdateStatement(False))
       Statements.Add(m_CustomerShipToInfo.GenerateUpdateStatement(False))
     End Sub

@@ -50,7 +50,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
             With NewRecord.m_InvDetailRow
                 Dim NewRecGUID As String = .GUIDINVTransactionDetail
                 For Each Col As DataColumn In m_InvDetailRow.DataRow.Table.Columns
-                    .Item(Col) = m_InvDetailRow.Item(Col)
+                    .m__Columns(Col) = m_InvDetailRow(Col)
                 Next
                 .GUIDINVTransactionDetail = NewRecGUID
             End With
@@ -69,7 +69,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
             End Get
         End Property
 
-        Public ReadOnly Property InDatabase As Boolean
+        Public ReadOnly Property InDatabase As Boolean Implements IBusinessLogicObject.InDatabase
             Get
                 Return m_InvDetailRow.InDatabase
             End Get

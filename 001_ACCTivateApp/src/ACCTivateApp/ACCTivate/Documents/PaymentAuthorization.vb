@@ -8,6 +8,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
         Private m_List As New List(Of PaymentAuthorization)
         Private m_Deleted As New List(Of PaymentAuthorization)
+        Private m_SalesOrder As SalesOrder
 
         Friend Sub New(ByVal Order As SalesOrder)
             Me.m_SalesOrder = Order
@@ -65,6 +66,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
         Implements IBusinessLogicObject
 
         Private m_Row As tbCreditCardAuthorizationDataRow
+        Private m_SalesOrder As SalesOrder
         ''' <summary>
         ''' A new authorization starts Authorized with a zero amount, linked to the order.
         ''' </summary>
@@ -149,13 +151,13 @@ Namespace ACCTivateApp.ACCTivate.Documents
             Captured = 2
         End Enum
 
-        Public ReadOnly Property InDatabase As Boolean
+        Public ReadOnly Property InDatabase As Boolean Implements IBusinessLogicObject.InDatabase
             Get
                 Return Me.m_Row.InDatabase
             End Get
         End Property
 
-        Public ReadOnly Property Log As DataExchange.Log
+        Public ReadOnly Property Log As DataExchange.Log Implements IBusinessLogicObject.Log
             Get
                 Return Me.m_SalesOrder.Log
             End Get
@@ -167,7 +169,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
             End Get
         End Property
 
-        Public ReadOnly Property Session As Session
+        Public ReadOnly Property Session As Session Implements IBusinessLogicObject.Session
             Get
                 Return Me.m_SalesOrder.Session
             End Get
