@@ -18,6 +18,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
         ''' before they are formatted, and parsing matches the suffix character for character.
         ''' </summary>
         Const BIGCOMMERCE_DATETIME_FORMAT As String = "ddd', 'dd' 'MMM' 'yyyy' 'HH':'mm':'ss' +0000'"
+        Const BIGCOMMERCE_DATE_FORMAT As String = "yyyy'-'MM'-'dd"
 
 #Region "Constructors"
 

@@ -329,13 +329,13 @@ Public Class ZnodeConnector
     Public Sub UploadInventory(ProductAvailability As DataTable) Implements IUploadInventory.UploadInventory
 
         Dim Inventories As New InventoryCollection()
-        Dim Inventory As New Inventory()
+        Dim Inventory As New ZnodeInventory.Inventory()
 
         SyncLock Me.MonitorObject
 
             For Each Row As DataRow In ProductAvailability.Rows
                 ' Build the list of inventory items to send to the store
-                Inventory = New Inventory()
+                Inventory = New ZnodeInventory.Inventory()
                 Inventory.Sku = Row("SKU")
 
                 ' Znode doesn't handle fractional quantities, ever
