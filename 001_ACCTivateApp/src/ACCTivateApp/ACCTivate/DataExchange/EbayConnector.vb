@@ -12,6 +12,24 @@ Public Class EbayConnector
 
     Private m_XmlRpc As XmlRpc
 
+    ' Prefixes under which responses are read: the Trading API, and the bulk data exchange
+    ' service whose error nodes are read as ns2.
+    Private Const NamespacePrefix As String = "ebay"
+    Private Const NamespaceURI As String = "urn:ebay:apis:eBLBaseComponents"
+    Private Const UploadJobNamespacePrefix As String = "ns2"
+    Private Const UploadJobNamespaceURI As String = "http://www.ebay.com/marketplace/services"
+    Private Const CurrentEbayApiVersion As Integer = 1113
+
+    ' The application's own eBay developer keys (kept encrypted) are not among the files.
+    Private Const SandboxRuName As String = ""
+    Private Const ProductionRuName As String = ""
+    Private Const SandboxAppID As String = ""
+    Private Const ProductionAppID As String = ""
+    Private Const SandboxDevID As String = ""
+    Private Const ProductionDevID As String = ""
+    Private Const SandboxCert As String = ""
+    Private Const ProductionCert As String = ""
+
     Public Overrides ReadOnly Property WebStoreType() As String
         Get
             Return "Ebay"
@@ -192,7 +210,7 @@ Public Class EbayConnector
         If Not Common.IsIn(Result.Ack, "Success", "Warning", "") Then
             If Result.Errors.Count > 0 Then
                 Dim cnt = 0
-                For Each err In Result.Errors
+                For Each err As EbayResult.EbayError In Result.Errors
                     If err.ShortMessage = "Item cannot be accessed." OrElse _
                         err.ShortMessage = "Item not found." Then
                         cnt += 1
@@ -205,7 +223,7 @@ Public Class EbayConnector
         End If
         If Not Common.IsIn(Result.Ack, "Success", "Warning", "") Then
             If Result.Errors.Count > 0 Then
-                For Each err In Result.Errors
+                For Each err As EbayResult.EbayError In Result.Errors
                     Dim t As Log.EntryType = If(err.SeverityCode = "Error", Log.EntryType.ErrorNote, NoteType)
                     m_State.Log.LogNote( _
                           "Status returned by eBay: " + Result.Ack _
@@ -266,7 +284,7 @@ Public Class EbayConnector
 
     Private ReadOnly Property EbayApiVersion() As Integer
         Get
-            Dim ApiVersion = Common.CInt2(m_State.Template.GetOption("Source", "CurrentEbayApiVersion")).Value
+            Dim ApiVersion = Common.CInt2(m_State.Template.GetOption("Source", "CurrentEbayApiVersion"))
             ' The compatibility level sent is never below CurrentEbayApiVersion, even if the
             ' template option is older.
             If ApiVersion < CurrentEbayApiVersion Then ApiVersion = CurrentEbayApiVersion
@@ -276,7 +294,7 @@ Public Class EbayConnector
 
     Private ReadOnly Property SiteId() As Integer
         Get
-            Return Common.CInt2(m_State.Template.GetOption("Source", "EbaySiteId")).Value
+            Return Common.CInt2(m_State.Template.GetOption("Source", "EbaySiteId"))
         End Get
     End Property
 
