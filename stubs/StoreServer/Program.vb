@@ -113,6 +113,11 @@ Module Program
         Return Nothing
     End Function
 
+    ''' <summary>The text of a JSON value (a number as written), or Nothing.</summary>
+    Public Function Text(Node As System.Text.Json.Nodes.JsonNode) As String
+        Return If(Node Is Nothing, Nothing, Node.ToString())
+    End Function
+
     Public Function InRange(Value As Date?, Min As Date?, Max As Date?) As Boolean
         If Not Value.HasValue Then Return Not Min.HasValue AndAlso Not Max.HasValue
         Return (Not Min.HasValue OrElse Value.Value >= Min.Value) AndAlso (Not Max.HasValue OrElse Value.Value <= Max.Value)

@@ -26,7 +26,7 @@ Public Class ShipStationStore
         If Method = "GET" AndAlso RelativePath = "orders" Then
             List(Context, Orders(), "orders", "createDate")
         ElseIf Method = "GET" AndAlso Segments.Length = 2 AndAlso Segments(0) = "orders" Then
-            Dim Order As JsonObject = Orders().FirstOrDefault(Function(X) CStr(X("orderId")) = Segments(1))
+            Dim Order As JsonObject = Orders().FirstOrDefault(Function(X) Text(X("orderId")) = Segments(1))
             If Order Is Nothing Then
                 Reply(Context, 404, "application/json", "{""Message"":""The requested order was not found.""}")
             Else
@@ -41,7 +41,7 @@ Public Class ShipStationStore
             Next
             Reply(Context, 200, "application/json", Carriers.ToJsonString())
         ElseIf Method = "GET" AndAlso RelativePath = "carriers/listservices" Then
-            Dim Carrier As JsonNode = JsonNode.Parse(File.ReadAllText(Path.Combine(Folder, "carriers.json"))).AsArray().FirstOrDefault(Function(X) CStr(X("code")) = Context.Request.QueryString("carrierCode"))
+            Dim Carrier As JsonNode = JsonNode.Parse(File.ReadAllText(Path.Combine(Folder, "carriers.json"))).AsArray().FirstOrDefault(Function(X) Text(X("code")) = Context.Request.QueryString("carrierCode"))
             If Carrier Is Nothing Then
                 Reply(Context, 400, "application/json", "{""Message"":""Invalid carrierCode.""}")
             Else
@@ -68,7 +68,7 @@ Public Class ShipStationStore
         Dim Min As Date? = QueryDate(Context, "createDateStart"), Max As Date? = QueryDate(Context, "createDateEnd")
         Dim Number As String = Context.Request.QueryString("orderNumber")
         Dim Found As JsonNode() = Records.Where(Function(X) InRange(RecordDate(X, DateField), Min, Max) AndAlso
-                                                     (Number Is Nothing OrElse CStr(X("orderNumber")) = Number)).
+                                                     (Number Is Nothing OrElse Text(X("orderNumber")) = Number)).
                                            Select(Function(X) X.DeepClone()).ToArray()
         Dim Answer As New JsonObject From {{Name, New JsonArray(Found)}, {"total", Found.Length}, {"Page", 1}, {"Pages", 1}}
         Reply(Context, 200, "application/json", Answer.ToJsonString())
@@ -76,7 +76,7 @@ Public Class ShipStationStore
 
     Private Shared Function RecordDate(Record As JsonObject, Field As String) As Date?
         Dim Value As Date
-        If Record(Field) IsNot Nothing AndAlso Date.TryParse(CStr(Record(Field)), Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.None, Value) Then Return Value
+        If Record(Field) IsNot Nothing AndAlso Date.TryParse(Text(Record(Field)), Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.None, Value) Then Return Value
         Return Nothing
     End Function
 
