@@ -34,6 +34,7 @@ Module Program
         Stores.Add("bigcommerce", New BigCommerceStore(Path.Combine(DataFolder, "bigcommerce")))
         Stores.Add("magento", New MagentoStore(Path.Combine(DataFolder, "magento")))
         Stores.Add("sparkpay", New SparkPayStore(Path.Combine(DataFolder, "sparkpay")))
+        Stores.Add("volusion", New VolusionStore(Path.Combine(DataFolder, "volusion")))
         Stores.Add("woocommerce", New WooCommerceStore(Path.Combine(DataFolder, "woocommerce")))
 
         Dim Listener As New HttpListener()
