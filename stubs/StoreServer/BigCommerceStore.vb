@@ -2,7 +2,8 @@
 ' calls it. Orders are held as <order> XML files in bigcommerce/orders/ with their products,
 ' shipping addresses and coupons inside; the list answers them with links to those, as the store
 ' does. The catalogue is products.json (v3 form), the order statuses order_statuses.xml. Requests
-' carry the store account by Basic authentication or the token in X-Auth-Token.
+' carry the store account by Basic authentication or the token in X-Auth-Token. The older XML
+' API (xml.php) answers GetOrder and GetCustomers from the same orders and bigcommerce/customers/.
 Imports System.IO
 Imports System.Net
 Imports System.Text.Json.Nodes
@@ -20,6 +21,10 @@ Public Class BigCommerceStore
     End Sub
 
     Public Overrides Sub Handle(Context As HttpListenerContext, RelativePath As String, Body As String)
+        If RelativePath = "xml.php" Then
+            Legacy(Context, XElement.Parse(Body))
+            Return
+        End If
         If Not HasAccount(Context) AndAlso Context.Request.Headers("X-Auth-Token") <> Password Then
             Dim Failure As String = "<?xml version=""1.0"" encoding=""UTF-8""?><errors><error><status>401</status><message>No credentials were supplied in the request, or they were not valid.</message></error></errors>"
             If BasicCredentials(Context) Is Nothing AndAlso Context.Request.Headers("X-Auth-Token") Is Nothing Then
@@ -68,6 +73,24 @@ Public Class BigCommerceStore
         Else
             Reply(Context, 404, "application/xml", "<?xml version=""1.0"" encoding=""UTF-8""?><errors><error><status>404</status><message>The requested resource was not found.</message></error></errors>")
         End If
+    End Sub
+
+    ''' <summary>The older XML API (one POST of an xmlrequest with username and usertoken): GetOrder
+    ''' by orderId and GetCustomers by idFrom / idTo, answered from the same orders and customers.</summary>
+    Private Sub Legacy(Context As HttpListenerContext, Request As XElement)
+        If CStr(Request.Element("username")) <> Username OrElse CStr(Request.Element("usertoken")) <> Password Then
+            Answer(Context, 200, New XElement("response", New XElement("status", "FAILED"), New XElement("errormessage", "Invalid username or usertoken.")))
+            Return
+        End If
+        Dim Details As XElement = Request.Element("details")
+        Dim Found As IEnumerable(Of XElement)
+        If CStr(Request.Element("requestmethod")) = "GetOrder" Then
+            Found = Orders().Where(Function(X) CStr(X.Element("id")) = CStr(Details.Element("orderId")))
+        Else
+            Found = DataFiles("customers", ".xml").Select(Function(F) XElement.Load(F)).
+                Where(Function(X) CLng(X.Element("id")) >= CLng(Details.Element("idFrom")) AndAlso CLng(X.Element("id")) <= CLng(Details.Element("idTo")))
+        End If
+        Answer(Context, 200, New XElement("response", New XElement("status", "SUCCESS"), New XElement("data", Found)))
     End Sub
 
     Private Function Orders() As IEnumerable(Of XElement)
