@@ -30,6 +30,7 @@ Module Program
         Directory.CreateDirectory(UploadFolder)
 
         Stores.Add("shopify", New ShopifyStore(Path.Combine(DataFolder, "shopify")))
+        Stores.Add("overstock", New OverstockStore(Path.Combine(DataFolder, "overstock")))
         Stores.Add("shipstation", New ShipStationStore(Path.Combine(DataFolder, "shipstation")))
         Stores.Add("bigcommerce", New BigCommerceStore(Path.Combine(DataFolder, "bigcommerce")))
         Stores.Add("corecommerce", New CoreCommerceStore(Path.Combine(DataFolder, "corecommerce")))
