@@ -12,9 +12,9 @@ Public Class EbayConnector
 
     Private m_XmlRpc As XmlRpc
 
-    ' Prefixes under which responses are read: the Trading API, and the bulk data exchange
-    ' service whose error nodes are read as ns2.
-    Private Const NamespacePrefix As String = "ebay"
+    ' Prefixes under which responses are read: ns1 for the Trading API (GetSKUs also writes it
+    ' out), ns2 for the bulk data exchange service, whose error nodes are read as ns2.
+    Private Const NamespacePrefix As String = "ns1"
     Private Const NamespaceURI As String = "urn:ebay:apis:eBLBaseComponents"
     Private Const UploadJobNamespacePrefix As String = "ns2"
     Private Const UploadJobNamespaceURI As String = "http://www.ebay.com/marketplace/services"
