@@ -34,6 +34,7 @@ Module Program
         Stores.Add("shipstation", New ShipStationStore(Path.Combine(DataFolder, "shipstation")))
         Stores.Add("bigcommerce", New BigCommerceStore(Path.Combine(DataFolder, "bigcommerce")))
         Stores.Add("corecommerce", New CoreCommerceStore(Path.Combine(DataFolder, "corecommerce")))
+        Stores.Add("ebay", New EbayStore(Path.Combine(DataFolder, "ebay")))
         Stores.Add("magento", New MagentoStore(Path.Combine(DataFolder, "magento")))
         Stores.Add("sparkpay", New SparkPayStore(Path.Combine(DataFolder, "sparkpay")))
         Stores.Add("volusion", New VolusionStore(Path.Combine(DataFolder, "volusion")))
