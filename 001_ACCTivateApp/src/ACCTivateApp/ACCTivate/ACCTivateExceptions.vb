@@ -154,4 +154,12 @@ Public Class ACCTivateCouldNotUnregisterException : Inherits ACCTivateLicenseExc
 	End Sub
 End Class
 
+''' <summary>
+''' HResult codes that callers pass to ACCTivateException so a handler can tell these failures apart.
+''' </summary>
+Public Enum ACCTivateExceptionTypes As Integer
+	ErrorAccessingDatabase = &H80040201
+	DBUpgradeException = &H80040202
+End Enum
+
 End Namespace

@@ -347,7 +347,7 @@ Namespace ACCTivateApp.ACCTivate
         <CLSCompliant(False)>
         Public Function NewIntacct2(UserID As String, Password As String, CompanyID As String, EntityID As String, Session As ISession) As IIntacct Implements IComInterop.NewIntacct2
             ' Logs in with the credentials passed in rather than those stored in the database.
-            Return New Intacct(UserID, Password, CompanyID, EntityID, Session)
+            Return New Intacct(UserID, Password, CompanyID, EntityID, CType(Session, Session))
         End Function
 
         ''' <summary>
@@ -355,7 +355,7 @@ Namespace ACCTivateApp.ACCTivate
         ''' have not opened one.
         ''' </summary>
         Public Function NewIntacctNoSession(UserID As String, ByVal Password As String, ByVal CompanyID As String, ByVal EntityID As String, ACCTivateConfig As IApplicationConfiguration) As IIntacct Implements IComInterop.NewIntacctNoSession
-            Return New Intacct(UserID, Password, CompanyID, EntityID, ACCTivateConfig)
+            Return New Intacct(UserID, Password, CompanyID, EntityID, CType(ACCTivateConfig, ApplicationConfiguration))
         End Function
 
         <CLSCompliant(False)>
@@ -559,7 +559,7 @@ Namespace ACCTivateApp.ACCTivate
         End Function
 
         Public Function NewReport(ByVal Info As IReportSettings, ByVal Criteria As IRptCriteria) As IReport Implements IComInterop.NewReport
-            Return New ACCTivate.Report(Info, Criteria)
+            Return New ACCTivate.Report(CType(Info, ReportSettings), CType(Criteria, RptCriteria))
         End Function
 
         Public Function NewReport2(ByVal Session As ISession, ByVal ReportID As String, ByVal Criteria As IRptCriteria) As IReport Implements IComInterop.NewReport2

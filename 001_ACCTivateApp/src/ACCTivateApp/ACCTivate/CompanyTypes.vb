@@ -32,7 +32,7 @@ Namespace ACCTivateApp.ACCTivate
 
             Get
 
-                Return IfNull(m_Row.Value("AsOfDate"), Nothing, Nothing)
+                Return Common.IfNull(m_Row.Value("AsOfDate"), Nothing, Nothing)
 
             End Get
 
@@ -82,7 +82,7 @@ Namespace ACCTivateApp.ACCTivate
 
             Get
 
-                Dim E As Decimal = IfNull(m_Row.Value("ExchangeRate"), 1D, Nothing)
+                Dim E As Decimal = Common.IfNull(m_Row.Value("ExchangeRate"), 1D, Nothing)
 
                 ' Zero or negative rates are reported as 1, so callers that multiply or divide by
                 ' the rate never get zero or a flipped sign.
@@ -116,7 +116,7 @@ Namespace ACCTivateApp.ACCTivate
 
             Get
 
-                Return IfNull(m_Row.Value("TimeCreated"), Nothing, Nothing)
+                Return Common.IfNull(m_Row.Value("TimeCreated"), Nothing, Nothing)
 
             End Get
 
@@ -126,7 +126,7 @@ Namespace ACCTivateApp.ACCTivate
 
             Get
 
-                Return IfNull(m_Row.Value("TimeModified"), Nothing, Nothing)
+                Return Common.IfNull(m_Row.Value("TimeModified"), Nothing, Nothing)
 
             End Get
 

@@ -310,7 +310,7 @@ Partial Public Class DBVerify
     ''' </summary>
     Private Function ColumnTypeHasLength(ByVal ColType As String) As Boolean
 
-        Return IsIn(ColType, "varchar", "char", "nvarchar", "nchar")
+        Return Common.IsIn(ColType, "varchar", "char", "nvarchar", "nchar")
 
     End Function
 

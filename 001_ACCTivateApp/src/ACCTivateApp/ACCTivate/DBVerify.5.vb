@@ -264,7 +264,7 @@ Partial Public Class DBVerify
   Public Function GetDatabaseFilenames(ByVal ServerID As String, ByVal DatabaseName As String, ByVal FileType As String) As String()
     Dim smoServer As Server = GetSmoServer(ServerID)
 
-    Return GetDatabaseFilenames(smoServer, DatabaseName, FileType).ToArray
+    Return GetDatabaseFilenames(smoServer, DatabaseName, FileType).ToArray(Of String)
   End Function
 
   Private Function GetDatabaseFilenames(ByVal smoServer As Server, ByVal DatabaseName As String, ByVal FileType As String) As Specialized.StringCollection

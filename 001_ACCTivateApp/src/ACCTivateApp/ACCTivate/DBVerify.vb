@@ -465,6 +465,47 @@ Partial Public Class DBVerify
     End Function
 
 
+    ''' <summary>
+    ''' The company database's CLR functions are there when it answers the version of their assembly.
+    ''' </summary>
+    Private Function CheckCLRFunctions() As Boolean
+        Using cn As New SqlConnection(m_DBConnect)
+            cn.Open()
+            Using cm As New SqlCommand(GetCompanyDLLVersionSql, cn)
+                Return CInt(cm.ExecuteScalar()) >= 0
+            End Using
+        End Using
+    End Function
+
+    Private Function SQLAssemblyExists(ByVal AssemblyName As String) As Boolean
+        Using cn As New SqlConnection(m_DBConnect)
+            cn.Open()
+            Using cm As New SqlCommand("SELECT COUNT(*) FROM sys.assemblies WHERE name=@name", cn)
+                cm.Parameters.AddWithValue("@name", AssemblyName)
+                Return CInt(cm.ExecuteScalar()) > 0
+            End Using
+        End Using
+    End Function
+
+    ''' <summary>
+    ''' Lists, for each table, the schema-bound views that reference it, so that
+    ''' DeleteSchemaBoundViewsReferencing can drop them before the table changes.
+    ''' </summary>
+    Private Sub GetSchemaBoundViewDependencies()
+        m_dictSchemaBoundViewDependents = New Dictionary(Of String, List(Of String))(StringComparer.OrdinalIgnoreCase)
+        Using cn As New SqlConnection(m_DBConnect)
+            cn.Open()
+            Using cm As New SqlCommand("SELECT OBJECT_NAME(d.referenced_id), v.name FROM sys.sql_expression_dependencies d JOIN sys.views v ON v.object_id=d.referencing_id WHERE OBJECTPROPERTY(v.object_id,'IsSchemaBound')=1", cn)
+                Using rd = cm.ExecuteReader()
+                    While rd.Read()
+                        If Not m_dictSchemaBoundViewDependents.ContainsKey(rd.GetString(0)) Then m_dictSchemaBoundViewDependents(rd.GetString(0)) = New List(Of String)
+                        m_dictSchemaBoundViewDependents(rd.GetString(0)).Add(rd.GetString(1))
+                    End While
+                End Using
+            End Using
+        End Using
+    End Sub
+
 #End Region 'DB Creation/alteration functions
 
 #End Region 'Private helper functions

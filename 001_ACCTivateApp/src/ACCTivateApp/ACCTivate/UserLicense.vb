@@ -43,19 +43,180 @@ Friend Class UserLicense
   Private hFile As Long
   Private User As UserInfo = New UserInfo
 
-  Private Declare Function SetFileAttributes Lib "kernel32" Alias "SetFileAttributesA" (ByVal lpFileName As String, ByVal dwFileAttributes As Integer) As Integer
-  Private Declare Function CreateFile Lib "kernel32" Alias "CreateFileA" (ByVal lpFileName As String, ByVal dwDesiredAccess As Integer, ByVal dwShareMode As Integer, ByVal lpSecurityAttributes As Integer, ByVal dwCreationDisposition As Integer, ByVal dwFlagsAndAttributes As Integer, ByVal hTemplateFile As Integer) As Integer
-  Private Declare Function LockFile Lib "kernel32" (ByVal hFile As Integer, ByVal dwFileOffsetLow As Integer, ByVal dwFileOffsetHigh As Integer, ByVal nNumberOfBytesToLockLow As Integer, ByVal nNumberOfBytesToLockHigh As Integer) As Integer
-  Private Declare Function UnlockFile Lib "kernel32" (ByVal hFile As Integer, ByVal dwFileOffsetLow As Integer, ByVal dwFileOffsetHigh As Integer, ByVal nNumberOfBytesToUnlockLow As Integer, ByVal nNumberOfBytesToUnlockHigh As Integer) As Integer
-  Private Declare Function CloseHandle Lib "kernel32" (ByVal hObject As Integer) As Integer
-  Private Declare Function GetLastError Lib "kernel32" () As Integer
-  Private Declare Function SetFilePointer Lib "kernel32" (ByVal hFile As Integer, ByVal lDistanceToMove As Integer, ByVal lpDistanceToMoveHigh As Integer, ByVal dwMoveMethod As Integer) As Integer
-  Private Declare Function SetEndOfFile Lib "kernel32" (ByVal hFile As Integer) As Integer
+  Private Declare Function Win32SetFileAttributes Lib "kernel32" Alias "SetFileAttributesA" (ByVal lpFileName As String, ByVal dwFileAttributes As Integer) As Integer
+  Private Declare Function Win32CreateFile Lib "kernel32" Alias "CreateFileA" (ByVal lpFileName As String, ByVal dwDesiredAccess As Integer, ByVal dwShareMode As Integer, ByVal lpSecurityAttributes As Integer, ByVal dwCreationDisposition As Integer, ByVal dwFlagsAndAttributes As Integer, ByVal hTemplateFile As Integer) As Integer
+  Private Declare Function Win32LockFile Lib "kernel32" Alias "LockFile" (ByVal hFile As Integer, ByVal dwFileOffsetLow As Integer, ByVal dwFileOffsetHigh As Integer, ByVal nNumberOfBytesToLockLow As Integer, ByVal nNumberOfBytesToLockHigh As Integer) As Integer
+  Private Declare Function Win32UnlockFile Lib "kernel32" Alias "UnlockFile" (ByVal hFile As Integer, ByVal dwFileOffsetLow As Integer, ByVal dwFileOffsetHigh As Integer, ByVal nNumberOfBytesToUnlockLow As Integer, ByVal nNumberOfBytesToUnlockHigh As Integer) As Integer
+  Private Declare Function Win32CloseHandle Lib "kernel32" Alias "CloseHandle" (ByVal hObject As Integer) As Integer
+  Private Declare Function Win32GetLastError Lib "kernel32" Alias "GetLastError" () As Integer
+  Private Declare Function Win32SetFilePointer Lib "kernel32" Alias "SetFilePointer" (ByVal hFile As Integer, ByVal lDistanceToMove As Integer, ByVal lpDistanceToMoveHigh As Integer, ByVal dwMoveMethod As Integer) As Integer
+  Private Declare Function Win32SetEndOfFile Lib "kernel32" Alias "SetEndOfFile" (ByVal hFile As Integer) As Integer
 
-  Private Declare Function ReadFile Lib "kernel32" (ByVal hFile As Integer, ByVal lpBuffer As String, ByVal nNumberOfBytesToRead As Integer, ByRef lpNumberOfBytesRead As Integer, ByVal lpOverlapped As Integer) As Integer
-  Private Declare Function ReadFileDouble Lib "kernel32" Alias "ReadFile" (ByVal hFile As Integer, ByRef lpBuffer As Double, ByVal nNumberOfBytesToRead As Integer, ByRef lpNumberOfBytesRead As Integer, ByVal lpOverlapped As Integer) As Integer
-  Private Declare Function WriteFile Lib "kernel32" (ByVal hFile As Integer, ByVal lpBuffer As String, ByVal nNumberOfBytesToWrite As Integer, ByRef lpNumberOfBytesWritten As Integer, ByVal lpOverlapped As Integer) As Integer
-  Private Declare Function WriteFileDouble Lib "kernel32" Alias "WriteFile" (ByVal hFile As Integer, ByRef lpBuffer As Double, ByVal nNumberOfBytesToWrite As Integer, ByRef lpNumberOfBytesWritten As Integer, ByVal lpOverlapped As Integer) As Integer
+  Private Declare Function Win32ReadFile Lib "kernel32" Alias "ReadFile" (ByVal hFile As Integer, ByVal lpBuffer As String, ByVal nNumberOfBytesToRead As Integer, ByRef lpNumberOfBytesRead As Integer, ByVal lpOverlapped As Integer) As Integer
+  Private Declare Function Win32ReadFileDouble Lib "kernel32" Alias "ReadFile" (ByVal hFile As Integer, ByRef lpBuffer As Double, ByVal nNumberOfBytesToRead As Integer, ByRef lpNumberOfBytesRead As Integer, ByVal lpOverlapped As Integer) As Integer
+  Private Declare Function Win32WriteFile Lib "kernel32" Alias "WriteFile" (ByVal hFile As Integer, ByVal lpBuffer As String, ByVal nNumberOfBytesToWrite As Integer, ByRef lpNumberOfBytesWritten As Integer, ByVal lpOverlapped As Integer) As Integer
+  Private Declare Function Win32WriteFileDouble Lib "kernel32" Alias "WriteFile" (ByVal hFile As Integer, ByRef lpBuffer As Double, ByVal nNumberOfBytesToWrite As Integer, ByRef lpNumberOfBytesWritten As Integer, ByVal lpOverlapped As Integer) As Integer
+
+  ' Where kernel32 cannot be loaded (Mono off Windows), the same calls are made on one shared
+  ' FileStream per lock file: FileStream.Lock holds a byte against other processes, and the table
+  ' Locked holds it against the other handles of this process, as LockFile does.
+  Private Shared ReadOnly Portable As Boolean = Not Win32Available()
+  Private Shared ReadOnly OpenFiles As New Dictionary(Of Integer, PortableFile)
+  Private Shared ReadOnly Locked As New Dictionary(Of String, Integer)
+  Private Shared NextHandle As Integer
+  Private Shared LastError As Integer
+  Private Shared ReadOnly Ansi As System.Text.Encoding = System.Text.Encoding.GetEncoding(28591)
+
+  Private Class PortableFile
+    Public Path As String
+    Public Stream As IO.FileStream
+    Public Position As Long
+  End Class
+
+  Private Shared Function Win32Available() As Boolean
+    Try
+      Win32GetLastError()
+      Return True
+    Catch ex As DllNotFoundException
+      Return False
+    Catch ex As EntryPointNotFoundException
+      Return False
+    End Try
+  End Function
+
+  Private Shared Function LockKey(ByVal F As PortableFile, ByVal Offset As Integer) As String
+    Return F.Path & "|" & Offset
+  End Function
+
+  Private Shared Function SetFileAttributes(ByVal lpFileName As String, ByVal dwFileAttributes As Integer) As Integer
+    If Not Portable Then Return Win32SetFileAttributes(lpFileName, dwFileAttributes)
+    If Not IO.File.Exists(lpFileName) Then Return 0
+    IO.File.SetAttributes(lpFileName, CType(dwFileAttributes, IO.FileAttributes))
+    Return 1
+  End Function
+
+  Private Shared Function CreateFile(ByVal lpFileName As String, ByVal dwDesiredAccess As Integer, ByVal dwShareMode As Integer, ByVal lpSecurityAttributes As Integer, ByVal dwCreationDisposition As Integer, ByVal dwFlagsAndAttributes As Integer, ByVal hTemplateFile As Integer) As Integer
+    If Not Portable Then Return Win32CreateFile(lpFileName, dwDesiredAccess, dwShareMode, lpSecurityAttributes, dwCreationDisposition, dwFlagsAndAttributes, hTemplateFile)
+    SyncLock OpenFiles
+      Dim F As New PortableFile With {.Path = IO.Path.GetFullPath(lpFileName)}
+      ' A process holds one descriptor per file, for closing any descriptor of a file drops all
+      ' of the process's locks on it.
+      For Each Other In OpenFiles.Values
+        If String.Equals(Other.Path, F.Path, StringComparison.OrdinalIgnoreCase) Then F.Stream = Other.Stream
+      Next
+      Try
+        If F.Stream Is Nothing Then F.Stream = New IO.FileStream(F.Path, If(dwCreationDisposition = OPEN_ALWAYS, IO.FileMode.OpenOrCreate, IO.FileMode.Open), IO.FileAccess.ReadWrite, IO.FileShare.ReadWrite)
+      Catch ex As Exception
+        LastError = Runtime.InteropServices.Marshal.GetHRForException(ex) And &HFFFF
+        Return INVALID_HANDLE_VALUE
+      End Try
+      NextHandle += 1
+      OpenFiles(NextHandle) = F
+      Return NextHandle
+    End SyncLock
+  End Function
+
+  Private Shared Function LockFile(ByVal hFile As Integer, ByVal dwFileOffsetLow As Integer, ByVal dwFileOffsetHigh As Integer, ByVal nNumberOfBytesToLockLow As Integer, ByVal nNumberOfBytesToLockHigh As Integer) As Integer
+    If Not Portable Then Return Win32LockFile(hFile, dwFileOffsetLow, dwFileOffsetHigh, nNumberOfBytesToLockLow, nNumberOfBytesToLockHigh)
+    SyncLock OpenFiles
+      Dim F = OpenFiles(hFile)
+      LastError = 33 ' ERROR_LOCK_VIOLATION
+      If Locked.ContainsKey(LockKey(F, dwFileOffsetLow)) Then Return 0
+      Try
+        F.Stream.Lock(dwFileOffsetLow, nNumberOfBytesToLockLow)
+      Catch ex As IO.IOException
+        Return 0
+      End Try
+      Locked(LockKey(F, dwFileOffsetLow)) = hFile
+      Return 1
+    End SyncLock
+  End Function
+
+  Private Shared Function UnlockFile(ByVal hFile As Integer, ByVal dwFileOffsetLow As Integer, ByVal dwFileOffsetHigh As Integer, ByVal nNumberOfBytesToUnlockLow As Integer, ByVal nNumberOfBytesToUnlockHigh As Integer) As Integer
+    If Not Portable Then Return Win32UnlockFile(hFile, dwFileOffsetLow, dwFileOffsetHigh, nNumberOfBytesToUnlockLow, nNumberOfBytesToUnlockHigh)
+    SyncLock OpenFiles
+      Dim F = OpenFiles(hFile)
+      Dim Holder As Integer
+      If Not Locked.TryGetValue(LockKey(F, dwFileOffsetLow), Holder) OrElse Holder <> hFile Then Return 0
+      Locked.Remove(LockKey(F, dwFileOffsetLow))
+      F.Stream.Unlock(dwFileOffsetLow, nNumberOfBytesToUnlockLow)
+      Return 1
+    End SyncLock
+  End Function
+
+  Private Shared Function CloseHandle(ByVal hObject As Integer) As Integer
+    If Not Portable Then Return Win32CloseHandle(hObject)
+    SyncLock OpenFiles
+      Dim F = OpenFiles(hObject)
+      ' Closing a handle releases the locks it holds.
+      For Each Key In Locked.Where(Function(L) L.Value = hObject).Select(Function(L) L.Key).ToList
+        UnlockFile(hObject, CInt(Key.Substring(Key.LastIndexOf("|"c) + 1)), 0, 1, 0)
+      Next
+      OpenFiles.Remove(hObject)
+      If Not OpenFiles.Values.Any(Function(Other) Other.Stream Is F.Stream) Then F.Stream.Dispose()
+      Return 1
+    End SyncLock
+  End Function
+
+  Private Shared Function GetLastError() As Integer
+    If Not Portable Then Return Win32GetLastError()
+    Return LastError
+  End Function
+
+  Private Shared Function SetFilePointer(ByVal hFile As Integer, ByVal lDistanceToMove As Integer, ByVal lpDistanceToMoveHigh As Integer, ByVal dwMoveMethod As Integer) As Integer
+    If Not Portable Then Return Win32SetFilePointer(hFile, lDistanceToMove, lpDistanceToMoveHigh, dwMoveMethod)
+    OpenFiles(hFile).Position = lDistanceToMove
+    Return lDistanceToMove
+  End Function
+
+  Private Shared Function SetEndOfFile(ByVal hFile As Integer) As Integer
+    If Not Portable Then Return Win32SetEndOfFile(hFile)
+    OpenFiles(hFile).Stream.SetLength(OpenFiles(hFile).Position)
+    Return 1
+  End Function
+
+  Private Shared Function ReadFile(ByVal hFile As Integer, ByRef lpBuffer As String, ByVal nNumberOfBytesToRead As Integer, ByRef lpNumberOfBytesRead As Integer, ByVal lpOverlapped As Integer) As Integer
+    If Not Portable Then Return Win32ReadFile(hFile, lpBuffer, nNumberOfBytesToRead, lpNumberOfBytesRead, lpOverlapped)
+    Dim Bytes = PortableRead(hFile, nNumberOfBytesToRead, lpNumberOfBytesRead)
+    lpBuffer = Ansi.GetString(Bytes, 0, lpNumberOfBytesRead)
+    Return 1
+  End Function
+
+  Private Shared Function ReadFileDouble(ByVal hFile As Integer, ByRef lpBuffer As Double, ByVal nNumberOfBytesToRead As Integer, ByRef lpNumberOfBytesRead As Integer, ByVal lpOverlapped As Integer) As Integer
+    If Not Portable Then Return Win32ReadFileDouble(hFile, lpBuffer, nNumberOfBytesToRead, lpNumberOfBytesRead, lpOverlapped)
+    Dim Bytes = PortableRead(hFile, nNumberOfBytesToRead, lpNumberOfBytesRead)
+    lpBuffer = BitConverter.ToDouble(Bytes, 0)
+    Return 1
+  End Function
+
+  Private Shared Function PortableRead(ByVal hFile As Integer, ByVal Count As Integer, ByRef Read As Integer) As Byte()
+    Dim F = OpenFiles(hFile)
+    Dim Bytes(Count - 1) As Byte
+    F.Stream.Position = F.Position
+    Read = F.Stream.Read(Bytes, 0, Count)
+    F.Position += Read
+    Return Bytes
+  End Function
+
+  Private Shared Function WriteFile(ByVal hFile As Integer, ByVal lpBuffer As String, ByVal nNumberOfBytesToWrite As Integer, ByRef lpNumberOfBytesWritten As Integer, ByVal lpOverlapped As Integer) As Integer
+    If Not Portable Then Return Win32WriteFile(hFile, lpBuffer, nNumberOfBytesToWrite, lpNumberOfBytesWritten, lpOverlapped)
+    Return PortableWrite(hFile, Ansi.GetBytes(lpBuffer), nNumberOfBytesToWrite, lpNumberOfBytesWritten)
+  End Function
+
+  Private Shared Function WriteFileDouble(ByVal hFile As Integer, ByRef lpBuffer As Double, ByVal nNumberOfBytesToWrite As Integer, ByRef lpNumberOfBytesWritten As Integer, ByVal lpOverlapped As Integer) As Integer
+    If Not Portable Then Return Win32WriteFileDouble(hFile, lpBuffer, nNumberOfBytesToWrite, lpNumberOfBytesWritten, lpOverlapped)
+    Return PortableWrite(hFile, BitConverter.GetBytes(lpBuffer), nNumberOfBytesToWrite, lpNumberOfBytesWritten)
+  End Function
+
+  Private Shared Function PortableWrite(ByVal hFile As Integer, ByVal Bytes As Byte(), ByVal Count As Integer, ByRef Written As Integer) As Integer
+    Dim F = OpenFiles(hFile)
+    F.Stream.Position = F.Position
+    F.Stream.Write(Bytes, 0, Count)
+    F.Stream.Flush()
+    F.Position += Count
+    Written = Count
+    Return 1
+  End Function
 
   Public Event Closed(ByVal Sender As Object)
 

@@ -1,0 +1,84 @@
+' Host example: it stands in for the desktop executable that hosts the program through COM, and
+' does the host's part and no more. It creates ComInterop by its ProgId, makes the configuration
+' (acct.ini) from the settings in Host.exe.config, opens the Application with the licence
+' allocation a desktop host asks for, logs a user on, and shows the screen named on its command
+' line in a window (with its User and Session set) or runs the job named there (a ComInterop
+' method that takes the session).
+' usage: Host.exe <screen class or ProgId | ComInterop job> [LogonID] [Password]
+Imports System.Configuration
+
+Public Module Host
+
+    Public Sub Main(ByVal Args As String())
+        Dim Settings = ConfigurationManager.AppSettings
+        Dim Folder As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, Settings("Folder"))
+        Dim LogonID As String = If(Args.Length > 1, Args(1), Settings("LogonID"))
+        Dim Password As String = If(Args.Length > 2, Args(2), Settings("Password"))
+        IO.Directory.CreateDirectory(Folder)
+        IO.File.WriteAllLines(IO.Path.Combine(Folder, "acct.ini"), {
+            "[Datasources]", "Acctivate=SQL Server",
+            "[Datasource Acctivate]", "Server=" & Settings("Server"), "UserID=" & Settings("DatabaseUserID"),
+            "Password=" & Settings("DatabasePassword"), "Prefix=" & Settings("Prefix"),
+            "[QB Company]", Settings("CompanyID") & "=" & Settings("CompanyID"),
+            "[Company " & Settings("CompanyID") & "]", "Datasource=Acctivate", "Database=" & Settings("CompanyDatabase")})
+
+        Dim Interop As Object = CreateProgIdObject("ACCTivateApp.ACCTivate.ComInterop")
+        Dim Config As Object = Interop.NewApplicationConfiguration3("Acctivate", "1.0", Folder)
+        ' ALLOCATION (0): the licence allocation a desktop host asks for.
+        Dim App As Object = Interop.NewApplication2(Config, 0)
+        Dim License As Object = App.License()
+        Console.WriteLine("Licence mode: " & If(License.Expired, "expired ", "") & If(License.Trial, "trial", "licensed"))
+        Dim User As Object = App.OpenUser(Settings("CompanyID"), LogonID, Password, Environment.MachineName, True)
+        Dim Session As Object = User.OpenSession()
+        Console.WriteLine("Logged on: " & LogonID & " to " & Settings("CompanyID"))
+
+        Dim Screen As Object = Nothing
+        If Args.Length > 0 Then Screen = CreateProgIdObject(Args(0), False)
+        If TypeOf Screen Is Control Then
+            Dim Control As Control = Screen
+            For Each Name In {"User", "Session"}
+                Dim Prop = Control.GetType().GetProperty(Name)
+                If Prop IsNot Nothing AndAlso Prop.CanWrite Then Prop.SetValue(Control, If(Name = "User", User, Session))
+            Next
+            Dim Window As New Form With {.Text = Args(0) & " - " & LogonID, .Width = 1024, .Height = 700}
+            Control.Dock = DockStyle.Fill
+            Window.Controls.Add(Control)
+            Windows.Forms.Application.Run(Window)
+        ElseIf Args.Length > 0 Then
+            Console.WriteLine(Args(0) & ": " & Convert.ToString(CallByName(Interop, Args(0), CallType.Method, Session)))
+        End If
+        Session.Dispose()
+        User.Close()
+        App.Close()
+    End Sub
+
+    ''' <summary>
+    ''' CreateObject by ProgId: there is no COM registry under Mono, so the class is looked up in the
+    ''' loaded assemblies by its ProgId attribute, its full name or its name.
+    ''' </summary>
+    Public Function CreateProgIdObject(ByVal ProgId As String, Optional ByVal Required As Boolean = True) As Object
+        Try
+            Return CreateObject(ProgId)
+        Catch ex As Exception
+        End Try
+        Reflection.Assembly.Load("ACCTivateApp")
+        For Each Asm In AppDomain.CurrentDomain.GetAssemblies()
+            Dim Types As Type()
+            Try
+                Types = Asm.GetTypes()
+            Catch ex As Reflection.ReflectionTypeLoadException
+                Types = ex.Types.Where(Function(T) T IsNot Nothing).ToArray()
+            End Try
+            For Each T In Types
+                Dim Attr = CType(Attribute.GetCustomAttribute(T, GetType(Runtime.InteropServices.ProgIdAttribute)), Runtime.InteropServices.ProgIdAttribute)
+                If (Attr IsNot Nothing AndAlso String.Equals(Attr.Value, ProgId, StringComparison.OrdinalIgnoreCase)) OrElse
+                   String.Equals(T.FullName, ProgId, StringComparison.OrdinalIgnoreCase) OrElse String.Equals(T.Name, ProgId, StringComparison.OrdinalIgnoreCase) Then
+                    If T.IsClass AndAlso Not T.IsAbstract AndAlso T.GetConstructor(Type.EmptyTypes) IsNot Nothing Then Return Activator.CreateInstance(T)
+                End If
+            Next
+        Next
+        If Required Then Throw New TypeLoadException("No class with ProgId " & ProgId)
+        Return Nothing
+    End Function
+
+End Module
