@@ -1,0 +1,108 @@
+Imports ACCTivateApp.ACCTivate
+Imports ACCTivateApp.ACCTivateAppInterfaces
+
+' The start through ComInterop, from the configuration to a session, against the SQL Server
+' stand-in (stubs/SqlServer, which .ci/run starts). The test makes its own acct.ini and user.
+<TestFixture>
+Public Class StartTests
+
+    Private Const CompanyID As String = "TEST"
+    Private Const Logon As String = "TST"
+    Private Const Password As String = "pw1"
+    Private Interop As ComInterop
+    Private Config As IApplicationConfiguration
+    Private App As Application
+
+    <OneTimeSetUp>
+    Public Sub MakeConfiguration()
+        Dim Folder = IO.Path.Combine(IO.Path.GetTempPath(), "StartTests" & Guid.NewGuid().ToString("N"))
+        IO.Directory.CreateDirectory(Folder)
+        IO.File.WriteAllLines(IO.Path.Combine(Folder, "acct.ini"), {
+            "[Datasources]", "Acctivate=SQL Server",
+            "[Datasource Acctivate]", "Server=127.0.0.1," & If(Environment.GetEnvironmentVariable("SQLSERVER_PORT"), "14330"),
+            "UserID=sa", "Password=sa", "Prefix=Demo",
+            "[QB Company]", CompanyID & "=Test",
+            "[Company " & CompanyID & "]", "Datasource=Acctivate", "Database=" & If(Environment.GetEnvironmentVariable("COMPANY_DB"), "acctivate")})
+        Interop = New ComInterop
+        Config = Interop.NewApplicationConfiguration3("Acctivate", "1.0", Folder)
+        App = Interop.NewApplication2(Config, ENAllocApplicationLicense.ALLOCATION)
+        Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
+            Using Cmd As New Data.SqlClient.SqlCommand("DELETE FROM tbAccess WHERE ID=@ID; INSERT INTO tbAccess (ID, Name, Password, Active) VALUES (@ID, @ID, @Password, 1)", Cn)
+                Cmd.Parameters.AddWithValue("@ID", Logon)
+                Cmd.Parameters.AddWithValue("@Password", Password)
+                Cmd.ExecuteNonQuery()
+            End Using
+        End Using
+    End Sub
+
+    <OneTimeTearDown>
+    Public Sub CloseApplication()
+        If App IsNot Nothing Then App.Close()
+    End Sub
+
+    <Test>
+    Public Sub StartOpensASessionOnTheCompanyDatabase()
+        Using User = App.OpenUser(CompanyID, Logon, Password, Environment.MachineName, True)
+            Using Session = User.OpenSession()
+                Assert.AreEqual(1, Session.Connections.ReturnDataTable("SELECT ID FROM tbAccess WHERE ID='" & Logon & "'", "tbAccess").Rows.Count)
+            End Using
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub WrongPasswordIsRefused()
+        Assert.Throws(Of ACCTivateAuthenticationException)(Sub() App.OpenUser(CompanyID, Logon, Password & "x", Environment.MachineName, False))
+    End Sub
+
+    <Test>
+    Public Sub CompanyOptionReadsBack()
+        Dim Info = App.OpenCompanyConnectionInformation(CompanyID)
+        Dim Value = Guid.NewGuid().ToString()
+        Info.SetOption("StartTests", "Option", Value)
+        Assert.AreEqual(Value, Info.GetOption("StartTests", "Option"))
+    End Sub
+
+    <Test>
+    Public Sub NextNumbersAreSuccessive()
+        Dim Info = App.OpenCompanyConnectionInformation(CompanyID)
+        Using Cn = Info.OpenDBConnectionADODotNet()
+            Using Cmd As New Data.SqlClient.SqlCommand("DELETE FROM tbNumbers WHERE NumberType=@T; INSERT INTO tbNumbers (NumberType, Prefix, NextNumber, LowNumber, HighNumber, NoWrap) VALUES (@T, 'T', 7, 1, 999, 0)", Cn)
+                Cmd.Parameters.AddWithValue("@T", "StartTests")
+                Cmd.ExecuteNonQuery()
+            End Using
+        End Using
+        Assert.AreEqual("T007", Info.GetNextNumber("StartTests"))
+        Assert.AreEqual("T008", Info.GetNextNumber("StartTests"))
+    End Sub
+
+    <Test>
+    Public Sub VerifyReportsTheDatabaseVersionAgainstTheTemplate()
+        Dim Verify = Interop.NewDBVerify(Config)
+        Verify.CompanyID = CompanyID
+        Dim DBVer As String = Nothing, TemplateVer As String = Nothing
+        Dim Result = Verify.Verify(DBVer, TemplateVer)
+        Assert.IsNotEmpty(TemplateVer)
+        Assert.AreEqual(CType(Verify, DBVerify).VersionCompare(TemplateVer, DBVer), Result)
+    End Sub
+
+    <Test>
+    Public Sub ConnectionsOpenAdoDotNetAndAdodb()
+        Using Conn = App.OpenCompanyConnectionInformation(CompanyID).OpenConnections()
+            Assert.AreEqual(Data.ConnectionState.Open, Conn.ConnectionADODotNet.State)
+            Dim RS = Conn.ReturnRS_FwdRO("SELECT ID FROM tbAccess WHERE ID='" & Logon & "'")
+            Assert.IsFalse(RS.EOF)
+            Assert.AreEqual(Logon, RS.Fields("ID").Value)
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub RolledBackTransactionLeavesNoRow()
+        Using Conn = App.OpenCompanyConnectionInformation(CompanyID).OpenConnections()
+            Using Trans = Conn.BeginTransaction()
+                Conn.ExecuteADODotNetCommand("INSERT INTO tbSystemOption (OptionGroup, [Option], Value) VALUES ('StartTests', 'Rollback', 'x')")
+            End Using
+            Assert.AreEqual(0, Conn.ReturnDataTable("SELECT * FROM tbSystemOption WHERE OptionGroup='StartTests' AND [Option]='Rollback'", "o").Rows.Count)
+        End Using
+    End Sub
+
+End Class
