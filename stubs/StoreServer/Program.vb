@@ -36,6 +36,7 @@ Module Program
         Stores.Add("corecommerce", New CoreCommerceStore(Path.Combine(DataFolder, "corecommerce")))
         Stores.Add("ebay", New EbayStore(Path.Combine(DataFolder, "ebay")))
         Stores.Add("magento", New MagentoStore(Path.Combine(DataFolder, "magento")))
+        Stores.Add("magento2", New Magento2Store(Path.Combine(DataFolder, "magento2")))
         Stores.Add("sparkpay", New SparkPayStore(Path.Combine(DataFolder, "sparkpay")))
         Stores.Add("volusion", New VolusionStore(Path.Combine(DataFolder, "volusion")))
         Stores.Add("woocommerce", New WooCommerceStore(Path.Combine(DataFolder, "woocommerce")))
