@@ -1,7 +1,8 @@
 ' Store stand-in: a small web server on 127.0.0.1 that plays the web stores the connectors in
 ' DataExchange/ call. Each store answers under its own first path segment, which the template URL
-' names (http://127.0.0.1:<port>/shopify/admin/, .../shipstation, .../bigcommerce/), from the orders
-' it holds, loaded from <data folder>/<store>/, and records every upload as a file.
+' names (http://127.0.0.1:<port>/shopify/admin/, .../bigcommerce/), from the orders it holds, loaded
+' from <data folder>/<store>/, and records every upload as a file. ShipStation and SparkPay, whose
+' connectors address the host's root, answer on ports of their own: the port + 1 and + 2.
 ' Settings: the port is the first argument or STORESERVER_PORT (8091); the data folder the second
 ' argument or STORESERVER_DATA (the orders folder beside this project); STORESERVER_UPLOADS the
 ' folder uploads are written to (default: uploads beside the data folder); STORESERVER_USER and
@@ -17,6 +18,7 @@ Module Program
     Public UploadFolder As String
     Private UploadCount As Integer
     Private ReadOnly Stores As New Dictionary(Of String, Store)(StringComparer.OrdinalIgnoreCase)
+    Private ReadOnly RootStores As New Dictionary(Of Integer, Store)
 
     Function Main(args As String()) As Integer
         Dim PortText As String = If(args.Length > 0, args(0), Environment.GetEnvironmentVariable("STORESERVER_PORT"))
@@ -43,6 +45,11 @@ Module Program
 
         Dim Listener As New HttpListener()
         Listener.Prefixes.Add("http://127.0.0.1:" & Port & "/")
+        RootStores.Add(Port + 1, Stores("shipstation"))
+        RootStores.Add(Port + 2, Stores("sparkpay"))
+        For Each RootPort As Integer In RootStores.Keys
+            Listener.Prefixes.Add("http://127.0.0.1:" & RootPort & "/")
+        Next
         Listener.Start()
         Console.WriteLine("Store stand-in listening on 127.0.0.1:" & Port & " (data " & DataFolder & ", uploads " & UploadFolder & ")")
         Do
@@ -62,7 +69,9 @@ Module Program
     Private Sub Dispatch(Context As HttpListenerContext)
         Dim Segments As String() = Context.Request.Url.AbsolutePath.Trim("/"c).Split("/"c)
         Dim Store As Store = Nothing
-        If Segments.Length = 0 OrElse Not Stores.TryGetValue(Segments(0), Store) Then
+        If RootStores.TryGetValue(Context.Request.Url.Port, Store) Then
+            Segments = {""}.Concat(Segments).ToArray()
+        ElseIf Segments.Length = 0 OrElse Not Stores.TryGetValue(Segments(0), Store) Then
             Reply(Context, 404, "text/plain", "No store at " & Context.Request.Url.AbsolutePath)
             Return
         End If
