@@ -31,6 +31,7 @@ Module Program
         Password = If(Environment.GetEnvironmentVariable("STORESERVER_PASSWORD"), "secret")
         Directory.CreateDirectory(UploadFolder)
 
+        Stores.Add("amazon", New AmazonStore(Path.Combine(DataFolder, "amazon")))
         Stores.Add("shopify", New ShopifyStore(Path.Combine(DataFolder, "shopify")))
         Stores.Add("overstock", New OverstockStore(Path.Combine(DataFolder, "overstock")))
         Stores.Add("shipstation", New ShipStationStore(Path.Combine(DataFolder, "shipstation")))
