@@ -476,6 +476,83 @@ Namespace ACCTivateApp.ACCTivate
 
 #End Region
 
+#Region "Recordsets and DataTables"
+
+        ''' <summary>
+        ''' The DataTable column of each Recordset field that has one (matched by name), so that a
+        ''' record is copied into a row field by field.
+        ''' </summary>
+        Public Class FieldMap
+            Friend ReadOnly Fields As New List(Of KeyValuePair(Of Integer, DataColumn))
+
+            <CLSCompliant(False)>
+            Public Sub New(ByVal Table As DataTable, ByVal Recordset As ADODB.Recordset)
+                For i As Integer = 0 To Recordset.Fields.Count - 1
+                    Dim Column As DataColumn = Table.Columns(Recordset.Fields(i).Name)
+                    If Column IsNot Nothing Then Fields.Add(New KeyValuePair(Of Integer, DataColumn)(i, Column))
+                Next
+            End Sub
+        End Class
+
+        ''' <summary>
+        ''' A DataTable with a column for each field of the recordset, filled with its records.
+        ''' </summary>
+        <CLSCompliant(False)>
+        Public Shared Function RecordsetToDataTable(ByVal Recordset As ADODB.Recordset, ByVal BookmarkToDataRow As Dictionary(Of Object, DataRow), ByVal DataRowToBookmark As Dictionary(Of DataRow, Object), ByVal ClearTable As Boolean, ByVal RecordsetUtilities As ACCTivateAppInterfaces.IRecordsetUtilities) As DataTable
+            Dim Table As New DataTable
+            For Each Field As ADODB.Field In Recordset.Fields
+                Table.Columns.Add(Field.Name, DataExchange.Utilities.DataTypeEnumToType(Field.Type))
+            Next
+            CopyRecordsetToDataTable(Recordset, Table, ClearTable, BookmarkToDataRow, DataRowToBookmark, RecordsetUtilities)
+            Return Table
+        End Function
+
+        ''' <summary>
+        ''' Adds a row to Table for each record, from the first, into the columns named like the
+        ''' fields; ClearTable empties it first, else the rows are appended. The dictionaries, when
+        ''' given, map each record's bookmark and its row.
+        ''' </summary>
+        <CLSCompliant(False)>
+        Public Shared Sub CopyRecordsetToDataTable(ByVal Recordset As ADODB.Recordset, ByVal Table As DataTable, ByVal ClearTable As Boolean, ByVal BookmarkToDataRow As Dictionary(Of Object, DataRow), ByVal DataRowToBookmark As Dictionary(Of DataRow, Object), ByVal RecordsetUtilities As ACCTivateAppInterfaces.IRecordsetUtilities)
+            If ClearTable Then Table.Rows.Clear()
+            Dim Map As New FieldMap(Table, Recordset)
+            If Recordset.BOF AndAlso Recordset.EOF Then Exit Sub
+            Recordset.MoveFirst()
+            Table.BeginLoadData()
+            Do Until Recordset.EOF
+                CopyRecordToDataTable(Map, Recordset, Table, BookmarkToDataRow, DataRowToBookmark, RecordsetUtilities)
+                Recordset.MoveNext()
+            Loop
+            Table.EndLoadData()
+        End Sub
+
+        ''' <summary>
+        ''' Adds the current record to Table as a new, unchanged row.
+        ''' </summary>
+        <CLSCompliant(False)>
+        Public Shared Sub CopyRecordToDataTable(ByVal Map As FieldMap, ByVal Recordset As ADODB.Recordset, ByVal Table As DataTable, ByVal BookmarkToDataRow As Dictionary(Of Object, DataRow), ByVal DataRowToBookmark As Dictionary(Of DataRow, Object), ByVal RecordsetUtilities As ACCTivateAppInterfaces.IRecordsetUtilities)
+            Dim Row As DataRow = Table.NewRow()
+            CopyRecordToDataRow(Map, Recordset, Row, False, RecordsetUtilities)
+            Table.Rows.Add(Row)
+            Row.AcceptChanges()
+            If BookmarkToDataRow IsNot Nothing Then BookmarkToDataRow(Recordset.Bookmark) = Row
+            If DataRowToBookmark IsNot Nothing Then DataRowToBookmark(Row) = Recordset.Bookmark
+        End Sub
+
+        ''' <summary>
+        ''' Copies the current record's fields into Row; AcceptChanges marks the row unchanged after.
+        ''' </summary>
+        <CLSCompliant(False)>
+        Public Shared Sub CopyRecordToDataRow(ByVal Map As FieldMap, ByVal Recordset As ADODB.Recordset, ByVal Row As DataRow, ByVal AcceptChanges As Boolean, ByVal RecordsetUtilities As ACCTivateAppInterfaces.IRecordsetUtilities)
+            For Each Pair In Map.Fields
+                Dim Value As Object = Recordset.Fields(Pair.Key).Value
+                Row(Pair.Value) = If(Value Is Nothing, DBNull.Value, Value)
+            Next
+            If AcceptChanges Then Row.AcceptChanges()
+        End Sub
+
+#End Region
+
     End Class
 
 End Namespace
