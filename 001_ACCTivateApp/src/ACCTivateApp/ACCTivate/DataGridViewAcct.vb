@@ -39,8 +39,8 @@ Namespace ACCTivateApp.ACCTivate
       ' Empty theme names turn off the visual-style theme for this window. This runs on every
       ' handle creation because a recreated handle loses it.
       SetWindowTheme(Handle, "", "")
-      If HasSkinFramework() Then
-        SkinFramework.ApplyWindow(Handle.ToInt32)
+      If CommandBarUtilities.HasSkinFramework() Then
+        CommandBarUtilities.SkinFramework.ApplyWindow(Handle.ToInt32)
       End If
     End Sub
 

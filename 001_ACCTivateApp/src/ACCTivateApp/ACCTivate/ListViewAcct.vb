@@ -24,8 +24,8 @@ Namespace ACCTivateApp.ACCTivate
     Protected Overrides Sub OnHandleCreated(e As EventArgs)
       MyBase.OnHandleCreated(e)
       SetWindowTheme(Handle, "", "")
-      If HasSkinFramework() Then
-        SkinFramework.ApplyWindow(Handle.ToInt32)
+      If CommandBarUtilities.HasSkinFramework() Then
+        CommandBarUtilities.SkinFramework.ApplyWindow(Handle.ToInt32)
       End If
     End Sub
 
