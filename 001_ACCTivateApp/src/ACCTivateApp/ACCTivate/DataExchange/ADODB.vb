@@ -12,6 +12,12 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
         Protected m_DateTimeFormat As String
         Protected m_CultureInfo As Globalization.CultureInfo
         Private disposedValue As Boolean = False
+        Protected XmlRpc As XmlRpc
+        Protected m_XmlRpc As XmlRpc
+        Protected MonitorObject As String
+        Protected m_Cancel As Boolean
+        Protected CustomerDownloaded As Boolean
+        Protected OrderDownloaded As Boolean
 
         Public MustOverride ReadOnly Property WebStoreType As String Implements IShoppingCartConnector.WebStoreType
 
@@ -55,6 +61,22 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
             End Get
         End Property
 
+        ''' <summary>
+        ''' The store XSLTs a connector applies to its own download, named as the sync names them:
+        ''' "Import", the store type, the basename and the back-end suffix.
+        ''' </summary>
+        Protected ReadOnly Property ImportOrdersXslt As String
+            Get
+                Return "Import" & WebStoreType & WebShoppingCartSync.OrdersBasename & If(GetFinancialBackend() = Common.FinancialBackend.Quickbooks, "QB", "VELVATRA") & ".xslt"
+            End Get
+        End Property
+
+        Protected ReadOnly Property ImportCustomersXslt As String
+            Get
+                Return "Import" & WebStoreType & WebShoppingCartSync.CustomersBasename & If(GetFinancialBackend() = Common.FinancialBackend.Quickbooks, "QB", "VELVATRA") & ".xslt"
+            End Get
+        End Property
+
         Public Event Progress(Percent As Integer) Implements IShoppingCartConnector.Progress
 
         Public Overridable Sub Cancel() Implements IShoppingCartConnector.Cancel
@@ -85,7 +107,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
 
 #End Region
 
-        Public Overridable ReadOnly Property CultureInfo As Globalization.CultureInfo
+        Public Overridable ReadOnly Property CultureInfo As Globalization.CultureInfo Implements IConvert.CultureInfo
             Get
                 ' The culture is read from the template once and cached, so later template changes
                 ' are not seen. If the template gives Nothing, it is read again on each access.
@@ -97,7 +119,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
             End Get
         End Property
 
-        Public Overridable ReadOnly Property DateTimeFormat As String
+        Public Overridable ReadOnly Property DateTimeFormat As String Implements IConvert.DateTimeFormat
             Get
                 If m_DateTimeFormat Is Nothing Then
                     m_DateTimeFormat = m_State.Template.GetOption("Localization", "DateTimeFormat")

@@ -764,19 +764,19 @@ Public Class WebShoppingCartSync
     End Property
 
     Private Sub TransformOrdersToACCTivate(ByVal State As ConnectorState, ByVal OrdersTempFileBasename As String, ByVal ApplyXslt As Boolean)
-        TransformToACCTivate(State, "order", "Order", OrdersTempFileBasename, ApplyXslt)
+        TransformToACCTivate(State, "order", OrdersBasename, OrdersTempFileBasename, ApplyXslt)
     End Sub
 
     Private Sub TransformCustomersToACCTivate(ByVal State As ConnectorState, ByVal CustomersTempFileBasename As String, ByVal ApplyXslt As Boolean)
-        TransformToACCTivate(State, "customer", "Customer", CustomersTempFileBasename, ApplyXslt)
+        TransformToACCTivate(State, "customer", CustomersBasename, CustomersTempFileBasename, ApplyXslt)
     End Sub
 
     Private Sub TransformShipmentsToACCTivate(ByVal State As ConnectorState, ByVal ShipmentsTempFileBasename As String)
-        TransformToACCTivate(State, "shipment", "Shipment", ShipmentsTempFileBasename, False)
+        TransformToACCTivate(State, "shipment", ShipmentsBasename, ShipmentsTempFileBasename, False)
     End Sub
 
     Private Sub TransformFulfillmentsToACCTivate(ByVal State As ConnectorState, ByVal FulfillmentTempFileBasename As String)
-        TransformToACCTivate(State, "fulfillment", "Fulfillment", FulfillmentTempFileBasename, False)
+        TransformToACCTivate(State, "fulfillment", FulfillmentsBasename, FulfillmentTempFileBasename, False)
     End Sub
 
     Private Sub TransformToACCTivate(ByVal State As ConnectorState, ByVal SubdocumentID As String, ByVal Basename As String, ByVal TempFileBasename As String, ByVal ApplyXslt As Boolean)
@@ -802,7 +802,7 @@ Public Class WebShoppingCartSync
         ' UTF-8 without a byte order mark is used for the output file.
         Dim UTF8Enc As New System.Text.UTF8Encoding(False)
         Dim xml = System.IO.File.ReadAllText(TempDirectory & "\" & InFilename, UTF8Enc)
-        Dim outxml = ShoppingCartTemplate.ComputeXmlValues.tn(Template, SubdocumentID, xml)
+        Dim outxml = ShoppingCartTemplate.ComputeXmlValues.Compute(Template, SubdocumentID, xml)
         System.IO.File.WriteAllText(TempDirectory & "\" & OutFilename, outxml, UTF8Enc)
     End Sub
 
@@ -943,7 +943,7 @@ Public Class WebShoppingCartSync
     Private Sub ApplyXslt(ByVal State As ConnectorState, ByVal Basename As String, ByVal InFilename As String, ByVal OutFilename As String)
         ' The stylesheet name is "Import" followed by the connector's WebStoreType, the basename,
         ' and a suffix chosen by GetFinancialBackend. It needs an open m_Connector.
-        State.Transform(Me.User.Application.Configuration.GetACCTivatePath(), "Import" & m_Connector.WebStoreType & Basename & If(GetFinancialBackend() = Common.FinancialBackend.Quickbooks, "QB", "VELVATRA"), InFilename, OutFilename)
+        State.Transform(Me.User.Application.Configuration.GetACCTivatePath(), "Import" & m_Connector.WebStoreType & Basename & If(GetFinancialBackend() = Common.FinancialBackend.Quickbooks, "QB", "VELVATRA") & ".xslt", InFilename, OutFilename)
     End Sub
 
     ''' <summary>

@@ -39,6 +39,10 @@ Namespace ACCTivateApp.ACCTivate.Documents
             Public rsShip As ADODB.Recordset
             Public rsShipInfo As ADODB.Recordset
             Public rsCustomerInfo As ADODB.Recordset
+            Public rsCustomerNotes As ADODB.Recordset
+            Public rsShipToNotes As ADODB.Recordset
+            Public rsCustomerContact As ADODB.Recordset
+            Public rsContact As ADODB.Recordset
 
             Public Sub Close()
                 If rsCustomer IsNot Nothing Then CloseRecordset(rsCustomer)
@@ -73,6 +77,9 @@ Namespace ACCTivateApp.ACCTivate.Documents
     Partial Public Class SalesOrderDetailLots
         Inherits ObservableBindingList(Of SalesOrderDetailLot)
         Implements ISalesOrderDetailLots
+        Friend LotsMarkedForDeletion As List(Of SalesOrderDetailLot)
+        Private m_LotsByGUIDOrderDetailLot As Dictionary(Of Guid, SalesOrderDetailLot)
+        Friend Property SalesOrderDetail As SalesOrderDetail
 
         Friend Sub New(ByVal SalesOrderDetail As SalesOrderDetail)
             LotsMarkedForDeletion = New List(Of SalesOrderDetailLot)
