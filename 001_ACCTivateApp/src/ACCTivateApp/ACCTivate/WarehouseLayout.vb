@@ -129,7 +129,7 @@ Public Class WarehouseLayout
     End Function
 
     Private Sub WriteLocationsToTextFile()
-        Using Writer As New StreamWriter(System.IO.Path.GetDirectoryName(Application.ExecutablePath) & "\Locations.txt", False, Encoding)
+        Using Writer As New StreamWriter(System.IO.Path.GetDirectoryName(System.Windows.Forms.Application.ExecutablePath) & "\Locations.txt", False, Encoding)
             For Each Record As WHLocationRecord In m_WHLocationRecords
                 Writer.WriteLine("AddWHLocationRecord(New WHLocationRecord(""" & Replace(Record.Description, """", """""") & """, New Guid(""" & Record.GUIDWHLocation.ToString() & """), False))")
             Next
