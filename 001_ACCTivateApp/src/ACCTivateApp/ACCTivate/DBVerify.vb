@@ -506,6 +506,27 @@ Partial Public Class DBVerify
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Moves each import source's plain credit card encryption key into its template's option
+    ''' Source/EncryptionKeyEnc, encrypted as ShoppingCartTemplate.CCEncryptionKey reads it, and
+    ''' empties the plain column.
+    ''' </summary>
+    Private Sub EncryptCCEncryptionKeys(ByVal dbConnect As SqlConnection)
+        Dim Keys As New DataTable
+        Using da As New SqlDataAdapter("SELECT TemplateID, EncryptionKey FROM tbImportSourceFile WHERE COALESCE(EncryptionKey,'')<>''", dbConnect)
+            da.Fill(Keys)
+        End Using
+        For Each Row As DataRow In Keys.Rows
+            Using cm As New SqlCommand("DELETE FROM tbImportTemplateOptions WHERE TemplateID=@TemplateID AND OptionGroup='Source' AND [Option]='EncryptionKeyEnc'; " &
+                                       "INSERT INTO tbImportTemplateOptions (TemplateID, OptionGroup, [Option], Value) VALUES (@TemplateID, 'Source', 'EncryptionKeyEnc', @Value); " &
+                                       "UPDATE tbImportSourceFile SET EncryptionKey=NULL WHERE TemplateID=@TemplateID", dbConnect)
+                cm.Parameters.AddWithValue("@TemplateID", Row("TemplateID"))
+                cm.Parameters.AddWithValue("@Value", Common.EncryptPassword(CStr(Row("EncryptionKey")), "PASSWORD_ENCRYPTION_KEY_PLACEHOLDER"))
+                cm.ExecuteNonQuery()
+            End Using
+        Next
+    End Sub
+
 #End Region 'DB Creation/alteration functions
 
 #End Region 'Private helper functions
