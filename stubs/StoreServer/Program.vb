@@ -5,7 +5,7 @@
 ' connectors address the host's root, answer on ports of their own: the port + 1 and + 2.
 ' Settings: the port is the first argument or STORESERVER_PORT (8091); the data folder the second
 ' argument or STORESERVER_DATA (the orders folder beside this project); STORESERVER_UPLOADS the
-' folder uploads are written to (default: uploads beside the data folder); STORESERVER_USER and
+' folder uploads are written to (default: storeserver-uploads in the temporary folder); STORESERVER_USER and
 ' STORESERVER_PASSWORD the store account that requests must carry (default api / secret).
 Imports System.IO
 Imports System.Net
@@ -26,7 +26,7 @@ Module Program
         Dim DataFolder As String = If(args.Length > 1, args(1), If(Environment.GetEnvironmentVariable("STORESERVER_DATA"),
             Path.Combine(AppContext.BaseDirectory, "..", "..", "..", "orders")))
         DataFolder = Path.GetFullPath(DataFolder)
-        UploadFolder = Path.GetFullPath(If(Environment.GetEnvironmentVariable("STORESERVER_UPLOADS"), Path.Combine(DataFolder, "..", "uploads")))
+        UploadFolder = Path.GetFullPath(If(Environment.GetEnvironmentVariable("STORESERVER_UPLOADS"), Path.Combine(Path.GetTempPath(), "storeserver-uploads")))
         Username = If(Environment.GetEnvironmentVariable("STORESERVER_USER"), "api")
         Password = If(Environment.GetEnvironmentVariable("STORESERVER_PASSWORD"), "secret")
         Directory.CreateDirectory(UploadFolder)
