@@ -28,13 +28,13 @@ Partial Public Class ConfigIntacct 'Acctivate module
 
     Protected Overrides Sub GetConfigInfo()
 
-        Using session = User.OpenSession(Company:=True)
+        Using session As Session = CType(User.OpenSession(), Session)
             With session.Company
                 txtCompanyID.Text = .GetOptionStr("Intacct", "Company")
                 txtUserID.Text = .GetOptionStr("Intacct", "User")
                 ' The option holds the encrypted text written by SaveConfigInfo, so it must be
                 ' read back through DecryptPassword.
-                txtPassword.Text = DecryptPassword(.GetOptionStr("Intacct", "Password"))
+                txtPassword.Text = DecryptPassword(.GetOptionStr("Intacct", "Password"), "<PASSWORD_ENCRYPTION_KEY>")
                 txtEntityID.Text = .GetOptionStr("Intacct", "EntityID")
             End With
         End Using
@@ -42,13 +42,13 @@ Partial Public Class ConfigIntacct 'Acctivate module
     End Sub
 
     Protected Overrides Sub SaveConfigInfo()
-        Using session = User.OpenSession(Company:=True)
+        Using session As Session = CType(User.OpenSession(), Session)
             With session.Company
                 .SetOption("Intacct", "Company", txtCompanyID.Text.Trim)
                 .SetOption("Intacct", "User", txtUserID.Text.Trim)
                 ' Trimming happens before encryption, so a password with leading or trailing
                 ' spaces is stored without them.
-                .SetOption("Intacct", "Password", EncryptPassword(txtPassword.Text.Trim))
+                .SetOption("Intacct", "Password", EncryptPassword(txtPassword.Text.Trim, "<PASSWORD_ENCRYPTION_KEY>"))
                 .SetOption("Intacct", "EntityID", txtEntityID.Text.Trim)
             End With
         End Using

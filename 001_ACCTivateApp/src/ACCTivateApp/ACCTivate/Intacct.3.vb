@@ -75,10 +75,10 @@ Partial Public Class Intacct
         Return GuidJournal
     End Function
 
-    Private Sub DisconnectCommandBuilder(ByVal da As Data.Common.DbDataAdapter, ByVal builder As System.Data.Common.DbCommandBuilder)
-        Dim UpdateCommand As Data.Common.DbCommand = builder.GetUpdateCommand
-        Dim DeleteCommand As Data.Common.DbCommand = builder.GetDeleteCommand
-        Dim InsertCommand As Data.Common.DbCommand = builder.GetInsertCommand
+    Private Sub DisconnectCommandBuilder(ByVal da As System.Data.Common.DbDataAdapter, ByVal builder As System.Data.Common.DbCommandBuilder)
+        Dim UpdateCommand As System.Data.Common.DbCommand = builder.GetUpdateCommand
+        Dim DeleteCommand As System.Data.Common.DbCommand = builder.GetDeleteCommand
+        Dim InsertCommand As System.Data.Common.DbCommand = builder.GetInsertCommand
         builder.Dispose()
         da.UpdateCommand = UpdateCommand
         da.DeleteCommand = DeleteCommand
@@ -412,7 +412,7 @@ Partial Public Class Intacct
             ' Store the Intacct specific configuration into the database
             .SetOption("Intacct", "Company", m_CompanyID)
             .SetOption("Intacct", "User", m_UserID)
-            .SetOption("Intacct", "Password", Common.EncryptPassword(m_Password, "ENCRYPTION_KEY_PLACEHOLDER"))
+            .SetOption("Intacct", "Password", Common.EncryptPassword(m_Password, "<PASSWORD_ENCRYPTION_KEY>"))
             .SetOption("Intacct", "EntityID", m_EntityID)
 
             'new for JIT user insert -- defaults to turning on JIT user insert for an Intacct sync

@@ -287,7 +287,7 @@ Partial Public Class Intacct
 						For Each kvp As Response.error In errors
 							' Any error outside the two tolerated codes aborts. When every error
 							' is tolerated, the entry is marked synced as if the delete succeeded.
-							If Not IsIn(kvp.errorno, {"DL03000005", "BL03000057"}) Then
+							If Not Common.IsIn(kvp.errorno, {"DL03000005", "BL03000057"}) Then
 								'DL03000005=Invoice not found. BL03000057=The reference to the payment is not specified
 								' If the error isn't one of these, throw an exception
 								Throw New IntacctException("Could not delete invoice with key " & IntacctKey, result.errormessage(0))

@@ -28,5 +28,30 @@ Namespace My
                 Return CType(Me("ACCTivateApp_AspDotNetStorefront_AspDotNetStorefront_x0020_Import_x0020_WebService"),String)
             End Get
         End Property
+
+        ' The Intacct XML gateway's address and the sender ID and password that every request carries.
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("https://api.intacct.com/ia/xml/xmlgw.phtml")>  _
+        Public ReadOnly Property IntacctGatewayURL() As String
+            Get
+                Return CType(Me("IntacctGatewayURL"),String)
+            End Get
+        End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("")>  _
+        Public ReadOnly Property IntacctSenderID() As String
+            Get
+                Return CType(Me("IntacctSenderID"),String)
+            End Get
+        End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("")>  _
+        Public ReadOnly Property IntacctSenderPassword() As String
+            Get
+                Return CType(Me("IntacctSenderPassword"),String)
+            End Get
+        End Property
     End Class
 End Namespace

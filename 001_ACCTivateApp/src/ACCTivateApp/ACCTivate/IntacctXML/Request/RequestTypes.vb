@@ -60,4 +60,39 @@ Namespace ACCTivateApp.ACCTivate.IntacctXML.Request
         [false]
     End Enum
     
+    ''' <summary>A journal entry for the general ledger, with its debit and credit lines.</summary>
+    <System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://www.inventory-suite.example/xmlschema/intacct-request"),  _
+     System.Xml.Serialization.XmlRootAttribute([Namespace]:="http://www.inventory-suite.example/xmlschema/intacct-request", IsNullable:=false)>  _
+    Public Class create_gltransaction
+        Public Property journalid As String
+        Public Property datecreated As [DATE]
+        Public Property description As String
+        Public Property referenceno As String
+        Public Property gltransactionentries As gltransactionentries
+    End Class
+    
+    <System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://www.inventory-suite.example/xmlschema/intacct-request")>  _
+    Public Class gltransactionentries
+        <System.Xml.Serialization.XmlElementAttribute("glentry")>  _
+        Public Property glentry As glentry()
+    End Class
+    
+    <System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://www.inventory-suite.example/xmlschema/intacct-request")>  _
+    Public Class glentry
+        Public Property trtype As String
+        Public Property amount As String
+        Public Property glaccountno As String
+        Public Property memo As String
+        Public Property locationid As String
+        Public Property departmentid As String
+        Public Property customerid As String
+        Public Property employeeid As String
+        Public Property projectid As String
+        Public Property itemid As String
+        Public Property classid As String
+    End Class
+    
 End Namespace

@@ -966,6 +966,9 @@ Namespace ACCTivateApp.ACCTivate.IntacctXML.Response
      System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://www.erp-schemas.example/xmlschema/intacct-response"),  _
      System.Xml.Serialization.XmlRootAttribute([Namespace]:="http://www.erp-schemas.example/xmlschema/intacct-response", IsNullable:=false)>  _
     Public Class lineitem
+        Public Property glaccountno As String
+        Public Property amount As String
+        Public Property itemkey As String
     End Class
     
     <System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.3038"),  _
