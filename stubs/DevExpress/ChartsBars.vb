@@ -5,6 +5,13 @@ Imports System.ComponentModel
 Imports DevExpress.Utils
 
 Namespace DevExpress.XtraCharts
+    Public Enum ViewType
+        Bar
+        Line
+        Area
+        Pie
+    End Enum
+
     Public Enum ResolveOverlappingMode
         [Default]
         None

@@ -1521,6 +1521,12 @@ Namespace DevExpress.XtraGrid.Views.Base
     Public Delegate Sub RowCellCustomDrawEventHandler(sender As Object, e As RowCellCustomDrawEventArgs)
 End Namespace
 
+Namespace DevExpress.XtraGrid.Views.Base
+    Public Class FilterControlEventArgs
+        Inherits EventArgs
+    End Class
+End Namespace
+
 Namespace DevExpress.XtraGrid.Views.Grid
     Public Enum NewItemRowPosition
         None
@@ -1720,7 +1726,7 @@ Namespace DevExpress.XtraGrid.Views.Grid
         Public Event RowCellClick As RowCellClickEventHandler
         Public Event ShowCustomizationForm As EventHandler
         Public Event HideCustomizationForm As EventHandler
-        Public Event FilterEditorCreated As EventHandler
+        Public Event FilterEditorCreated(sender As Object, e As DevExpress.XtraGrid.Views.Base.FilterControlEventArgs)
         Public Event CalcRowHeight As EventHandler
         Public Event DragObjectDrop As EventHandler
 
@@ -1919,7 +1925,7 @@ Namespace DevExpress.XtraGrid.Views.Grid
 
         ''' <summary>Lets the user type a filter as criteria text.</summary>
         Public Sub ShowFilterEditor(column As GridColumn)
-            RaiseEvent FilterEditorCreated(Me, EventArgs.Empty)
+            RaiseEvent FilterEditorCreated(Me, New DevExpress.XtraGrid.Views.Base.FilterControlEventArgs())
             Dim text = InputBox("Filter:", "Filter Editor", ActiveFilterString)
             If text <> "" OrElse ActiveFilterString <> "" Then ActiveFilterString = text
         End Sub

@@ -236,7 +236,7 @@ Partial Public Class AsyncPagingDatasource
         RaiseEvent CountUpdated(m_RecordCount, m_CountComplete)
     End Sub
 
-    Private Sub CountCommand_ExceptionThrown(Ex As Exception)
+    Private Sub CountCommand_ExceptionThrown(Ex As Exception) Handles CountCommand.ExceptionThrown
         RaiseEvent ExceptionThrown(New ComInteropException(Ex))
     End Sub
 
@@ -277,7 +277,7 @@ Partial Public Class AsyncPagingDatasource
 
     End Sub
 
-    Private Sub DataCommand_ExceptionThrown(Ex As Exception)
+    Private Sub DataCommand_ExceptionThrown(Ex As Exception) Handles DataCommand.ExceptionThrown
         RaiseEvent ExceptionThrown(New ComInteropException(Ex))
     End Sub
 

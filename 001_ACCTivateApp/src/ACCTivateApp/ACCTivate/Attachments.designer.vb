@@ -1,7 +1,7 @@
 Namespace ACCTivateApp.ACCTivate
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class Attachments
-    Inherits ACCTivateApp.UserControlAcct
+    Inherits UserControlAcct
 
     'UserControl overrides dispose to clean up the component list.
     <System.Diagnostics.DebuggerNonUserCode()> _

@@ -11,7 +11,7 @@ Imports XtremeReportControl
 Namespace ACCTivateApp.ACCTivate
 <ComClass(Attachments.ClassId, Attachments.InterfaceId, Attachments.EventsId), ComVisible(True)> _
 Partial Public Class Attachments
-    Inherits ACCTivateApp.UserControlAcct
+    Inherits UserControlAcct
 
     Private DisposedValue As Boolean
 

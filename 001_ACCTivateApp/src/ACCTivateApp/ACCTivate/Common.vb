@@ -20,6 +20,7 @@ Partial Public Class Common
     Private Shared Process As Process
     Public Const BETA As Boolean = False
     Public Const APPLICATION_EVENTSOURCE As String = "Acctivate"
+    Public Shared ReadOnly Property ProductName As String = My.Application.Info.ProductName
 
     '********************************************************************
     'Basic Primary Keys And Null Values

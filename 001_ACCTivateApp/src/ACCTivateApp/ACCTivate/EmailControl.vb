@@ -77,7 +77,7 @@ Public Class EmailControl
         LayoutUI()
     End Sub
     Private Function GetUserName(ByVal Session As Session, ByVal UserID As String) As String
-        Return IfNull(Session.Connections.ReturnValue( _
+        Return Common.IfNull(Session.Connections.ReturnValue( _
             "SELECT Name FROM tbAccess WHERE ID = '" & Common.PrepLIKEString(UserID) & "'", Nothing), UserID, Nothing)
     End Function
 #End Region

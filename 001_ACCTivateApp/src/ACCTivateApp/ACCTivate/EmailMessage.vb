@@ -528,7 +528,7 @@ Namespace ACCTivateApp.ACCTivate
                     MsgAttachment = Message.Attachment(iAttachmentCount)
                     ' Each attachment opens its file path while the message is built. A missing
                     ' file throws before anything is sent.
-                    .Attachments.Add(New Attachment(MsgAttachment.FilePath))
+                    .Attachments.Add(New System.Net.Mail.Attachment(MsgAttachment.FilePath))
                 Next
 
             End With
@@ -569,5 +569,133 @@ Namespace ACCTivateApp.ACCTivate
         End Sub
 #End Region
 
+    End Class
+
+    ''' <summary>
+    ''' A message to send through SMTP, as the host fills it in.
+    ''' </summary>
+    Public Class EmailMessage
+        Implements ACCTivateAppInterfaces.IEmailMessage
+
+        Private m_Recipients As New List(Of ACCTivateAppInterfaces.IMessageRecipient)
+        Private m_Attachments As New List(Of ACCTivateAppInterfaces.IMessageAttachment)
+
+        Public Property FromAddress As String Implements ACCTivateAppInterfaces.IEmailMessage.FromAddress
+        Public Property MessageSubject As String Implements ACCTivateAppInterfaces.IEmailMessage.MessageSubject
+        Public Property MessageText As String Implements ACCTivateAppInterfaces.IEmailMessage.MessageText
+        Public Property Importance As ACCTivateAppInterfaces.MessageImportance Implements ACCTivateAppInterfaces.IEmailMessage.Importance
+
+        Public ReadOnly Property RecipientCount As Integer Implements ACCTivateAppInterfaces.IEmailMessage.RecipientCount
+            Get
+                Return m_Recipients.Count
+            End Get
+        End Property
+
+        Public ReadOnly Property Recipient(ByVal Index As Integer) As ACCTivateAppInterfaces.IMessageRecipient Implements ACCTivateAppInterfaces.IEmailMessage.Recipient
+            Get
+                Return m_Recipients(Index)
+            End Get
+        End Property
+
+        Public ReadOnly Property AttachmentCount As Integer Implements ACCTivateAppInterfaces.IEmailMessage.AttachmentCount
+            Get
+                Return m_Attachments.Count
+            End Get
+        End Property
+
+        Public ReadOnly Property Attachment(ByVal Index As Integer) As ACCTivateAppInterfaces.IMessageAttachment Implements ACCTivateAppInterfaces.IEmailMessage.Attachment
+            Get
+                Return m_Attachments(Index)
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' Windows structured storage (ole32) and shell drag-and-drop structures. Under Mono
+        ''' ole32 is missing, so these calls fail there; they run on Windows.
+        ''' </summary>
+        Friend NotInheritable Class NativeMethods
+
+            <Flags()> Friend Enum STGM As Integer
+                STGM_READ = 0
+                STGM_WRITE = 1
+                STGM_READWRITE = 2
+                STGM_SHARE_EXCLUSIVE = &H10
+                STGM_CREATE = &H1000
+            End Enum
+
+            <Runtime.InteropServices.ComImport(), Runtime.InteropServices.Guid("0000000b-0000-0000-C000-000000000046"), Runtime.InteropServices.InterfaceType(Runtime.InteropServices.ComInterfaceType.InterfaceIsIUnknown)>
+            Friend Interface IStorage
+                Function CreateStream(<Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPWStr)> ByVal pwcsName As String, ByVal grfMode As Integer, ByVal reserved1 As Integer, ByVal reserved2 As Integer) As Runtime.InteropServices.ComTypes.IStream
+                Function OpenStream(<Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPWStr)> ByVal pwcsName As String, ByVal reserved1 As IntPtr, ByVal grfMode As Integer, ByVal reserved2 As Integer) As Runtime.InteropServices.ComTypes.IStream
+                Function CreateStorage(<Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPWStr)> ByVal pwcsName As String, ByVal grfMode As Integer, ByVal reserved1 As Integer, ByVal reserved2 As Integer) As IStorage
+                Function OpenStorage(<Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPWStr)> ByVal pwcsName As String, ByVal pstgPriority As IStorage, ByVal grfMode As Integer, ByVal snbExclude As IntPtr, ByVal reserved As Integer) As IStorage
+                Sub CopyTo(ByVal ciidExclude As Integer, <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPArray)> ByVal rgiidExclude As Guid(), ByVal snbExclude As IntPtr, ByVal pstgDest As IStorage)
+                Sub MoveElementTo(<Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPWStr)> ByVal pwcsName As String, ByVal pstgDest As IStorage, <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPWStr)> ByVal pwcsNewName As String, ByVal grfFlags As Integer)
+                Sub Commit(ByVal grfCommitFlags As Integer)
+                Sub Revert()
+                Function EnumElements(ByVal reserved1 As Integer, ByVal reserved2 As IntPtr, ByVal reserved3 As Integer) As IntPtr
+                Sub DestroyElement(<Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPWStr)> ByVal pwcsName As String)
+                Sub RenameElement(<Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPWStr)> ByVal pwcsOldName As String, <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPWStr)> ByVal pwcsNewName As String)
+                Sub SetElementTimes(<Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPWStr)> ByVal pwcsName As String, ByRef pctime As Runtime.InteropServices.ComTypes.FILETIME, ByRef patime As Runtime.InteropServices.ComTypes.FILETIME, ByRef pmtime As Runtime.InteropServices.ComTypes.FILETIME)
+                Sub SetClass(ByRef clsid As Guid)
+                Sub SetStateBits(ByVal grfStateBits As Integer, ByVal grfMask As Integer)
+                Sub Stat(ByRef pstatstg As Runtime.InteropServices.ComTypes.STATSTG, ByVal grfStatFlag As Integer)
+            End Interface
+
+            <Runtime.InteropServices.ComImport(), Runtime.InteropServices.Guid("0000000a-0000-0000-C000-000000000046"), Runtime.InteropServices.InterfaceType(Runtime.InteropServices.ComInterfaceType.InterfaceIsIUnknown)>
+            Friend Interface ILockBytes
+                Sub ReadAt(ByVal ulOffset As Long, <Runtime.InteropServices.Out(), Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPArray, SizeParamIndex:=2)> ByVal pv As Byte(), ByVal cb As Integer, ByVal pcbRead As IntPtr)
+                Sub WriteAt(ByVal ulOffset As Long, <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPArray, SizeParamIndex:=2)> ByVal pv As Byte(), ByVal cb As Integer, ByVal pcbWritten As IntPtr)
+                Sub Flush()
+                Sub SetSize(ByVal cb As Long)
+                Sub LockRegion(ByVal libOffset As Long, ByVal cb As Long, ByVal dwLockType As Integer)
+                Sub UnlockRegion(ByVal libOffset As Long, ByVal cb As Long, ByVal dwLockType As Integer)
+                Sub Stat(ByRef pstatstg As Runtime.InteropServices.ComTypes.STATSTG, ByVal grfStatFlag As Integer)
+            End Interface
+
+            <Runtime.InteropServices.DllImport("ole32.dll", PreserveSig:=False)>
+            Friend Shared Function CreateILockBytesOnHGlobal(ByVal hGlobal As IntPtr, ByVal fDeleteOnRelease As Boolean) As ILockBytes
+            End Function
+
+            <Runtime.InteropServices.DllImport("ole32.dll", PreserveSig:=False)>
+            Friend Shared Function StgCreateDocfileOnILockBytes(ByVal plkbyt As ILockBytes, ByVal grfMode As Integer, ByVal reserved As Integer) As IStorage
+            End Function
+
+            <Runtime.InteropServices.StructLayout(Runtime.InteropServices.LayoutKind.Sequential)>
+            Friend Structure FILEGROUPDESCRIPTORHEADER
+                Public cItems As Integer
+            End Structure
+
+            <Runtime.InteropServices.StructLayout(Runtime.InteropServices.LayoutKind.Sequential, CharSet:=Runtime.InteropServices.CharSet.Unicode)>
+            Friend Structure FILEDESCRIPTORW
+                Public dwFlags As Integer
+                Public clsid As Guid
+                Public sizelcx, sizelcy, pointlx, pointly As Integer
+                Public dwFileAttributes As Integer
+                Public ftCreationTime, ftLastAccessTime, ftLastWriteTime As Runtime.InteropServices.ComTypes.FILETIME
+                Public nFileSizeHigh, nFileSizeLow As Integer
+                <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.ByValTStr, SizeConst:=260)> Public cFileName As String
+            End Structure
+
+            <Runtime.InteropServices.StructLayout(Runtime.InteropServices.LayoutKind.Sequential, CharSet:=Runtime.InteropServices.CharSet.Ansi)>
+            Friend Structure FILEDESCRIPTORA
+                Public dwFlags As Integer
+                Public clsid As Guid
+                Public sizelcx, sizelcy, pointlx, pointly As Integer
+                Public dwFileAttributes As Integer
+                Public ftCreationTime, ftLastAccessTime, ftLastWriteTime As Runtime.InteropServices.ComTypes.FILETIME
+                Public nFileSizeHigh, nFileSizeLow As Integer
+                <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.ByValTStr, SizeConst:=260)> Public cFileName As String
+            End Structure
+        End Class
+    End Class
+
+    ''' <summary> The SMTP client the SMTP class sends through. </summary>
+    Public Class SmtpClientEx
+        Inherits SmtpClient
+
+        Public Sub New(ByVal Host As String, ByVal Port As Integer)
+            MyBase.New(Host, Port)
+        End Sub
     End Class
 End Namespace

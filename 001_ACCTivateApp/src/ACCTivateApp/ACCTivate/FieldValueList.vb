@@ -22,7 +22,7 @@ Namespace ACCTivateApp.ACCTivate
     ''' FromSql True stores an SQL definition, False stores literals.
     ''' </summary>
     Public Shadows Sub Add(ByVal FieldName As String, ByVal FromSql As Boolean, ByVal Definition As String)
-      Dim ValueType As FieldValueType = If(FromSql, FieldValueType.SQL, FieldValueType.Literals)
+      Dim ValueType As FieldValueType = If(FromSql, FieldValueType.SQLValuesOnly, FieldValueType.ValuesOnly)
 
       Add(FieldName, ValueType, Definition)
     End Sub

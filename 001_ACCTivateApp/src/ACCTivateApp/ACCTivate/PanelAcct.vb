@@ -19,6 +19,7 @@ Public Class PanelAcct
   ''' Draws the shared border color around the control's full outer edge.
   ''' </summary>
   Public Shared Sub Control_DrawBorder(Ctrl As System.Windows.Forms.Control)
+    If Environment.OSVersion.Platform <> PlatformID.Win32NT Then Return ' GetDCEx is in Windows' User32 only
     Dim borderColor As Color = AcctivateColors.TextBoxBorder
     Dim borderLineStyle As System.Windows.Forms.ButtonBorderStyle = System.Windows.Forms.ButtonBorderStyle.Solid
     Const DCX_CACHE = &H2

@@ -161,6 +161,15 @@ Public Class SummaryGrid
         End Get
     End Property
 
+    ''' <summary>
+    ''' The type of the field's column in the source table, Object where there is no such column.
+    ''' </summary>
+    Private Function GetFieldDataType(ByVal Field As PivotGridField) As Type
+        Dim Table As DataTable = DataTable
+        If Table Is Nothing OrElse Not Table.Columns.Contains(Field.FieldName) Then Return GetType(Object)
+        Return Table.Columns(Field.FieldName).DataType
+    End Function
+
     Public Sub ResetGrid() Implements IQueryGrid.ResetGrid
         ResetChart()
 

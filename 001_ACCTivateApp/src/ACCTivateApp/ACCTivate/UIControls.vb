@@ -8,12 +8,12 @@ Namespace ACCTivateApp.ACCTivate
 Public Class PanelEx
     Inherits System.Windows.Forms.Panel
 
-    Public Delegate Sub MouseClickExEventHandler(Sender As Object, Location As Drawing.Point)
+    Public Delegate Sub MouseClickExEventHandler(Sender As Object, Location As System.Drawing.Point)
     Public Event MouseClickEx As MouseClickExEventHandler
 
     Private m_DragScroll As Boolean
-    Private m_MouseDownLocation As Drawing.Point
-    Private m_LastMouseDownLocation As Drawing.Point
+    Private m_MouseDownLocation As System.Drawing.Point
+    Private m_LastMouseDownLocation As System.Drawing.Point
 
     Private m_DragScrollMouseDown As Boolean
     Private m_DragScrollStarted As Boolean
@@ -39,14 +39,14 @@ Public Class PanelEx
         MyBase.OnResize(eventargs)
     End Sub
 
-    Private Function DistanceSqr(ByVal A As Drawing.Point, ByVal B As Drawing.Point) As Integer
+    Private Function DistanceSqr(ByVal A As System.Drawing.Point, ByVal B As System.Drawing.Point) As Integer
         Return (A.X - B.X) * (A.X - B.X) + (A.Y - B.Y) * (A.Y - B.Y)
     End Function
 
     ''' <summary>
     ''' LocalP must be in this panel's client coordinates, as with e.Location.
     ''' </summary>
-    Public Sub MouseMoveEx(ByVal LocalP As Drawing.Point)
+    Public Sub MouseMoveEx(ByVal LocalP As System.Drawing.Point)
         If (m_DragScroll) Then
             If (Not (m_DragScrollStarted)) Then
                 ' The squared distance is compared, so 16 means the pointer must move more than 4
@@ -62,13 +62,13 @@ Public Class PanelEx
                 ' AutoScrollPosition reads back negative offsets but is set with positive ones,
                 ' hence the sign flip. Example: scrolled to Y=200, the pointer moves from Y=50 to
                 ' Y=40, so 200 - 40 + 50 = 210 and the content follows the drag upward by 10.
-                Me.AutoScrollPosition = New Drawing.Point((Me.AutoScrollPosition.X * -1), (Me.AutoScrollPosition.Y * -1)) - LocalP + m_LastMouseDownLocation
+                Me.AutoScrollPosition = New System.Drawing.Point((Me.AutoScrollPosition.X * -1), (Me.AutoScrollPosition.Y * -1)) - LocalP + m_LastMouseDownLocation
                 m_LastMouseDownLocation = LocalP
             End If
         End If
     End Sub
 
-    Public Sub MouseDownEx(ByVal LocalP As Drawing.Point)
+    Public Sub MouseDownEx(ByVal LocalP As System.Drawing.Point)
         If (m_DragScroll) Then
             ' Capture keeps mouse messages arriving while the pointer leaves the panel during a
             ' drag.
@@ -79,7 +79,7 @@ Public Class PanelEx
         End If
     End Sub
 
-    Public Sub MouseUpEx(ByVal LocalP As Drawing.Point)
+    Public Sub MouseUpEx(ByVal LocalP As System.Drawing.Point)
         If (m_DragScroll) Then
             ' A click is reported only when the press never became a drag.
             If (Not (m_DragScrollStarted)) Then

@@ -106,7 +106,7 @@ Public Class OrderDetailGridComInterop
     End Sub
 
     Private Sub UserControl_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.LostFocus
-        HandleFocus(Me)
+        ActiveXControlHelpers.HandleFocus(Me)
     End Sub
 
 #End Region
@@ -176,7 +176,7 @@ Public Class OrderDetailGridComInterop
     Private Sub InteropUserControl_ControlAdded(ByVal sender As Object, ByVal e As System.Windows.Forms.ControlEventArgs) Handles Me.ControlAdded
         ' This also runs when the constructor adds the grid, which wires the grid to
         ' ValidationHandler.
-        WireUpHandlers(e.Control, AddressOf ValidationHandler)
+        ActiveXControlHelpers.WireUpHandlers(e.Control, AddressOf ValidationHandler)
     End Sub
 
     '---------------------------------------------------------------------

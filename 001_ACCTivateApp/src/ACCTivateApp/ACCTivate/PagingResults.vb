@@ -1,0 +1,31 @@
+Namespace ACCTivateApp.ACCTivate
+    ''' <summary>
+    ''' One block of a paged query: the rows loaded from StartRow, and the count of all the query's
+    ''' rows (final when CountComplete). Bound to a grid it lists the loaded rows.
+    ''' </summary>
+    Public Class PagingResults
+        Implements System.ComponentModel.IListSource
+
+        Public Sub New(ByVal Table As DataTable, ByVal StartRow As Integer, ByVal Count As Integer, ByVal CountComplete As Boolean)
+            Me.Table = Table
+            Me.StartRow = StartRow
+            Me.Count = Count
+            Me.CountComplete = CountComplete
+        End Sub
+
+        Public ReadOnly Property Table As DataTable
+        Public ReadOnly Property StartRow As Integer
+        Public ReadOnly Property Count As Integer
+        Public ReadOnly Property CountComplete As Boolean
+
+        Public ReadOnly Property ContainsListCollection As Boolean Implements System.ComponentModel.IListSource.ContainsListCollection
+            Get
+                Return False
+            End Get
+        End Property
+
+        Public Function GetList() As IList Implements System.ComponentModel.IListSource.GetList
+            Return Table.DefaultView
+        End Function
+    End Class
+End Namespace
