@@ -1,0 +1,95 @@
+Imports System.Data.SqlClient
+Imports ACCTivateApp.ACCTivate
+Imports ACCTivateApp.ACCTivateAppInterfaces
+
+' The Intacct sync through ComInterop.NewIntacct2, against the SQL Server stand-in and the Intacct gateway
+' stand-in (stubs/IntacctGateway, whose company.xml holds company DEMO, its login, one AR term and one
+' class); app.config points the gateway settings at it.
+<TestFixture>
+Public Class IntacctTests
+
+    Private Const CompanyID As String = "TEST"
+    Private Const Logon As String = "TST"
+    Private Const Password As String = "pw1"
+    Private Interop As ComInterop
+    Private App As Application
+    Private User As User
+    Private Session As Session
+
+    <OneTimeSetUp>
+    Public Sub OpenSession()
+        Dim Folder = IO.Path.Combine(IO.Path.GetTempPath(), "IntacctTests" & Guid.NewGuid().ToString("N"))
+        IO.Directory.CreateDirectory(Folder)
+        IO.File.WriteAllLines(IO.Path.Combine(Folder, "acct.ini"), {
+            "[Datasources]", "Acctivate=SQL Server",
+            "[Datasource Acctivate]", "Server=127.0.0.1," & If(Environment.GetEnvironmentVariable("SQLSERVER_PORT"), "14330"),
+            "UserID=sa", "Password=sa", "Prefix=Demo",
+            "[QB Company]", CompanyID & "=Test",
+            "[Company " & CompanyID & "]", "Datasource=Acctivate", "Database=" & If(Environment.GetEnvironmentVariable("COMPANY_DB"), "acctivate")})
+        Interop = New ComInterop
+        App = Interop.NewApplication2(Interop.NewApplicationConfiguration3("Acctivate", "1.0", Folder), ENAllocApplicationLicense.ALLOCATION)
+        Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
+            Run(Cn, "DELETE FROM tbAccess WHERE ID=@ID; INSERT INTO tbAccess (ID, Name, Password, Active) VALUES (@ID, @ID, @Password, 1)", "@ID", Logon, "@Password", Password)
+        End Using
+        User = App.OpenUser(CompanyID, Logon, Password, Environment.MachineName, True)
+        Session = User.OpenSession()
+    End Sub
+
+    <OneTimeTearDown>
+    Public Sub CloseSession()
+        If Session IsNot Nothing Then Session.Dispose()
+        If User IsNot Nothing Then User.Dispose()
+        If App IsNot Nothing Then App.Close()
+    End Sub
+
+    Private Shared Function Run(Cn As SqlConnection, Sql As String, ParamArray NamesAndValues() As Object) As Object
+        Using Cmd As New SqlCommand(Sql, Cn)
+            For I = 0 To NamesAndValues.Length - 1 Step 2
+                Cmd.Parameters.AddWithValue(CStr(NamesAndValues(I)), NamesAndValues(I + 1))
+            Next
+            Return Cmd.ExecuteScalar()
+        End Using
+    End Function
+
+    Private Function NewIntacct(IntacctPassword As String) As IIntacct
+        Return Interop.NewIntacct2("admin", IntacctPassword, "DEMO", "", Session)
+    End Function
+
+    <Test>
+    Public Sub InvoiceGoesToIntacctAndItsKeyIsWrittenBack()
+        Dim Invoice = Guid.NewGuid(), Account = Guid.NewGuid(), Cn = Session.Connections.ConnectionADODotNet
+        Run(Cn, "INSERT INTO tbGLAccount (GUIDAccount, Account, Description, Active) VALUES (@A, '4000', 'Sales', 1)", "@A", Account)
+        Run(Cn, "INSERT INTO tbInvoice (GUIDInvoice, InvoiceNumber, InvoiceDate, CustomerID, SalesTax, FromOther) VALUES (@I, @N, '2026-01-02', 'C1', 0, 0)", "@I", Invoice, "@N", "I" & Invoice.ToString("N").Substring(0, 8))
+        Run(Cn, "INSERT INTO tbInvoiceDetail (GUIDInvoiceDetail, GUIDInvoice, LineType, ProductID, Amount, GUIDSalesAccount) VALUES (NEWID(), @I, 'N', 'Widget', 12.5, @A)", "@I", Invoice, "@A", Account)
+        NewIntacct("admin-secret").SyncOneInvoiceEntry("I", Invoice.ToString, "", True)
+        Assert.IsInstanceOf(Of Integer)(Run(Cn, "SELECT TxnID FROM tbInvoice WHERE GUIDInvoice=@I", "@I", Invoice))
+    End Sub
+
+    <Test>
+    Public Sub BillGoesToIntacctAndItsKeyIsWrittenBack()
+        Dim Bill = Guid.NewGuid(), Vendor = Guid.NewGuid(), Account = Guid.NewGuid(), Cn = Session.Connections.ConnectionADODotNet
+        Run(Cn, "INSERT INTO tbGLAccount (GUIDAccount, Account, Description, Active) VALUES (@A, '5000', 'Purchases', 1)", "@A", Account)
+        Run(Cn, "INSERT INTO tbVendor (GUIDVendor, VendorID, Name) VALUES (@V, 'V1', 'Vendor One')", "@V", Vendor)
+        Run(Cn, "INSERT INTO tbPOInvoice (GUIDPOInvoice, GUIDVendor, InvoiceNumber, InvoiceDate) VALUES (@B, @V, @N, '2026-01-03')", "@B", Bill, "@V", Vendor, "@N", "B" & Bill.ToString("N").Substring(0, 8))
+        Run(Cn, "INSERT INTO tbPOInvoiceDetail (GUIDPOInvoice, LineType, Description, LineAmount, ProductID, GUIDGLExpenseAccount) VALUES (@B, 'N', 'Paper', 40, 'Paper', @A)", "@B", Bill, "@A", Account)
+        NewIntacct("admin-secret").SyncOneBillEntry("I", Bill.ToString, "", True)
+        Assert.IsInstanceOf(Of Integer)(Run(Cn, "SELECT TxnID FROM tbPOInvoice WHERE GUIDPOInvoice=@B", "@B", Bill))
+    End Sub
+
+    <Test>
+    Public Sub TermsAndClassesComeBackIntoTheDatabase()
+        Dim Intacct = NewIntacct("admin-secret")
+        Intacct.SyncARTerms()
+        CType(Intacct, Intacct).SyncClasses_Full()
+        Dim Cn = Session.Connections.ConnectionADODotNet
+        Assert.AreEqual(30, Run(Cn, "SELECT DueDays FROM tbTermsCode WHERE TermsCode='Net 30'"))
+        Assert.AreEqual("Eastern region", Run(Cn, "SELECT Description FROM tbDimension WHERE DimensionType='Class' AND DimensionID='EAST'"))
+    End Sub
+
+    <Test>
+    Public Sub WrongPasswordIsRefused()
+        Dim Refused = Assert.Throws(Of IntacctException)(Sub() NewIntacct("wrong").GetClassList())
+        StringAssert.StartsWith("Intacct login failed: XL03000006", Refused.Message)
+    End Sub
+
+End Class
