@@ -92,4 +92,20 @@ Public Class IntacctTests
         StringAssert.StartsWith("Intacct login failed: XL03000006", Refused.Message)
     End Sub
 
+    <Test>
+    Public Sub ConfigIntacctSavesTheLoginThatTheSyncThenUses()
+        Using Panel As New ConfigIntacct, Host As New Windows.Forms.Form
+            Panel.User = User
+            Host.Controls.Add(Panel)
+            Host.Show()
+            Panel.EditButton = True
+            For Each Field In {"txtCompanyID=DEMO", "txtUserID=admin", "txtPassword=admin-secret", "txtEntityID="}
+                Panel.Controls.Find(Field.Split("="c)(0), True)(0).Text = Field.Split("="c)(1)
+            Next
+            Panel.SaveButton = True
+        End Using
+        Assert.AreNotEqual("admin-secret", Session.Company.GetOptionStr("Intacct", "Password"))
+        Assert.AreEqual("Eastern region", Interop.NewIntacct(Session).GetClassList().Single().description)
+    End Sub
+
 End Class
