@@ -78,9 +78,9 @@ Public Class IntacctTests
 
     <Test>
     Public Sub TermsAndClassesComeBackIntoTheDatabase()
-        Dim Intacct = NewIntacct("admin-secret")
-        Intacct.SyncARTerms()
-        CType(Intacct, Intacct).SyncClasses_Full()
+        Dim Sync = NewIntacct("admin-secret")
+        Sync.SyncARTerms()
+        CType(Sync, Intacct).SyncClasses_Full()
         Dim Cn = Session.Connections.ConnectionADODotNet
         Assert.AreEqual(30, Run(Cn, "SELECT DueDays FROM tbTermsCode WHERE TermsCode='Net 30'"))
         Assert.AreEqual("Eastern region", Run(Cn, "SELECT Description FROM tbDimension WHERE DimensionType='Class' AND DimensionID='EAST'"))

@@ -92,7 +92,7 @@ Public Class SyncDT
             If dtOther.Columns.Contains("_Status") Then Other("_Status") = Status
             If dtOther.Columns.Contains("_" & GUIDColumn) Then Other("_" & GUIDColumn) = Row(GUIDColumn)
             Dim Handler = If(Status = 1, InsertHandler, If(Status = 2, UpdateHandler, Nothing))
-            If Handler IsNot Nothing Then Handler(dtACCT.DefaultView(dtACCT.Rows.IndexOf(Row)), Other)
+            If Handler IsNot Nothing Then Handler(Local(Local.Find(Key)), Other)
         Next
     End Sub
 
