@@ -9,7 +9,7 @@ Imports ACCTivateApp.ACCTivateAppInterfaces
 Public Class IntacctTests
 
     Private Const CompanyID As String = "TEST"
-    Private Const Logon As String = "TST"
+    Private Const Logon As String = "ITT"
     Private Const Password As String = "pw1"
     Private Interop As ComInterop
     Private App As Application
