@@ -306,10 +306,13 @@ Namespace ACCTivateApp.ACCTivate.Documents
             End Set
         End Property
 
-        Public ReadOnly Property GUIDCustomerType As String
+        Public Property GUIDCustomerType As String
             Get
                 Return mg.GUIDCustomerType
             End Get
+            Set(ByVal Value As String)
+                mg.GUIDCustomerType = Value
+            End Set
         End Property
 
         ''' <summary>

@@ -1173,7 +1173,7 @@ Namespace ACCTivateApp.ACCTivate.EDI
 
                             If UpdGUIDs.Contains(ItemMasterDetail.GUIDOrderDetail) = False Then
                                 'Safe to schedule
-                                ItemMasterDetail.ScheduleLine(True)
+                                ItemMasterDetail.ScheduleLine()
                                 UpdGUIDs.Add(ItemMasterDetail.GUIDOrderDetail)
                             End If
                         Next
