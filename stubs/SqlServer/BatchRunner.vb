@@ -487,13 +487,16 @@ Public Class BatchRunner
         Dim U As UpdateSpecification = S.UpdateSpecification
         Dim TargetName As String = DirectCast(U.Target, NamedTableReference).SchemaObject.BaseIdentifier.Value
         Dim Table As String = TargetName
+        Dim Source As String = TargetName
         For Each T As NamedTableReference In NamedTables(U.FromClause)
             If T.Alias IsNot Nothing AndAlso String.Equals(T.Alias.Value, TargetName, StringComparison.OrdinalIgnoreCase) Then Table = T.SchemaObject.BaseIdentifier.Value
+            ' UPDATE tbX SET ... FROM tbX x: the target is the one tbX of the FROM, under its alias
+            If T.Alias IsNot Nothing AndAlso String.Equals(T.SchemaObject.BaseIdentifier.Value, TargetName, StringComparison.OrdinalIgnoreCase) Then Source = T.Alias.Value
         Next
         R.Drop(U.Target.FirstTokenIndex, U.Target.LastTokenIndex)
         R.Append(U.Target.FirstTokenIndex, TSqlRewriter.FoldedName(Table))
         Dim At As Integer = U.FromClause.FirstTokenIndex - 1
-        R.Append(At, " FROM (SELECT " & TSqlRewriter.FoldedName(TargetName) & ".ctid AS __ctid")
+        R.Append(At, " FROM (SELECT " & TSqlRewriter.FoldedName(Source) & ".ctid AS __ctid")
         Dim K As Integer = 0
         For Each A As AssignmentSetClause In U.SetClauses.OfType(Of AssignmentSetClause)
             K += 1

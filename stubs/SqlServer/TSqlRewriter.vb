@@ -91,6 +91,10 @@ Public Class TSqlRewriter
             Select Case T.TokenType
                 Case TSqlTokenType.QuotedIdentifier
                     Dim Inner As String = T.Text.Substring(1, T.Text.Length - 2)
+                    If Inner.ToUpperInvariant() = "DBO" AndAlso IsToken(NextToken(I), TSqlTokenType.Dot) Then
+                        Drop(I, NextToken(I))
+                        Continue For
+                    End If
                     m_Replace(I) = FoldedName(If(T.Text(0) = "["c, Inner.Replace("]]", "]"), Inner.Replace("""""", """")))
                 Case TSqlTokenType.Identifier
                     Dim Upper As String = T.Text.ToUpperInvariant()
