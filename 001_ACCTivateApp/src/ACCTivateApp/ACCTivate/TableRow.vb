@@ -231,12 +231,28 @@ Public Class TableRowBusinessLogicObject
 		m_TableRow = TableRow
 	End Sub
 
-	Public Overridable ReadOnly Property MarkedAsDeleted As Boolean
+	Public Overridable ReadOnly Property MarkedAsDeleted As Boolean Implements Documents.IBusinessLogicObject.MarkedAsDeleted
 		Get
 			Return m_TableRow.MarkedAsDeleted
 		End Get
 	End Property
 
+	Private ReadOnly Property IBusinessLogicObject_DataRow() As DataRow Implements Documents.IBusinessLogicObject.DataRow
+		Get
+			Return m_TableRow.DataRow
+		End Get
+	End Property
+	Public Sub Delete() Implements Documents.IBusinessLogicObject.Delete
+		m_TableRow.MarkAsDeleted()
+	End Sub
+	Public Sub GenerateUpdateStatements(ByVal Statements As ArrayList) Implements Documents.IBusinessLogicObject.GenerateUpdateStatements
+		m_TableRow.GenerateUpdateStatements(Statements)
+	End Sub
+	Public Sub Update() Implements Documents.IBusinessLogicObject.Update
+		Dim Statements As New ArrayList
+		GenerateUpdateStatements(Statements)
+		Session.Connections.ExecuteADODotNetCommands(Statements, True)
+	End Sub
 	Public Overridable ReadOnly Property InDatabase As Boolean Implements Documents.IBusinessLogicObject.InDatabase
 		Get
 			Return m_TableRow.InDatabase

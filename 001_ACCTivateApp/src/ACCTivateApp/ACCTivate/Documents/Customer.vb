@@ -338,7 +338,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
     ''' This marks the customer, its info row and every ship-to. Nothing is written until the update
     ''' statements run.
     ''' </summary>
-    Public Sub Delete()
+    Public Sub Delete() Implements IBusinessLogicObject.Delete
       m_CustomerRow.MarkAsDeleted()
       m_CustomerInfoRow.MarkAsDeleted()
       For Each Row As CustomerShipTo In m_CustomerShipTos
@@ -346,12 +346,17 @@ Namespace ACCTivateApp.ACCTivate.Documents
       Next
     End Sub
 
-    Public ReadOnly Property MarkedAsDeleted As Boolean Implements ACCTivateAppInterfaces.ICustomer.MarkedAsDeleted
+    Public ReadOnly Property MarkedAsDeleted As Boolean Implements ACCTivateAppInterfaces.ICustomer.MarkedAsDeleted, IBusinessLogicObject.MarkedAsDeleted
       Get
         Return m_CustomerRow.MarkedAsDeleted
       End Get
     End Property
 
+    Private ReadOnly Property IBusinessLogicObject_DataRow() As DataRow Implements IBusinessLogicObject.DataRow
+      Get
+        Return m_CustomerRow.DataRow
+      End Get
+    End Property
     Public ReadOnly Property InDatabase As Boolean Implements ACCTivateAppInterfaces.ICustomer.InDatabase, IBusinessLogicObject.InDatabase
       Get
         Return m_CustomerRow.InDatabase
@@ -362,7 +367,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
     ''' Statements are added in order: customer row, info row, ship-tos, then contacts. When
     ''' creation is not allowed, the exception is raised before any statement is added.
     ''' </summary>
-    Public Overridable Sub GenerateUpdateStatements(Statements As ArrayList)
+    Public Overridable Sub GenerateUpdateStatements(Statements As ArrayList) Implements IBusinessLogicObject.GenerateUpdateStatements
 
       If Not InDatabase AndAlso Not m_CanCreateCustomer Then
         Throw New ACCTivateException("Intacct is configured to use a document sequence for customer IDs. Just-in-time synchronization with Intacct " &
@@ -383,7 +388,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
     End Sub
 
-    Public Overridable Sub Update()
+    Public Overridable Sub Update() Implements IBusinessLogicObject.Update
       Update(False)
     End Sub
 

@@ -47,18 +47,23 @@ Namespace ACCTivateApp.ACCTivate.Documents
                                 Converter)
         End Sub
 
-        Public Sub Delete()
+        Public Sub Delete() Implements IBusinessLogicObject.Delete
             ' This only marks the row. No command runs here, and the removal reaches the database
             ' through the update statements.
             m_CustomerContactRow.MarkAsDeleted()
         End Sub
 
-        Public ReadOnly Property MarkedAsDeleted() As Boolean
+        Public ReadOnly Property MarkedAsDeleted() As Boolean Implements IBusinessLogicObject.MarkedAsDeleted
             Get
                 Return m_CustomerContactRow.MarkedAsDeleted
             End Get
         End Property
 
+        Private ReadOnly Property IBusinessLogicObject_DataRow() As DataRow Implements IBusinessLogicObject.DataRow
+            Get
+                Return m_CustomerContactRow.DataRow
+            End Get
+        End Property
         Public ReadOnly Property InDatabase() As Boolean Implements IBusinessLogicObject.InDatabase
             Get
                 Return m_CustomerContactRow.InDatabase
@@ -68,11 +73,11 @@ Namespace ACCTivateApp.ACCTivate.Documents
         ''' <summary>
         ''' Overridable so a derived contact can add its own statements to the same list.
         ''' </summary>
-        Public Overridable Sub GenerateUpdateStatements(ByVal Statements As ArrayList)
+        Public Overridable Sub GenerateUpdateStatements(ByVal Statements As ArrayList) Implements IBusinessLogicObject.GenerateUpdateStatements
             Statements.Add(m_CustomerContactRow.GenerateUpdateStatement(False))
         End Sub
 
-        Public Overridable Sub Update()
+        Public Overridable Sub Update() Implements IBusinessLogicObject.Update
             Dim Statements As ArrayList = New ArrayList
             Me.GenerateUpdateStatements(Statements)
             ' Runs through the owning customer's session connections, so the contact opens nothing

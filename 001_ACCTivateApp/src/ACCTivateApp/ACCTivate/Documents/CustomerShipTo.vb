@@ -106,7 +106,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
     End Sub
 
     ' Mark the ship to record as deleted
-    Public Sub Delete()
+    Public Sub Delete() Implements IBusinessLogicObject.Delete
       ' Both rows are marked so the ship-to and its info go together.
       m_CustomerShipTo.MarkAsDeleted()
       m_CustomerShipToInfo.MarkAsDeleted()
@@ -115,7 +115,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
     ''' <summary>
     ''' Reads only the ship-to row's flag. Delete marks the info row at the same time.
     ''' </summary>
-    Public ReadOnly Property MarkedAsDeleted() As Boolean
+    Public ReadOnly Property MarkedAsDeleted() As Boolean Implements IBusinessLogicObject.MarkedAsDeleted
       Get
         Return m_CustomerShipTo.MarkedAsDeleted
       End Get
@@ -124,6 +124,11 @@ Namespace ACCTivateApp.ACCTivate.Documents
     ''' <summary>
     ''' Based on the ship-to row alone.
     ''' </summary>
+    Private ReadOnly Property IBusinessLogicObject_DataRow() As DataRow Implements IBusinessLogicObject.DataRow
+      Get
+        Return m_CustomerShipTo.DataRow
+      End Get
+    End Property
     Public ReadOnly Property InDatabase() As Boolean _
     Implements IBusinessLogicObject.InDatabase
       Get
@@ -135,7 +140,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
     ''' Adds two statements, ship-to row first, then info row. The same list may also collect
     ''' statements from other objects.
     ''' </summary>
-    Public Overridable Sub GenerateUpdateStatements(ByVal Statements As ArrayList)
+    Public Overridable Sub GenerateUpdateStatements(ByVal Statements As ArrayList) Implements IBusinessLogicObject.GenerateUpdateStatements
       Statements.Add(m_CustomerShipTo.GenerateUpdateStatement(False))
       Statements.Add(m_CustomerShipToInfo.GenerateUpdateStatement(False))
     End Sub
@@ -144,7 +149,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
     ''' Saves this ship-to by itself, sending both of its statements in one ExecuteADODotNetCommands
     ''' call.
     ''' </summary>
-    Public Overridable Sub Update()
+    Public Overridable Sub Update() Implements IBusinessLogicObject.Update
       Dim Statements As New ArrayList
 
       GenerateUpdateStatements(Statements)

@@ -11,5 +11,10 @@ Namespace ACCTivateApp.ACCTivate.Documents
 		ReadOnly Property Session() As Session
 		ReadOnly Property Log() As DataExchange.Log
 		ReadOnly Property InDatabase() As Boolean
+		ReadOnly Property MarkedAsDeleted() As Boolean
+		ReadOnly Property DataRow() As DataRow
+		Sub Delete()
+		Sub GenerateUpdateStatements(ByVal Statements As System.Collections.ArrayList)
+		Sub Update()
 	End Interface
 End Namespace

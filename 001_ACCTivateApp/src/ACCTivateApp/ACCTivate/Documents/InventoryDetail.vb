@@ -69,13 +69,23 @@ Namespace ACCTivateApp.ACCTivate.Documents
             End Get
         End Property
 
+        Private ReadOnly Property IBusinessLogicObject_DataRow() As DataRow Implements IBusinessLogicObject.DataRow
+            Get
+                Return m_InvDetailRow.DataRow
+            End Get
+        End Property
+        Public Sub Update() Implements IBusinessLogicObject.Update
+            Dim Statements As New ArrayList
+            GenerateUpdateStatements(Statements)
+            Session.Connections.ExecuteADODotNetCommands(Statements, True)
+        End Sub
         Public ReadOnly Property InDatabase As Boolean Implements IBusinessLogicObject.InDatabase
             Get
                 Return m_InvDetailRow.InDatabase
             End Get
         End Property
 
-        Public ReadOnly Property MarkedAsDeleted As Boolean
+        Public ReadOnly Property MarkedAsDeleted As Boolean Implements IBusinessLogicObject.MarkedAsDeleted
             Get
                 Return m_InvDetailRow.MarkedAsDeleted
             End Get
@@ -94,7 +104,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
 #Region "Generate update statements"
 
-        Public Sub Delete()
+        Public Sub Delete() Implements IBusinessLogicObject.Delete
             ' Calling Delete twice does nothing more.
             If m_InvDetailRow.MarkedAsDeleted Then Exit Sub
             ' A line never saved is also dropped from the transaction's Details list. It is still
@@ -104,7 +114,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
             NotifyPropertyChanged("MarkedAsDeleted")
         End Sub
 
-        Public Sub GenerateUpdateStatements(ByVal Statements As ArrayList)
+        Public Sub GenerateUpdateStatements(ByVal Statements As ArrayList) Implements IBusinessLogicObject.GenerateUpdateStatements
             Dim NewStatement As SqlCommand = m_InvDetailRow.GenerateUpdateStatement
             If NewStatement IsNot Nothing Then
                 ' Deleted lines and lines with no lot/serial keep the generated statement

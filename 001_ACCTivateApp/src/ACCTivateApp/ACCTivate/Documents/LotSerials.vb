@@ -295,6 +295,19 @@ Namespace ACCTivateApp.ACCTivate.Documents
                 m_Row.Location = value
             End Set
         End Property
+        Private ReadOnly Property IBusinessLogicObject_DataRow() As DataRow Implements IBusinessLogicObject.DataRow
+            Get
+                Return m_Row.DataRow
+            End Get
+        End Property
+        Public Sub Delete() Implements IBusinessLogicObject.Delete
+            m_Row.MarkAsDeleted()
+        End Sub
+        Public Sub Update() Implements IBusinessLogicObject.Update
+            Dim Statements As New ArrayList
+            GenerateUpdateStatements(Statements)
+            m_Parent.Session.Connections.ExecuteADODotNetCommands(Statements, True)
+        End Sub
         Public ReadOnly Property InDatabase() As Boolean Implements IBusinessLogicObject.InDatabase
             Get
                 Return m_Row.InDatabase
@@ -305,7 +318,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
                 Return m_Parent.Log
             End Get
         End Property
-        Public ReadOnly Property MarkedAsDeleted() As Boolean
+        Public ReadOnly Property MarkedAsDeleted() As Boolean Implements IBusinessLogicObject.MarkedAsDeleted
             Get
                 Return m_Row.MarkedAsDeleted
             End Get
@@ -324,7 +337,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
             End Get
         End Property
 
-        Public Sub GenerateUpdateStatements(ByVal Statements As ArrayList) Implements IInventoryLotSerial.GenerateUpdateStatements
+        Public Sub GenerateUpdateStatements(ByVal Statements As ArrayList) Implements IInventoryLotSerial.GenerateUpdateStatements, IBusinessLogicObject.GenerateUpdateStatements
             ' A record marked for deletion produces a DELETE only if it was stored. A record that
             ' was never stored produces no statement.
             If MarkedAsDeleted Then

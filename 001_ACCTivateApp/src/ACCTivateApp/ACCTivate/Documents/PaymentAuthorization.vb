@@ -135,7 +135,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
         ''' The guard makes a second Delete a no-op and keeps the payment from being listed as
         ''' deleted twice.
         ''' </summary>
-        Public Sub Delete()
+        Public Sub Delete() Implements IBusinessLogicObject.Delete
             If Me.m_Row.MarkedAsDeleted = False Then
                 Me.m_Row.MarkAsDeleted()
                 Me.m_SalesOrder.PaymentAuthorizationList.RemovePayment(Me)
@@ -151,6 +151,16 @@ Namespace ACCTivateApp.ACCTivate.Documents
             Captured = 2
         End Enum
 
+        Private ReadOnly Property IBusinessLogicObject_DataRow() As DataRow Implements IBusinessLogicObject.DataRow
+            Get
+                Return Me.m_Row.DataRow
+            End Get
+        End Property
+        Public Sub Update() Implements IBusinessLogicObject.Update
+            Dim Statements As New ArrayList
+            GenerateUpdateStatements(Statements)
+            Me.Session.Connections.ExecuteADODotNetCommands(Statements, True)
+        End Sub
         Public ReadOnly Property InDatabase As Boolean Implements IBusinessLogicObject.InDatabase
             Get
                 Return Me.m_Row.InDatabase
@@ -163,7 +173,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
             End Get
         End Property
 
-        Public ReadOnly Property MarkedAsDeleted As Boolean
+        Public ReadOnly Property MarkedAsDeleted As Boolean Implements IBusinessLogicObject.MarkedAsDeleted
             Get
                 Return Me.m_Row.MarkedAsDeleted
             End Get
@@ -183,7 +193,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
             Common.SetProperty(Me, PropertyName, Value, Me.m_Row.DataRow.Table.Columns(PropertyName), Converter)
         End Sub
 
-        Public Sub GenerateUpdateStatements(Statements As ArrayList)
+        Public Sub GenerateUpdateStatements(Statements As ArrayList) Implements IBusinessLogicObject.GenerateUpdateStatements
             Statements.Add(Me.m_Row.GenerateUpdateStatement(False))
         End Sub
     End Class

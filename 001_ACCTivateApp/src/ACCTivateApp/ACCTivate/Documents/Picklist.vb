@@ -1047,7 +1047,7 @@ Public Class Picklist
         PicklistExistsCmd.Parameters.Add("GUIDPicklist", SqlDbType.UniqueIdentifier).Value = StringToDBGUID(GUIDPicklist)
     End Function
 
-    Public Sub GenerateUpdateStatements(ByVal Statements As ArrayList)
+    Public Sub GenerateUpdateStatements(ByVal Statements As ArrayList) Implements IBusinessLogicObject.GenerateUpdateStatements
 
         If m_DataRow.PicklistID = "" Then
             m_DataRow.PicklistID = GetNextNumber(m_Session, "Picklist", True, PicklistExistsCmd())
@@ -1295,7 +1295,7 @@ Public Class Picklist
         m_Details.AcceptChanges()
     End Sub
 
-    Public Sub Update()
+    Public Sub Update() Implements IBusinessLogicObject.Update
         Dim Statements As New ArrayList
         GenerateUpdateStatements(Statements)
         m_Session.Connections.ExecuteADODotNetCommands(Statements, True)
@@ -1585,6 +1585,14 @@ Public Class Picklist
         End Set
     End Property
 
+    Private ReadOnly Property IBusinessLogicObject_DataRow() As DataRow Implements IBusinessLogicObject.DataRow
+        Get
+            Return m_DataRow.DataRow
+        End Get
+    End Property
+    Public Sub Delete() Implements IBusinessLogicObject.Delete
+        m_DataRow.MarkAsDeleted()
+    End Sub
     Public ReadOnly Property InDatabase() As Boolean Implements IBusinessLogicObject.InDatabase
         Get
             Return m_DataRow.InDatabase
@@ -1597,7 +1605,7 @@ Public Class Picklist
         End Get
     End Property
 
-    Public ReadOnly Property MarkedAsDeleted() As Boolean
+    Public ReadOnly Property MarkedAsDeleted() As Boolean Implements IBusinessLogicObject.MarkedAsDeleted
         Get
             Return m_DataRow.MarkedAsDeleted
         End Get

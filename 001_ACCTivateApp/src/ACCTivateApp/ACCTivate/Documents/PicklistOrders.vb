@@ -144,6 +144,16 @@ Namespace ACCTivateApp.ACCTivate.Documents
 		Public Sub SetProperty(ByVal PropertyName As String, ByVal Value As Object, ByVal DateTimeConverter As IConvert) Implements IBusinessLogicObject.SetProperty
 			Common.SetProperty(Me, PropertyName, Value, m_DataRow.DataRow.Table.Columns(PropertyName), DateTimeConverter)
 		End Sub
+		Private ReadOnly Property IBusinessLogicObject_DataRow() As DataRow Implements IBusinessLogicObject.DataRow
+			Get
+				Return m_DataRow.DataRow
+			End Get
+		End Property
+		Public Sub Update() Implements IBusinessLogicObject.Update
+			Dim Statements As New ArrayList
+			GenerateUpdateStatements(Statements)
+			Session.Connections.ExecuteADODotNetCommands(Statements, True)
+		End Sub
 		Public ReadOnly Property InDatabase() As Boolean Implements IBusinessLogicObject.InDatabase
 			Get
 				Return m_DataRow.InDatabase
@@ -154,12 +164,12 @@ Namespace ACCTivateApp.ACCTivate.Documents
 				Return m_Parent.Log
 			End Get
 		End Property
-		Public ReadOnly Property MarkedAsDeleted() As Boolean
+		Public ReadOnly Property MarkedAsDeleted() As Boolean Implements IBusinessLogicObject.MarkedAsDeleted
 			Get
 				Return m_DataRow.MarkedAsDeleted
 			End Get
 		End Property
-		Public Sub Delete()
+		Public Sub Delete() Implements IBusinessLogicObject.Delete
 			Dim Sequence As Integer
 			Dim GUIDOrder As String
 			Dim Details As Generic.List(Of PicklistDetail)
@@ -191,7 +201,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
 			' gone.
 			m_Parent.Details.ComputeRoute()
 		End Sub
-		Public Sub GenerateUpdateStatements(ByVal Statements As ArrayList)
+		Public Sub GenerateUpdateStatements(ByVal Statements As ArrayList) Implements IBusinessLogicObject.GenerateUpdateStatements
 			Statements.Add(m_DataRow.GenerateUpdateStatement(False))
 		End Sub
 		Public Sub AcceptChanges()

@@ -225,7 +225,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
             End Set
         End Property
 
-        Public ReadOnly Property DataRow As DataRow
+        Public ReadOnly Property DataRow As DataRow Implements IBusinessLogicObject.DataRow
             Get
                 Return mg.DataRow
             End Get
@@ -563,13 +563,16 @@ Namespace ACCTivateApp.ACCTivate.Documents
 #End Region
 
 #Region "IBusinessLogicObject"
+        Private Sub IBusinessLogicObject_Update() Implements IBusinessLogicObject.Update
+            Update()
+        End Sub
         Public ReadOnly Property InDatabase As Boolean Implements IBusinessLogicObject.InDatabase
             Get
                 Return mg.InDatabase
             End Get
         End Property
 
-        Public ReadOnly Property MarkedAsDeleted As Boolean
+        Public ReadOnly Property MarkedAsDeleted As Boolean Implements IBusinessLogicObject.MarkedAsDeleted
             Get
                 Return mg.MarkedAsDeleted
             End Get
@@ -587,7 +590,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
         ''' Marks the order and all of its lines and payments for deletion; Update removes them. An
         ''' order with invoices cannot be deleted.
         ''' </summary>
-        Public Sub Delete()
+        Public Sub Delete() Implements IBusinessLogicObject.Delete
             If HasInvoices Then Throw New ACCTivateWarningException("Order " & OrderNumber & " has invoices and cannot be deleted.")
             While SalesOrderDetails.Count > 0
                 SalesOrderDetails(SalesOrderDetails.Count - 1).Delete()
@@ -602,7 +605,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
         ''' A new order takes the next SalesOrder number here. Lot serial records come first and
         ''' the header before its lines, except on delete, when the lines go first.
         ''' </summary>
-        Public Sub GenerateUpdateStatements(ByVal Statements As ArrayList)
+        Public Sub GenerateUpdateStatements(ByVal Statements As ArrayList) Implements IBusinessLogicObject.GenerateUpdateStatements
             If Not mg.MarkedAsDeleted Then
                 If mg.OrderNumber = "" Then mg.OrderNumber = GetNextNumber(Session, "SalesOrder")
                 If Not ManualUpdatedDate Then mg.UpdatedDate = Now()

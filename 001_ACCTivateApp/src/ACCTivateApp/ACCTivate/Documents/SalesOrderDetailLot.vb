@@ -62,17 +62,22 @@ Namespace ACCTivateApp.ACCTivate.Documents
       Common.SetProperty(Me, PropertyName, Value, [Column], Converter)
     End Sub
 
+    Public Sub Update() Implements IBusinessLogicObject.Update
+      Dim Statements As New ArrayList
+      GenerateUpdateStatements(Statements)
+      Session.Connections.ExecuteADODotNetCommands(Statements, True)
+    End Sub
     Public ReadOnly Property InDatabase() As Boolean Implements IBusinessLogicObject.InDatabase
       Get
         Return Row.InDatabase
       End Get
     End Property
-    Public ReadOnly Property MarkedAsDeleted() As Boolean
+    Public ReadOnly Property MarkedAsDeleted() As Boolean Implements IBusinessLogicObject.MarkedAsDeleted
       Get
         Return Row.MarkedAsDeleted
       End Get
     End Property
-    Public ReadOnly Property DataRow() As DataRow
+    Public ReadOnly Property DataRow() As DataRow Implements IBusinessLogicObject.DataRow
       Get
         Return Row.DataRow
       End Get
@@ -86,7 +91,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
     ''' <summary>
     ''' Only marks the row. It is removed at save time, and the linked lot record is kept.
     ''' </summary>
-    Public Sub Delete()
+    Public Sub Delete() Implements IBusinessLogicObject.Delete
       Row.MarkAsDeleted()
 
       RaiseEvent Deleted(Me)
@@ -95,7 +100,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
     ''' Statement order matters. The lot record's statements are added before this row's statement,
     ''' so a lot record created here exists by the time the lookup prefixed below runs.
     ''' </summary>
-    Public Sub GenerateUpdateStatements(ByVal Statements As System.Collections.ArrayList)
+    Public Sub GenerateUpdateStatements(ByVal Statements As System.Collections.ArrayList) Implements IBusinessLogicObject.GenerateUpdateStatements
       Dim LotSerialRecord As InventoryLotSerial = Nothing
 
       ' Deleted rows never touch the lot record, so they add no lot statements.

@@ -128,19 +128,29 @@ Namespace ACCTivateApp.ACCTivate.Documents
 #End Region
 
 #Region "IBusinessLogicObject interface"
+		Private ReadOnly Property IBusinessLogicObject_DataRow() As DataRow Implements IBusinessLogicObject.DataRow
+			Get
+				Return m_InvTransactionRow.DataRow
+			End Get
+		End Property
+		Public Sub Update() Implements IBusinessLogicObject.Update
+			Dim Statements As New ArrayList
+			GenerateUpdateStatements(Statements)
+			Session.Connections.ExecuteADODotNetCommands(Statements, True)
+		End Sub
 		Public ReadOnly Property InDatabase() As Boolean Implements IBusinessLogicObject.InDatabase
 			Get
 				Return m_InvTransactionRow.InDatabase
 			End Get
 		End Property
 
-		Public ReadOnly Property MarkedAsDeleted() As Boolean
+		Public ReadOnly Property MarkedAsDeleted() As Boolean Implements IBusinessLogicObject.MarkedAsDeleted
 			Get
 				Return m_InvTransactionRow.MarkedAsDeleted
 			End Get
 		End Property
 
-		Public Sub Delete()
+		Public Sub Delete() Implements IBusinessLogicObject.Delete
 			' An unsaved transaction leaves the session's collection; a saved one stays so its
 			' delete statement is still generated.
 			If Not InDatabase Then InvSession.Transactions.Remove(Me)
@@ -168,7 +178,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
 		''' The transaction statement comes before its details. Details marked deleted are included
 		''' as well.
 		''' </summary>
-		Public Overridable Sub GenerateUpdateStatements(ByVal Statements As System.Collections.ArrayList)
+		Public Overridable Sub GenerateUpdateStatements(ByVal Statements As System.Collections.ArrayList) Implements IBusinessLogicObject.GenerateUpdateStatements
 			Statements.Add(m_InvTransactionRow.GenerateUpdateStatement(False))
 			For Each Detail As InventoryDetail In m_Details
 				Detail.GenerateUpdateStatements(Statements)
@@ -579,19 +589,24 @@ Namespace ACCTivateApp.ACCTivate.Documents
 #End Region
 
 #Region "IBusinessLogicObject interface"
+		Private ReadOnly Property IBusinessLogicObject_DataRow() As DataRow Implements IBusinessLogicObject.DataRow
+			Get
+				Return m_InvSessionRow.DataRow
+			End Get
+		End Property
 		Public ReadOnly Property InDatabase() As Boolean Implements IBusinessLogicObject.InDatabase
 			Get
 				Return m_InvSessionRow.InDatabase
 			End Get
 		End Property
 
-		Public ReadOnly Property MarkedAsDeleted() As Boolean
+		Public ReadOnly Property MarkedAsDeleted() As Boolean Implements IBusinessLogicObject.MarkedAsDeleted
 			Get
 				Return m_InvSessionRow.MarkedAsDeleted
 			End Get
 		End Property
 
-		Public Sub Delete()
+		Public Sub Delete() Implements IBusinessLogicObject.Delete
 			m_InvSessionRow.MarkAsDeleted()
 
 			Dim i As Integer = 0
@@ -641,7 +656,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
 			End Set
 		End Property
 
-		Public Sub GenerateUpdateStatements(ByVal Statements As System.Collections.ArrayList) Implements IInventorySession.GenerateUpdateStatements
+		Public Sub GenerateUpdateStatements(ByVal Statements As System.Collections.ArrayList) Implements IBusinessLogicObject.GenerateUpdateStatements, IInventorySession.GenerateUpdateStatements
 			'Verify we have a reg number - will need for lot serial generation
 			Verify()
 			m_LotSerials.GenerateUpdateStatements(Statements)
@@ -652,7 +667,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
 			Next
 		End Sub
 
-		Public Sub Update()
+		Public Sub Update() Implements IBusinessLogicObject.Update
 			Dim m_UpdateStatements As New System.Collections.ArrayList
 			GenerateUpdateStatements(m_UpdateStatements)
 			Me.Session.Connections.ExecuteADODotNetCommands(m_UpdateStatements, True)

@@ -247,7 +247,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
       End Get
     End Property
 
-    Public ReadOnly Property DataRow As DataRow
+    Public ReadOnly Property DataRow As DataRow Implements IBusinessLogicObject.DataRow
       Get
         Return jb.DataRow
       End Get
@@ -277,6 +277,11 @@ Namespace ACCTivateApp.ACCTivate.Documents
       Return New SalesOrderDetailLot(Me, OrderDetailLotRow)
     End Function
 
+    Public Sub Update() Implements IBusinessLogicObject.Update
+      Dim Statements As New ArrayList
+      GenerateUpdateStatements(Statements)
+      SalesOrder.Session.Connections.ExecuteADODotNetCommands(Statements, True)
+    End Sub
     Public ReadOnly Property InDatabase() As Boolean Implements IBusinessLogicObject.InDatabase, ISalesOrderDetail.InDatabase
       Get
         Return jb.InDatabase()
@@ -351,7 +356,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
     ''' <summary>
     ''' Lines on an issue are unlinked from the order instead of deleted, and their rows stay.
     ''' </summary>
-    Public Sub Delete() Implements ISalesOrderDetail.Delete
+    Public Sub Delete() Implements ISalesOrderDetail.Delete, IBusinessLogicObject.Delete
       Dim ErrorMessage As String = CanDelete()
       If ErrorMessage <> "" Then Throw New ACCTivateException(ErrorMessage)
       If GUIDIssue <> "" Then
@@ -380,7 +385,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
     ''' Component statements are queued before this line's, followed by the overridable extra
     ''' statements and then the lots.
     ''' </summary>
-    Friend Sub GenerateUpdateStatements(ByVal Statements As ArrayList)
+    Friend Sub GenerateUpdateStatements(ByVal Statements As ArrayList) Implements IBusinessLogicObject.GenerateUpdateStatements
       Subcomponents.GenerateUpdateStatements(Statements)
       Statements.Add(jb.GenerateUpdateStatement(False))
       GenerateAdditionalUpdateStatements(Statements)
@@ -3047,7 +3052,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
       End Get
     End Property
 
-    Public ReadOnly Property MarkedAsDeleted As Boolean Implements ISalesOrderDetail.MarkedAsDeleted
+    Public ReadOnly Property MarkedAsDeleted As Boolean Implements ISalesOrderDetail.MarkedAsDeleted, IBusinessLogicObject.MarkedAsDeleted
       Get
         Return jb.MarkedAsDeleted
       End Get
