@@ -110,6 +110,13 @@ Namespace ACCTivateApp.ACCTivate
             Return ToAdoDotNetGuid(Value)
         End Function
 
+        ''' <summary>
+        ''' A GUID as short text (base 64 of its bytes), for a key that must stand in for the GUID.
+        ''' </summary>
+        Public Shared Function EncodeGUID(ByVal Value As String) As String
+            Return Convert.ToBase64String(New Guid(Value).ToByteArray())
+        End Function
+
 #End Region
 
 #Region "Text"

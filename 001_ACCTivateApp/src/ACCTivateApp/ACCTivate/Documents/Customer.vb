@@ -413,7 +413,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
           Dim intacct As New Intacct(m_Session)
 
           If Not Me.MarkedAsDeleted Then
-            m_CustomerRow.CustId = intacct.SyncOneCustomerEntry(If(InDatabase, Intacct.EventLogOperation.Edit, Intacct.EventLogOperation.Insert), New Guid(Me.GUIDCustomer), "", True)
+            m_CustomerRow.CustId = intacct.SyncOneCustomerEntry(If(InDatabase, Intacct.EventLogOperation.eloUpdate, Intacct.EventLogOperation.eloInsert), New Guid(Me.GUIDCustomer), "", True)
             If m_CustomerRow.CustId = "" Then
               Success = False
             End If

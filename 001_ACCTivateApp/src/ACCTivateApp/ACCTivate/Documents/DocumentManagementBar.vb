@@ -273,7 +273,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
             If Definition <> m_Row.Definition Then
                 Me.m_Row.Definition = Definition
             End If
-            If IsIn(Me.m_Row.DataRow.RowState, DataRowState.Modified) Then
+            If Common.IsIn(Me.m_Row.DataRow.RowState, DataRowState.Modified) Then
                 Me.m_Row.UpdatedDate = Now()
                 Me.m_Row.UpdatedBy = Me.Session.User.LogonID
             End If

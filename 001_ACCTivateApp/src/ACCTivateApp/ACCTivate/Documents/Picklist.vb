@@ -1066,7 +1066,7 @@ Public Class Picklist
         ' First determine whether we will convert prices to inventory based on what we know
         ' at the beginning only.
         If m_DataRow.InDatabase AndAlso m_DataRow.PicklistStatus = Status.Picked AndAlso _
-            IsIn(CStr2(m_DataRow.DataRow("PicklistStatus", DataRowVersion.Original)), Status.ReadyToPick, Status.BeingPicked) Then
+            Common.IsIn(CStr2(m_DataRow.DataRow("PicklistStatus", DataRowVersion.Original)), Status.ReadyToPick, Status.BeingPicked) Then
             ' Make sure the all relevant sales order info is in sync with Picklist info.
             For Each PicklistOrder In m_Orders
                 Dim SalesOrder As New SalesOrder(m_Session, PicklistOrder.GUIDOrder, True)
@@ -1505,12 +1505,12 @@ Public Class Picklist
     End Property
     Public ReadOnly Property IsEditable() As Boolean
         Get
-            Return IsIn(PicklistStatus, Status.ReadyToPick, Status.BeingPicked, Status.OnHold)
+            Return Common.IsIn(PicklistStatus, Status.ReadyToPick, Status.BeingPicked, Status.OnHold)
         End Get
     End Property
     Public ReadOnly Property IsOpen() As Boolean
         Get
-            Return Not IsIn(PicklistStatus, Status.Invoiced, Status.Cancelled)
+            Return Not Common.IsIn(PicklistStatus, Status.Invoiced, Status.Cancelled)
         End Get
     End Property
     Public Shared Function PicklistStatusToDescription(ByVal Status As String) As String

@@ -378,7 +378,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
 			m_Parent.SetLength(TotalDistance)
 			m_Parent.SetLengthUnit(LengthUnit)
 
-			ItemsByLocation = ToDictionaryOfLists(Of PicklistDetail, Guid)(Me, Function(X) ToGuid(X.GUIDWHLocation))
+			ItemsByLocation = ObjectExtensions.ToDictionaryOfLists(Of PicklistDetail, Guid)(Me, Function(X) ToGuid(X.GUIDWHLocation))
 			Sequence = 1
 			' Details keyed by Guid.Empty are numbered after every routed location. Details whose
 			' location is missing from ItemLocations get no new sequence.

@@ -39,7 +39,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
         Case "B" : Return CStr2(dr("WorkFlowStatus")) = "O"
         Case "C" : Return CStr2(dr("WorkFlowStatus")) = "C"
         ' Any other order status may use any workflow status except "/", "O" and "C".
-        Case Else : Return Not IsIn(CStr2(dr("WorkFlowStatus")), "/", "O", "C")
+        Case Else : Return Not Common.IsIn(CStr2(dr("WorkFlowStatus")), "/", "O", "C")
       End Select
     End Function
 
@@ -502,7 +502,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
         End If
 
         ' The stored guid is taken from the branch row, not from the caller's string.
-        mg.GUIDBranch = IfNull(ToAdodbGuid(drNewBranch("GUIDBranch")), "", Nothing)
+        mg.GUIDBranch = Common.IfNull(ToAdodbGuid(drNewBranch("GUIDBranch")), "", Nothing)
       End Set
     End Property
 

@@ -700,7 +700,7 @@ Public Class Inventory
     ' The index advances only when nothing is removed, because RemoveAt shifts the following
     ' columns down.
     While I < CountSheetSectionDestinationDetails.Columns.Count
-      If Not IsIn(CountSheetSectionDestinationDetails.Columns(I).ColumnName, _
+      If Not Common.IsIn(CountSheetSectionDestinationDetails.Columns(I).ColumnName, _
                     "PhysicalCount", "Location", "ProductID", "LotNumber") Then
         CountSheetSectionDestinationDetails.Columns.RemoveAt(I)
       Else

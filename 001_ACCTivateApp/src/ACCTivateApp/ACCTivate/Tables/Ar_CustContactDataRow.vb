@@ -92,7 +92,7 @@ Public Class Ar_CustContactDataRow
         m__Row = Row
     End Sub
 
-    Public Overrides Function GenerateUpdateStatement(Optional ByVal AcceptChanges As Boolean = True) As SqlCommand
+    Public Overrides Function GenerateUpdateStatement(Optional ByVal AcceptChanges As Boolean = False) As SqlCommand
         Return SQLModifyGenerator.Generate(Me, TABLE_NAME, "1=0", True)
     End Function
 

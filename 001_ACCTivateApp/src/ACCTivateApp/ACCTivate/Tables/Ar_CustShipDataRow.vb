@@ -119,7 +119,7 @@ Public Class Ar_CustShipDataRow : Inherits TableRow
         m__Row = Row
     End Sub
 
-    Public Overrides Function GenerateUpdateStatement(Optional ByVal AcceptChanges As Boolean = True) As SqlClient.SqlCommand
+    Public Overrides Function GenerateUpdateStatement(Optional ByVal AcceptChanges As Boolean = False) As SqlClient.SqlCommand
         Return SQLModifyGenerator.Generate(Me, TABLE_NAME, "1=0", True)
     End Function
 

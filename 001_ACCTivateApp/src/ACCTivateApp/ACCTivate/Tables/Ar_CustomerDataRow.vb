@@ -134,7 +134,7 @@ Namespace ACCTivateApp.ACCTivate.Tables
             m__Row = Row
         End Sub
 
-        Public Overrides Function GenerateUpdateStatement(Optional ByVal AcceptChanges As Boolean = True) As SqlClient.SqlCommand
+        Public Overrides Function GenerateUpdateStatement(Optional ByVal AcceptChanges As Boolean = False) As SqlClient.SqlCommand
             Return SQLModifyGenerator.Generate(Me, TABLE_NAME, "1=0", True)
         End Function
 

@@ -66,7 +66,7 @@ Public Class AvalaraTaxCalculator
 			Request.DocCode = Doc.DocNumber
 			Request.DocDate = Doc.DocDate
 			' Credits are taxed as of Doc.TaxDate rather than the document date.
-			If IsIn(Doc.DocType, DocType.CreditMemo, DocType.CreditInvoice) Then
+			If Common.IsIn(Doc.DocType, DocType.CreditMemo, DocType.CreditInvoice) Then
 				Request.TaxOverride.TaxDate = Doc.TaxDate
 				Request.TaxOverride.TaxOverrideType = Avalara.AvaTax.Adapter.TaxService.TaxOverrideType.TaxDate
 				Request.TaxOverride.Reason = "Credit Memo"
@@ -84,7 +84,7 @@ Public Class AvalaraTaxCalculator
 			Request.LocationCode = Doc.BranchID
 			' Only invoices and credit invoices are committed. Orders and credit memos are
 			' calculated without being committed.
-			If IsIn(Doc.DocType, DocType.Invoice, DocType.CreditInvoice) Then
+			If Common.IsIn(Doc.DocType, DocType.Invoice, DocType.CreditInvoice) Then
 				Request.Commit = True
 			End If
 
@@ -132,7 +132,7 @@ Public Class AvalaraTaxCalculator
 			Dim Result As Avalara.AvaTax.Adapter.TaxService.GetTaxResult = Service.GetTax(Request)
 
 			If Result.ResultCode = Avalara.AvaTax.Adapter.SeverityLevel.Exception Or Result.ResultCode = Avalara.AvaTax.Adapter.SeverityLevel.Error Then
-				If IsIn(Doc.DocType, DocType.Invoice, DocType.CreditInvoice) Then
+				If Common.IsIn(Doc.DocType, DocType.Invoice, DocType.CreditInvoice) Then
 					' A single DocStatusError on an invoice or credit invoice is reported as a
 					' duplicate document number.
 					If Result.Messages.Count = 1 Then
@@ -166,7 +166,7 @@ Public Class AvalaraTaxCalculator
 		Dim Result As Avalara.AvaTax.Adapter.TaxService.CancelTaxResult = Service.CancelTax(Request)
 
 		' Success and warning both count as done.
-		If Not IsIn(Result.ResultCode, Avalara.AvaTax.Adapter.SeverityLevel.Success, Avalara.AvaTax.Adapter.SeverityLevel.Warning) Then
+		If Not Common.IsIn(Result.ResultCode, Avalara.AvaTax.Adapter.SeverityLevel.Success, Avalara.AvaTax.Adapter.SeverityLevel.Warning) Then
 			' A lone DocumentNotFoundError is accepted, so cancelling a document the service never
 			' had still succeeds.
 			If Result.ResultCode = Avalara.AvaTax.Adapter.SeverityLevel.Error AndAlso Result.Messages.Count = 1 AndAlso Result.Messages.Item(0).Name = "DocumentNotFoundError" Then

@@ -66,7 +66,7 @@ Partial Public Class SalesOrderTaxDocument
         Get
             ' Invoices are dated by the invoice date. TaxDate below stays the order date either
             ' way.
-            If IsIn(Me.DocType, Tax.DocType.Invoice, Tax.DocType.CreditInvoice) Then
+            If Common.IsIn(Me.DocType, Tax.DocType.Invoice, Tax.DocType.CreditInvoice) Then
                 Return m_InvoiceDate
             Else
                 Return m_Order.OrderDate

@@ -341,7 +341,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
 		Public Property ExchangeRate() As Decimal
 			Get
 				' A null rate reads as 1.
-				Return IfNull(m_InvTransactionRow.ExchangeRate, 1D, Nothing)
+				Return Common.IfNull(m_InvTransactionRow.ExchangeRate, 1D, Nothing)
 			End Get
 			Set(ByVal value As Decimal)
 				m_InvTransactionRow.ExchangeRate = value

@@ -164,7 +164,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
       jb.ComponentLevel = 0
 
       ' New lines on orders in status C, X or R start completed.
-      jb.Completed = IsIn(SalesOrder.OrderStatus, "C", "X", "R")
+      jb.Completed = Common.IsIn(SalesOrder.OrderStatus, "C", "X", "R")
 
       pSalesOrder = SalesOrder
 
@@ -642,12 +642,12 @@ Namespace ACCTivateApp.ACCTivate.Documents
       Dim MaintainInventoryType = SalesOrder.Session.Connections.ReturnValue("SELECT MaintainInventoryType FROM tbProduct WHERE GUIDProduct = " & DBQuote(GUIDProduct), Nothing) & ""
       Select Case MaintainInventoryType
         Case Inventory.ItemType.itDropShipOnly
-          If Not IsIn(ToLineType, "D") Then
+          If Not Common.IsIn(ToLineType, "D") Then
             Message = "Cannot change line type.  Product is drop-ship only."
             Return False
           End If
         Case Inventory.ItemType.itSpecialOrder
-          If Not IsIn(ToLineType, "S") Then
+          If Not Common.IsIn(ToLineType, "S") Then
             Message = "Cannot change line type.  Product is special-order only."
             Return False
           End If
@@ -863,11 +863,11 @@ Namespace ACCTivateApp.ACCTivate.Documents
                                          ByVal CostMethod As String,
                                          ByVal MaintainInventoryType As Integer,
                                          ByVal AssemblyType As String) As Boolean
-      Dim bStandardOrSpecialOrder = IsIn(LineType, "P", "S")
+      Dim bStandardOrSpecialOrder = Common.IsIn(LineType, "P", "S")
       Dim bNonInventoriedProduct = (MaintainInventoryType = 0)
       Dim bProductCostMethodEmpty = (CostMethod = "")
       Dim bProductCostMethodStandard = (CostMethod = "S")
-      Dim bKitOrAssembly = IsIn(AssemblyType, "K", "S")
+      Dim bKitOrAssembly = Common.IsIn(AssemblyType, "K", "S")
 
       If bProductCostMethodStandard Then
         'Standard cost method - any assembly type or line type
@@ -1676,7 +1676,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
       '#### SCENARIO 2 ####'
       'The order is a credit order
-      If IsIn(SalesOrder.OrderType, "C") Then
+      If Common.IsIn(SalesOrder.OrderType, "C") Then
         'Important, since user can set it negative for return quantities
         SetQtyScheduled(QtyOrdered - QtyScheduleThis)
         Return
@@ -1713,7 +1713,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
           Else
             'Kits, Child Member Counts
             QtyAssembled = 999999999
-            If IsIn(AssemblyType, "K", "B") Then
+            If Common.IsIn(AssemblyType, "K", "B") Then
               'Since top-level kits are also assemblies and parent/child lot and serial numbers must match up,
               'figure out how many kits you can assemble when backordered
               For Each d As SalesOrderDetail In Subcomponents
@@ -2666,7 +2666,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
             ' A P or S line whose product is not stocked in the chosen warehouse prompts to add
             ' that warehouse. If no prompt is shown or nothing is added, the line becomes an N
             ' line with no warehouse.
-            If ProductFound AndAlso IsIn(_NewLineType, "P", "S") AndAlso (WarehouseDataTable.Rows.Count = 0 OrElse WarehouseNotStocked()) Then
+            If ProductFound AndAlso Common.IsIn(_NewLineType, "P", "S") AndAlso (WarehouseDataTable.Rows.Count = 0 OrElse WarehouseNotStocked()) Then
               If Not _NewGUIDWarehouse.HasValue Then
                 Throw New ACCTivateException("Product '" & CStr2(ProductRow("ProductID")) & "' is not stocked in any warehouse.")
               End If
@@ -2763,7 +2763,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
                     End If
                   End If
                   If ProductMaintainInventoryType = Inventory.ItemType.itSpecialOrder And _NewLineType <> "S" Then
-                    If IsIn(_NewLineType, "P", "D") Then
+                    If Common.IsIn(_NewLineType, "P", "D") Then
                       _NewLineType = "S"
                     Else
                       Throw New ACCTivateException("Product ID '" & ProductRow("ProductID") & "' is for special order only")
@@ -2918,13 +2918,13 @@ Namespace ACCTivateApp.ACCTivate.Documents
     ''' top-level line.
     ''' </summary>
     Private Sub RefreshComponents(ByVal Action As SalesOrderDetail.RefreshAction, ByVal RenumberSubLineNumbers As Boolean)
-      If IsIn(Action, RefreshAction.DeleteComponents, RefreshAction.RevertComponents) OrElse Not IsIn(LineType, "P", "S") Then
+      If Common.IsIn(Action, RefreshAction.DeleteComponents, RefreshAction.RevertComponents) OrElse Not Common.IsIn(LineType, "P", "S") Then
         While Subcomponents.Count > 0
           Subcomponents.Item(Subcomponents.Count - 1).DeleteMe()
         End While
       End If
 
-      If IsIn(LineType, "P", "S") Then
+      If Common.IsIn(LineType, "P", "S") Then
         'kits, assemblies
         If Action = RefreshAction.RevertComponents Then
           GetComponents(True)
@@ -3091,7 +3091,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
     End Property
 
     Friend Sub ComputeSubtotals()
-      Dim InvoiceByQty As Boolean = IsIn(InventoryControlType, "L", "#", "N")
+      Dim InvoiceByQty As Boolean = Common.IsIn(InventoryControlType, "L", "#", "N")
       Dim QtyScheduledAdjusted As Decimal = CDec2(QtyScheduled, 0D)
       Select Case PriceUnitFactorType
         Case "S", ""
