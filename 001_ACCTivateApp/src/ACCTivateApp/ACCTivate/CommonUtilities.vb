@@ -129,6 +129,19 @@ Namespace ACCTivateApp.ACCTivate
             Return ObjectExtensions.DBQuote(Value, DoubleApostrophes)
         End Function
 
+        ''' <summary>
+        ''' A positive number in letters: 1 is A, 26 is Z, 27 is AA.
+        ''' </summary>
+        Public Shared Function ToBase26(ByVal Value As Integer) As String
+            Dim Result As String = ""
+            While Value > 0
+                Value -= 1
+                Result = ChrW(AscW("A"c) + Value Mod 26) & Result
+                Value \= 26
+            End While
+            Return Result
+        End Function
+
         Public Shared Function IsIn(Of T)(ByVal Value As T, ByVal ParamArray CheckList As T()) As Boolean
             Return ObjectExtensions.IsIn(Value, CheckList)
         End Function

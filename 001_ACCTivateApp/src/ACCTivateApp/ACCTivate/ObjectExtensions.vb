@@ -2421,7 +2421,7 @@ Public Module ObjectExtensions
     ''' <returns>the datarow in this view with a key</returns>
     ''' <remarks></remarks>
     <Extension()>
-    Public Function FindRow(This As DataView, Key() As Object) As DataRow
+    Public Function FindRow(This As DataView, ParamArray Key() As Object) As DataRow
         'Finds first row with the specified key value from This dataview's primary key
         Dim Index As Integer = This.Find(Key)
         If Index < 0 Then Return Nothing
@@ -2456,7 +2456,7 @@ Public Module ObjectExtensions
     ''' <returns>returns an array of datarows with a key from the dataview</returns>
     ''' <remarks></remarks>
     <Extension()>
-    Public Function FindDataRows(This As DataView, Key() As Object) As DataRow()
+    Public Function FindDataRows(This As DataView, ParamArray Key() As Object) As DataRow()
         'returns an array of datarows with a key from the dataview
         Dim Ret As New List(Of DataRow)
 
