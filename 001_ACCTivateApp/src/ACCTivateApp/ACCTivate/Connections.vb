@@ -259,10 +259,10 @@ Namespace ACCTivateApp.ACCTivate
 #Region "ADODB.Recordsets NOT VELVATRA Recommended..."
     <CLSCompliant(False)> _
     Public Function ReturnRS(ByVal Sql As String, _
-                             ByVal CursorType As ADODB.CursorTypeEnum, _
-                             ByVal CursorLocation As ADODB.CursorLocationEnum, _
-                             ByVal LockType As ADODB.LockTypeEnum, _
-                             ByVal CommandType As ADODB.CommandTypeEnum, _
+                             Optional ByVal CursorType As ADODB.CursorTypeEnum = ADODB.CursorTypeEnum.adOpenStatic, _
+                             Optional ByVal CursorLocation As ADODB.CursorLocationEnum = ADODB.CursorLocationEnum.adUseClient, _
+                             Optional ByVal LockType As ADODB.LockTypeEnum = ADODB.LockTypeEnum.adLockOptimistic, _
+                             Optional ByVal CommandType As ADODB.CommandTypeEnum = ADODB.CommandTypeEnum.adCmdText, _
                              Optional ByVal DisconnectedSet As Boolean = False) As ADODB.Recordset
       Return Me.m_CompanyConnectionInformation.Application.ReturnRS(Me.ConnectionADODB, Sql, CursorType, CursorLocation, LockType, CommandType, DisconnectedSet)
     End Function

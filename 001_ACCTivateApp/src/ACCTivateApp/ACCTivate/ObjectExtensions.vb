@@ -2639,6 +2639,14 @@ Public Module ObjectExtensions
         'returns the GUID as an string for SQL Use or DBNull if it isn't valid
         Return Common.ToAdoDotNetGuid(This)
     End Function
+    ''' <summary>
+    ''' The GUID a string holds, or Guid.Empty for an empty or invalid one.
+    ''' </summary>
+    <Extension()>
+    Public Function ToGuid(This As String) As Guid
+        Return Common.ToGuid(This)
+    End Function
+
 
     ''' <summary>
     ''' returns this as an adodb.legacy string

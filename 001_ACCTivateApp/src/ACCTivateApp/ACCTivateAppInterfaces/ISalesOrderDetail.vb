@@ -2,7 +2,6 @@ Namespace ACCTivateApp.ACCTivateAppInterfaces
 	Public Interface ISalesOrderDetail
 		ReadOnly Property InDatabase As Boolean
 		Sub Delete()
-		Property IsDiscreteUnit As Boolean
 		Property WarehouseID As String
 		Function IsWarehouseRequired() As Boolean
 		Property Taxable As Boolean

@@ -9,7 +9,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
         Implements IBusinessLogicObject
         Implements ISalesOrder
 
-        Public Shared Function GetUpdateGUIDOrderWorkFlowStatusSQL(ByVal Session As ACCTivateApp.Session, _
+        Public Shared Function GetUpdateGUIDOrderWorkFlowStatusSQL(ByVal Session As Session, _
                                                                    ByVal NewGUIDOrderWorkFlowStatus As String, _
                                                                    ByVal WhereClause As String) As String
             ' The time is read once so that UpdatedDate and WorkFlowStatusDate get exactly the
