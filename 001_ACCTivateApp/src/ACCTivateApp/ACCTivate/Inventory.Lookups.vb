@@ -66,5 +66,35 @@ Partial Public Class Inventory
             Next
         Next
     End Sub
+
+    ''' <summary>
+    ''' The posted quantity and value of a product in a warehouse (and bin location, when one is
+    ''' given) from tbINVTransactionDetail, up to and including AsOfDate when it has a value, with
+    ''' the unit cost they give (value / quantity, rounded to Decimals; 0 with nothing on hand).
+    ''' </summary>
+    Public Shared Sub GetInventoryOnHand(ByVal Session As Session, ByVal GUIDProduct As String, ByVal GUIDWarehouse As String, ByRef Quantity As Decimal, ByRef Value As Decimal,
+                                         ByVal Decimals As Integer, ByRef UnitCost As Decimal, Optional ByVal AsOfDate As Date? = Nothing, Optional ByVal GUIDWHLocation As String = "")
+        Dim Cmd As New SqlCommand("SELECT COALESCE(SUM(Quantity), 0) AS Quantity, COALESCE(SUM(Amount), 0) AS Amount FROM tbINVTransactionDetail" &
+                                  " WHERE GUIDProduct = @GUIDProduct AND GUIDWarehouse = @GUIDWarehouse AND PostedToINV = 1" &
+                                  If(AsOfDate.HasValue, " AND TransactionDate < @Before", "") &
+                                  If(GUIDWHLocation <> "", " AND GUIDWHLocation = @GUIDWHLocation", ""))
+        Cmd.Parameters.AddWithValue("@GUIDProduct", Common.ToGuid(GUIDProduct))
+        Cmd.Parameters.AddWithValue("@GUIDWarehouse", Common.ToGuid(GUIDWarehouse))
+        If AsOfDate.HasValue Then Cmd.Parameters.AddWithValue("@Before", AsOfDate.Value.Date.AddDays(1))
+        If GUIDWHLocation <> "" Then Cmd.Parameters.AddWithValue("@GUIDWHLocation", Common.ToGuid(GUIDWHLocation))
+        Dim Totals As DataRow = Session.Connections.ReturnDataTable(Cmd, "OnHand").Rows(0)
+        Quantity = Common.CDec2(Totals("Quantity"), 0D)
+        Value = Common.CDec2(Totals("Amount"), 0D)
+        UnitCost = If(Quantity = 0, 0D, Common.SymArithRound(Value / Quantity, Decimals))
+    End Sub
+
+    ''' <summary>
+    ''' The fiscal year and period of a date (today when none is given), from the company's first
+    ''' fiscal month.
+    ''' </summary>
+    Public Shared Sub GetFinancialYearPeriod(ByVal Session As Session, ByRef FiscalYear As Integer, ByRef Period As Integer, Optional ByVal TransactionDate As Date? = Nothing)
+        Dim Description As String = ""
+        Session.Company.GetAccountingPeriod(If(TransactionDate, Date.Today), FiscalYear, Period, Description)
+    End Sub
 End Class
 End Namespace
