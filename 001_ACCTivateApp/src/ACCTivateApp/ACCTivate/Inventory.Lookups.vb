@@ -96,5 +96,27 @@ Partial Public Class Inventory
         Dim Description As String = ""
         Session.Company.GetAccountingPeriod(If(TransactionDate, Date.Today), FiscalYear, Period, Description)
     End Sub
+    ''' <summary>
+    ''' Gives a product its tbProductWarehouse record in a warehouse when it has none. False, with
+    ''' the reason in ErrorMessage, when the product or the warehouse is missing.
+    ''' </summary>
+    Public Shared Function AddProductWarehouse(ByVal Session As Session, ByVal GUIDProduct As Object, ByVal GUIDWarehouse As Object, Optional ByRef ErrorMessage As String = "") As Boolean
+        Dim Product As Guid? = Common.ToNullableGuid(GUIDProduct)
+        Dim Warehouse As Guid? = Common.ToNullableGuid(GUIDWarehouse)
+        If Not Product.HasValue OrElse Not Warehouse.HasValue Then
+            ErrorMessage = "A product and a warehouse are needed for a product warehouse record."
+            Return False
+        End If
+        Dim Cmd As New SqlCommand("SELECT COUNT(*) FROM tbProductWarehouse WHERE GUIDProduct = @GUIDProduct AND GUIDWarehouse = @GUIDWarehouse")
+        Cmd.Parameters.AddWithValue("@GUIDProduct", Product.Value)
+        Cmd.Parameters.AddWithValue("@GUIDWarehouse", Warehouse.Value)
+        If CInt(Session.Connections.ReturnValue(Cmd)) > 0 Then Return True
+        Cmd = New SqlCommand("INSERT INTO tbProductWarehouse (GUIDProductWarehouse, GUIDProduct, GUIDWarehouse) VALUES (@GUIDProductWarehouse, @GUIDProduct, @GUIDWarehouse)")
+        Cmd.Parameters.AddWithValue("@GUIDProductWarehouse", Guid.NewGuid())
+        Cmd.Parameters.AddWithValue("@GUIDProduct", Product.Value)
+        Cmd.Parameters.AddWithValue("@GUIDWarehouse", Warehouse.Value)
+        Session.Connections.ExecuteADODotNetCommands(New ArrayList From {Cmd}, True)
+        Return True
+    End Function
 End Class
 End Namespace

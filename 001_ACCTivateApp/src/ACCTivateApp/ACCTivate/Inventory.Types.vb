@@ -20,6 +20,16 @@ Partial Public Class Inventory
         itShipping = 102
     End Enum
 
+    ''' <summary>
+    ''' A product in a warehouse, with a lot or serial (Guid.Empty for none). It compares by
+    ''' value, so it serves as a dictionary key.
+    ''' </summary>
+    Public Structure ProductWarehouse
+        Public GUIDProduct As Guid
+        Public GUIDWarehouse As Guid
+        Public GUIDINVLotSerial As Guid
+    End Structure
+
 End Class
 
 ''' <summary>

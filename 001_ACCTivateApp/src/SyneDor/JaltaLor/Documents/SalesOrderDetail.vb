@@ -112,13 +112,13 @@ Namespace ACCTivateApp.ACCTivate.Documents
     Public ReadOnly Property RegNumber As Integer
       Get
         If Not jb.DataRow.HasField("RegNumber") Then Return -1
-        Return IfNull(jb.DataRow.Value(Of Integer?)("RegNumber"), -1)
+        Return Common.IfNull(jb.DataRow.Value(Of Integer?)("RegNumber"), -1)
       End Get
     End Property
     Public ReadOnly Property TransactionNumber As Integer
       Get
         If Not jb.DataRow.HasField("TransactionNumber") Then Return -1
-        Return IfNull(jb.DataRow.Value(Of Integer?)("TransactionNumber"), -1)
+        Return Common.IfNull(jb.DataRow.Value(Of Integer?)("TransactionNumber"), -1)
       End Get
     End Property
 
