@@ -130,32 +130,6 @@ Namespace ACCTivateApp.ACCTivate
         End Function
 
         ''' <summary>
-        ''' Appends the records of a recordset, from its first, to a DataTable by column name (fields
-        ''' without a column are left out). With AcceptChanges the rows stand as loaded from the
-        ''' database; without, as new rows to insert. When the dictionaries are given, each row is
-        ''' paired with its record's bookmark.
-        ''' </summary>
-        Public Shared Sub CopyRecordsetToDataTable(ByVal Recordset As ADODB.Recordset, ByVal Table As DataTable, ByVal AcceptChanges As Boolean,
-                                                   ByVal BookmarkToDataRow As Dictionary(Of Object, DataRow), ByVal DataRowToBookmark As Dictionary(Of DataRow, Object),
-                                                   ByVal RecordsetUtilities As ACCTivateAppInterfaces.IRecordsetUtilities)
-            If Recordset.BOF AndAlso Recordset.EOF Then Return
-            Recordset.MoveFirst()
-            Do While Not Recordset.EOF
-                Dim Row As DataRow = Table.NewRow()
-                For Each Field As ADODB.Field In Recordset.Fields
-                    If Table.Columns.Contains(Field.Name) Then Row(Field.Name) = If(Field.Value, DBNull.Value)
-                Next
-                Table.Rows.Add(Row)
-                If AcceptChanges Then Row.AcceptChanges()
-                If BookmarkToDataRow IsNot Nothing Then
-                    BookmarkToDataRow.Add(Recordset.Bookmark, Row)
-                    DataRowToBookmark.Add(Row, Recordset.Bookmark)
-                End If
-                Recordset.MoveNext()
-            Loop
-        End Sub
-
-        ''' <summary>
         ''' A positive number in letters: 1 is A, 26 is Z, 27 is AA.
         ''' </summary>
         Public Shared Function ToBase26(ByVal Value As Integer) As String
