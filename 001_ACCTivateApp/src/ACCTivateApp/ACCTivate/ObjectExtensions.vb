@@ -2023,6 +2023,15 @@ Public Module ObjectExtensions
     End Function
 
     ''' <summary>
+    ''' The field's value as T, or ThenThis when it is null.
+    ''' </summary>
+    <Extension(), CLSCompliant(False)>
+    Public Function IfNull(Of T)(This As ADODB.Field, ThenThis As T) As T
+        If This.IsNull Then Return ThenThis
+        Return CType(This.Value, T)
+    End Function
+
+    ''' <summary>
     ''' Returns This if not isnull(This) Else returns ThenThis 
     ''' </summary>
     ''' <param name="This">field to explicitly return as an integer</param>

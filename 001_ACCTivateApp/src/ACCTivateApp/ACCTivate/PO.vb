@@ -152,7 +152,7 @@ Namespace ACCTivateApp.ACCTivate
 
                 ' A PO recordset with no current record is treated as balanced, and nothing is
                 ' touched.
-                If rsPO.HasRecords(fCheckEOF:=True).IsFalse Then
+                If rsPO.HasRecords().IsFalse Then
                     Return True
                 Else
                     location = "Rate/TaxIncl"
@@ -163,10 +163,10 @@ Namespace ACCTivateApp.ACCTivate
                     Dim pdtl As PODetailAmts
 
                     location = "DetailLoop"
-                    If rsPODetail.HasRecords(fCheckEOF:=True) Then
+                    If rsPODetail.HasRecords() Then
                         While Not rsPODetail.EOF
                             pdtl = New PODetailAmts
-                            Select Case rsPODetail.Fields("LineType").AsString(asType:=-1).IfEmpty("")
+                            Select Case rsPODetail.Fields("LineType").AsString(-1).IfEmpty("")
                                 Case "P", "D", "S", "N", "J"
                                     location = "Non-Charge"
                                     If rsPODetail.Fields("PriceInvoiced").IfNull(Of Decimal)(0) = 0 Then
@@ -247,7 +247,7 @@ Namespace ACCTivateApp.ACCTivate
 
                             ' Lines without a line type stop the whole check with a message for
                             ' the user.
-                            If rsPODetail.Fields("LineType").AsString(asType:=-1).IsEmpty Then Throw New ACCTivateException("Invalid line type, please edit the Purchase Order and correct the item.")
+                            If rsPODetail.Fields("LineType").AsString(-1).IsEmpty Then Throw New ACCTivateException("Invalid line type, please edit the Purchase Order and correct the item.")
                             pdtl.OpenAmt = Inventory.AmountOutstandingFromRS(Session, rsPODetail, rate, fTaxIncluded)
 
                             PO.Amount += pdtl.Amount
@@ -260,7 +260,7 @@ Namespace ACCTivateApp.ACCTivate
                             PO.Received += pdtl.Received
                             PO.Invoiced += pdtl.Invoiced
                             If pdtl.HasError Then
-                                BalanceMsg &= vbCrLf & "Line" & rsPODetail.Fields("LineNumber").AsString(asType:=-1).IfEmpty("?").PadLeft(4) & ": " & rsPODetail.Fields("ProductID").AsString(asType:=-1).IfEmpty(rsPODetail.Fields("Description").AsString(asType:=-1).IfEmpty("<unknown>")).PadRight(16) & vbCrLf & vbTab & pdtl.Message.Replace(", ", vbCrLf & vbTab)
+                                BalanceMsg &= vbCrLf & "Line" & rsPODetail.Fields("LineNumber").AsString(-1).IfEmpty("?").PadLeft(4) & ": " & rsPODetail.Fields("ProductID").AsString(-1).IfEmpty(rsPODetail.Fields("Description").AsString(-1).IfEmpty("<unknown>")).PadRight(16) & vbCrLf & vbTab & pdtl.Message.Replace(", ", vbCrLf & vbTab)
                             End If
 
                             rsPODetail.MoveNext()
@@ -297,7 +297,7 @@ Namespace ACCTivateApp.ACCTivate
                     PO.HasError = PO.HasError Or PODetail_AmountNeedsUpdate(Data:=rsPO, ColName:="TotalAmountInvoiced", MatchAmt:=PO.Invoiced, Msg:=PO.Message)
 
                     If PO.HasError Then
-                        PO.Message = "Balancing discrepancy in PO: " & rsPO.Fields("PONumber").AsString(asType:=-1).IfEmpty("???") & vbCrLf & vbCrLf & PO.Message.Replace(", ", vbCrLf) & vbCrLf & BalanceMsg
+                        PO.Message = "Balancing discrepancy in PO: " & rsPO.Fields("PONumber").AsString(-1).IfEmpty("???") & vbCrLf & vbCrLf & PO.Message.Replace(", ", vbCrLf) & vbCrLf & BalanceMsg
                     End If
 
                     ' BalanceMsg ends up empty when everything balances. Otherwise it holds the
@@ -311,8 +311,8 @@ Namespace ACCTivateApp.ACCTivate
             Catch ex As Exception
                 Dim logUserLoc As String = ""
                 Try
-                    If rsPO.HasRecords Then logUserLoc = " - PO {0}".FormatWith(rsPO.Fields("PONumber").AsString(asType:=-1).IfEmpty("<unknown>"))
-                    If rsPODetail.HasRecords Then logUserLoc = "{0}, line {1}, product {2}".FormatWith(logUserLoc, rsPODetail.Fields("LineNumber").AsString(asType:=-1).IfEmpty("<unknown>"), rsPODetail.Fields("ProductID").AsString(asType:=-1).IfEmpty("<unknown>"))
+                    If rsPO.HasRecords Then logUserLoc = " - PO {0}".FormatWith(rsPO.Fields("PONumber").AsString(-1).IfEmpty("<unknown>"))
+                    If rsPODetail.HasRecords Then logUserLoc = "{0}, line {1}, product {2}".FormatWith(logUserLoc, rsPODetail.Fields("LineNumber").AsString(-1).IfEmpty("<unknown>"), rsPODetail.Fields("ProductID").AsString(-1).IfEmpty("<unknown>"))
                 Finally
 
                 End Try

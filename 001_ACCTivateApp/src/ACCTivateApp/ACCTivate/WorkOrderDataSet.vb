@@ -738,7 +738,7 @@ Namespace ACCTivateApp.ACCTivate
     ''' </summary>
     Private Shared Function GUIDListToString(ByVal Values As IEnumerable(Of Guid)) As String
       Dim ToReturn As New System.Text.StringBuilder
-      For Each Value In Values
+      For Each Value As Guid In Values
         If ToReturn.Length > 0 Then
           ToReturn.Append(", ")
         End If
