@@ -345,8 +345,12 @@ Public Class Company
         Return FindRow(GetTable("tbShipVia", "SELECT * FROM tbShipVia"), "ShipVia", ShipVia)
     End Function
 
-    Public Function GetCustomerTypeFromGUIDCustomer(ByVal GUIDCustomerType As Object) As DataRow
-        Return FindRow(GetTable("tbCustomerType", "SELECT * FROM tbCustomerType"), Common.CustomerTypePK, GUIDCustomerType)
+    ''' <summary>
+    ''' The customer type ID of a customer type GUID; "" for none.
+    ''' </summary>
+    Public Function GetCustomerTypeFromGUIDCustomer(ByVal GUIDCustomerType As Object) As String
+        Dim Row As DataRow = FindRow(GetTable("tbCustomerType", "SELECT * FROM tbCustomerType"), Common.CustomerTypePK, GUIDCustomerType)
+        Return If(Row Is Nothing, "", Row("CustomerType") & "")
     End Function
 
     ''' <summary>
