@@ -110,6 +110,13 @@ Namespace ACCTivateApp.ACCTivate
             Return ToAdoDotNetGuid(Value)
         End Function
 
+        ''' <summary>
+        ''' A GUID as short text (base 64 of its bytes), for a key that must stand in for the GUID.
+        ''' </summary>
+        Public Shared Function EncodeGUID(ByVal Value As String) As String
+            Return Convert.ToBase64String(New Guid(Value).ToByteArray())
+        End Function
+
 #End Region
 
 #Region "Text"
@@ -120,6 +127,19 @@ Namespace ACCTivateApp.ACCTivate
 
         Public Shared Function DBQuote(ByVal Value As String, Optional ByVal DoubleApostrophes As Boolean = False) As String
             Return ObjectExtensions.DBQuote(Value, DoubleApostrophes)
+        End Function
+
+        ''' <summary>
+        ''' A positive number in letters: 1 is A, 26 is Z, 27 is AA.
+        ''' </summary>
+        Public Shared Function ToBase26(ByVal Value As Integer) As String
+            Dim Result As String = ""
+            While Value > 0
+                Value -= 1
+                Result = ChrW(AscW("A"c) + Value Mod 26) & Result
+                Value \= 26
+            End While
+            Return Result
         End Function
 
         Public Shared Function IsIn(Of T)(ByVal Value As T, ByVal ParamArray CheckList As T()) As Boolean

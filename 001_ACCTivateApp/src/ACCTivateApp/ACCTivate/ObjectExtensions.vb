@@ -2023,6 +2023,15 @@ Public Module ObjectExtensions
     End Function
 
     ''' <summary>
+    ''' The field's value as T, or ThenThis when it is null.
+    ''' </summary>
+    <Extension(), CLSCompliant(False)>
+    Public Function IfNull(Of T)(This As ADODB.Field, ThenThis As T) As T
+        If This.IsNull Then Return ThenThis
+        Return CType(This.Value, T)
+    End Function
+
+    ''' <summary>
     ''' Returns This if not isnull(This) Else returns ThenThis 
     ''' </summary>
     ''' <param name="This">field to explicitly return as an integer</param>
@@ -2421,7 +2430,7 @@ Public Module ObjectExtensions
     ''' <returns>the datarow in this view with a key</returns>
     ''' <remarks></remarks>
     <Extension()>
-    Public Function FindRow(This As DataView, Key() As Object) As DataRow
+    Public Function FindRow(This As DataView, ParamArray Key() As Object) As DataRow
         'Finds first row with the specified key value from This dataview's primary key
         Dim Index As Integer = This.Find(Key)
         If Index < 0 Then Return Nothing
@@ -2456,7 +2465,7 @@ Public Module ObjectExtensions
     ''' <returns>returns an array of datarows with a key from the dataview</returns>
     ''' <remarks></remarks>
     <Extension()>
-    Public Function FindDataRows(This As DataView, Key() As Object) As DataRow()
+    Public Function FindDataRows(This As DataView, ParamArray Key() As Object) As DataRow()
         'returns an array of datarows with a key from the dataview
         Dim Ret As New List(Of DataRow)
 
@@ -2639,6 +2648,14 @@ Public Module ObjectExtensions
         'returns the GUID as an string for SQL Use or DBNull if it isn't valid
         Return Common.ToAdoDotNetGuid(This)
     End Function
+    ''' <summary>
+    ''' The GUID a string holds, or Guid.Empty for an empty or invalid one.
+    ''' </summary>
+    <Extension()>
+    Public Function ToGuid(This As String) As Guid
+        Return Common.ToGuid(This)
+    End Function
+
 
     ''' <summary>
     ''' returns this as an adodb.legacy string
