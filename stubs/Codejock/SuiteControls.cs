@@ -57,5 +57,7 @@ namespace XtremeSkinFramework
     /// <summary>The host's skin framework object; the program only holds on to it.</summary>
     public class SkinFramework
     {
+        /// <summary>Skins one window; the stand-in has no skins, so the window keeps its own look.</summary>
+        public void ApplyWindow(int hWnd) { }
     }
 }

@@ -61,7 +61,7 @@ Public Class ComboBoxUtilities
     ''' The first matching item is selected. If nothing matches, the selection is cleared.
     ''' </summary>
     Public Shared Sub SetFromGuid(Combo As ComboBoxEdit, ByVal Value As Guid?)
-        For Each Item In CType(Combo.Properties.Items, IEnumerable)
+        For Each Item As Object In CType(Combo.Properties.Items, IEnumerable)
             If DirectCast(Item, StandardItem).GUIDEquals(Value) Then
                 Combo.SelectedItem = Item
                 Return
@@ -74,7 +74,7 @@ Public Class ComboBoxUtilities
     ''' the selection is cleared.
     ''' </summary>
     Public Shared Sub SetFromId(Combo As ComboBoxEdit, ByVal Value As String)
-        For Each Item In CType(Combo.Properties.Items, IEnumerable)
+        For Each Item As Object In CType(Combo.Properties.Items, IEnumerable)
             If DirectCast(Item, StandardItem).IDEquals(Value) Then
                 Combo.SelectedItem = Item
                 Return

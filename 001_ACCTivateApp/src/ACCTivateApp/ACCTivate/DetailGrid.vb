@@ -892,7 +892,7 @@ Public Class DetailGrid
     Private Sub DeleteGridColumn(ByVal sender As Object, ByVal e As EventArgs)
         Try
 
-            If MsgBox("Are you sure you want to delete this column?", MsgBoxStyle.Question + MsgBoxStyle.YesNo + MsgBoxStyle.Critical, Common.ProductName) = MsgBoxResult.Yes Then
+            If MsgBox("Are you sure you want to delete this column?", MsgBoxStyle.Question Or MsgBoxStyle.YesNo Or MsgBoxStyle.Critical, Common.ProductName) = MsgBoxResult.Yes Then
                 GridView1.Columns.Remove(GridColumnSelected)
             End If
             GridColumnSelected = Nothing

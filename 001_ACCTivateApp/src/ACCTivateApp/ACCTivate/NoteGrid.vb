@@ -351,7 +351,7 @@ Partial Public Class NoteGrid
         NoteGridView.DataSource = m_Table
 
         With CType(NoteGridView.Columns("AssignedTo"), DataGridViewComboBoxColumn)
-            .DataSource = AccessTable(m_User, True)
+            .DataSource = ComboBoxUtilities.AccessTable(m_User, True)
             .ValueMember = "ID"
             ' The cell shows the same ID it stores. DisplayStyle Nothing hides the drop-down arrow
             ' until the cell is edited.

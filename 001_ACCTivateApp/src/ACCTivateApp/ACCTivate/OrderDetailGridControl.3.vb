@@ -404,7 +404,7 @@ Namespace ACCTivateApp.ACCTivate
 
                 m_MultipleBinLocations = m_User.Company.IsMultipleBinLocationsEnabled
 
-                If IsIn(OrderType, "Q", "C") Then
+                If Common.IsIn(OrderType, "Q", "C") Then
 
                     'Resize the combined column widths for Quote Form
                     Dim bandW As Integer = View.Bands(0).Width
@@ -442,19 +442,19 @@ Namespace ACCTivateApp.ACCTivate
                 End If
 
                 ' Quotes never show bin locations, even when multiple bins are enabled.
-                If Not m_MultipleBinLocations OrElse IsIn(OrderType, "Q") Then
+                If Not m_MultipleBinLocations OrElse Common.IsIn(OrderType, "Q") Then
 
                     LocationColumn.Visible = False
                     InstructionsColumn.Caption = "Special Instructions"
 
-                    If IsIn(OrderType, "O", "S") Then
+                    If Common.IsIn(OrderType, "O", "S") Then
 
                         ' The instructions column takes the width of the columns it sits over,
                         ' since Location is hidden. For "C" and "Q" this replaces the width set
                         ' above.
                         InstructionsColumn.Width = UnitColumn.Width + QtyScheduledColumn.Width + QtyBackorderedColumn.Width + PriceCodeColumn.Width
 
-                    ElseIf IsIn(OrderType, "C", "Q") Then
+                    ElseIf Common.IsIn(OrderType, "C", "Q") Then
 
                         InstructionsColumn.Width = WarehouseColumn.Width + QtyOrderedColumn.Width + UnitColumn.Width
                         ReferenceColumn.Width = PriceCodeColumn.Width + PriceColumn.Width + PriceUnitColumn.Width
@@ -489,7 +489,7 @@ Namespace ACCTivateApp.ACCTivate
         Public Function ToXml(ByVal ScaleToStandardDPI As Boolean) As XDocument
             ' With ScaleToStandardDPI set, widths are stored at 96 DPI so the layout can be moved
             ' between displays. FromXml must then be called with scaling on.
-            Return View.ToXml(If(ScaleToStandardDPI, Function(X As Integer) DeScaleWidth(X), Nothing))
+            Return OurAdvBandedGridView.ToXML(View, If(ScaleToStandardDPI, Function(X As Integer) DeScaleWidth(X), Nothing))
         End Function
 
         Public Sub FromXml(ByVal Definition As XDocument, ByVal ScaleFromStandardDPI As Boolean)
@@ -499,7 +499,7 @@ Namespace ACCTivateApp.ACCTivate
             m_IgnoreEvents = True
             Try
                 Try
-                    View.FromXml(Definition, If(ScaleFromStandardDPI, Function(X As Integer) ScaleWidth(X), Nothing))
+                    OurAdvBandedGridView.FromXml(View, Definition, If(ScaleFromStandardDPI, Function(X As Integer) ScaleWidth(X), Nothing))
                 Catch ex As Exception
                     ErrorLog.MsgLog(m_SalesOrder?.Session.User, GetAllExceptionMessages(ex, " --> "), ex, "")
                     Throw

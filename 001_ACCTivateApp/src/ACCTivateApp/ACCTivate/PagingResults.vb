@@ -18,6 +18,14 @@ Namespace ACCTivateApp.ACCTivate
         Public ReadOnly Property Count As Integer
         Public ReadOnly Property CountComplete As Boolean
 
+        ''' <summary> The row at this index of the whole query; Nothing outside the loaded block. </summary>
+        Default Public ReadOnly Property Item(ByVal Row As Integer) As DataRow
+            Get
+                Dim Index As Integer = Row - StartRow
+                Return If(Index >= 0 AndAlso Index < Table.Rows.Count, Table.Rows(Index), Nothing)
+            End Get
+        End Property
+
         Public ReadOnly Property ContainsListCollection As Boolean Implements System.ComponentModel.IListSource.ContainsListCollection
             Get
                 Return False

@@ -142,7 +142,7 @@ Public Class PicklistDetailControl
         Get
             If m_Detail IsNot Nothing Then
                 Return m_Detail.Session.Application.IsAuthorized(LicenseOption.Customers) AndAlso
-                        m_Detail.Session.User.GetAccessPermission("CustomerInfo", "Customer") <> AccessLevels.None
+                        m_Detail.Session.User.GetAccessPermission("CustomerInfo", "Customer") <> AccessPermissionType.NoPermission
             Else
                 Return False
             End If
@@ -153,7 +153,7 @@ Public Class PicklistDetailControl
         Get
             If m_Detail IsNot Nothing Then
                 Return m_Detail.Session.Application.IsAuthorized(LicenseOption.Products) AndAlso
-                        m_Detail.Session.User.GetAccessPermission("Inventory", "Product") <> AccessLevels.None
+                        m_Detail.Session.User.GetAccessPermission("Inventory", "Product") <> AccessPermissionType.NoPermission
             Else
                 Return False
             End If
@@ -164,7 +164,7 @@ Public Class PicklistDetailControl
         Get
             If m_Detail IsNot Nothing Then
                 Return m_Detail.Session.Application.IsAuthorized(LicenseOption.Orders) AndAlso
-                        m_Detail.Session.User.GetAccessPermission("OrderProcessing", "Order") <> AccessLevels.None
+                        m_Detail.Session.User.GetAccessPermission("OrderProcessing", "Order") <> AccessPermissionType.NoPermission
             Else
                 Return False
             End If
@@ -179,7 +179,7 @@ Public Class PicklistDetailControl
                 Return (m_Detail.Session.Application.IsAuthorized(LicenseOption.Shipping) OrElse
                             m_Detail.Session.Application.IsAuthorized(LicenseOption.Purchases) OrElse
                             m_Detail.Session.Application.IsAuthorized(LicenseOption.ProductOrderSalesDemandAndForecast)) AndAlso
-                        m_Detail.Session.User.GetAccessPermission("Shipping", "Shipments") <> AccessLevels.None
+                        m_Detail.Session.User.GetAccessPermission("Shipping", "Shipments") <> AccessPermissionType.NoPermission
             Else
                 Return False
             End If

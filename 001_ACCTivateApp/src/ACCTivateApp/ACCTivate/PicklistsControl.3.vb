@@ -43,7 +43,7 @@ Partial Public Class PicklistsControl
             Dim StatusCode As String = StatusCodes(i)
             Dim StatusDescription As String = Picklist.PicklistStatusToDescription(StatusCode)
             Dim IconID As Integer = IconIds(i)
-            ImageCollection.AddImage(GetImage(IconID, 16, XtremeCommandBars.XTPImageState.xtpImageNormal), StatusDescription)
+            ImageCollection.AddImage(CommandBarUtilities.GetImage(IconID, 16, XtremeCommandBars.XTPImageState.xtpImageNormal), StatusDescription)
             'Needed to set ImageIndex of RepositoryImageComboBoxItem on GridControl
             PicklistStatusCombo.Items.Add(New DevExpress.XtraEditors.Controls.ImageComboBoxItem(StatusDescription, StatusDescription, i))
         Next
