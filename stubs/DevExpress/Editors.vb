@@ -431,6 +431,11 @@ Namespace DevExpress.XtraEditors
         Protected Overrides Function ItemValue(index As Integer) As Object
             Return Properties.ItemValue(Properties.Items(index))
         End Function
+        Public Event SelectedIndexChanged As EventHandler
+        Protected Overrides Sub OnEditValueChanged()
+            MyBase.OnEditValueChanged()
+            RaiseEvent SelectedIndexChanged(Me, EventArgs.Empty)
+        End Sub
         Public Property SelectedIndex As Integer
             Get
                 Return Properties.Items.IndexOfValue(EditValue)

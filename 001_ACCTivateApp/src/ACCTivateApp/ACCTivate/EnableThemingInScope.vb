@@ -8,7 +8,7 @@ Namespace ACCTivateApp.ACCTivate
     Implements IDisposable
 
     Public Sub New(ByVal Enable As Boolean)
-      If Enable AndAlso Not Application.RenderWithVisualStyles Then Application.EnableVisualStyles()
+      If Enable AndAlso Not System.Windows.Forms.Application.RenderWithVisualStyles Then System.Windows.Forms.Application.EnableVisualStyles()
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose

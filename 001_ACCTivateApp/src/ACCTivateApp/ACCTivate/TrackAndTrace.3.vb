@@ -100,7 +100,7 @@ Partial Public Class TrackAndTrace
             WarehouseCombo.SelectedItem = Nothing
         Else
             Dim list = WarehouseCombo.Properties.Items
-            For Each item In list
+            For Each item As Object In list
                 If GUIDWarehouse.Value.Equals(DirectCast(item, ComboBoxUtilities.StandardItem).GUID) Then
                     WarehouseCombo.SelectedItem = item
                     Exit Sub
@@ -172,7 +172,7 @@ Partial Public Class TrackAndTrace
     ''' </summary>
     Public Sub ProcessKeyPreviewEvent(sender As Object, e As PreviewKeyDownEventArgs) Handles TrackTraceNumber.PreviewKeyDown, LotNumber.PreviewKeyDown, ProductID.PreviewKeyDown
         Select Case True
-            Case IsIn(e.KeyCode, Keys.Enter, Keys.Tab)
+            Case Common.IsIn(e.KeyCode, Keys.Enter, Keys.Tab)
                 Select Case True
                     Case sender Is TrackTraceNumber
                         If m_Locked Then
@@ -265,7 +265,7 @@ Partial Public Class TrackAndTrace
                     Case sender Is ProductID
                         If ProductLookup.Enabled Then ProductLookup_Click(Nothing, Nothing)
                 End Select
-            Case IsIn(e.KeyCode, Keys.Enter, Keys.Tab)
+            Case Common.IsIn(e.KeyCode, Keys.Enter, Keys.Tab)
                 Select Case True
                     Case sender Is TrackTraceNumber
                         e.SuppressKeyPress = True
@@ -473,8 +473,8 @@ Partial Public Class TrackAndTrace
     Private Function SaveObject(Session As Session) As Boolean
         Doc.Session = Session
         Doc.TraceNumber = TrackTraceNumber.Text
-        Doc.Trace = IsIn(TrackTraceCombo.Text, "Track and Trace", "Trace Source")
-        Doc.Track = IsIn(TrackTraceCombo.Text, "Track and Trace", "Track Usage")
+        Doc.Trace = Common.IsIn(TrackTraceCombo.Text, "Track and Trace", "Trace Source")
+        Doc.Track = Common.IsIn(TrackTraceCombo.Text, "Track and Trace", "Track Usage")
         Doc.ProductID = ProductID.Text
         Doc.LotNumber = LotNumber.Text
         If WarehouseCombo.SelectedItem Is Nothing Then
