@@ -147,6 +147,7 @@ namespace CrystalDecisions.CrystalReports.Engine
         }
 
         public bool NoPrinter { get; set; }
+        public string PrinterName { get; set; } = "";
         public PaperSize PaperSize { get; set; }
         public PaperOrientation PaperOrientation { get; set; }
         public bool DissociatePageSizeAndPrinterPaperSize { get; set; }

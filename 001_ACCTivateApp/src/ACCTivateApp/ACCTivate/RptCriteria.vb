@@ -142,7 +142,7 @@ Namespace ACCTivateApp.ACCTivate
 
         Public Overrides Function ToString() As String
             ' Joins the criteria with ", ". An empty list gives an empty string.
-            Return Join(Me.Map(Function(A) A.ToString), ", ")
+            Return Strings.Join(Me.Map(Function(A) A.ToString), ", ")
         End Function
     End Class
 

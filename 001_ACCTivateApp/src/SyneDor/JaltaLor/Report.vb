@@ -384,7 +384,7 @@ Namespace ACCTivateApp.ACCTivate
         Public Sub SetParameter(ByVal ReportName As String, ByVal Name As String, ByVal Value As Object)
             Dim Parameter As RptParameter = m_Parameters.GetParameterByName(ReportName, Name)
             If Parameter IsNot Nothing Then
-                Parameter.Value = Value
+                Parameter.Let_Value(Value)
             End If
         End Sub
 
@@ -1116,7 +1116,7 @@ Namespace ACCTivateApp.ACCTivate
                         ' themselves, so no leading {field} is added. This Week and Last Week are
                         ' not listed, because their text starts with " IN ..." and needs the field
                         ' in front.
-                        If Not IsIn(Criterion.Relation, REL_TQ, REL_TM, REL_TY, REL_LQ, REL_LY, REL_SW, REL_SM, REL_SQ, REL_SY) Then
+                        If Not Common.IsIn(Criterion.Relation, REL_TQ, REL_TM, REL_TY, REL_LQ, REL_LY, REL_SW, REL_SM, REL_SQ, REL_SY) Then
                             SelectionFormula &= "{" & ParameterRow.Field(Of String)("DBField") & "}"
                         End If
 
