@@ -1,4 +1,3 @@
-Imports ACCTivateApp.ACCTivate.CommandBarUtilities
 Namespace ACCTivateApp.ACCTivate
   ''' <summary>
   ''' Grid with flat headers in the shared control color and fixed 20 pixel rows and row headers.

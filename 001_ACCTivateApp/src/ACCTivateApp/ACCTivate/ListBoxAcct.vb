@@ -1,4 +1,3 @@
-Imports ACCTivateApp.ACCTivate.CommandBarUtilities
 Namespace ACCTivateApp.ACCTivate
   ''' <summary>
   ''' List box with a single-line border and the window theme turned off.
