@@ -280,7 +280,7 @@ Namespace ACCTivateApp.ACCTivate
                         Tables(Index).SetVELVATRAConnection(Session.CompanyIniInfo)
                     Case "pdbbtrv.dll"
                         'Get the name of the original table location
-                        Dim BaseLocation As String = Basename(Tables(Index).Location)
+                        Dim BaseLocation As String = Common.Basename(Tables(Index).Location)
 
                         'Point the location to VELVATRA tables
                         Tables(Index).Location = Session.CompanyIniInfo.VELVATRAPath & "\" & BaseLocation
