@@ -100,7 +100,7 @@ Partial Public Class TrackAndTrace
             WarehouseCombo.SelectedItem = Nothing
         Else
             Dim list = WarehouseCombo.Properties.Items
-            For Each item In list
+            For Each item As Object In list
                 If GUIDWarehouse.Value.Equals(DirectCast(item, ComboBoxUtilities.StandardItem).GUID) Then
                     WarehouseCombo.SelectedItem = item
                     Exit Sub
