@@ -11,6 +11,11 @@ Namespace ACCTivateApp.ACCTivate
         Public Property CVV As String Implements ICreditCard.CVV
         Public Property ExpirationMonth As Integer Implements ICreditCard.ExpirationMonth
         Public Property ExpirationYear As Integer Implements ICreditCard.ExpirationYear
+        Public ReadOnly Property ExpirationDate As String Implements ICreditCard.ExpirationDate
+            Get
+                Return String.Format("{0:d2}{1:d2}", ExpirationMonth, ExpirationYear Mod 100)
+            End Get
+        End Property
         Public Property NameOnCard As String Implements ICreditCard.NameOnCard
         Public Property Number As String Implements ICreditCard.Number
         Public Property PostalCode As String Implements ICreditCard.PostalCode

@@ -15,6 +15,11 @@ Public Class QBMSCreditCard
     ''' </summary>
     Public Property ExpirationMonth As Integer Implements ICreditCard.ExpirationMonth
     Public Property ExpirationYear As Integer Implements ICreditCard.ExpirationYear
+    Public ReadOnly Property ExpirationDate As String Implements ICreditCard.ExpirationDate
+        Get
+            Return String.Format("{0:d2}{1:d2}", ExpirationMonth, ExpirationYear Mod 100)
+        End Get
+    End Property
     Public Property NameOnCard As String Implements ICreditCard.NameOnCard
     Public Property Number As String Implements ICreditCard.Number
     Public Property PostalCode As String Implements ICreditCard.PostalCode
@@ -36,6 +41,7 @@ Public Class QBMSCreditCardChargeResponse
     Public Property AVSStreet As ENVerificationMatch Implements ICreditCardChargeResponse.AVSStreet
     Public Property AVSZip As ENVerificationMatch Implements ICreditCardChargeResponse.AVSZip
     Public Property ChargeTransID As String Implements ICreditCardChargeResponse.ChargeTransID
+    Public Property ClientTransID As String Implements ICreditCardChargeResponse.ClientTransID
     Public Property CVVMatch As ENVerificationMatch Implements ICreditCardChargeResponse.CVVMatch
     Public Property MerchAcctNum As String Implements ICreditCardChargeResponse.MerchAcctNum
     Public Property PaymentGroupingCode As String Implements ICreditCardChargeResponse.PaymentGroupingCode

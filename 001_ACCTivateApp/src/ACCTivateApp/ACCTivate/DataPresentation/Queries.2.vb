@@ -481,7 +481,7 @@ Namespace ACCTivateApp.ACCTivate.DataPresentation
             If TypeFilter Is Nothing OrElse TypeFilter(0) Is Nothing Then
                 UnionFilteredInfo = UnionInfo.AsEnumerable
             Else
-                UnionFilteredInfo = UnionInfo.Where(Function(u) TypeFilter.Contains(u.TypeValue))
+                UnionFilteredInfo = UnionInfo.Where(Function(u) TypeFilter.Contains(u.TypeKey))
             End If
             For Each u As UnionTypeDefinition In UnionFilteredInfo
                 If UC.Length > 0 Then UC.Append("+")

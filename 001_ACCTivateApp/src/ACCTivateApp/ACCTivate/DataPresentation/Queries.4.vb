@@ -57,7 +57,7 @@ Namespace ACCTivateApp.ACCTivate.DataPresentation
 		''' </summary>
 		Private Function GetUnitCost(Session As Session, row As DataRow) As Decimal
 			Dim UnitCost As Decimal
-			If IsIn(If(row.Field(Of String)("AssemblyType"), ""), "K", "B") Then
+			If Common.IsIn(If(row.Field(Of String)("AssemblyType"), ""), "K", "B") Then
 				Dim Cmpl As Decimal
 				Dim Assm As Decimal
 				' Field(Of Guid) throws on DBNull, so this needs the product to have a warehouse
@@ -85,7 +85,7 @@ Namespace ACCTivateApp.ACCTivate.DataPresentation
 		''' count as 0.
 		''' </summary>
 		Private Function GetMarketCost(Session As Session, row As DataRow) As Decimal
-			If IsIn(If(row.Field(Of String)("AssemblyType"), ""), "K", "B") Then
+			If Common.IsIn(If(row.Field(Of String)("AssemblyType"), ""), "K", "B") Then
 				Dim Std As Decimal
 				Dim Mkt As Decimal
 				Dim Cmpl As Decimal
@@ -105,7 +105,7 @@ Namespace ACCTivateApp.ACCTivate.DataPresentation
 		''' giving 0.
 		''' </summary>
 		Private Function GetStdCost(Session As Session, row As DataRow) As Decimal
-			If IsIn(If(row.Field(Of String)("AssemblyType"), ""), "K", "B") Then
+			If Common.IsIn(If(row.Field(Of String)("AssemblyType"), ""), "K", "B") Then
 				Dim Std As Decimal
 				Dim Cmpl As Decimal
 				Dim Mkt As Decimal
