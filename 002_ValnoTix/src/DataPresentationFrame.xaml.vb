@@ -147,6 +147,7 @@ Public Class DataPresentationFrame
 	''' <param name="User">The user.</param>
 	Public Sub New(ByVal User As IUser)
 
+		PresentationResources.AddToApplication()
 		Me.InitializeComponent()
 		Me.User = User
 		' The bound is the highest enum value, so the array holds max+1 slots (largest value 8

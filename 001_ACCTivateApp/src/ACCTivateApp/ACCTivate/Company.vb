@@ -452,6 +452,15 @@ Public Class Company
     End Function
 
     ''' <summary>
+    ''' With Refresh the options are read again from the database first, so a value that another
+    ''' workstation saved since (such as a renewed token) is seen.
+    ''' </summary>
+    Public Function GetOptionStr(ByVal OptionGroup As String, ByVal OptionName As String, ByVal Refresh As Boolean) As String
+        If Refresh Then m_Options = Nothing
+        Return GetOptionStr(OptionGroup, OptionName)
+    End Function
+
+    ''' <summary>
     ''' "true"/"false" in any case, else a number that is not 0; a missing option is False.
     ''' </summary>
     Public Function GetOptionBool(ByVal OptionGroup As String, ByVal OptionName As String) As Boolean
