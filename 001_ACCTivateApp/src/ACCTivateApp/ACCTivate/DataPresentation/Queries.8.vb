@@ -199,6 +199,43 @@ Partial Public Class Queries
     End Function
 #End Region
 
+#Region "Filters and reports"
+    ''' <summary>
+    ''' The saved filters of one list that this user may use: the user's own and those shared with
+    ''' all users (NULL GUIDAccess), by description.
+    ''' </summary>
+    Public Async Function GetFilters(ItemType As DataPresentationTypes, GUIDAccess As String, CancellationToken As CancellationToken) As Task(Of List(Of FilterDefinition))
+        Dim Table As DataTable = Await ReadTableAsync("SELECT GUIDPresentationFilter,Description,Definition,System FROM tbPresentationFilter WHERE FilterType=@FilterType AND (GUIDAccess IS NULL OR GUIDAccess=@GUIDAccess) ORDER BY Description",
+            New List(Of IDbDataParameter) From {New SqlParameter("@FilterType", ItemType.ToString), New SqlParameter("@GUIDAccess", If(String.IsNullOrEmpty(GUIDAccess), DBNull.Value, CObj(New Guid(GUIDAccess))))}, CancellationToken).ConfigureAwait(False)
+        Return (From row In Table.Rows.Cast(Of DataRow)()
+                Select New FilterDefinition(row.Field(Of Guid)("GUIDPresentationFilter"), row.Field(Of String)("Description"), row.Field(Of String)("Definition"),
+                                            If(CBool(If(row("System"), False)), FilterAttributes.IsSystem, CType(0, FilterAttributes)))).ToList
+    End Function
+
+    ''' <summary>
+    ''' The reports (ReportID, Description) of a document type, by description, with
+    ''' DefaultReportID first when it is among them.
+    ''' </summary>
+    Public Function GetReportListAsync(DocumentType As String, DefaultReportID As String) As Task(Of List(Of Tuple(Of String, String)))
+        Return GetReportListAsync({DocumentType}, DefaultReportID)
+    End Function
+
+    Public Async Function GetReportListAsync(DocumentTypes As String(), DefaultReportID As String) As Task(Of List(Of Tuple(Of String, String)))
+        Dim Parameters As New List(Of IDbDataParameter)
+        For i As Integer = 0 To DocumentTypes.Length - 1
+            Parameters.Add(New SqlParameter("@DocumentType" & i, DocumentTypes(i)))
+        Next
+        Dim Table As DataTable = Await ReadTableAsync("SELECT ReportID,Description FROM tbReportDefinition WHERE DocumentType IN (" & String.Join(",", Parameters.Select(Function(p) p.ParameterName)) & ") ORDER BY Description", Parameters, CancellationToken.None).ConfigureAwait(False)
+        Return (From row In Table.Rows.Cast(Of DataRow)()
+                Order By String.Equals(row.Field(Of String)("ReportID"), DefaultReportID, StringComparison.OrdinalIgnoreCase) Descending
+                Select Tuple.Create(row.Field(Of String)("ReportID"), row.Field(Of String)("Description"))).ToList
+    End Function
+
+    Public Function GetReportInfoAsync(DocumentType As String) As Task(Of List(Of Tuple(Of String, String)))
+        Return GetReportListAsync({DocumentType}, "")
+    End Function
+#End Region
+
 End Class
 
 ''' <summary>
