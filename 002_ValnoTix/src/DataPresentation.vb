@@ -3,9 +3,9 @@ Imports ACCTivateApp
 Imports ACCTivateApp.ACCTivateAppInterfaces.DataPresentationTypes
 Imports ACCTivateApp.ACCTivate
 Imports System.Windows
+Imports ACCTivateApp.ACCTivateAppInterfaces
 
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
-<ComClass(DataPresentation.ClassId, DataPresentation.InterfaceId, DataPresentation.EventsId)> _
 Partial Public Class DataPresentation
     Inherits System.Windows.Forms.UserControl
 

@@ -93,7 +93,7 @@ Public Class ProductTimelineProvider
     ''' Don't really cancel; just let already started queries to finish
     ''' </summary>
     ''' <remarks></remarks>
-    Public Sub Cancel()         'Cancel notifications are handled on the WaitVC level.
+    Public Sub Cancel() Implements IItemsProviderAsync.Cancel         'Cancel notifications are handled on the WaitVC level.
     End Sub
 
 

@@ -81,7 +81,7 @@ Public Class RenderToIPicture
 		End Using
 	End Function
 
-	Public Function RenderIcon(ByVal IconName As String, ByVal Width As Integer, <ComAlias("stdole.OLE_COLOR")> ByVal BackgroundColor As Integer) As IPictureDisp
+	Public Function RenderIcon(ByVal IconName As String, ByVal Width As Integer, <ComAliasName("stdole.OLE_COLOR")> ByVal BackgroundColor As Integer) As IPictureDisp
 		' OLE_COLOR holds red in the low byte, then green, then blue: &HFF8040 gives R=&H40,
 		' G=&H80, B=&HFF.
 		Dim imageBackGroundColor As System.Windows.Media.Color = System.Windows.Media.Color.FromRgb(CByte(BackgroundColor And 255), CByte((BackgroundColor And 65280) \ 256), CByte((BackgroundColor And 16711680) \ 65536))
