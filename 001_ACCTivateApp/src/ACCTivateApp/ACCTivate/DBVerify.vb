@@ -465,6 +465,68 @@ Partial Public Class DBVerify
     End Function
 
 
+    ''' <summary>
+    ''' The company database's CLR functions are there when it answers the version of their assembly.
+    ''' </summary>
+    Private Function CheckCLRFunctions() As Boolean
+        Using cn As New SqlConnection(m_DBConnect)
+            cn.Open()
+            Using cm As New SqlCommand(GetCompanyDLLVersionSql, cn)
+                Return CInt(cm.ExecuteScalar()) >= 0
+            End Using
+        End Using
+    End Function
+
+    Private Function SQLAssemblyExists(ByVal AssemblyName As String) As Boolean
+        Using cn As New SqlConnection(m_DBConnect)
+            cn.Open()
+            Using cm As New SqlCommand("SELECT COUNT(*) FROM sys.assemblies WHERE name=@name", cn)
+                cm.Parameters.AddWithValue("@name", AssemblyName)
+                Return CInt(cm.ExecuteScalar()) > 0
+            End Using
+        End Using
+    End Function
+
+    ''' <summary>
+    ''' Lists, for each table, the schema-bound views that reference it, so that
+    ''' DeleteSchemaBoundViewsReferencing can drop them before the table changes.
+    ''' </summary>
+    Private Sub GetSchemaBoundViewDependencies()
+        m_dictSchemaBoundViewDependents = New Dictionary(Of String, List(Of String))(StringComparer.OrdinalIgnoreCase)
+        Using cn As New SqlConnection(m_DBConnect)
+            cn.Open()
+            Using cm As New SqlCommand("SELECT OBJECT_NAME(d.referenced_id), v.name FROM sys.sql_expression_dependencies d JOIN sys.views v ON v.object_id=d.referencing_id WHERE OBJECTPROPERTY(v.object_id,'IsSchemaBound')=1", cn)
+                Using rd = cm.ExecuteReader()
+                    While rd.Read()
+                        If Not m_dictSchemaBoundViewDependents.ContainsKey(rd.GetString(0)) Then m_dictSchemaBoundViewDependents(rd.GetString(0)) = New List(Of String)
+                        m_dictSchemaBoundViewDependents(rd.GetString(0)).Add(rd.GetString(1))
+                    End While
+                End Using
+            End Using
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Moves each import source's plain credit card encryption key into its template's option
+    ''' Source/EncryptionKeyEnc, encrypted as ShoppingCartTemplate.CCEncryptionKey reads it, and
+    ''' empties the plain column.
+    ''' </summary>
+    Private Sub EncryptCCEncryptionKeys(ByVal dbConnect As SqlConnection)
+        Dim Keys As New DataTable
+        Using da As New SqlDataAdapter("SELECT TemplateID, EncryptionKey FROM tbImportSourceFile WHERE COALESCE(EncryptionKey,'')<>''", dbConnect)
+            da.Fill(Keys)
+        End Using
+        For Each Row As DataRow In Keys.Rows
+            Using cm As New SqlCommand("DELETE FROM tbImportTemplateOptions WHERE TemplateID=@TemplateID AND OptionGroup='Source' AND [Option]='EncryptionKeyEnc'; " &
+                                       "INSERT INTO tbImportTemplateOptions (TemplateID, OptionGroup, [Option], Value) VALUES (@TemplateID, 'Source', 'EncryptionKeyEnc', @Value); " &
+                                       "UPDATE tbImportSourceFile SET EncryptionKey=NULL WHERE TemplateID=@TemplateID", dbConnect)
+                cm.Parameters.AddWithValue("@TemplateID", Row("TemplateID"))
+                cm.Parameters.AddWithValue("@Value", Common.EncryptPassword(CStr(Row("EncryptionKey")), "PASSWORD_ENCRYPTION_KEY_PLACEHOLDER"))
+                cm.ExecuteNonQuery()
+            End Using
+        Next
+    End Sub
+
 #End Region 'DB Creation/alteration functions
 
 #End Region 'Private helper functions
