@@ -211,6 +211,36 @@ Namespace ACCTivateApp.ACCTivate.DataExchange.Import
             End Using
         End Sub
 
+        ''' <summary>
+        ''' Imports the row's "Table|Column" values of one table into the record found by the key
+        ''' columns, or into a new record when none is found. The record is written only when
+        ''' WriteToDb is set and the row has no errors.
+        ''' </summary>
+        Protected Sub ImportTableRow(ByRef Errors As ArrayList, ByVal Row As Hashtable, ByVal TableName As String, ByVal ParamArray KeyColumns() As String)
+            Dim Cmd As New ADODB.Command
+            Cmd.ActiveConnection = Session.Connections.ConnectionADODB
+            Cmd.CommandText = "SELECT * FROM [" & TableName & "] WHERE " & String.Join(" AND ", KeyColumns.Select(Function(Key) "[" & Key & "] = ?"))
+            For Each Key As String In KeyColumns
+                Cmd.Parameters.Append(Cmd.CreateParameter(Key, ADODB.DataTypeEnum.adVarChar, ADODB.ParameterDirectionEnum.adParamInput, 4000, CStr(Common.DefaultIfNull(Row(TableName & "|" & Key), ""))))
+            Next
+            Dim rs As ADODB.Recordset = Session.Connections.ReturnRS(Cmd, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.CursorLocationEnum.adUseClient, ADODB.LockTypeEnum.adLockOptimistic, ADODB.CommandTypeEnum.adCmdText)
+            Dim Insert As Boolean = rs.EOF
+            If Insert Then rs.AddNew()
+            Dim Records As New ImportRecords
+            Records(TableName) = New ImportRecord With {.rs = rs}
+            For Each ColumnID As String In Row.Keys
+                If ColumnID.StartsWith(TableName & "|", StringComparison.OrdinalIgnoreCase) Then
+                    ImportDocument.AddErrorObject(Errors, ImportDocument.ImportField(ImportDocument.Mapping, Records, CStr(Common.DefaultIfNull(Row(ColumnID), "")), ColumnID, WriteToDb))
+                End If
+            Next
+            If WriteToDb AndAlso Errors Is Nothing Then
+                rs.Update()
+                Increment(TableName, Insert)
+            Else
+                rs.CancelUpdate()
+            End If
+        End Sub
+
         Protected Function GetColumnDescription(ByVal SubdocumentID As String, ByVal InternalColumnName As String) As String
             Return ImportDocument.Columns.GetDisplayName(SubdocumentID, InternalColumnName)
         End Function
