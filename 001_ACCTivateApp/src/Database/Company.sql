@@ -16,3 +16,5 @@ BEGIN
   UPDATE tbNumbers t SET NextNumber = CASE WHEN n.NextNumber >= n.HighNumber AND COALESCE(n.NoWrap, 0) = 0 THEN n.LowNumber ELSE n.NextNumber + 1 END
     WHERE t.NumberType = n.NumberType;
 END$$;
+-- ImpExpDocumentColumn: the columns of the import/export documents, as the imports read them.
+CREATE VIEW ImpExpDocumentColumn AS SELECT * FROM tbImpExpDocumentColumn;
