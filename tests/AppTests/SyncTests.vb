@@ -1,0 +1,185 @@
+Imports System.Data.SqlClient
+Imports ACCTivateApp.ACCTivate
+Imports ACCTivateApp.ACCTivate.DataExchange
+Imports ACCTivateApp.ACCTivateAppInterfaces
+
+' The web-store sync with a File template (the store is an XML file made here), the inventory
+' receipt import and a code conversion, through ComInterop against the SQL Server stand-in
+' (stubs/SqlServer, which .ci/run starts). The test writes the "web" document definition and the
+' template rows that a company database gets from its template database.
+<TestFixture>
+Public Class SyncTests
+
+    Private Const CompanyID As String = "TEST"
+    Private Const Logon As String = "SYN"
+    Private Const Password As String = "pw2"
+    Private Const TemplateID As String = "FILETEST"
+    Private Const NS As String = "http://www.acctivate.com/xmlschema/"
+    Private Interop As ComInterop
+    Private App As Application
+    Private Folder As String
+    Private StoreFile As String
+
+    <OneTimeSetUp>
+    Public Sub MakeCompany()
+        Folder = IO.Path.Combine(IO.Path.GetTempPath(), "SyncTests" & Guid.NewGuid().ToString("N"))
+        IO.Directory.CreateDirectory(Folder)
+        IO.File.WriteAllLines(IO.Path.Combine(Folder, "acct.ini"), {
+            "[Datasources]", "Acctivate=SQL Server",
+            "[Datasource Acctivate]", "Server=127.0.0.1," & If(Environment.GetEnvironmentVariable("SQLSERVER_PORT"), "14330"),
+            "UserID=sa", "Password=sa", "Prefix=Demo",
+            "[QB Company]", CompanyID & "=Test",
+            "[Company " & CompanyID & "]", "Datasource=Acctivate", "Database=" & If(Environment.GetEnvironmentVariable("COMPANY_DB"), "acctivate")})
+        Interop = New ComInterop
+        App = Interop.NewApplication2(Interop.NewApplicationConfiguration3("Acctivate", "1.0", Folder), ENAllocApplicationLicense.ALLOCATION)
+        StoreFile = IO.Path.Combine(Folder, "store.xml")
+        Dim GUIDTemplate = Guid.NewGuid()
+        Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
+            For Each Table In {"tbImport", "tbImportSourceFile", "tbImportSourceFields", "tbImportTemplateOptions", "tbImportMap", "tbImportNamespace", "tbImportTable", "tbImportCodeConversion"}
+                Exec(Cn, "DELETE FROM " & Table & " WHERE TemplateID = @p0", TemplateID)
+            Next
+            Exec(Cn, "DELETE FROM tbOrderDetail WHERE GUIDOrder IN (SELECT GUIDOrder FROM tbOrders WHERE WebOrderNumber IN ('1001', '1002', '1003'))")
+            Exec(Cn, "DELETE FROM tbOrders WHERE WebOrderNumber IN ('1001', '1002', '1003')")
+            Exec(Cn, "DELETE FROM tbCustomer WHERE CustId IN ('ALPHA', 'BETA')")
+            For Each Table In {"tbImpExpDocumentType", "tbImpExpSubdocument", "tbImpExpDocumentTable", "tbImpExpDocumentColumn", "tbImpExpFileType"}
+                Exec(Cn, "DELETE FROM " & Table & " WHERE DocumentID IN ('web', 'receipt')")
+            Next
+            Exec(Cn, "DELETE FROM tbAccess WHERE ID = @p0; INSERT INTO tbAccess (ID, Name, Password, Active) VALUES (@p0, @p0, @p1, 1)", Logon, Password)
+            Exec(Cn, "DELETE FROM tbProduct WHERE ProductID = 'WIDGET'; INSERT INTO tbProduct (GUIDProduct, ProductID, Description, MaintainInventoryType, Unit, Status) VALUES (NEWID(), 'WIDGET', 'Widget', 1, 'EA', 1)")
+            Exec(Cn, "DELETE FROM tbWarehouse WHERE WarehouseID = 'MAIN'; INSERT INTO tbWarehouse (GUIDWarehouse, WarehouseID, Description, MaintainInventory, Active) VALUES (NEWID(), 'MAIN', 'Main', 1, 1)")
+
+            ' The document definitions: the web document's order and customer parts, and the receipt.
+            Exec(Cn, "INSERT INTO tbImpExpDocumentType (DocumentID, Description, AllowInsert, AllowUpdateIgnoringBlanks, AllowUpdateIncludingBlanks) VALUES ('web', 'Web store', 1, 1, 0), ('receipt', 'Inventory receipt', 1, 0, 0)")
+            Exec(Cn, "INSERT INTO tbImpExpSubdocument (DocumentID, SubdocumentID, Description) VALUES ('web', 'order', 'Orders'), ('web', 'customer', 'Customers')")
+            Exec(Cn, "INSERT INTO tbImpExpDocumentTable (DocumentID, SubdocumentID, [Table], TableDescription, TableNumber, ParentTableNumber, XPath, AllowInsert, AllowUpdate) VALUES " &
+                     "('web', 'order', 'tbOrders', 'Order', 1, NULL, 'Orders/Order', 1, 1), ('web', 'order', 'tbOrderDetail', 'Order line', 2, 1, 'OrderLines/OrderLine', 1, 1), " &
+                     "('web', 'customer', 'tbCustomer', 'Customer', 1, NULL, 'Customers/Customer', 1, 1), ('receipt', '', 'tbINVTransaction', 'Receipt', 1, NULL, NULL, 1, 0)")
+            Exec(Cn, "INSERT INTO tbImpExpFileType (DocumentID, FileType, Description, SupportsOrderIds, SupportsOrderNumberRanges) VALUES ('web', 'File', 'File', 0, 0)")
+
+            ' The File template: the store file, its XPaths and the map from its fields to the columns.
+            Exec(Cn, "INSERT INTO tbImport (GUIDTemplate, TemplateID, TemplateName, Description, DocumentID, [Add], [Update], UpdateWithBlanks, Active) VALUES (@p0, @p1, @p1, @p1, 'web', 1, 1, 0, 1)", GUIDTemplate, TemplateID)
+            Exec(Cn, "INSERT INTO tbImportSourceFile (TemplateID, Source, FileType, FilePath) VALUES (@p0, 0, 'File', @p1)", TemplateID, New Uri(StoreFile).AbsoluteUri)
+            For Each OptionRow In {"Order|ImportOrders|True", "Customer|ImportCustomers|True", "Source|LastOrder|"}
+                Dim Parts = OptionRow.Split("|"c)
+                Exec(Cn, "INSERT INTO tbImportTemplateOptions (TemplateID, OptionGroup, [Option], [Value]) VALUES (@p0, @p1, @p2, @p3)", TemplateID, Parts(0), Parts(1), Parts(2))
+            Next
+            For Each Part In {"order", "customer"}
+                Exec(Cn, "INSERT INTO tbImportNamespace (TemplateID, SubdocumentID, Source, Prefix, URI) VALUES (@p0, @p1, 0, 'a', @p2)", TemplateID, Part, NS)
+            Next
+            ' Part|Table|Table XPath|Column|Field|Match|Select
+            For Each Entry In {"order|tbOrders|/store/order|WebOrderNumber|Number|/store/order|@number", "order|tbOrders||OrderDate|Date|/store/order|@date",
+                             "order|tbOrders||CustomerID|Customer|/store/order|@customer", "order|tbOrderDetail|line|VendorProductID|Product|/store/order/line|@product",
+                             "order|tbOrderDetail||DisplayQtyOrdered|Quantity|/store/order/line|@quantity", "order|tbOrderDetail||DisplayPrice|Price|/store/order/line|@price",
+                             "customer|tbCustomer|/store/customer|CustId|ID|/store/customer|@id", "customer|tbCustomer||CompanyName|Name|/store/customer|@name"}
+                Dim m = Entry.Split("|"c)
+                If m(2) <> "" Then Exec(Cn, "INSERT INTO tbImportTable (TemplateID, SubdocumentID, Source, TableName, XPath) VALUES (@p0, @p1, 0, @p2, @p3)", TemplateID, m(0), m(1), m(2))
+                Exec(Cn, "INSERT INTO tbImpExpDocumentColumn (DocumentID, SubdocumentID, [Table], InternalName, ExternalName, FieldType, ValuesAreFromSql, ConstrainValuesToList) VALUES ('web', @p0, @p1, @p2, @p2, 'O', 0, 0)", m(0), m(1), m(3))
+                Exec(Cn, "INSERT INTO tbImportSourceFields (TemplateID, SubdocumentID, Source, Name, Match, [Select], Active) VALUES (@p0, @p1, 0, @p2, @p3, @p4, 1)", TemplateID, m(0), m(4), m(5), m(6))
+                Exec(Cn, "INSERT INTO tbImportMap (TemplateID, SubdocumentID, Source, SourceField, Destination) VALUES (@p0, @p1, 0, @p2, @p3)", TemplateID, m(0), m(4), m(1) & "." & m(3))
+            Next
+        End Using
+    End Sub
+
+    <OneTimeTearDown>
+    Public Sub CloseApplication()
+        If App IsNot Nothing Then App.Close()
+    End Sub
+
+    Private Shared Sub Exec(Cn As SqlConnection, Sql As String, ParamArray Values() As Object)
+        Using Cmd As New SqlCommand(Sql, Cn)
+            For i = 0 To Values.Length - 1
+                Cmd.Parameters.AddWithValue("@p" & i, Values(i))
+            Next
+            Cmd.ExecuteNonQuery()
+        End Using
+    End Sub
+
+    Private Function Count(Sql As String) As Integer
+        Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
+            Using Cmd As New SqlCommand(Sql, Cn)
+                Return CInt(Cmd.ExecuteScalar())
+            End Using
+        End Using
+    End Function
+
+    Private Function Sync(ParamArray Orders() As String) As List(Of String)
+        IO.File.WriteAllText(StoreFile, "<store><customer id='ALPHA' name='Alpha Inc'/><customer id='BETA' name='Beta LLC'/>" & String.Join("", Orders) & "</store>")
+        Using AppUser = App.OpenUser(CompanyID, Logon, Password, Environment.MachineName, True)
+            Dim Job = DirectCast(Interop.NewWebShoppingCartSync3(AppUser, TemplateID), WebShoppingCartSync)
+            Job.StartSync()
+            Dim Notes As New List(Of String)
+            For i = 0 To Job.LogRowCount - 1
+                Dim Time As Date, Line As String = "", Note As String = "", Type As Integer, Ex As Exception = Nothing
+                Job.GetLogRow(i, Time, Line, Note, Type, Ex)
+                Notes.Add(Note)
+            Next
+            Return Notes
+        End Using
+    End Function
+
+    Private Shared Function StoreOrder(Number As String, Customer As String) As String
+        Return "<order number='" & Number & "' date='2026-03-0" & Right(Number, 1) & "' customer='" & Customer & "'><line product='WIDGET' quantity='2' price='5.00'/></order>"
+    End Function
+
+    <Test, Order(1)>
+    Public Sub FileSyncImportsOrdersAndTheirCustomers()
+        Sync(StoreOrder("1001", "ALPHA"), StoreOrder("1002", "BETA"))
+        Assert.AreEqual(2, Count("SELECT COUNT(*) FROM tbCustomer WHERE CustId IN ('ALPHA', 'BETA')"))
+        Assert.AreEqual(2, Count("SELECT COUNT(*) FROM tbOrders o INNER JOIN tbCustomer c ON c.GUIDCustomer = o.GUIDCustomer WHERE o.WebOrderNumber IN ('1001', '1002')"))
+        Assert.AreEqual(2, Count("SELECT COUNT(*) FROM tbOrderDetail d INNER JOIN tbOrders o ON o.GUIDOrder = d.GUIDOrder WHERE o.WebOrderNumber IN ('1001', '1002')"))
+    End Sub
+
+    <Test, Order(2)>
+    Public Sub SecondSyncImportsNothingNew()
+        Sync(StoreOrder("1001", "ALPHA"), StoreOrder("1002", "BETA"))
+        Assert.AreEqual(2, Count("SELECT COUNT(*) FROM tbOrders WHERE WebOrderNumber IN ('1001', '1002')"))
+        Assert.AreEqual(2, Count("SELECT COUNT(*) FROM tbCustomer WHERE CustId IN ('ALPHA', 'BETA')"))
+    End Sub
+
+    <Test, Order(3)>
+    Public Sub MalformedOrderIsLoggedAndSkipped()
+        Dim Notes = Sync(StoreOrder("1003", "NOBODY"))
+        Assert.AreEqual(0, Count("SELECT COUNT(*) FROM tbOrders WHERE WebOrderNumber = '1003'"))
+        Assert.IsTrue(Notes.Any(Function(Note) Note.Contains("1003") OrElse Note.Contains("NOBODY")), String.Join(vbLf, Notes))
+    End Sub
+
+    <Test>
+    Public Sub InventoryReceiptFileImportsIntoASession()
+        Dim Before = Count("SELECT COUNT(*) FROM tbINVTransactionDetail")
+        Using AppUser = App.OpenUser(CompanyID, Logon, Password, Environment.MachineName, True)
+            Using Session = AppUser.OpenSession()
+                Dim Mapping = Interop.NewImportMapping(Session)
+                DirectCast(Mapping, DataExchange.Import.ImportMapping).DocumentID = "receipt"
+                Dim Receipts = DirectCast(Interop.NewImportInventoryReceipts(Interop.NewImportDocument(Session, Mapping), True, Date.Today), ACCTivateApp.ACCTivate.DataExchange.Import.Import)
+                Dim Row As New Hashtable From {{"tbINVTransaction|Warehouse", "MAIN"}, {"tbINVTransactionDetail|ProductID", "WIDGET"},
+                                               {"tbINVTransactionDetail|Quantity", "5"}, {"tbINVTransactionDetail|UnitCost", "2"}}
+                Dim Errors As New ArrayList
+                Receipts.ImportRows(Errors, New ArrayList From {Row}, New ArrayList From {Row}, New ArrayList From {Row})
+                Assert.IsNull(Errors(0))
+                Receipts.FinishImport()
+            End Using
+        End Using
+        Assert.AreEqual(Before + 1, Count("SELECT COUNT(*) FROM tbINVTransactionDetail"))
+    End Sub
+
+    <Test>
+    Public Sub CodeConversionIsSavedAndApplied()
+        Using AppUser = App.OpenUser(CompanyID, Logon, Password, Environment.MachineName, True)
+            Using Session = AppUser.OpenSession()
+                Dim Template = DirectCast(Interop.NewShoppingCartTemplate2(Session, TemplateID), ShoppingCartTemplate)
+                Dim Row = Template.CodeConversionTable.NewRow()
+                Row("GUIDImportCodeConversion") = Guid.NewGuid()
+                Row("TemplateID") = TemplateID
+                Row("Code") = "carrier"
+                Row("JaltalorBaseID") = ""
+                Row("JaltalorID") = "UPS"
+                Row("WebBaseID") = ""
+                Row("WebID") = "ups_ground"
+                Template.CodeConversionTable.Rows.Add(Row)
+                Template.Update(Session)
+            End Using
+            Assert.AreEqual("UPS", New CodeConverter(AppUser).ToAcctivate(TemplateID, "carrier", "ups_ground", "", ""))
+        End Using
+    End Sub
+
+End Class
