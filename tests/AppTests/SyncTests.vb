@@ -58,7 +58,7 @@ Public Class SyncTests
 
             ' The File template: the store file, its XPaths and the map from its fields to the columns.
             Exec(Cn, "INSERT INTO tbImport (GUIDTemplate, TemplateID, TemplateName, Description, DocumentID, [Add], [Update], UpdateWithBlanks, Active) VALUES (@p0, @p1, @p1, @p1, 'web', 1, 1, 0, 1)", GUIDTemplate, TemplateID)
-            Exec(Cn, "INSERT INTO tbImportSourceFile (TemplateID, Source, FileType, FilePath) VALUES (@p0, 0, 'File', @p1)", TemplateID, New Uri(StoreFile).AbsoluteUri)
+            Exec(Cn, "INSERT INTO tbImportSourceFile (TemplateID, Source, FileType, FilePath) VALUES (@p0, 0, 'File', @p1)", TemplateID, StoreFile)
             For Each OptionRow In {"Order|ImportOrders|True", "Customer|ImportCustomers|True", "Source|LastOrder|"}
                 Dim Parts = OptionRow.Split("|"c)
                 Exec(Cn, "INSERT INTO tbImportTemplateOptions (TemplateID, OptionGroup, [Option], [Value]) VALUES (@p0, @p1, @p2, @p3)", TemplateID, Parts(0), Parts(1), Parts(2))
@@ -68,9 +68,11 @@ Public Class SyncTests
             Next
             ' Part|Table|Table XPath|Column|Field|Match|Select
             For Each Entry In {"order|tbOrders|/store/order|WebOrderNumber|Number|/store/order|@number", "order|tbOrders||OrderDate|Date|/store/order|@date",
-                             "order|tbOrders||CustomerID|Customer|/store/order|@customer", "order|tbOrderDetail|line|VendorProductID|Product|/store/order/line|@product",
+                             "order|tbOrders||CustomerID|Customer|/store/order|@customer", "order|tbOrders||WebCustomerID|WebCustomer|/store/order|@customer",
+                             "order|tbOrderDetail|line|VendorProductID|Product|/store/order/line|@product",
                              "order|tbOrderDetail||DisplayQtyOrdered|Quantity|/store/order/line|@quantity", "order|tbOrderDetail||DisplayPrice|Price|/store/order/line|@price",
-                             "customer|tbCustomer|/store/customer|CustId|ID|/store/customer|@id", "customer|tbCustomer||CompanyName|Name|/store/customer|@name"}
+                             "customer|tbCustomer|/store/customer|CustId|ID|/store/customer|@id", "customer|tbCustomer||CompanyName|Name|/store/customer|@name",
+                             "customer|tbCustomer||WebCustomerID|WebID|/store/customer|@id"}
                 Dim m = Entry.Split("|"c)
                 If m(2) <> "" Then Exec(Cn, "INSERT INTO tbImportTable (TemplateID, SubdocumentID, Source, TableName, XPath) VALUES (@p0, @p1, 0, @p2, @p3)", TemplateID, m(0), m(1), m(2))
                 Exec(Cn, "INSERT INTO tbImpExpDocumentColumn (DocumentID, SubdocumentID, [Table], InternalName, ExternalName, FieldType, ValuesAreFromSql, ConstrainValuesToList) VALUES ('web', @p0, @p1, @p2, @p2, 'O', 0, 0)", m(0), m(1), m(3))
@@ -107,6 +109,12 @@ Public Class SyncTests
         Using AppUser = App.OpenUser(CompanyID, Logon, Password, Environment.MachineName, True)
             Dim Job = DirectCast(Interop.NewWebShoppingCartSync3(AppUser, TemplateID), WebShoppingCartSync)
             Job.StartSync()
+            ' The sync runs on its own thread, as the host's progress window polls it.
+            Dim Until = Now.AddMinutes(2)
+            Do While Job.Running AndAlso Now < Until
+                Threading.Thread.Sleep(100)
+            Loop
+            Assert.IsFalse(Job.Running)
             Dim Notes As New List(Of String)
             For i = 0 To Job.LogRowCount - 1
                 Dim Time As Date, Line As String = "", Note As String = "", Type As Integer, Ex As Exception = Nothing
