@@ -35,6 +35,7 @@ Public Class SyncTests
         StoreFile = IO.Path.Combine(Folder, "store.xml")
         Dim GUIDTemplate = Guid.NewGuid()
         Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
+            Exec(Cn, "DELETE FROM tbImport WHERE TemplateID = 'RECEIPTS'")
             For Each Table In {"tbImport", "tbImportSourceFile", "tbImportSourceFields", "tbImportTemplateOptions", "tbImportMap", "tbImportNamespace", "tbImportTable", "tbImportCodeConversion"}
                 Exec(Cn, "DELETE FROM " & Table & " WHERE TemplateID = @p0", TemplateID)
             Next
@@ -58,6 +59,7 @@ Public Class SyncTests
 
             ' The File template: the store file, its XPaths and the map from its fields to the columns.
             Exec(Cn, "INSERT INTO tbImport (GUIDTemplate, TemplateID, TemplateName, Description, DocumentID, [Add], [Update], UpdateWithBlanks, Active) VALUES (@p0, @p1, @p1, @p1, 'web', 1, 1, 0, 1)", GUIDTemplate, TemplateID)
+            Exec(Cn, "INSERT INTO tbImport (GUIDTemplate, TemplateID, TemplateName, Description, DocumentID, [Add], [Update], UpdateWithBlanks, Active) VALUES (NEWID(), 'RECEIPTS', 'RECEIPTS', 'RECEIPTS', 'receipt', 1, 0, 0, 1)")
             Exec(Cn, "INSERT INTO tbImportSourceFile (TemplateID, Source, FileType, FilePath) VALUES (@p0, 0, 'File', @p1)", TemplateID, StoreFile)
             For Each OptionRow In {"Order|ImportOrders|True", "Customer|ImportCustomers|True", "Source|LastOrder|"}
                 Dim Parts = OptionRow.Split("|"c)
@@ -157,7 +159,7 @@ Public Class SyncTests
         Using AppUser = App.OpenUser(CompanyID, Logon, Password, Environment.MachineName, True)
             Using Session = AppUser.OpenSession()
                 Dim Mapping = Interop.NewImportMapping(Session)
-                DirectCast(Mapping, DataExchange.Import.ImportMapping).DocumentID = "receipt"
+                DirectCast(Mapping, DataExchange.Import.ImportMapping).TemplateID = "RECEIPTS"
                 Dim Receipts = DirectCast(Interop.NewImportInventoryReceipts(Interop.NewImportDocument(Session, Mapping), True, Date.Today), ACCTivateApp.ACCTivate.DataExchange.Import.Import)
                 Dim Row As New Hashtable From {{"tbINVTransaction|Warehouse", "MAIN"}, {"tbINVTransactionDetail|ProductID", "WIDGET"},
                                                {"tbINVTransactionDetail|Quantity", "5"}, {"tbINVTransactionDetail|UnitCost", "2"}}
