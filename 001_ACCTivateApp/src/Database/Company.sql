@@ -16,14 +16,12 @@ BEGIN
   UPDATE tbNumbers t SET NextNumber = CASE WHEN n.NextNumber >= n.HighNumber AND COALESCE(n.NoWrap, 0) = 0 THEN n.LowNumber ELSE n.NextNumber + 1 END
     WHERE t.NumberType = n.NumberType;
 END$$;
-<<<<<<< HEAD
 -- CustomerCreditStatus: a customer's credit status, '' when nothing holds its orders (the 940
 -- export sends an order when this is '' or the order's credit was approved); in its plainest form
 -- the customer's credit hold.
 CREATE VIEW CustomerCreditStatus AS
   SELECT GUIDCustomer, CustId, (CASE WHEN COALESCE(CreditHold, 0) <> 0 THEN 'Credit Hold' ELSE '' END)::citext AS CreditStatus
   FROM tbCustomer;
-=======
+
 -- ImpExpDocumentColumn: the columns of the import/export documents, as the imports read them.
 CREATE VIEW ImpExpDocumentColumn AS SELECT * FROM tbImpExpDocumentColumn;
->>>>>>> sync2
