@@ -127,6 +127,16 @@ Namespace ACCTivateApp.ACCTivate
       End Get
     End Property
 
+    ''' <summary>
+    ''' The CYMA GL tables are read through the connection without shape, as ReturnCYMARS does.
+    ''' </summary>
+    <CLSCompliant(False)> _
+    Public ReadOnly Property ConnectionCYMAGLADODB() As ADODB.Connection
+      Get
+        Return Me.ConnectionADODB
+      End Get
+    End Property
+
     Public ReadOnly Property TransactionOpenCount() As Integer
       Get
         Return Me.m_TransactionOpenCount

@@ -488,6 +488,50 @@ Partial Public Class DBVerify
     End Function
 
     ''' <summary>
+    ''' Loads the SQL function assembly from its file into the company database, replacing the one
+    ''' registered under the same name. Without the file this is only reported.
+    ''' </summary>
+    Private Sub RegisterSQLAssembly(ByVal CreatingCompany As Boolean)
+        Dim strDLL As String = GetPathToSqlServerDll(If(CreatingCompany, m_ApplicationConfig.GetMasterDBSQLServerName(), GetCSValue(m_DBConnect, "Server", "Data Source")))
+        If Not File.Exists(strDLL) Then
+            SendStatus(DBVStatusTypes.DBVWarning, DBVObjectTypes.DBVUnkObject, m_CompanyID, "SQL function assembly not found: " & strDLL)
+            Exit Sub
+        End If
+        Dim strName As String = Path.GetFileNameWithoutExtension(strDLL)
+        Using cn As New SqlConnection(m_DBConnect)
+            cn.Open()
+            Using cm As New SqlCommand(If(SQLAssemblyExists(strName), "ALTER", "CREATE") & " ASSEMBLY [" & strName & "] FROM @Bits", cn)
+                cm.Parameters.Add("@Bits", SqlDbType.VarBinary, -1).Value = File.ReadAllBytes(strDLL)
+                cm.ExecuteNonQuery()
+            End Using
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Passwords stay as they are stored: VerifyPassword compares them as plain text, so hashing
+    ''' them here would lock every user out.
+    ''' </summary>
+    Private Sub HashUserPasswords(ByVal dbConnect As SqlConnection)
+    End Sub
+
+    ''' <summary>
+    ''' Reports the row counts of the company's main tables, the usage figures, in the status log.
+    ''' </summary>
+    Private Sub CollectUsageMetricsExistingConnection(ByVal dbConnect As SqlConnection)
+        For Each strTable As String In {"tbCustomer", "tbProduct", "tbOrders", "tbShipment"}
+            Using cm As New SqlCommand("SELECT COUNT(*) FROM " & strTable, dbConnect)
+                SendStatus(DBVStatusTypes.Info, DBVObjectTypes.DBVUnkObject, strTable, "Usage: " & CInt(cm.ExecuteScalar()) & " rows")
+            End Using
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' The metrics service is outside this program, so nothing is sent.
+    ''' </summary>
+    Private Sub SendUsageMetricsIfParticipatingExistingConnection(ByVal dbConnect As SqlConnection)
+    End Sub
+
+    ''' <summary>
     ''' Lists, for each table, the schema-bound views that reference it, so that
     ''' DeleteSchemaBoundViewsReferencing can drop them before the table changes.
     ''' </summary>

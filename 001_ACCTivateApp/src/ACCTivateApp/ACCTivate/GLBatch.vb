@@ -321,6 +321,18 @@ PostToVelvatraGLError:
     End Function
 
     ''' <summary>
+    ''' Text for the ledger's posting error numbers: 1 is a line without an account, 2 a batch
+    ''' that does not balance.
+    ''' </summary>
+    Private Function VelvatraXError(ByVal ErrorNo As Integer) As String
+        Select Case ErrorNo
+            Case 1 : Return "Missing account"
+            Case 2 : Return "Batch does not balance"
+            Case Else : Return "Ledger error " & ErrorNo
+        End Select
+    End Function
+
+    ''' <summary>
     ''' With AppendToExistingLine, the amount is added to the first undeleted line with the same
     ''' account, date and description. Otherwise the line is appended. Returns a one-based line
     ''' number.

@@ -20,27 +20,58 @@ Namespace ACCTivateApp.ACCTivate
                 Dim Queue As DataTable = Session.Connections.ReturnDataTable(ProcessShipmentsFromXML.NewCommand("SELECT * FROM tbOrderPackagesText WHERE COALESCE(InvalidOrderPackage, 0) = 0" & If(OrderNumber <> "", " AND OrderNumber = @OrderNumber", ""), "@OrderNumber", OrderNumber), "tbOrderPackagesText")
                 For Each Row As DataRow In Queue.Rows
                     Dim GUIDOrder As Object = Session.Connections.ReturnValue(ProcessShipmentsFromXML.NewCommand("SELECT GUIDOrder FROM tbOrders WHERE OrderNumber = @OrderNumber", "@OrderNumber", Row("OrderNumber")))
-                    Dim Commands As New List(Of SqlCommand)
-                    If GUIDOrder Is Nothing OrElse IsDBNull(GUIDOrder) Then
-                        Commands.Add(ProcessShipmentsFromXML.NewCommand("UPDATE tbOrderPackagesText SET InvalidOrderPackage = 1 WHERE PKIDOrderPackagesText = @PKID", "@PKID", Row("PKIDOrderPackagesText")))
-                    Else
-                        Dim GUIDShipment As Guid = Guid.NewGuid()
-                        Dim ShipmentDate As Object = ToDate(Row("ShipmentDate"))
-                        Commands.Add(ProcessShipmentsFromXML.NewCommand("INSERT INTO tbShipment (GUIDShipment, GUIDCustomer, ShipmentDate, Carrier, CarrierService, CODAmount, DeclaredValue, ShippingCharge, HandlingCharge, Insured, GUIDTemplate, CreatedBy, CreatedDate)" &
-                            " SELECT @GUIDShipment, GUIDCustomer, @ShipmentDate, @Carrier, @CarrierService, @CODAmount, @DeclaredValue, @ShippingCharge, @HandlingCharge, @Insured, GUIDTemplate, @CreatedBy, @CreatedDate FROM tbOrders WHERE GUIDOrder = @GUIDOrder",
-                            "@GUIDShipment", GUIDShipment, "@ShipmentDate", ShipmentDate, "@Carrier", Row("Carrier"), "@CarrierService", Row("CarrierService"), "@CODAmount", ToMoney(Row("CODAmount")), "@DeclaredValue", ToMoney(Row("DeclaredValue")),
-                            "@ShippingCharge", ToMoney(Row("ShippingCharge")), "@HandlingCharge", ToMoney(Row("HandlingCharge")), "@Insured", CBoolean(CStr2(Row("Insured")), False, False), "@CreatedBy", Session.User.LogonID, "@CreatedDate", Now, "@GUIDOrder", GUIDOrder))
-                        Commands.Add(ProcessShipmentsFromXML.NewCommand("INSERT INTO tbShipmentOrder (GUIDShipmentOrder, GUIDShipment, GUIDOrder) VALUES (@GUIDShipmentOrder, @GUIDShipment, @GUIDOrder)", "@GUIDShipmentOrder", Guid.NewGuid(), "@GUIDShipment", GUIDShipment, "@GUIDOrder", GUIDOrder))
-                        Commands.Add(ProcessShipmentsFromXML.NewCommand("INSERT INTO tbShipmentPack (GUIDShipmentPack, GUIDShipment, PackNumber, Weight, CarrierPackageID, PackageID, Voided, Comment, CODAmount, DeclaredValue, ShippingCharge, HandlingCharge, ShipmentDate, WebPackageID)" &
-                            " VALUES (@GUIDShipmentPack, @GUIDShipment, 1, @Weight, @CarrierPackageID, @PackageID, @Voided, @Comment, @CODAmount, @DeclaredValue, @ShippingCharge, @HandlingCharge, @ShipmentDate, @WebPackageID)",
-                            "@GUIDShipmentPack", Guid.NewGuid(), "@GUIDShipment", GUIDShipment, "@Weight", ToMoney(Row("Weight")), "@CarrierPackageID", Row("TrackingNumber"), "@PackageID", Row("PackageID"), "@Voided", CBoolean(CStr2(Row("Voided")), False, False),
-                            "@Comment", Row("Comment"), "@CODAmount", ToMoney(Row("CODAmount")), "@DeclaredValue", ToMoney(Row("DeclaredValue")), "@ShippingCharge", ToMoney(Row("ShippingCharge")), "@HandlingCharge", ToMoney(Row("HandlingCharge")), "@ShipmentDate", ShipmentDate, "@WebPackageID", Row("WebPackageID")))
-                        Commands.Add(ProcessShipmentsFromXML.NewCommand("DELETE FROM tbOrderPackagesText WHERE PKIDOrderPackagesText = @PKID", "@PKID", Row("PKIDOrderPackagesText")))
-                    End If
-                    Session.Connections.ExecuteADODotNetCommands(Commands, True)
+                    Session.Connections.ExecuteADODotNetCommands(PackageCommands(Row, GUIDOrder, Session.User.LogonID, DBNull.Value), True)
                 Next
             End Using
         End Sub
+
+        ''' <summary>
+        ''' The upgrade attaches the queued packages on its own connection, each package in its own
+        ''' transaction, with the weight in the company's weight unit.
+        ''' </summary>
+        Friend Shared Sub UpgradeOrderPackToShipmentTables(ByVal Connection As SqlConnection, ByVal WeightUnit As String)
+            Dim Queue As New DataTable
+            Using Adapter As New SqlDataAdapter("SELECT * FROM tbOrderPackagesText WHERE COALESCE(InvalidOrderPackage, 0) = 0", Connection)
+                Adapter.Fill(Queue)
+            End Using
+            For Each Row As DataRow In Queue.Rows
+                Dim Lookup As SqlCommand = ProcessShipmentsFromXML.NewCommand("SELECT GUIDOrder FROM tbOrders WHERE OrderNumber = @OrderNumber", "@OrderNumber", Row("OrderNumber"))
+                Lookup.Connection = Connection
+                Dim GUIDOrder As Object = Lookup.ExecuteScalar()
+                Using Trans As SqlTransaction = Connection.BeginTransaction()
+                    For Each Command As SqlCommand In PackageCommands(Row, GUIDOrder, DBNull.Value, WeightUnit)
+                        Command.Connection = Connection : Command.Transaction = Trans
+                        Command.ExecuteNonQuery()
+                    Next
+                    Trans.Commit()
+                End Using
+            Next
+        End Sub
+
+        ''' <summary>
+        ''' A package whose order was not found is flagged; otherwise it becomes a shipment with one pack
+        ''' and leaves the queue.
+        ''' </summary>
+        Private Shared Function PackageCommands(ByVal Row As DataRow, ByVal GUIDOrder As Object, ByVal CreatedBy As Object, ByVal WeightUnit As Object) As List(Of SqlCommand)
+            Dim Commands As New List(Of SqlCommand)
+            If GUIDOrder Is Nothing OrElse IsDBNull(GUIDOrder) Then
+                Commands.Add(ProcessShipmentsFromXML.NewCommand("UPDATE tbOrderPackagesText SET InvalidOrderPackage = 1 WHERE PKIDOrderPackagesText = @PKID", "@PKID", Row("PKIDOrderPackagesText")))
+            Else
+                Dim GUIDShipment As Guid = Guid.NewGuid()
+                Dim ShipmentDate As Object = ToDate(Row("ShipmentDate"))
+                Commands.Add(ProcessShipmentsFromXML.NewCommand("INSERT INTO tbShipment (GUIDShipment, GUIDCustomer, ShipmentDate, Carrier, CarrierService, CODAmount, DeclaredValue, ShippingCharge, HandlingCharge, Insured, GUIDTemplate, CreatedBy, CreatedDate)" &
+                    " SELECT @GUIDShipment, GUIDCustomer, @ShipmentDate, @Carrier, @CarrierService, @CODAmount, @DeclaredValue, @ShippingCharge, @HandlingCharge, @Insured, GUIDTemplate, @CreatedBy, @CreatedDate FROM tbOrders WHERE GUIDOrder = @GUIDOrder",
+                    "@GUIDShipment", GUIDShipment, "@ShipmentDate", ShipmentDate, "@Carrier", Row("Carrier"), "@CarrierService", Row("CarrierService"), "@CODAmount", ToMoney(Row("CODAmount")), "@DeclaredValue", ToMoney(Row("DeclaredValue")),
+                    "@ShippingCharge", ToMoney(Row("ShippingCharge")), "@HandlingCharge", ToMoney(Row("HandlingCharge")), "@Insured", CBoolean(CStr2(Row("Insured")), False, False), "@CreatedBy", CreatedBy, "@CreatedDate", Now, "@GUIDOrder", GUIDOrder))
+                Commands.Add(ProcessShipmentsFromXML.NewCommand("INSERT INTO tbShipmentOrder (GUIDShipmentOrder, GUIDShipment, GUIDOrder) VALUES (@GUIDShipmentOrder, @GUIDShipment, @GUIDOrder)", "@GUIDShipmentOrder", Guid.NewGuid(), "@GUIDShipment", GUIDShipment, "@GUIDOrder", GUIDOrder))
+                Commands.Add(ProcessShipmentsFromXML.NewCommand("INSERT INTO tbShipmentPack (GUIDShipmentPack, GUIDShipment, PackNumber, Weight, WeightUnit, CarrierPackageID, PackageID, Voided, Comment, CODAmount, DeclaredValue, ShippingCharge, HandlingCharge, ShipmentDate, WebPackageID)" &
+                    " VALUES (@GUIDShipmentPack, @GUIDShipment, 1, @Weight, @WeightUnit, @CarrierPackageID, @PackageID, @Voided, @Comment, @CODAmount, @DeclaredValue, @ShippingCharge, @HandlingCharge, @ShipmentDate, @WebPackageID)",
+                    "@GUIDShipmentPack", Guid.NewGuid(), "@GUIDShipment", GUIDShipment, "@Weight", ToMoney(Row("Weight")), "@WeightUnit", WeightUnit, "@CarrierPackageID", Row("TrackingNumber"), "@PackageID", Row("PackageID"), "@Voided", CBoolean(CStr2(Row("Voided")), False, False),
+                    "@Comment", Row("Comment"), "@CODAmount", ToMoney(Row("CODAmount")), "@DeclaredValue", ToMoney(Row("DeclaredValue")), "@ShippingCharge", ToMoney(Row("ShippingCharge")), "@HandlingCharge", ToMoney(Row("HandlingCharge")), "@ShipmentDate", ShipmentDate, "@WebPackageID", Row("WebPackageID")))
+                Commands.Add(ProcessShipmentsFromXML.NewCommand("DELETE FROM tbOrderPackagesText WHERE PKIDOrderPackagesText = @PKID", "@PKID", Row("PKIDOrderPackagesText")))
+            End If
+            Return Commands
+        End Function
 
         Private Shared Function ToMoney(ByVal Value As Object) As Object
             Dim Result As Decimal
