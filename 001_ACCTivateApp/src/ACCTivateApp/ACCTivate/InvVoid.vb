@@ -235,7 +235,7 @@ Public Class InvVoid
         End If
 
         Try
-            Using Session As Session = m_User.OpenSession(Framework.Common.Base.License.LicensedProducts.Inventory)
+            Using Session As Session = m_User.OpenSession(Global.Framework.Common.Base.License.LicensedProducts.Inventory)
                 Using cmd As New SqlCommand("SELECT PostedToINV,VoidedDate,VoidedBy FROM tbINVRegister WHERE RegNumber=@RegNumber")
                     cmd.Connection = Session.Connections.ConnectionADODotNet
                     cmd.Parameters.AddWithValue("@RegNumber", RegNumber)
@@ -270,7 +270,7 @@ Public Class InvVoid
         m_CurSession = SessionNumber
         ' The box is rewritten from the parsed number, so "007" is shown as "7".
         txtSession.Text = CStr(m_CurSession.Value)
-        Using Session As Session = m_User.OpenSession(Framework.Common.Base.License.LicensedProducts.Inventory)
+        Using Session As Session = m_User.OpenSession(Global.Framework.Common.Base.License.LicensedProducts.Inventory)
             ' Unposted rows and type 'Z' are left out. Within one date, the CASE ranks sort
             ' descending: 'M' comes first (2147483647 is Int32.MaxValue), then
             ' non-beginning-of-day 'V' (1), then other rows (-1), zero-quantity receipts (-2),
@@ -361,7 +361,7 @@ Public Class InvVoid
         Dim POI As List(Of Guid) = Nothing
         Try
             Dim Message As String
-            Using Session As Session = m_User.OpenSession(Framework.Common.Base.License.LicensedProducts.Inventory)
+            Using Session As Session = m_User.OpenSession(Global.Framework.Common.Base.License.LicensedProducts.Inventory)
                 ' A non-empty message means the session may not be voided. m_CurSession has a
                 ' value here because the toolbar is enabled only after DisplaySession.
                 Message = Inventory.CanVoidInventorySession(Session, m_CurSession.Value)
@@ -419,9 +419,9 @@ Public Class InvVoid
 
     Private Sub InvVoid_Load(sender As Object, e As EventArgs) Handles Me.Load
         Try
-            btnFindSession.Image = CommandBarUtilities.GetImage(Framework.Common.ImageKey.Find16, 16, XtremeCommandBars.XTPImageState.xtpImageNormal)
-            btnVoid.Image = CommandBarUtilities.GetImage(Framework.Common.ImageKey.Void16, 16, XtremeCommandBars.XTPImageState.xtpImageNormal)
-            btnRefresh.Image = CommandBarUtilities.GetImage(Framework.Common.ImageKey.Refresh16, 16, XtremeCommandBars.XTPImageState.xtpImageNormal)
+            btnFindSession.Image = CommandBarUtilities.GetImage(Global.Framework.Common.ImageKey.Find16, 16, XtremeCommandBars.XTPImageState.xtpImageNormal)
+            btnVoid.Image = CommandBarUtilities.GetImage(Global.Framework.Common.ImageKey.Void16, 16, XtremeCommandBars.XTPImageState.xtpImageNormal)
+            btnRefresh.Image = CommandBarUtilities.GetImage(Global.Framework.Common.ImageKey.Refresh16, 16, XtremeCommandBars.XTPImageState.xtpImageNormal)
 
             ' Void and Refresh stay disabled until a session is displayed.
             SetToolbar(False)
@@ -443,7 +443,7 @@ Public Class InvVoid
         If String.IsNullOrEmpty(GUIDINVTransaction) Then Exit Sub
         Dim RegNumber As Integer?
         Try
-            Using Session As Session = m_User.OpenSession(Framework.Common.Base.License.LicensedProducts.Inventory)
+            Using Session As Session = m_User.OpenSession(Global.Framework.Common.Base.License.LicensedProducts.Inventory)
                 Using cmd As New SqlCommand("SELECT RegNumber FROM tbINVTransaction WHERE GUIDINVTransaction=@GUID")
                     cmd.Connection = Session.Connections.ConnectionADODotNet
                     ' A malformed GUID string makes New Guid throw, which is reported through the

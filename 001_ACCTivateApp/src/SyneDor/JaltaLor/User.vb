@@ -253,6 +253,14 @@ Public Class User
         Return New Session(Me)
     End Function
 
+    ''' <summary>
+    ''' A session for a licensed product; without that product's licence no session opens.
+    ''' </summary>
+    Public Function OpenSession(ByVal Product As Global.Framework.Common.Base.License.LicensedProducts) As Session
+        If Not Application.IsAuthorized(CType([Enum].Parse(GetType(LicenseOption), Product.ToString), LicenseOption)) Then Throw New ACCTivateException("Not licensed for " & Product.ToString)
+        Return New Session(Me)
+    End Function
+
     Private Function OpenSession_ComInterop(Optional ByVal ConnectionTimeout As Integer = 15) As ISession Implements IUser.OpenSession
         Return OpenSession(ConnectionTimeout)
     End Function
