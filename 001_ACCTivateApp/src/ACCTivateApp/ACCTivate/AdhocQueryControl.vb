@@ -1133,7 +1133,7 @@ Namespace ACCTivateApp.ACCTivate
     End Sub
 
     Private Sub ChangeDataSetInUI(ByVal DataSet As String)
-      Dim Items As IEnumerable(Of DataSetItem) = From Item As DataSetItem In Me.DataSetList.Items Where Item.Value = DataSet
+      Dim Items As IEnumerable(Of DataSetItem) = From Item As DataSetItem In Me.DataSetList.Items.Cast(Of DataSetItem)() Where Item.Value = DataSet
       If Items.Count <> 0 Then
         Me.DataSetList.SelectedItem = Items(0)
       Else

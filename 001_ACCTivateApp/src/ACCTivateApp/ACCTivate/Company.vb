@@ -474,6 +474,14 @@ Public Class Company
         Return Val(Value) <> 0
     End Function
 
+    ''' <summary>
+    ''' DefaultValue is returned when the option is missing or empty.
+    ''' </summary>
+    Public Function GetOptionBool(ByVal OptionGroup As String, ByVal OptionName As String, ByVal DefaultValue As Boolean) As Boolean
+        If GetOptionStr(OptionGroup, OptionName).Trim() = "" Then Return DefaultValue
+        Return GetOptionBool(OptionGroup, OptionName)
+    End Function
+
     Public Function GetOptionInt(ByVal OptionGroup As String, ByVal OptionName As String, ByVal DefaultValue As Integer) As Integer
         Dim Value As Integer
         If Integer.TryParse(GetOptionStr(OptionGroup, OptionName).Trim(), Value) Then Return Value

@@ -29,9 +29,9 @@ Public Class MatchInfo
             Classification = ClassifyPosition(Text.Text, ToFind, Pos)
             ' Not binds before And, and And binds before Or, so each line is one complete case.
             ' With neither flag set, every hit is kept.
-            If Not BeginsWith And EndsWith And IsIn(Classification, 2, 4, 7) Or
-               BeginsWith And Not EndsWith And IsIn(Classification, 3, 4, 5, 6, 7) Or
-               BeginsWith And EndsWith And IsIn(Classification, 4, 6, 7) Or
+            If Not BeginsWith And EndsWith And Common.IsIn(Classification, 2, 4, 7) Or
+               BeginsWith And Not EndsWith And Common.IsIn(Classification, 3, 4, 5, 6, 7) Or
+               BeginsWith And EndsWith And Common.IsIn(Classification, 4, 6, 7) Or
                Not BeginsWith And Not EndsWith Then
                 Ret.Add(New MatchInfo(Text.ToMinIndex(Pos), Text.ToMaxIndex(Pos + ToFind.Length - 1), Classification))
             End If

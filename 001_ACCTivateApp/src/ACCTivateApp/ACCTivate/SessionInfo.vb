@@ -7,4 +7,15 @@ Public NotInheritable Class SessionInfo
         EDI
     End Enum
 End Class
+
+''' <summary>
+''' The screens a session is opened from, and the access a session is opened for.
+''' </summary>
+Public Enum SessionSources
+    TrackAndTrace
+End Enum
+
+Public Enum SessionDemand
+    QuickBooksRead
+End Enum
 End Namespace

@@ -73,7 +73,7 @@ Namespace ACCTivateApp.ACCTivate
         ''' </summary>
         Public Shared Sub Add(ByRef Dict As ImmutableExpiringDictionary(Of T1, T2), Key As T1, Value As T2)
             Dim NewDict As New ImmutableExpiringDictionary(Of T1, T2)(Dict.m_SecondsToExpire)
-            For Each Item In Dict.m_List
+            For Each Item As DictionaryEntry In Dict.m_List
                 NewDict.m_List.Add(Item)
             Next
             NewDict.m_List.Add(New DictionaryEntry(Key, Value))

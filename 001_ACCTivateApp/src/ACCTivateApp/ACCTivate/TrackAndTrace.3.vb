@@ -88,6 +88,12 @@ Partial Public Class TrackAndTrace
         End If
     End Sub
 
+    Private Function GetReportList(Session As Session, DocumentType As String) As DataTable
+        Dim Cmd As New SqlClient.SqlCommand("SELECT ReportID, Description FROM tbReportDefinition WHERE DocumentType = @DocumentType ORDER BY Description")
+        Cmd.Parameters.AddWithValue("@DocumentType", DocumentType)
+        Return Session.Connections.ReturnDataTable(Cmd, "tbReportDefinition")
+    End Function
+
     Private Sub PopulateWarehouses(GUIDWarehouse As Guid?)
         ComboBoxUtilities.PopulateWarehouses(m_User, WarehouseCombo, True, GUIDWarehouse, "")
     End Sub

@@ -253,6 +253,14 @@ Public Class User
         Return New Session(Me)
     End Function
 
+    Public Function OpenSession(ByVal Source As SessionSources) As Session
+        Return New Session(Me)
+    End Function
+
+    Public Function OpenSession(ByVal Demand As SessionDemand) As Session
+        Return New Session(Me)
+    End Function
+
     Private Function OpenSession_ComInterop(Optional ByVal ConnectionTimeout As Integer = 15) As ISession Implements IUser.OpenSession
         Return OpenSession(ConnectionTimeout)
     End Function
