@@ -253,19 +253,19 @@ Public Class User
         Return New Session(Me)
     End Function
 
-<<<<<<< HEAD
     ''' <summary>
     ''' A session for a licensed product; without that product's licence no session opens.
     ''' </summary>
     Public Function OpenSession(ByVal Product As Global.Framework.Common.Base.License.LicensedProducts) As Session
         If Not Application.IsAuthorized(CType([Enum].Parse(GetType(LicenseOption), Product.ToString), LicenseOption)) Then Throw New ACCTivateException("Not licensed for " & Product.ToString)
-=======
+        Return New Session(Me)
+    End Function
+
     Public Function OpenSession(ByVal Source As SessionSources) As Session
         Return New Session(Me)
     End Function
 
     Public Function OpenSession(ByVal Demand As SessionDemand) As Session
->>>>>>> fixb
         Return New Session(Me)
     End Function
 
