@@ -697,6 +697,14 @@ Namespace ACCTivateApp.ACCTivate
             Return (Math.Truncate((X * Factor) + (0.5D * Math.Sign(X)))) / Factor
         End Function
 
+        ''' <summary>
+        ''' X times Y (Y may be a database value; null counts as 0), in Decimal so that no
+        ''' significant digit is lost to floating point.
+        ''' </summary>
+        Public Shared Function MultiplySignificant(ByVal X As Decimal, ByVal Y As Object) As Decimal
+            Return X * CDec2(Y, 0D)
+        End Function
+
         Public Shared Function SymArithRound(ByVal X As Decimal?, ByVal Places As Integer) As Decimal?
             If Not X.HasValue Then
                 Return Nothing

@@ -397,6 +397,14 @@ Namespace ACCTivateApp.ACCTivate
             End Using
         End Function
 
+        Public Shared Function GetProductSalesCategoryBySalesCategory(Session As Session, SalesCategoryID As String) As DataRow
+            Using Cmd As New SqlClient.SqlCommand("SELECT * FROM tbProductSalesCategory WHERE SalesCategoryID=@SalesCategoryID", Session.Connections.ConnectionADODotNet, Session.Connections.TransactionADODotNet)
+                Cmd.Parameters.Add("@SalesCategoryID", SqlDbType.VarChar).Value = SalesCategoryID
+                Dim Table As DataTable = ReturnDataTable(Cmd, "tbProductSalesCategory", False)
+                Return If(Table.Rows.Count > 0, Table.Rows(0), Nothing)
+            End Using
+        End Function
+
 #End Region
 
 #Region "Files, XML and passwords"

@@ -118,5 +118,84 @@ Partial Public Class Inventory
         Session.Connections.ExecuteADODotNetCommands(New ArrayList From {Cmd}, True)
         Return True
     End Function
+
+    ''' <summary>
+    ''' The warehouses of a product with its quantities: on hand (posted inventory transactions),
+    ''' scheduled and backordered (order lines), and available (on hand less scheduled). Without
+    ''' AllWarehouses only those that stock the product (tbProductWarehouse) are listed; with
+    ''' ActiveOnly inactive warehouses are left out.
+    ''' </summary>
+    Public Shared Function GetWarehouseDataTable(ByVal Session As Session, ByVal GUIDProduct As String, ByVal ActiveOnly As Boolean, ByVal AllWarehouses As Boolean) As DataTable
+        Dim Cmd As New SqlCommand("SELECT w.GUIDWarehouse, w.WarehouseID AS Warehouse, w.Description, q.QtyOnHand, o.QtyScheduled, o.QtyBackordered, q.QtyOnHand - o.QtyScheduled AS Available " &
+                                  "FROM tbWarehouse w " &
+                                  "OUTER APPLY (SELECT COALESCE(SUM(itd.Quantity), 0) AS QtyOnHand FROM tbINVTransactionDetail itd WHERE itd.GUIDProduct = @GUIDProduct AND itd.GUIDWarehouse = w.GUIDWarehouse AND itd.PostedToINV = 1) q " &
+                                  "OUTER APPLY (SELECT COALESCE(SUM(od.QtyScheduled), 0) AS QtyScheduled, COALESCE(SUM(od.QtyBackordered), 0) AS QtyBackordered FROM tbOrderDetail od WHERE od.GUIDProduct = @GUIDProduct AND od.GUIDWarehouse = w.GUIDWarehouse) o " &
+                                  "WHERE (@AllWarehouses = 1 OR EXISTS (SELECT * FROM tbProductWarehouse pw WHERE pw.GUIDProduct = @GUIDProduct AND pw.GUIDWarehouse = w.GUIDWarehouse)) " &
+                                  "AND (@ActiveOnly = 0 OR COALESCE(w.Active, 1) <> 0) ORDER BY w.WarehouseID")
+        Cmd.Parameters.Add("@GUIDProduct", SqlDbType.UniqueIdentifier).Value = Common.StringToDBGUID(GUIDProduct)
+        Cmd.Parameters.AddWithValue("@ActiveOnly", ActiveOnly)
+        Cmd.Parameters.AddWithValue("@AllWarehouses", AllWarehouses)
+        Return Session.Connections.ReturnDataTable(Cmd, "tbWarehouse")
+    End Function
+
+    ''' <summary>
+    ''' The locations of a warehouse, by Sequence, with the product's quantity on hand in each
+    ''' (posted inventory transactions; Available is the same figure). Without AllLocations only
+    ''' the locations that hold some of the product, or are its location in tbProductWarehouse, are
+    ''' listed; with ActiveOnly inactive locations are left out.
+    ''' </summary>
+    Public Shared Function GetLocationsDataTable(ByVal Session As Session, ByVal GUIDProduct As String, ByVal GUIDWarehouse As String, Optional ByVal ActiveOnly As Boolean = False, Optional ByVal AllLocations As Boolean = False) As DataTable
+        Dim Cmd As New SqlCommand("SELECT l.GUIDWHLocation, l.Description, l.Description AS Location, l.Sequence, q.OnHand, q.OnHand AS Available " &
+                                  "FROM tbWHLocation l " &
+                                  "OUTER APPLY (SELECT COALESCE(SUM(itd.Quantity), 0) AS OnHand FROM tbINVTransactionDetail itd WHERE itd.GUIDProduct = @GUIDProduct AND itd.GUIDWarehouse = l.GUIDWarehouse AND itd.GUIDWHLocation = l.GUIDWHLocation AND itd.PostedToINV = 1) q " &
+                                  "WHERE l.GUIDWarehouse = @GUIDWarehouse AND (@ActiveOnly = 0 OR COALESCE(l.Active, 1) <> 0) " &
+                                  "AND (@AllLocations = 1 OR q.OnHand <> 0 OR EXISTS (SELECT * FROM tbProductWarehouse pw WHERE pw.GUIDProduct = @GUIDProduct AND pw.GUIDWarehouse = l.GUIDWarehouse AND pw.GUIDWHLocation = l.GUIDWHLocation)) " &
+                                  "ORDER BY l.Sequence")
+        Cmd.Parameters.Add("@GUIDProduct", SqlDbType.UniqueIdentifier).Value = Common.StringToDBGUID(GUIDProduct)
+        Cmd.Parameters.Add("@GUIDWarehouse", SqlDbType.UniqueIdentifier).Value = Common.StringToDBGUID(GUIDWarehouse)
+        Cmd.Parameters.AddWithValue("@ActiveOnly", ActiveOnly)
+        Cmd.Parameters.AddWithValue("@AllLocations", AllLocations)
+        Return Session.Connections.ReturnDataTable(Cmd, "tbWHLocation")
+    End Function
+
+    ''' <summary>
+    ''' The amount still open on a PO line: its amount (DisplayAmount, less SalesTax when tax is
+    ''' included) less what was received, converted by the exchange rate and rounded to 2 places.
+    ''' Complete lines, and lines received in full, are open for 0.
+    ''' </summary>
+    Public Shared Function AmountOutstandingFromRS(ByVal Session As Session, ByVal Data As ADODB.Recordset, ByVal Rate As Decimal, ByVal TaxIncluded As Boolean) As Decimal
+        If Data.Fields("Complete").Value Then Return 0
+        Dim Amount As Decimal = Common.CDec2(Data.Fields("DisplayAmount").Value, 0D)
+        If TaxIncluded AndAlso Session.Company.IsVAT Then Amount -= Common.CDec2(Data.Fields("SalesTax").Value, 0D)
+        Return Math.Max(0D, Amount - Common.SymArithRound(Common.CDec2(Data.Fields("AmountReceived").Value, 0D) / Rate, 2))
+    End Function
+
+    ''' <summary>
+    ''' Adds to UnitCost, StdCost and MarketCost the costs of Quantity assemblies of a product:
+    ''' each component (tbProductComponent) times its quantity, from the component's warehouse (or
+    ''' the given one). Kit and build components (K, B) are rolled up in turn; the others take
+    ''' UnitCost, StdCost and, as market cost, LastCost when positive, otherwise UnitCost.
+    ''' </summary>
+    Public Shared Sub RollupComponentCosts(ByVal Session As Session, ByVal GUIDProduct As String, ByVal GUIDWarehouse As String,
+                                           ByRef UnitCost As Decimal, ByRef StdCost As Decimal, ByRef MarketCost As Decimal, ByVal Quantity As Decimal)
+        Dim Cmd As New SqlCommand("SELECT pc.ComponentGUIDProduct, COALESCE(pc.GUIDComponentWarehouse, @GUIDWarehouse) AS GUIDWarehouse, pc.Quantity, p.AssemblyType, pw.UnitCost, pw.StdCost, pw.LastCost " &
+                                  "FROM tbProductComponent pc INNER JOIN tbProduct p ON p.GUIDProduct = pc.ComponentGUIDProduct " &
+                                  "LEFT OUTER JOIN tbProductWarehouse pw ON pw.GUIDProduct = pc.ComponentGUIDProduct AND pw.GUIDWarehouse = COALESCE(pc.GUIDComponentWarehouse, @GUIDWarehouse) " &
+                                  "WHERE pc.GUIDProduct = @GUIDProduct")
+        Cmd.Parameters.Add("@GUIDProduct", SqlDbType.UniqueIdentifier).Value = Common.StringToDBGUID(GUIDProduct)
+        Cmd.Parameters.Add("@GUIDWarehouse", SqlDbType.UniqueIdentifier).Value = Common.StringToDBGUID(GUIDWarehouse)
+        For Each Row As DataRow In Session.Connections.ReturnDataTable(Cmd, "tbProductComponent").Rows
+            Dim ComponentQuantity As Decimal = Quantity * Common.CDec2(Row("Quantity"), 0D)
+            If Common.IsIn(Row("AssemblyType") & "", "K", "B") Then
+                RollupComponentCosts(Session, Common.ToStringGuid(Row("ComponentGUIDProduct")), Common.ToStringGuid(Row("GUIDWarehouse")), UnitCost, StdCost, MarketCost, ComponentQuantity)
+            Else
+                Dim Unit As Decimal = Common.CDec2(Row("UnitCost"), 0D)
+                Dim Last As Decimal = Common.CDec2(Row("LastCost"), 0D)
+                UnitCost += ComponentQuantity * Unit
+                StdCost += ComponentQuantity * Common.CDec2(Row("StdCost"), 0D)
+                MarketCost += ComponentQuantity * If(Last > 0, Last, Unit)
+            End If
+        Next
+    End Sub
 End Class
 End Namespace

@@ -13,6 +13,7 @@ Imports ACCTivateApp.ACCTivate.Documents
 Imports ACCTivateApp.ACCTivate.Accounts
 Imports DevExpress.Utils
 Imports DevExpress.XtraTab
+Imports ACCTivateApp.ACCTivate.Inventory
 
 Namespace ACCTivateApp.ACCTivate
     Partial Public Class OrderDetailGridControl

@@ -7,4 +7,11 @@ Public NotInheritable Class SessionInfo
         EDI
     End Enum
 End Class
+
+''' <summary>
+''' The rights a session is opened with: OperatorPosition, those of the user's position.
+''' </summary>
+Public Enum AccessRights
+    OperatorPosition
+End Enum
 End Namespace

@@ -253,6 +253,13 @@ Public Class User
         Return New Session(Me)
     End Function
 
+    ''' <summary>
+    ''' A session with the given rights, with the default connection timeout.
+    ''' </summary>
+    Public Function OpenSession(ByVal Rights As AccessRights) As Session
+        Return New Session(Me)
+    End Function
+
     Private Function OpenSession_ComInterop(Optional ByVal ConnectionTimeout As Integer = 15) As ISession Implements IUser.OpenSession
         Return OpenSession(ConnectionTimeout)
     End Function

@@ -189,7 +189,7 @@ Public Class ZnodeConnector
 
                         If CatalogProducts.ProductCollection.Count > 0 Then
                             ' Only the first matching product's tax class is used.
-                            Dim CatalogProduct As Product = CatalogProducts.ProductCollection(0)
+                            Dim CatalogProduct As ZnodeCatalog.Product = CatalogProducts.ProductCollection(0)
                             If CatalogProduct.TaxClassId IsNot Nothing Then
                                 Row = OrderlineDatatable.NewRow()
                                 Row("SKU") = Orderline.SKU
