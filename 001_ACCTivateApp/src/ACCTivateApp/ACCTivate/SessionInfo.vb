@@ -18,4 +18,11 @@ End Enum
 Public Enum SessionDemand
     QuickBooksRead
 End Enum
+
+''' <summary>
+''' The rights a session is opened with: OperatorPosition, those of the user's position.
+''' </summary>
+Public Enum AccessRights
+    OperatorPosition
+End Enum
 End Namespace
