@@ -25,3 +25,6 @@ CREATE VIEW CustomerCreditStatus AS
 
 -- ImpExpDocumentColumn: the columns of the import/export documents, as the imports read them.
 CREATE VIEW ImpExpDocumentColumn AS SELECT * FROM tbImpExpDocumentColumn;
+
+-- The administrator the host example logs on as (host/App.config), with an empty password.
+INSERT INTO tbAccess (ID, Name, Password, Active) VALUES ('ADM', 'Administrator', '', 1);
