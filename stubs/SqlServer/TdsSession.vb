@@ -25,7 +25,7 @@ Public Class TdsSession
         Try
             Do
                 Dim Type As Byte
-                Dim Reset As Boolean
+                Dim Reset As Boolean = False
                 Dim Msg As Byte() = ReadMessage(Type, Reset)
                 If Msg Is Nothing Then Exit Do
                 If Environment.GetEnvironmentVariable("SQLSERVER_TRACE") = "1" Then Console.WriteLine(DateTime.Now.ToString("ss.fff") & " message " & Type)

@@ -16,7 +16,8 @@ Public Class StartTests
     <OneTimeSetUp>
     Public Sub MakeConfiguration()
         Dim Folder = IO.Path.Combine(IO.Path.GetTempPath(), "StartTests" & Guid.NewGuid().ToString("N"))
-        IO.Directory.CreateDirectory(Folder)
+        IO.Directory.CreateDirectory(IO.Path.Combine(Folder, "Database"))
+        IO.File.Copy(IO.Path.Combine(TestContext.CurrentContext.TestDirectory, "Database", "_AcctIntacct.ini"), IO.Path.Combine(Folder, "Database", "_AcctIntacct.ini"))
         IO.File.WriteAllLines(IO.Path.Combine(Folder, "acct.ini"), {
             "[Datasources]", "Acctivate=SQL Server",
             "[Datasource Acctivate]", "Server=127.0.0.1," & If(Environment.GetEnvironmentVariable("SQLSERVER_PORT"), "14330"),
@@ -75,7 +76,7 @@ Public Class StartTests
         Assert.AreEqual("T008", Info.GetNextNumber("StartTests"))
     End Sub
 
-    <Ignore("does not pass against the SQL Server stand-in yet")>
+    <Ignore("SMO's Server needs Microsoft.Data.SqlClient's native SNI (Windows only on net48), which mono cannot load")>
     <Test>
     Public Sub VerifyReportsTheDatabaseVersionAgainstTheTemplate()
         Dim Verify = Interop.NewDBVerify(Config)
@@ -86,7 +87,6 @@ Public Class StartTests
         Assert.AreEqual(CType(Verify, DBVerify).VersionCompare(TemplateVer, DBVer), Result)
     End Sub
 
-    <Ignore("does not pass against the SQL Server stand-in yet")>
     <Test>
     Public Sub ConnectionsOpenAdoDotNetAndAdodb()
         Using Conn = App.OpenCompanyConnectionInformation(CompanyID).OpenConnections()
@@ -97,10 +97,10 @@ Public Class StartTests
         End Using
     End Sub
 
-    <Ignore("does not pass against the SQL Server stand-in yet")>
     <Test>
     Public Sub RolledBackTransactionLeavesNoRow()
         Using Conn = App.OpenCompanyConnectionInformation(CompanyID).OpenConnections()
+            Conn.ExecuteADODotNetCommand("DELETE FROM tbSystemOption WHERE OptionGroup='StartTests' AND [Option]='Rollback'")
             Using Trans = Conn.BeginTransaction()
                 Conn.ExecuteADODotNetCommand("INSERT INTO tbSystemOption (OptionGroup, [Option], Value) VALUES ('StartTests', 'Rollback', 'x')")
             End Using

@@ -256,7 +256,7 @@ Namespace ACCTivateApp.ACCTivate
     ''' </summary>
     <CLSCompliant(False)> _
     Public Function ReturnRS_FwdRO(ByVal Sql As String, Optional ByVal DisconnectedSet As Boolean = False) As ADODB.Recordset
-      Return m_CompanyConnectionInformation.Application.ReturnRS(Me.m_ConnectionADODB, _
+      Return m_CompanyConnectionInformation.Application.ReturnRS(Me.ConnectionADODB, _
                                                                  Sql, _
                                                                  ADODB.CursorTypeEnum.adOpenForwardOnly, _
                                                                  ADODB.CursorLocationEnum.adUseServer, _
