@@ -18,6 +18,11 @@ Public Class IntacctTests
 
     <OneTimeSetUp>
     Public Sub OpenSession()
+        ' Mono's settings provider reads the runner's own .config, so the program gets the settings of app.config here.
+        Dim Settings = CType(GetType(Intacct).Assembly.GetType("My.MySettings").GetProperty("Default").GetValue(Nothing), System.Configuration.SettingsBase)
+        For Each Setting As System.Configuration.SettingElement In CType(System.Configuration.ConfigurationManager.GetSection("applicationSettings/My.MySettings"), System.Configuration.ClientSettingsSection).Settings
+            Settings(Setting.Name) = Setting.Value.ValueXml.InnerText
+        Next
         Dim Folder = IO.Path.Combine(IO.Path.GetTempPath(), "IntacctTests" & Guid.NewGuid().ToString("N"))
         IO.Directory.CreateDirectory(Folder)
         IO.File.WriteAllLines(IO.Path.Combine(Folder, "acct.ini"), {
@@ -55,7 +60,6 @@ Public Class IntacctTests
         Return Interop.NewIntacct2("admin", IntacctPassword, "DEMO", "", Session)
     End Function
 
-    <Ignore("the gateway URL setting does not reach the library under the test runner yet")>
     <Test>
     Public Sub InvoiceGoesToIntacctAndItsKeyIsWrittenBack()
         Dim Invoice = Guid.NewGuid(), Account = Guid.NewGuid(), Cn = Session.Connections.ConnectionADODotNet
@@ -66,7 +70,6 @@ Public Class IntacctTests
         Assert.IsInstanceOf(Of Integer)(Run(Cn, "SELECT TxnID FROM tbInvoice WHERE GUIDInvoice=@I", "@I", Invoice))
     End Sub
 
-    <Ignore("the gateway URL setting does not reach the library under the test runner yet")>
     <Test>
     Public Sub BillGoesToIntacctAndItsKeyIsWrittenBack()
         Dim Bill = Guid.NewGuid(), Vendor = Guid.NewGuid(), Account = Guid.NewGuid(), Cn = Session.Connections.ConnectionADODotNet
@@ -78,7 +81,6 @@ Public Class IntacctTests
         Assert.IsInstanceOf(Of Integer)(Run(Cn, "SELECT TxnID FROM tbPOInvoice WHERE GUIDPOInvoice=@B", "@B", Bill))
     End Sub
 
-    <Ignore("the gateway URL setting does not reach the library under the test runner yet")>
     <Test>
     Public Sub TermsAndClassesComeBackIntoTheDatabase()
         Dim Sync = NewIntacct("admin-secret")
@@ -89,14 +91,12 @@ Public Class IntacctTests
         Assert.AreEqual("Eastern region", Run(Cn, "SELECT Description FROM tbDimension WHERE DimensionType='Class' AND DimensionID='EAST'"))
     End Sub
 
-    <Ignore("the gateway URL setting does not reach the library under the test runner yet")>
     <Test>
     Public Sub WrongPasswordIsRefused()
         Dim Refused = Assert.Throws(Of IntacctException)(Sub() NewIntacct("wrong").GetClassList())
         StringAssert.StartsWith("Intacct login failed: XL03000006", Refused.Message)
     End Sub
 
-    <Ignore("the gateway URL setting does not reach the library under the test runner yet")>
     <Test>
     Public Sub ConfigIntacctSavesTheLoginThatTheSyncThenUses()
         Using Panel As New ConfigIntacct, Host As New Windows.Forms.Form
