@@ -94,6 +94,10 @@ Public Class StartTests
             Dim RS = Conn.ReturnRS_FwdRO("SELECT ID FROM tbAccess WHERE ID='" & Logon & "'")
             Assert.IsFalse(RS.EOF)
             Assert.AreEqual(Logon, RS.Fields("ID").Value)
+            Dim Editable = Conn.ReturnRS("SELECT GUIDAccess, ID, Name FROM tbAccess WHERE ID='" & Logon & "'")
+            Editable.Fields("Name").Value = "Renamed"
+            Editable.Update()
+            Assert.AreEqual("Renamed", Conn.ReturnDataTable("SELECT Name FROM tbAccess WHERE ID='" & Logon & "'", "tbAccess").Rows(0)("Name"))
         End Using
     End Sub
 
