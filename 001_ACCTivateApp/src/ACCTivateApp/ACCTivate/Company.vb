@@ -465,6 +465,14 @@ Public Class Company
     End Function
 
     ''' <summary>
+    ''' True with the option's text in Value when the option is there; False when it is missing.
+    ''' </summary>
+    Public Function GetOptionStr(ByVal OptionGroup As String, ByVal OptionName As String, ByRef Value As String) As Boolean
+        Value = GetOptionStr(OptionGroup, OptionName)
+        Return FindOption(OptionGroup, OptionName) IsNot Nothing
+    End Function
+
+    ''' <summary>
     ''' "true"/"false" in any case, else a number that is not 0; a missing option is False.
     ''' </summary>
     Public Function GetOptionBool(ByVal OptionGroup As String, ByVal OptionName As String) As Boolean

@@ -63,6 +63,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
                             Customer = New Documents.Customer(m_Session)
                             Customer.GUIDTemplate = m_Template.GUIDTemplate
                         End If
+                        Customer.Log = m_Log
                         SetFields(State, m_Converter, Customer, "tbCustomer", Source.ApplyConversions(State, Customer.InDatabase))
                         If WriteToDb Then
                             ' A new customer waits for the Intacct sync that follows the import.

@@ -58,6 +58,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
 
             Dim Order As SalesOrder = If(Existing.Rows.Count > 0, New SalesOrder(m_Session, CStr(DBGUIDToString(Existing.Rows(0)("GUIDOrder"))), True), New SalesOrder(m_Session))
             Order.GUIDTemplate = m_Template.GUIDTemplate
+            Order.Log = m_Log
             If DecryptCCNumbers IsNot Nothing AndAlso Source.CheckOrCreditCardNumber <> "" Then Source.CheckOrCreditCardNumber = DecryptCCNumbers.DecryptCCNumber(m_Template.CCEncryptionKey, Source.CheckOrCreditCardNumber)
             SetFields(State, m_Converter, Order, "tbOrders", Source.ApplyConversions(State, Order.InDatabase), "Type", "OrderType", "TemplateID", "", "CheckOrCreditCardNumber", "CreditCardNumber")
             If Not Order.InDatabase AndAlso Source.OrderLines IsNot Nothing Then
