@@ -25,3 +25,10 @@ CREATE VIEW CustomerCreditStatus AS
 
 -- ImpExpDocumentColumn: the columns of the import/export documents, as the imports read them.
 CREATE VIEW ImpExpDocumentColumn AS SELECT * FROM tbImpExpDocumentColumn;
+
+-- fnCustomerFullName(GUIDCustomer): the name a customer goes by: its Name, else its company name,
+-- else its first, middle and last names.
+CREATE FUNCTION fnCustomerFullName(GUIDCustomer uuid) RETURNS citext LANGUAGE sql STABLE AS $$
+  SELECT COALESCE(NULLIF(c.Name, ''), NULLIF(c.CompanyName, ''), concat_ws(' ', c.FirstName, c.MiddleName, c.LastName))::citext
+  FROM tbCustomer c WHERE c.GUIDCustomer = fnCustomerFullName.GUIDCustomer
+$$;
