@@ -47,13 +47,15 @@ Public Class SyncTests
             Next
             Exec(Cn, "DELETE FROM tbAccess WHERE ID = @p0; INSERT INTO tbAccess (ID, Name, Password, Active) VALUES (@p0, @p0, @p1, 1)", Logon, Password)
             Exec(Cn, "DELETE FROM tbProduct WHERE ProductID = 'WIDGET'; INSERT INTO tbProduct (GUIDProduct, ProductID, Description, MaintainInventoryType, Unit, Status) VALUES (NEWID(), 'WIDGET', 'Widget', 1, 'EA', 1)")
+            Exec(Cn, "DELETE FROM tbSystemOption WHERE OptionGroup = 'ShoppingCart' AND [Option] = 'SkipOrdersWithWarnings'; INSERT INTO tbSystemOption (OptionGroup, [Option], Value) VALUES ('ShoppingCart', 'SkipOrdersWithWarnings', 'True')")
+            Exec(Cn, "INSERT INTO tbNumbers (NumberType, Prefix, NextNumber, LowNumber, HighNumber, NoWrap) SELECT 'SalesOrder', 'W', 1, 1, 99999, 0 WHERE NOT EXISTS (SELECT * FROM tbNumbers WHERE NumberType = 'SalesOrder')")
             Exec(Cn, "DELETE FROM tbWarehouse WHERE WarehouseID = 'MAIN'; INSERT INTO tbWarehouse (GUIDWarehouse, WarehouseID, Description, MaintainInventory, Active) VALUES (NEWID(), 'MAIN', 'Main', 1, 1)")
 
             ' The document definitions: the web document's order and customer parts, and the receipt.
             Exec(Cn, "INSERT INTO tbImpExpDocumentType (DocumentID, Description, AllowInsert, AllowUpdateIgnoringBlanks, AllowUpdateIncludingBlanks) VALUES ('web', 'Web store', 1, 1, 0), ('receipt', 'Inventory receipt', 1, 0, 0)")
             Exec(Cn, "INSERT INTO tbImpExpSubdocument (DocumentID, SubdocumentID, Description) VALUES ('web', 'order', 'Orders'), ('web', 'customer', 'Customers')")
             Exec(Cn, "INSERT INTO tbImpExpDocumentTable (DocumentID, SubdocumentID, [Table], TableDescription, TableNumber, ParentTableNumber, XPath, AllowInsert, AllowUpdate) VALUES " &
-                     "('web', 'order', 'tbOrders', 'Order', 1, NULL, 'Orders/Order', 1, 1), ('web', 'order', 'tbOrderDetail', 'Order line', 2, 1, 'OrderLines/OrderLine', 1, 1), " &
+                     "('web', 'order', 'tbOrders', 'Order', 1, NULL, 'Orders/Order', 1, 1), ('web', 'order', 'tbOrderDetail', 'Order line', 2, 1, 'Orders/Order/OrderLines/OrderLine', 1, 1), " &
                      "('web', 'customer', 'tbCustomer', 'Customer', 1, NULL, 'Customers/Customer', 1, 1), ('receipt', '', 'tbINVTransaction', 'Receipt', 1, NULL, NULL, 1, 0)")
             Exec(Cn, "INSERT INTO tbImpExpFileType (DocumentID, FileType, Description, SupportsOrderIds, SupportsOrderNumberRanges) VALUES ('web', 'File', 'File', 0, 0)")
 
@@ -61,7 +63,7 @@ Public Class SyncTests
             Exec(Cn, "INSERT INTO tbImport (GUIDTemplate, TemplateID, TemplateName, Description, DocumentID, [Add], [Update], UpdateWithBlanks, Active) VALUES (@p0, @p1, @p1, @p1, 'web', 1, 1, 0, 1)", GUIDTemplate, TemplateID)
             Exec(Cn, "INSERT INTO tbImport (GUIDTemplate, TemplateID, TemplateName, Description, DocumentID, [Add], [Update], UpdateWithBlanks, Active) VALUES (NEWID(), 'RECEIPTS', 'RECEIPTS', 'RECEIPTS', 'receipt', 1, 0, 0, 1)")
             Exec(Cn, "INSERT INTO tbImportSourceFile (TemplateID, Source, FileType, FilePath) VALUES (@p0, 0, 'File', @p1)", TemplateID, StoreFile)
-            For Each OptionRow In {"Order|ImportOrders|True", "Customer|ImportCustomers|True", "Source|LastOrder|"}
+            For Each OptionRow In {"Order|ImportOrders|True", "Customer|ImportCustomers|True", "Source|LastOrder|0"}
                 Dim Parts = OptionRow.Split("|"c)
                 Exec(Cn, "INSERT INTO tbImportTemplateOptions (TemplateID, OptionGroup, [Option], [Value]) VALUES (@p0, @p1, @p2, @p3)", TemplateID, Parts(0), Parts(1), Parts(2))
             Next
@@ -131,7 +133,6 @@ Public Class SyncTests
         Return "<order number='" & Number & "' date='2026-03-0" & Right(Number, 1) & "' customer='" & Customer & "'><line product='WIDGET' quantity='2' price='5.00'/></order>"
     End Function
 
-    <Ignore("does not pass against the SQL Server stand-in yet")>
     <Test, Order(1)>
     Public Sub FileSyncImportsOrdersAndTheirCustomers()
         Sync(StoreOrder("1001", "ALPHA"), StoreOrder("1002", "BETA"))
@@ -140,7 +141,6 @@ Public Class SyncTests
         Assert.AreEqual(2, Count("SELECT COUNT(*) FROM tbOrderDetail d INNER JOIN tbOrders o ON o.GUIDOrder = d.GUIDOrder WHERE o.WebOrderNumber IN ('1001', '1002')"))
     End Sub
 
-    <Ignore("does not pass against the SQL Server stand-in yet")>
     <Test, Order(2)>
     Public Sub SecondSyncImportsNothingNew()
         Sync(StoreOrder("1001", "ALPHA"), StoreOrder("1002", "BETA"))
@@ -148,7 +148,6 @@ Public Class SyncTests
         Assert.AreEqual(2, Count("SELECT COUNT(*) FROM tbCustomer WHERE CustId IN ('ALPHA', 'BETA')"))
     End Sub
 
-    <Ignore("does not pass against the SQL Server stand-in yet")>
     <Test, Order(3)>
     Public Sub MalformedOrderIsLoggedAndSkipped()
         Dim Notes = Sync(StoreOrder("1003", "NOBODY"))
