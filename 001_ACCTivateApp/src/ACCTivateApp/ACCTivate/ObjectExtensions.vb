@@ -2670,6 +2670,14 @@ Public Module ObjectExtensions
     End Function
 
     ''' <summary>
+    ''' Common.ToAdodbGuid for a value of any type (a Guid, a GUID string or DBNull), so that an
+    ''' unqualified call with an Object in this namespace does not bind to the Guid overload above.
+    ''' </summary>
+    Public Function ToAdodbGuid(g As Object) As Object
+        Return Common.ToAdodbGuid(g)
+    End Function
+
+    ''' <summary>
     ''' Mimics ImportRow except returns importot row if successful rather than Nothing.
     ''' </summary>
     ''' <param name="This">datatable to import this row into</param>
