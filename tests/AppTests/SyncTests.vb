@@ -48,7 +48,9 @@ Public Class SyncTests
             Exec(Cn, "DELETE FROM tbAccess WHERE ID = @p0; INSERT INTO tbAccess (ID, Name, Password, Active) VALUES (@p0, @p0, @p1, 1)", Logon, Password)
             Exec(Cn, "DELETE FROM tbProduct WHERE ProductID = 'WIDGET'; INSERT INTO tbProduct (GUIDProduct, ProductID, Description, MaintainInventoryType, Unit, Status) VALUES (NEWID(), 'WIDGET', 'Widget', 1, 'EA', 1)")
             Exec(Cn, "DELETE FROM tbSystemOption WHERE OptionGroup = 'ShoppingCart' AND [Option] = 'SkipOrdersWithWarnings'; INSERT INTO tbSystemOption (OptionGroup, [Option], Value) VALUES ('ShoppingCart', 'SkipOrdersWithWarnings', 'True')")
-            Exec(Cn, "INSERT INTO tbNumbers (NumberType, Prefix, NextNumber, LowNumber, HighNumber, NoWrap) SELECT 'SalesOrder', 'W', 1, 1, 99999, 0 WHERE NOT EXISTS (SELECT * FROM tbNumbers WHERE NumberType = 'SalesOrder')")
+            For Each Numbers In {"SalesOrder|W", "Inventory|"}
+                Exec(Cn, "INSERT INTO tbNumbers (NumberType, Prefix, NextNumber, LowNumber, HighNumber, NoWrap) SELECT @p0, @p1, 1, 1, 99999, 0 WHERE NOT EXISTS (SELECT * FROM tbNumbers WHERE NumberType = @p0)", Numbers.Split("|"c)(0), Numbers.Split("|"c)(1))
+            Next
             Exec(Cn, "DELETE FROM tbWarehouse WHERE WarehouseID = 'MAIN'; INSERT INTO tbWarehouse (GUIDWarehouse, WarehouseID, Description, MaintainInventory, Active) VALUES (NEWID(), 'MAIN', 'Main', 1, 1)")
 
             ' The document definitions: the web document's order and customer parts, and the receipt.
@@ -155,7 +157,6 @@ Public Class SyncTests
         Assert.IsTrue(Notes.Any(Function(Note) Note.Contains("1003") OrElse Note.Contains("NOBODY")), String.Join(vbLf, Notes))
     End Sub
 
-    <Ignore("does not pass against the SQL Server stand-in yet")>
     <Test>
     Public Sub InventoryReceiptFileImportsIntoASession()
         Dim Before = Count("SELECT COUNT(*) FROM tbINVTransactionDetail")

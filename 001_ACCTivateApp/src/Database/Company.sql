@@ -32,3 +32,10 @@ CREATE FUNCTION fnCustomerFullName(GUIDCustomer uuid) RETURNS citext LANGUAGE sq
   SELECT COALESCE(NULLIF(c.Name, ''), NULLIF(c.CompanyName, ''), concat_ws(' ', c.FirstName, c.MiddleName, c.LastName))::citext
   FROM tbCustomer c WHERE c.GUIDCustomer = fnCustomerFullName.GUIDCustomer
 $$;
+
+-- ProductAltUnit: each product's units with their factors to its stocking unit, the stocking
+-- unit itself with factor 1.
+CREATE VIEW ProductAltUnit AS
+  SELECT p.GUIDProduct, p.Unit AS StockingUnits, p.Unit, 1::numeric AS Factor FROM tbProduct p
+  UNION ALL SELECT p.GUIDProduct, pu.BaseUnit, pu.Unit, pu.Factor
+  FROM tbProduct p INNER JOIN tbProductUnit pu ON pu.BaseUnit = p.Unit AND pu.Unit <> p.Unit;
