@@ -26,5 +26,19 @@ CREATE VIEW CustomerCreditStatus AS
 -- ImpExpDocumentColumn: the columns of the import/export documents, as the imports read them.
 CREATE VIEW ImpExpDocumentColumn AS SELECT * FROM tbImpExpDocumentColumn;
 
+-- fnCustomerFullName(GUIDCustomer): the name a customer goes by: its Name, else its company name,
+-- else its first, middle and last names.
+CREATE FUNCTION fnCustomerFullName(GUIDCustomer uuid) RETURNS citext LANGUAGE sql STABLE AS $$
+  SELECT COALESCE(NULLIF(c.Name, ''), NULLIF(c.CompanyName, ''), concat_ws(' ', c.FirstName, c.MiddleName, c.LastName))::citext
+  FROM tbCustomer c WHERE c.GUIDCustomer = fnCustomerFullName.GUIDCustomer
+$$;
+
+-- ProductAltUnit: each product's units with their factors to its stocking unit, the stocking
+-- unit itself with factor 1.
+CREATE VIEW ProductAltUnit AS
+  SELECT p.GUIDProduct, p.Unit AS StockingUnits, p.Unit, 1::numeric AS Factor FROM tbProduct p
+  UNION ALL SELECT p.GUIDProduct, pu.BaseUnit, pu.Unit, pu.Factor
+  FROM tbProduct p INNER JOIN tbProductUnit pu ON pu.BaseUnit = p.Unit AND pu.Unit <> p.Unit;
+
 -- The administrator the host example logs on as (host/App.config), with an empty password.
 INSERT INTO tbAccess (ID, Name, Password, Active) VALUES ('ADM', 'Administrator', '', 1);
