@@ -13,7 +13,7 @@ Public Class ProductDetailViewModel : Inherits DetailViewModel : Implements ITim
     ''' These fields are WithEvents, so assigning a new task detaches the handler from the old one.
     ''' A stale task that completes after a newer query has started is not handled.
     ''' </summary>
-    Private WithEvents _PriceList As NotifyTaskCompletion(Of List(Of DataPresentation.PriceInfo))
+    Private WithEvents _PriceList As NotifyTaskCompletion(Of List(Of ACCTivate.DataPresentation.PriceInfo))
     Private WithEvents _Timeline As NotifyTaskCompletionCollection
     Private WithEvents _LocationList As NotifyTaskCompletion(Of DataTable)
     Private WithEvents _ReportList As NotifyTaskCompletion(Of List(Of Tuple(Of String, String)))
@@ -42,7 +42,7 @@ Public Class ProductDetailViewModel : Inherits DetailViewModel : Implements ITim
 
     Public ReadOnly Property AlternateIDs As DataView
 
-    Public ReadOnly Property PriceList As List(Of DataPresentation.PriceInfo)
+    Public ReadOnly Property PriceList As List(Of ACCTivate.DataPresentation.PriceInfo)
         Get
             Return If(_PriceList.IsSuccessfullyCompleted, _PriceList.Result, Nothing)
         End Get
@@ -175,7 +175,7 @@ Public Class ProductDetailViewModel : Inherits DetailViewModel : Implements ITim
         _IDNativeType = CType(_ID, Guid)
         Dim q As New DataPresentation.Queries(_User)
         _Results = New NotifyTaskCompletion(Of DataSet)(q.GetProductDetailAsync(_IDNativeType))
-        _PriceList = New NotifyTaskCompletion(Of List(Of DataPresentation.PriceInfo))(q.GetProductPriceListAsync(_IDNativeType))
+        _PriceList = New NotifyTaskCompletion(Of List(Of ACCTivate.DataPresentation.PriceInfo))(q.GetProductPriceListAsync(_IDNativeType))
         QueryTimeline()
     End Sub
 
