@@ -1,0 +1,72 @@
+Imports ACCTivateApp.ACCTivate
+Imports ACCTivateApp.ACCTivateAppInterfaces
+Imports ACCTivateApp.ACCTivate.Documents
+
+' Business-document jobs through ComInterop, against the SQL Server stand-in (stubs/SqlServer,
+' which .ci/run starts). The setup is the start chain of StartTests.
+<TestFixture>
+Public Class DocumentTests
+
+    Private Const CompanyID As String = "TEST"
+    Private Const Logon As String = "TST"
+    Private Const Password As String = "pw1"
+    Private Interop As ComInterop
+    Private App As Application
+    Private User As User
+    Private Session As Session
+
+    <OneTimeSetUp>
+    Public Sub OpenSession()
+        Dim Folder = IO.Path.Combine(IO.Path.GetTempPath(), "DocumentTests" & Guid.NewGuid().ToString("N"))
+        IO.Directory.CreateDirectory(IO.Path.Combine(Folder, "Database"))
+        IO.File.Copy(IO.Path.Combine(TestContext.CurrentContext.TestDirectory, "Database", "_AcctIntacct.ini"), IO.Path.Combine(Folder, "Database", "_AcctIntacct.ini"))
+        IO.File.WriteAllLines(IO.Path.Combine(Folder, "acct.ini"), {
+            "[Datasources]", "Acctivate=SQL Server",
+            "[Datasource Acctivate]", "Server=127.0.0.1," & If(Environment.GetEnvironmentVariable("SQLSERVER_PORT"), "14330"),
+            "UserID=sa", "Password=sa", "Prefix=Demo",
+            "[QB Company]", CompanyID & "=Test",
+            "[Company " & CompanyID & "]", "Datasource=Acctivate", "Database=" & If(Environment.GetEnvironmentVariable("COMPANY_DB"), "acctivate")})
+        Interop = New ComInterop
+        App = Interop.NewApplication2(Interop.NewApplicationConfiguration3("Acctivate", "1.0", Folder), ENAllocApplicationLicense.ALLOCATION)
+        Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
+            Using Cmd As New Data.SqlClient.SqlCommand("DELETE FROM tbAccess WHERE ID=@ID; INSERT INTO tbAccess (ID, Name, Password, Active) VALUES (@ID, @ID, @Password, 1)", Cn)
+                Cmd.Parameters.AddWithValue("@ID", Logon)
+                Cmd.Parameters.AddWithValue("@Password", Password)
+                Cmd.ExecuteNonQuery()
+            End Using
+        End Using
+        User = CType(App.OpenUser(CompanyID, Logon, Password, Environment.MachineName, True), User)
+        Session = CType(User.OpenSession(), Session)
+    End Sub
+
+    <OneTimeTearDown>
+    Public Sub CloseApplication()
+        If Session IsNot Nothing Then Session.Dispose()
+        If User IsNot Nothing Then User.Dispose()
+        If App IsNot Nothing Then App.Close()
+    End Sub
+
+    <Test>
+    Public Sub LineTaxIsComputedFromTheCategoryRates()
+        Dim Category = Guid.NewGuid(), TaxID = Guid.NewGuid()
+        Session.Connections.ExecuteADODotNetCommand("INSERT INTO tbTaxID (GUIDTaxID, TaxID, TaxRate, Active) VALUES ('" & TaxID.ToString & "', 'DT8', 8, 1); INSERT INTO tbTaxCatDefinition (GUIDTaxCategory, GUIDTaxID) VALUES ('" & Category.ToString & "', '" & TaxID.ToString & "')")
+        Dim Data As New Tax.CategoryData(Session, Category.ToString("B"))
+        Assert.AreEqual(8D, Data.CalculateTax(False, 100D, Tax.AmountTypeEnum.Subtotal))
+    End Sub
+
+    <Test>
+    Public Sub CustomerIsSavedAndLoadedBackWithAShipTo()
+        Dim ID = "DT" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim Customer = CType(Interop.NewCustomer(Session), Customer)
+        Customer.CustId = ID
+        Customer.Name = "Document Tests"
+        Dim ShipTo = Customer.CreateCustomerShipTo()
+        ShipTo.LocationID = "Dock"
+        ShipTo.City = "Springfield"
+        Customer.Update()
+        Dim Loaded = Customer.LoadByCustomerID(Session, ID)
+        Assert.AreEqual("Document Tests", Loaded.Name)
+        Assert.AreEqual("Springfield", Loaded.FindShipTo("Dock").City)
+    End Sub
+
+End Class
