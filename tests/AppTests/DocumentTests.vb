@@ -47,6 +47,16 @@ Public Class DocumentTests
     End Sub
 
     <Test>
+    Public Sub FreeTextAddressIsParsedIntoItsFields()
+        Dim Address = CType(Interop.NewAddressBase(User), AddressBase)
+        Address.Parse("1 Main St" & vbCrLf & "Springfield, IL 62701")
+        Assert.AreEqual("1 Main St", Address.Address1)
+        Assert.AreEqual("Springfield", Address.City)
+        Assert.AreEqual("IL", Address.State)
+        Assert.AreEqual("62701", Address.Zip)
+    End Sub
+
+    <Test>
     Public Sub LineTaxIsComputedFromTheCategoryRates()
         Dim Category = Guid.NewGuid(), TaxID = Guid.NewGuid()
         Session.Connections.ExecuteADODotNetCommand("INSERT INTO tbTaxID (GUIDTaxID, TaxID, TaxRate, Active) VALUES ('" & TaxID.ToString & "', 'DT8', 8, 1); INSERT INTO tbTaxCatDefinition (GUIDTaxCategory, GUIDTaxID) VALUES ('" & Category.ToString & "', '" & TaxID.ToString & "')")
