@@ -65,6 +65,11 @@ Public Class DocumentTests
     End Sub
 
     <Test>
+    Public Sub CustomerWithEmptyIDIsNotFound()
+        Assert.Throws(Of ACCTivateException)(Sub() Customer.LoadByCustomerID(Session, ""))
+    End Sub
+
+    <Test>
     Public Sub CustomerIsSavedAndLoadedBackWithAShipTo()
         Dim ID = "DT" & Guid.NewGuid().ToString("N").Substring(0, 8)
         Dim Customer = CType(Interop.NewCustomer(Session), Customer)
