@@ -212,7 +212,7 @@ Partial Public Class DataPresentation
             ' quotes or other credit memos, and never once the trial has expired. Because of
             ' AndAlso, the order type is read only after the licence and permission checks pass.
             e.CanExecute = (m_User.Application.IsAuthorized(LicenseOption.Sales_Service) AndAlso m_User.GetAccessPermission("OrderProcessing", "CreditMemo") = AccessPermissionType.ReadUpdateCreateDelete AndAlso
-                            IsIn(CStr(detail.Order("Type")), "S", "O") AndAlso
+                            Common.IsIn(CStr(detail.Order("Type")), "S", "O") AndAlso
                             m_User.Application.TrialExpired = False)
         Catch ex As Exception
             DataPresentation_Exception(ex)

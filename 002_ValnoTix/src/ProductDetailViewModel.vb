@@ -156,7 +156,7 @@ Public Class ProductDetailViewModel : Inherits DetailViewModel : Implements ITim
 #Region "Constructor, ID, Results event handler "
     Public Sub New(User As IUser, GUIDProduct As Guid)
         MyBase.New(User, ACCTivateAppInterfaces.DataPresentationTypes.Inventory)
-        Dim q As New DataPresentation.Queries(User)
+        Dim q As New ACCTivate.DataPresentation.Queries(User)
         ' The ID passed here is offered to the report list query as the default report.
         _ReportList = New NotifyTaskCompletion(Of List(Of Tuple(Of String, String)))(q.GetReportListAsync("ProdInfo", _DefaultReportID))
         _TimelineTypes = New TimelineTypeList(q.GetProductTimelineTypes())
@@ -173,7 +173,7 @@ Public Class ProductDetailViewModel : Inherits DetailViewModel : Implements ITim
     Protected Overrides Sub IDChanged()
         ' _ID must hold a Guid; any other value makes this cast throw.
         _IDNativeType = CType(_ID, Guid)
-        Dim q As New DataPresentation.Queries(_User)
+        Dim q As New ACCTivate.DataPresentation.Queries(_User)
         _Results = New NotifyTaskCompletion(Of DataSet)(q.GetProductDetailAsync(_IDNativeType))
         _PriceList = New NotifyTaskCompletion(Of List(Of ACCTivate.DataPresentation.PriceInfo))(q.GetProductPriceListAsync(_IDNativeType))
         QueryTimeline()
@@ -183,7 +183,7 @@ Public Class ProductDetailViewModel : Inherits DetailViewModel : Implements ITim
         ' Variations apply only to lot-controlled ("L") or serial-numbered ("#") products, and
         ' only after the product and warehouse list have loaded.
         If _Product IsNot Nothing AndAlso _ProductWarehouseList IsNot Nothing AndAlso Common.IsIn(GetInventoryControlType(), "L", "#") Then
-            Dim q As New DataPresentation.Queries(_User)
+            Dim q As New ACCTivate.DataPresentation.Queries(_User)
             ' A display type of 0 lists variations directly; any other value lists them by
             ' location. Only one task is kept, and the other is cleared so its view returns
             ' Nothing.
@@ -209,7 +209,7 @@ Public Class ProductDetailViewModel : Inherits DetailViewModel : Implements ITim
     ''' non-inventoried analysis. A new query replaces any that is still running.
     ''' </summary>
     Public Sub QueryInsights()
-        Dim q As New DataPresentation.Queries(_User)
+        Dim q As New ACCTivate.DataPresentation.Queries(_User)
         _ProductInsights = New NotifyTaskCompletion(Of DataSet)(q.GetProductAnalysisAsync(_IDNativeType, _InsightsGUIDWarehouse, _InsightsAnalysisPeriod, IsInventoried))
         OnPropertyChanged(New PropertyChangedEventArgs("ProductInsights"))
     End Sub
@@ -722,7 +722,7 @@ Public Class ProductDetailViewModel : Inherits DetailViewModel : Implements ITim
             .Add("PreferredTooltip", GetType(String))
         End With
         For Each r As DataRow In t.Rows
-            r("EffectiveDates") = DataPresentation.Queries.FormatEffectiveDate(r.Field(Of Date?)("EffectiveDate"),
+            r("EffectiveDates") = ACCTivate.DataPresentation.Queries.FormatEffectiveDate(r.Field(Of Date?)("EffectiveDate"),
                                                                                r.Field(Of Date?)("ExpirationDate"))
             r("PreferredTooltip") = If(r.Field(Of Boolean)("Preferred"), "Preferred Substitution", Nothing)
             r.AcceptChanges()

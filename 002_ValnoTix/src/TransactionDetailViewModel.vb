@@ -49,14 +49,14 @@ Public Class TransactionDetailViewModel
             If _Transaction Is Nothing Then
                 Return False
             Else
-                Return IsIn(CStr(_Transaction("Source")), "R", "L") _
+                Return Common.IsIn(CStr(_Transaction("Source")), "R", "L") _
                     OrElse CBool(_Transaction("PostedToINV"))
             End If
         End Get
     End Property
     Public ReadOnly Property ShowWarehouse As Boolean
         Get
-            Return _Transaction IsNot Nothing AndAlso IsIn(CStr(_Transaction("Source")), "P", "X", "L")
+            Return _Transaction IsNot Nothing AndAlso Common.IsIn(CStr(_Transaction("Source")), "P", "X", "L")
         End Get
     End Property
     Public ReadOnly Property IsLandedCost As Boolean
@@ -99,7 +99,7 @@ Public Class TransactionDetailViewModel
     Protected Overrides Sub IDChanged()
         ' ID must hold a boxed Guid, or DirectCast throws.
         _IDNativeType = DirectCast(_ID, Guid)
-        Dim Query As New DataPresentation.Queries(_User)
+        Dim Query As New ACCTivate.DataPresentation.Queries(_User)
         ' The query runs asynchronously, and its result is handled in Results_PropertyChanged.
         _Results = New NotifyTaskCompletion(Of DataSet)(
             Query.GetTransactionDetailAsync(_IDNativeType))
@@ -248,7 +248,7 @@ Public Class TransactionDetailViewModel
                         String.Format("Inventory transaction {0} not found", GUIDINVTransaction))
                     Dim RegNumber As Integer = rdr.GetInt32(0)
                     Dim Source As Object = rdr.GetValue(1)
-                    If IsDBNull(Source) OrElse Not IsIn(CStr(Source),
+                    If IsDBNull(Source) OrElse Not Common.IsIn(CStr(Source),
                                                         "A", "I", "L", "N", "P", "R", "V", "X") Then
                         Throw New Exception(String.Format("Inventory transaction {0} has invalid Source ""{1}""",
                                                           GUIDINVTransaction, Source))

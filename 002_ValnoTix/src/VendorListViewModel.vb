@@ -32,13 +32,13 @@ Public Class VendorListViewModel
 
 #Region "Load list data"
     Protected Overrides Sub DoQueryFilterColumns()
-        Dim Query As New DataPresentation.Queries(_User)
+        Dim Query As New ACCTivate.DataPresentation.Queries(_User)
         ' The token allows a pending filter-column query to be cancelled.
         FilterColumns = New NotifyTaskCompletion(Of DataTable)(
             Query.GetVendorFilterColumnsAsync(_CTSourceMeta.Token))
     End Sub
     Protected Overrides Sub DoQueryData()
-        Dim Query As New DataPresentation.Queries(_User)
+        Dim Query As New ACCTivate.DataPresentation.Queries(_User)
         ' Count and page queries are passed as delegates, and the collection loads PageSize rows
         ' at a time with the current filter and sort.
         _ListDataPending = New NotifyTaskCompletionCollection(
@@ -49,6 +49,6 @@ Public Class VendorListViewModel
     End Sub
 #End Region
 
-    Public Overrides ReadOnly Property PanelColumns As String() = DataPresentation.Queries.VendorPanelColumns
+    Public Overrides ReadOnly Property PanelColumns As String() = ACCTivate.DataPresentation.Queries.VendorPanelColumns
 
 End Class

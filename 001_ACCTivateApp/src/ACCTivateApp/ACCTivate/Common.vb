@@ -134,6 +134,16 @@ Partial Public Class Common
         AllowPermission
         ReadOnlyPermission
         ModifyPermission
+        NotAllowed = NoPermission
+        FullControl = AllowPermission
+        FullAccess = AllowPermission
+        ReadWrite = AllowPermission
+        ReadUpdateCreateDelete = AllowPermission
+        Execute = AllowPermission
+        All = AllowPermission
+        None = NoPermission
+        View = ReadOnlyPermission
+        Edit = ModifyPermission
     End Enum
 
     ''' <summary>

@@ -37,6 +37,18 @@ Namespace ACCTivateApp.ACCTivate
 		SQLKeysAndValues
 		ValuesOnly
 		KeysAndValues
+		Constant = ValuesOnly
+		ConstantKeyValue = KeysAndValues
+		SQL = SQLValuesOnly
+		SQLKeyValue = SQLKeysAndValues
+		Query = SQLValuesOnly
+		ValueTypeQuery = SQLValuesOnly
+		Text = KeysAndValues
+		Character = KeysAndValues
+		ValueTypeCSVString = KeysAndValues
+		List = ValuesOnly
+		Multiple = ValuesOnly
+		ValueTypeBoolean = ValuesOnly
 	End Enum
 
 End Namespace
