@@ -218,7 +218,7 @@ Public Class CustomerDetailViewModel
 		MyBase.New(User, Nothing)
 
 		' Queue up the loading of reports
-		Dim dpq As New ACCTivate.DataPresentation.Queries(User)
+		Dim dpq As New ACCTivateApp.ACCTivate.DataPresentation.Queries(User)
 
 		_ReportList = New NotifyTaskCompletion(Of List(Of Tuple(Of String, String)))(dpq.GetReportListAsync(_DefaultReportID, _DefaultReportID))
 
@@ -236,7 +236,7 @@ Public Class CustomerDetailViewModel
 
 	Protected Overrides Sub IDChanged()
 		_IDNativeType = CType(_ID, Guid)
-		Dim dpq As New ACCTivate.DataPresentation.Queries(_User)
+		Dim dpq As New ACCTivateApp.ACCTivate.DataPresentation.Queries(_User)
 		_Results = New NotifyTaskCompletion(Of DataSet)(dpq.GetCustomerDetailAsync(_IDNativeType))
 		QueryTimeline()
 	End Sub

@@ -53,14 +53,14 @@ Public Class CustomerListViewModel
 	End Property
 
 	Protected Overrides Sub DoQueryFilterColumns()
-		Dim dpq As New ACCTivate.DataPresentation.Queries(_User)
+		Dim dpq As New ACCTivateApp.ACCTivate.DataPresentation.Queries(_User)
 		' Filter columns load asynchronously and stop when the meta cancellation token is
 		' cancelled.
 		FilterColumns = New NotifyTaskCompletion(Of DataTable)(dpq.GetCustomerFilterColumnsAsync(_CTSourceMeta.Token))
 	End Sub
 
 	Protected Overrides Sub DoQueryData()
-		Dim dpq As New ACCTivate.DataPresentation.Queries(_User)
+		Dim dpq As New ACCTivateApp.ACCTivate.DataPresentation.Queries(_User)
 		' The count and list queries are passed as delegates, so the provider runs them with the
 		' current filter, expression and sort order.
 		Dim Pvdr As New PresentationListProvider(_User, FilterString, FilterExpression, SortAscending, AddressOf dpq.GetCustomerCountAsync, AddressOf dpq.GetCustomerListAsync)

@@ -101,7 +101,7 @@ Public Class PODetailViewModel : Inherits DetailViewModel : Implements ITimeline
 
     Public Sub New(User As IUser, GUIDPO As Guid)
         MyBase.New(User, DataPresentationTypes.Purchase_Detail)
-        Dim q As New ACCTivate.DataPresentation.Queries(User)
+        Dim q As New ACCTivateApp.ACCTivate.DataPresentation.Queries(User)
         Me.ID = GUIDPO
         Me.TimelineTypes = New TimelineTypeList(q.GetPOTimelineTypes())
         ' A previously saved type selection is restored as the starting filter.
@@ -111,7 +111,7 @@ Public Class PODetailViewModel : Inherits DetailViewModel : Implements ITimeline
     Protected Overrides Sub IDChanged()
         _IDNativeType = _ID
         'THIS FIXES THE "5-SECOND DELAY" ISSUE IN AP10-1379
-        Dim q As New ACCTivate.DataPresentation.Queries(_User)
+        Dim q As New ACCTivateApp.ACCTivate.DataPresentation.Queries(_User)
         ' Assigning _Results hooks the new task to Results_PropertyChanged through Handles, so all
         ' header and detail setup happens when "Result" is raised.
         _Results = New NotifyTaskCompletion(Of DataSet)(q.GetPODetailAsync(_IDNativeType))
@@ -176,7 +176,7 @@ Public Class PODetailViewModel : Inherits DetailViewModel : Implements ITimeline
                 Return Nothing
         End Select
 
-        Dim q As New ACCTivate.DataPresentation.Queries(_User)
+        Dim q As New ACCTivateApp.ACCTivate.DataPresentation.Queries(_User)
         Dim ReportNotificationObject As New NotifyTaskCompletion(Of List(Of Tuple(Of String, String)))(
             q.GetReportListAsync({DocType, "PO"}, ""))
         Return ReportNotificationObject

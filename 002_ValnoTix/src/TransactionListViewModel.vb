@@ -33,13 +33,13 @@ Public Class TransactionListViewModel
     End Property
 
     Protected Overrides Sub DoQueryFilterColumns()
-        Dim Queries As New ACCTivate.DataPresentation.Queries(_User)
+        Dim Queries As New ACCTivateApp.ACCTivate.DataPresentation.Queries(_User)
         ' Canceling _CTSourceMeta abandons this column load.
         FilterColumns = New NotifyTaskCompletion(Of DataTable)(Queries.GetTransactionFilterColumnsAsync(_CTSourceMeta.Token))
     End Sub
 
     Protected Overrides Sub DoQueryData()
-        Dim Queries As New ACCTivate.DataPresentation.Queries(_User)
+        Dim Queries As New ACCTivateApp.ACCTivate.DataPresentation.Queries(_User)
         ' The count and list queries get the same filter and sort, so the total matches the rows.
         _ListDataPending = New NotifyTaskCompletionCollection(New PresentationListProvider(_User, FilterString, FilterExpression, SortAscending, AddressOf Queries.GetTransactionCountAsync, AddressOf Queries.GetTransactionListAsync))
     End Sub

@@ -93,7 +93,7 @@ Public Class VendorDetailViewModel
 
     Public Sub New(ByVal User As IUser, ByVal IDVendor As Guid)
         MyBase.New(User, DataPresentationTypes.Vendor)
-        Dim Q As New ACCTivate.DataPresentation.Queries(User)
+        Dim Q As New ACCTivateApp.ACCTivate.DataPresentation.Queries(User)
         _TimelineTypes = New TimelineTypeList(Q.GetVendorTimelineTypes)
         _TimelineTypeFilter = RestoreTimelineTypeSelections(TimelineTypes)
 
@@ -107,7 +107,7 @@ Public Class VendorDetailViewModel
     Protected Overrides Sub IDChanged()
         _IDNativeType = CType(_ID, Guid)
 
-        Dim Q As New ACCTivate.DataPresentation.Queries(_User)
+        Dim Q As New ACCTivateApp.ACCTivate.DataPresentation.Queries(_User)
         _Results = New NotifyTaskCompletion(Of DataSet)(Q.GetVendorDetailAsync(_IDNativeType))
         QueryTimeline()
     End Sub

@@ -3,7 +3,7 @@ Namespace ACCTivateApp
     ''' Helpers for the user controls that a COM host shows: OLE colours, and Leave/Validating
     ''' raised when the focus leaves the control's children.
     ''' </summary>
-    Friend NotInheritable Class ActiveXControlHelpers
+    Public NotInheritable Class ActiveXControlHelpers
 
         Friend Shared Function GetColorFromOleColor(ByVal OleColor As Integer) As System.Drawing.Color
             Return System.Drawing.ColorTranslator.FromOle(OleColor)

@@ -159,7 +159,7 @@ Namespace ACCTivateApp.ACCTivate
         ''' The filter expressed as a string.
         ''' </summary>
         ''' <returns>The filter as a string</returns>
-        Public Property AsString() As String
+        Public Property AsString() As String Implements IAdhocFilter.AsString
             Get
                 Return m_FilterString
             End Get

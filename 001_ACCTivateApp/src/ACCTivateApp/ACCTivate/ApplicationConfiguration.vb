@@ -213,6 +213,10 @@ Public Class ApplicationConfiguration
         Return m_ACCTivatePath
     End Function
 
+    Public Function GetApplicationName() As String
+        Return m_ApplicationName
+    End Function
+
     Private Function FullPath(ByVal Value As String) As String
         Return Path.GetFullPath(Path.Combine(m_ACCTivatePath, Value))
     End Function

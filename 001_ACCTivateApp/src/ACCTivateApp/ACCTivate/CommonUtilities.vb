@@ -234,6 +234,21 @@ Namespace ACCTivateApp.ACCTivate
         End Function
 
         ''' <summary>
+        ''' Text for a DataView filter LIKE pattern: quotes doubled and the wildcards *, % and [ ] taken literally.
+        ''' </summary>
+        Public Shared Function EscapeDotNetLIKE(ByVal Value As String) As String
+            Dim SB As New System.Text.StringBuilder()
+            For Each C As Char In If(Value, "")
+                Select Case C
+                    Case "'"c : SB.Append("''")
+                    Case "*"c, "%"c, "["c, "]"c : SB.Append("[").Append(C).Append("]")
+                    Case Else : SB.Append(C)
+                End Select
+            Next
+            Return SB.ToString()
+        End Function
+
+        ''' <summary>
         ''' The lines that are not empty, one per line.
         ''' </summary>
         Public Shared Function JoinLines(ByVal ParamArray Lines As String()) As String

@@ -1,5 +1,6 @@
 Namespace ACCTivateApp.ACCTivateAppInterfaces
 	Public Interface IAdhocFilter
 		Property AsExpression As Object
+		Property AsString As String
 	End Interface
 End Namespace
