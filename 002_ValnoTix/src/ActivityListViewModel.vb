@@ -57,7 +57,7 @@ Public Class ActivityListViewModel
         Dim q As New ACCTivate.DataPresentation.Queries(CType(_User, IUser))
         ' The filter string, expression and sort direction are read when this call is made. A
         ' later change to any of them needs another DoQueryData to take effect.
-        _ListDataPending = New NotifyTaskCompletionCollection(Of ItemImage)(New PresentationListProvider(Me._User, Me.FilterString, Me.FilterExpression, Me.SortAscending, AddressOf q.GetActivityCountAsync, AddressOf q.GetActivityListAsync))
+        _ListDataPending = New NotifyTaskCompletionCollection(New PresentationListProvider(Me._User, Me.FilterString, Me.FilterExpression, Me.SortAscending, AddressOf q.GetActivityCountAsync, AddressOf q.GetActivityListAsync))
     End Sub
     ''' <summary>
     ''' Read once, when the instance is constructed.

@@ -127,7 +127,7 @@ Public MustInherit Class ListViewModel
 
     Public Sub GetSavedFilters()
         Dim q As New Queries(Me._User)
-        Me._savedFilters = New NotifyTaskCompletion(Of List(Of FilterDefinition))(q.GetFilters(_ItemType, _User.GUIDAccess, Nothing))
+        Me._savedFilters = New NotifyTaskCompletion(Of List(Of FilterDefinition))(q.GetFilters(_ItemType, _User.GUIDAccess.ToString, Nothing))
     End Sub
 
     Public Property FilterString() As String

@@ -50,7 +50,7 @@ Public Class POListViewModel
     Protected Overrides Sub DoQueryData()
         Dim Queries As New ACCTivate.DataPresentation.Queries(_User)
         ' Pass a bunch of values to our provider
-        _ListDataPending = New NotifyTaskCompletionCollection(Of Data.DataTable)(New PresentationListProvider(_User,
+        _ListDataPending = New NotifyTaskCompletionCollection(New PresentationListProvider(_User,
                                                                                                               FilterString,
                                                                                                               FilterExpression,
                                                                                                               SortAscending,

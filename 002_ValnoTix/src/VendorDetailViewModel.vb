@@ -137,7 +137,7 @@ Public Class VendorDetailViewModel
                                             "DiscountHeading", "InvoiceTotalHeading", _
                                             "PriceHeading", "Vendor", "ContactFullName", _
                                             "Products", "VendorStatus", "PhoneEmailList"}
-            For Each Item In ChangedItems
+            For Each Item As String In ChangedItems
                 OnPropertyChanged(New PropertyChangedEventArgs(Item))
             Next
         End If

@@ -578,7 +578,7 @@ Public Class Company
         Description = MonthName(TransactionDate.Month) & " " & TransactionDate.Year
     End Sub
 
-    Public Property IntuitPaymentsAccessToken As String
+    Public Property IntuitPaymentsAccessToken As String Implements ICompany.IntuitPaymentsAccessToken
         Get
             Return m_IntuitPaymentsAccessToken
         End Get

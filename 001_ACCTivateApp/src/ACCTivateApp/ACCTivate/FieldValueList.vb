@@ -21,6 +21,9 @@ Namespace ACCTivateApp.ACCTivate
     ''' <summary>
     ''' FromSql True stores an SQL definition, False stores literals.
     ''' </summary>
+    Public Shadows Sub Add(ByVal FieldName As String)
+      Add(FieldName, FieldValueType.ValuesOnly, "")
+    End Sub
     Public Shadows Sub Add(ByVal FieldName As String, ByVal FromSql As Boolean, ByVal Definition As String)
       Dim ValueType As FieldValueType = If(FromSql, FieldValueType.SQLValuesOnly, FieldValueType.ValuesOnly)
 
