@@ -74,7 +74,7 @@ Public MustInherit Class DetailViewModel
     End Property
     Public ReadOnly Property HomeCurrencyCode As String
         Get
-            Return _User.Company.HomeCurrency.CurrencyCode
+            Return _User.Company.HomeCurrencyCode
         End Get
     End Property
     Protected Function AddCurrencyCode(Heading As String, CurrencyCode As String) As String

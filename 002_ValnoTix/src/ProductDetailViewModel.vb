@@ -330,7 +330,7 @@ Public Class ProductDetailViewModel : Inherits DetailViewModel : Implements ITim
         ' and sorted by description each time the list is enumerated.
         _ProductWarehouseList =
             From r As DataRow In _ProductWarehouse.Table.Rows
-            Select New With {.GUIDWarehouse = r.Field(Of Guid?)("GUIDWarehouse"), .WarehouseDesc = r.Field(Of String)("WarehouseDescription")}
+            Select GUIDWarehouse = r.Field(Of Guid?)("GUIDWarehouse"), WarehouseDesc = r.Field(Of String)("WarehouseDescription")
             Order By WarehouseDesc
         ' A single "All Warehouses" entry with a null GUIDWarehouse always comes first, ahead of
         ' the sorted warehouses.

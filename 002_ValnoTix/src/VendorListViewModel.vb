@@ -37,6 +37,8 @@ Public Class VendorListViewModel
         FilterColumns = New NotifyTaskCompletion(Of DataTable)(
             Query.GetVendorFilterColumnsAsync(_CTSourceMeta.Token))
     End Sub
+    Public ReadOnly Property PageSize As Integer = 1000
+
     Protected Overrides Sub DoQueryData()
         Dim Query As New ACCTivate.DataPresentation.Queries(_User)
         ' Count and page queries are passed as delegates, and the collection loads PageSize rows

@@ -5,23 +5,23 @@ Namespace ACCTivateApp
     ''' </summary>
     Public NotInheritable Class ActiveXControlHelpers
 
-        Friend Shared Function GetColorFromOleColor(ByVal OleColor As Integer) As System.Drawing.Color
+        Public Shared Function GetColorFromOleColor(ByVal OleColor As Integer) As System.Drawing.Color
             Return System.Drawing.ColorTranslator.FromOle(OleColor)
         End Function
 
-        Friend Shared Function GetOleColorFromColor(ByVal Color As System.Drawing.Color) As Integer
+        Public Shared Function GetOleColorFromColor(ByVal Color As System.Drawing.Color) As Integer
             Return System.Drawing.ColorTranslator.ToOle(Color)
         End Function
 
         ''' <summary> The host does not move the focus into the control: give it to the first child. </summary>
-        Friend Shared Sub HandleFocus(ByVal Control As System.Windows.Forms.UserControl)
+        Public Shared Sub HandleFocus(ByVal Control As System.Windows.Forms.UserControl)
             If Control.ActiveControl Is Nothing AndAlso Control.Focused Then
                 Control.SelectNextControl(Control, True, True, True, True)
             End If
         End Sub
 
         ''' <summary> Hands the LostFocus of the control and all its children to the handler. </summary>
-        Friend Shared Sub WireUpHandlers(ByVal Control As System.Windows.Forms.Control, ByVal Handler As System.EventHandler)
+        Public Shared Sub WireUpHandlers(ByVal Control As System.Windows.Forms.Control, ByVal Handler As System.EventHandler)
             If Control Is Nothing Then Return
             AddHandler Control.LostFocus, Handler
             For Each Child As System.Windows.Forms.Control In Control.Controls
