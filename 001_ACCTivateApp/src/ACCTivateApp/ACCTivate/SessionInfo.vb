@@ -15,6 +15,13 @@ Public Enum SessionSources
     TrackAndTrace
 End Enum
 
+''' <summary>
+''' Whether a session is opened inside a database transaction; kNotInTransaction, outside one.
+''' </summary>
+Public Enum EN_TRANSACTION
+    kNotInTransaction
+End Enum
+
 Public Enum SessionDemand
     QuickBooksRead
 End Enum

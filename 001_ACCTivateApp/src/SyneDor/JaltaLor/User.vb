@@ -265,6 +265,10 @@ Public Class User
         Return New Session(Me)
     End Function
 
+    Public Function OpenSession(ByVal Transaction As EN_TRANSACTION) As Session
+        Return New Session(Me)
+    End Function
+
     Public Function OpenSession(ByVal Demand As SessionDemand) As Session
         Return New Session(Me)
     End Function
