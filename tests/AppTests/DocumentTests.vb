@@ -17,24 +17,10 @@ Public Class DocumentTests
 
     <OneTimeSetUp>
     Public Sub OpenSession()
-        Dim Folder = IO.Path.Combine(IO.Path.GetTempPath(), "DocumentTests" & Guid.NewGuid().ToString("N"))
-        IO.Directory.CreateDirectory(IO.Path.Combine(Folder, "Database"))
-        IO.File.Copy(IO.Path.Combine(TestContext.CurrentContext.TestDirectory, "Database", "_AcctIntacct.ini"), IO.Path.Combine(Folder, "Database", "_AcctIntacct.ini"))
-        IO.File.WriteAllLines(IO.Path.Combine(Folder, "acct.ini"), {
-            "[Datasources]", "Acctivate=SQL Server",
-            "[Datasource Acctivate]", "Server=127.0.0.1," & If(Environment.GetEnvironmentVariable("SQLSERVER_PORT"), "14330"),
-            "UserID=sa", "Password=sa", "Prefix=Demo",
-            "[QB Company]", CompanyID & "=Test",
-            "[Company " & CompanyID & "]", "Datasource=Acctivate", "Database=" & If(Environment.GetEnvironmentVariable("COMPANY_DB"), "acctivate")})
+        Dim Folder = MakeInstallationFolder("DocumentTests", CompanyID)
         Interop = New ComInterop
         App = Interop.NewApplication2(Interop.NewApplicationConfiguration3("Acctivate", "1.0", Folder), ENAllocApplicationLicense.ALLOCATION)
-        Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
-            Using Cmd As New Data.SqlClient.SqlCommand("DELETE FROM tbAccess WHERE ID=@ID; INSERT INTO tbAccess (ID, Name, Password, Active) VALUES (@ID, @ID, @Password, 1)", Cn)
-                Cmd.Parameters.AddWithValue("@ID", Logon)
-                Cmd.Parameters.AddWithValue("@Password", Password)
-                Cmd.ExecuteNonQuery()
-            End Using
-        End Using
+        AddUser(App, CompanyID, Logon, Password)
         User = CType(App.OpenUser(CompanyID, Logon, Password, Environment.MachineName, True), User)
         Session = CType(User.OpenSession(), Session)
     End Sub

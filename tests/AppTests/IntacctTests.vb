@@ -23,14 +23,7 @@ Public Class IntacctTests
         For Each Setting As System.Configuration.SettingElement In CType(System.Configuration.ConfigurationManager.GetSection("applicationSettings/My.MySettings"), System.Configuration.ClientSettingsSection).Settings
             Settings(Setting.Name) = Setting.Value.ValueXml.InnerText
         Next
-        Dim Folder = IO.Path.Combine(IO.Path.GetTempPath(), "IntacctTests" & Guid.NewGuid().ToString("N"))
-        IO.Directory.CreateDirectory(Folder)
-        IO.File.WriteAllLines(IO.Path.Combine(Folder, "acct.ini"), {
-            "[Datasources]", "Acctivate=SQL Server",
-            "[Datasource Acctivate]", "Server=127.0.0.1," & If(Environment.GetEnvironmentVariable("SQLSERVER_PORT"), "14330"),
-            "UserID=sa", "Password=sa", "Prefix=Demo",
-            "[QB Company]", CompanyID & "=Test",
-            "[Company " & CompanyID & "]", "Datasource=Acctivate", "Database=" & If(Environment.GetEnvironmentVariable("COMPANY_DB"), "acctivate")})
+        Dim Folder = MakeInstallationFolder("IntacctTests", CompanyID)
         Interop = New ComInterop
         App = Interop.NewApplication2(Interop.NewApplicationConfiguration3("Acctivate", "1.0", Folder), ENAllocApplicationLicense.ALLOCATION)
         Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()

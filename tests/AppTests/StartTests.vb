@@ -15,25 +15,11 @@ Public Class StartTests
 
     <OneTimeSetUp>
     Public Sub MakeConfiguration()
-        Dim Folder = IO.Path.Combine(IO.Path.GetTempPath(), "StartTests" & Guid.NewGuid().ToString("N"))
-        IO.Directory.CreateDirectory(IO.Path.Combine(Folder, "Database"))
-        IO.File.Copy(IO.Path.Combine(TestContext.CurrentContext.TestDirectory, "Database", "_AcctIntacct.ini"), IO.Path.Combine(Folder, "Database", "_AcctIntacct.ini"))
-        IO.File.WriteAllLines(IO.Path.Combine(Folder, "acct.ini"), {
-            "[Datasources]", "Acctivate=SQL Server",
-            "[Datasource Acctivate]", "Server=127.0.0.1," & If(Environment.GetEnvironmentVariable("SQLSERVER_PORT"), "14330"),
-            "UserID=sa", "Password=sa", "Prefix=Demo",
-            "[QB Company]", CompanyID & "=Test",
-            "[Company " & CompanyID & "]", "Datasource=Acctivate", "Database=" & If(Environment.GetEnvironmentVariable("COMPANY_DB"), "acctivate")})
+        Dim Folder = MakeInstallationFolder("StartTests", CompanyID)
         Interop = New ComInterop
         Config = Interop.NewApplicationConfiguration3("Acctivate", "1.0", Folder)
         App = Interop.NewApplication2(Config, ENAllocApplicationLicense.ALLOCATION)
-        Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
-            Using Cmd As New Data.SqlClient.SqlCommand("DELETE FROM tbAccess WHERE ID=@ID; INSERT INTO tbAccess (ID, Name, Password, Active) VALUES (@ID, @ID, @Password, 1)", Cn)
-                Cmd.Parameters.AddWithValue("@ID", Logon)
-                Cmd.Parameters.AddWithValue("@Password", Password)
-                Cmd.ExecuteNonQuery()
-            End Using
-        End Using
+        AddUser(App, CompanyID, Logon, Password)
     End Sub
 
     <OneTimeTearDown>

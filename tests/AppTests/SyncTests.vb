@@ -22,14 +22,7 @@ Public Class SyncTests
 
     <OneTimeSetUp>
     Public Sub MakeCompany()
-        Folder = IO.Path.Combine(IO.Path.GetTempPath(), "SyncTests" & Guid.NewGuid().ToString("N"))
-        IO.Directory.CreateDirectory(Folder)
-        IO.File.WriteAllLines(IO.Path.Combine(Folder, "acct.ini"), {
-            "[Datasources]", "Acctivate=SQL Server",
-            "[Datasource Acctivate]", "Server=127.0.0.1," & If(Environment.GetEnvironmentVariable("SQLSERVER_PORT"), "14330"),
-            "UserID=sa", "Password=sa", "Prefix=Demo",
-            "[QB Company]", CompanyID & "=Test",
-            "[Company " & CompanyID & "]", "Datasource=Acctivate", "Database=" & If(Environment.GetEnvironmentVariable("COMPANY_DB"), "acctivate")})
+        Folder = MakeInstallationFolder("SyncTests", CompanyID)
         Interop = New ComInterop
         App = Interop.NewApplication2(Interop.NewApplicationConfiguration3("Acctivate", "1.0", Folder), ENAllocApplicationLicense.ALLOCATION)
         StoreFile = IO.Path.Combine(Folder, "store.xml")
