@@ -547,7 +547,7 @@ Namespace DevExpress.XtraEditors.Repository
         End Sub
         Public Sub PopulateColumns()
             Columns.Clear()
-            Dim t = TryCast(DataSource, DataTable)
+            Dim t = If(TryCast(DataSource, DataView)?.Table, TryCast(DataSource, DataTable))
             If t Is Nothing Then Return
             For Each c As DataColumn In t.Columns
                 Columns.Add(New LookUpColumnInfo(c.ColumnName, c.Caption))

@@ -43,3 +43,7 @@ SELECT CASE datepart_unit(part)
   ELSE b::date - a::date END::integer$$;
 CREATE FUNCTION datepart(part text, d timestamp) RETURNS integer LANGUAGE sql IMMUTABLE AS $$
 SELECT CASE datepart_unit(part) WHEN 'dow' THEN extract(dow FROM d)::integer + 1 ELSE date_part(datepart_unit(part), d)::integer END$$;
+-- sys.objects: the catalog's user tables ('U') and views ('V') by name
+CREATE SCHEMA sys;
+CREATE VIEW sys.objects AS SELECT c.relname::text AS name, CASE c.relkind WHEN 'v' THEN 'V' ELSE 'U' END AS type
+  FROM pg_class c WHERE c.relnamespace = 'public'::regnamespace AND c.relkind IN ('r', 'v');

@@ -435,9 +435,10 @@ Namespace ACCTivateApp.ACCTivate
         End Function
 
         ''' <summary>
-        ''' The text of the first node the XPath selects; "" when there is none.
+        ''' The text of the first node the XPath selects; "" when there is none (or no document).
         ''' </summary>
         Public Shared Function GetXPathValue(ByVal Navigator As XPathNavigator, ByVal XPath As String, Optional ByVal Namespaces As IXmlNamespaceResolver = Nothing) As String
+            If Navigator Is Nothing Then Return ""
             Dim Node As XPathNavigator = If(Namespaces Is Nothing, Navigator.SelectSingleNode(XPath), Navigator.SelectSingleNode(XPath, Namespaces))
             Return If(Node Is Nothing, "", Node.Value)
         End Function
