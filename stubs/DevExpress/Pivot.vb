@@ -106,8 +106,26 @@ Namespace DevExpress.XtraPivotGrid
         Public Property FieldName As String = ""
         Public Property Caption As String = ""
         Public Property Area As PivotArea
-        Public Property AreaIndex As Integer = -1
-        Public Property Visible As Boolean = True
+        Private m_AreaIndex As Integer = -1, m_Visible As Boolean = True
+        ' A place in an area shows the field; -1 (or Visible False) hides it.
+        Public Property AreaIndex As Integer
+            Get
+                Return If(m_Visible, m_AreaIndex, -1)
+            End Get
+            Set(value As Integer)
+                m_AreaIndex = Math.Max(value, -1)
+                m_Visible = value >= 0
+            End Set
+        End Property
+        Public Property Visible As Boolean
+            Get
+                Return m_Visible
+            End Get
+            Set(value As Boolean)
+                m_Visible = value
+                If Not value Then m_AreaIndex = -1
+            End Set
+        End Property
         Public Property Width As Integer = 100
         Public Property SummaryType As PivotSummaryType = PivotSummaryType.Sum
         Public Property GroupInterval As PivotGroupInterval
@@ -323,6 +341,7 @@ Namespace DevExpress.XtraPivotGrid
         Private m_Update As Integer
         Private m_Result As DataTable
         Private m_Drill As New Dictionary(Of Tuple(Of Integer, Integer), List(Of Object))
+        Private m_FieldList As ListBox
         Public ReadOnly Property Fields As PivotGridFieldCollection
         Public ReadOnly Property Prefilter As Prefilter
         Public ReadOnly Property Cells As PivotGridCells
@@ -449,6 +468,7 @@ Namespace DevExpress.XtraPivotGrid
         ''' <summary>Groups the prefiltered rows by row and column field values and fills the table.</summary>
         Public Sub RefreshData()
             If m_Update > 0 Then Return
+            ListFields()
             Dim list = Rows()
             Dim props = If(list Is Nothing, New PropertyDescriptorCollection(Nothing), ListBindingHelper.GetListItemProperties(list))
             Dim items As New List(Of Object)
@@ -586,12 +606,19 @@ Namespace DevExpress.XtraPivotGrid
         ''' <summary>Shows the field list (name, area) in the given parent, where the user can look the fields over.</summary>
         Public Sub FieldsCustomization(parent As Control)
             RaiseEvent ShowingCustomizationForm(Me, EventArgs.Empty)
-            Dim list As New ListBox With {.Dock = DockStyle.Fill}
-            For Each f As PivotGridField In Fields
-                list.Items.Add(f.ToString() & " (" & f.Area.ToString() & ")")
-            Next
+            m_FieldList = New ListBox With {.Dock = DockStyle.Fill}
+            ListFields()
             parent.Controls.Clear()
-            parent.Controls.Add(list)
+            parent.Controls.Add(m_FieldList)
+        End Sub
+
+        ' The field list follows the fields as they are made and placed.
+        Private Sub ListFields()
+            If m_FieldList Is Nothing Then Return
+            m_FieldList.Items.Clear()
+            For Each f As PivotGridField In Fields
+                m_FieldList.Items.Add(f.ToString() & " (" & If(f.Visible, f.Area.ToString(), "hidden") & ")")
+            Next
         End Sub
 
         Public Sub BestFit()

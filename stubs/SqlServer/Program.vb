@@ -1,7 +1,8 @@
 ' SQL Server stand-in: listens on 127.0.0.1 and speaks the part of TDS that System.Data.SqlClient uses,
 ' running each batch on PostgreSQL (the database named at login is the PostgreSQL database).
 ' Settings: the port is the first argument or SQLSERVER_PORT (default 14330); further arguments are
-' database templates (SchemaFromIni.vb), whose column spellings the result sets keep.
+' database templates (SchemaFromIni.vb) and .sql schema files (their view column aliases), whose column
+' spellings the result sets keep.
 ' PG_CONNECTION: an Npgsql connection string without Database (default Host=127.0.0.1;Port=5433;Username=postgres).
 ' SQLSERVER_TRACE=1 prints each batch and the PostgreSQL statements made from it.
 ' "--ddl template.ini" prints the template's tables as PostgreSQL CREATE TABLE statements.
@@ -19,7 +20,14 @@ Module Program
             Return 0
         End If
         For Each Template As String In args.Skip(1)
-            SchemaFromIni.Ddl(Template)
+            If Template.EndsWith(".sql") Then
+                ' the column aliases of the views in the PostgreSQL schema
+                For Each M As Text.RegularExpressions.Match In Text.RegularExpressions.Regex.Matches(IO.File.ReadAllText(Template), "\bAS\s+([A-Za-z_][A-Za-z0-9_]*)")
+                    TSqlRewriter.FoldedName(M.Groups(1).Value)
+                Next
+            Else
+                SchemaFromIni.Ddl(Template)
+            End If
         Next
         Dim PortText As String = If(args.Length > 0, args(0), Environment.GetEnvironmentVariable("SQLSERVER_PORT"))
         Dim Port As Integer = If(String.IsNullOrEmpty(PortText), 14330, CInt(PortText))

@@ -41,7 +41,7 @@ load "$master" _ACCTMaster.ini Master.sql
 load "$company" _AcctIntacct.ini Company.sql
 
 if ! (exec 3<>"/dev/tcp/127.0.0.1/$port") 2>/dev/null; then
-  PG_CONNECTION="Host=127.0.0.1;Port=$pgport;Username=postgres" nohup dotnet "$standin" "$port" "$schema"/*.ini >"$data/standin.log" 2>&1 &
+  PG_CONNECTION="Host=127.0.0.1;Port=$pgport;Username=postgres" nohup dotnet "$standin" "$port" "$schema"/*.ini "$schema"/*.sql >"$data/standin.log" 2>&1 &
   echo $! >"$data/standin.pid"
   for i in $(seq 50); do (exec 3<>"/dev/tcp/127.0.0.1/$port") 2>/dev/null && break; sleep 0.2; done
 fi

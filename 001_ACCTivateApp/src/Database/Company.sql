@@ -42,3 +42,9 @@ CREATE VIEW ProductAltUnit AS
 
 -- The administrator the host example logs on as (host/App.config), with an empty password.
 INSERT INTO tbAccess (ID, Name, Password, Active) VALUES ('ADM', 'Administrator', '', 1);
+
+-- ReportAccessPermission: each logon's permission on each saved report or query (Y view, M maintain;
+-- a logon with no row has none).
+CREATE VIEW ReportAccessPermission AS
+  SELECT rp.ReportID, a.ID AS LogonID, rp.Option AS AccessPermission
+  FROM tbReportPermission rp INNER JOIN tbAccess a ON a.GUIDAccess = rp.GUIDAccess;

@@ -1,0 +1,131 @@
+Imports ACCTivateApp.ACCTivate
+Imports ACCTivateApp.ACCTivateAppInterfaces
+
+' The screens the host shows, driven through their public members under the virtual display
+' (.ci/run sets DISPLAY), against the SQL Server stand-in. The setup is the start chain of StartTests.
+<TestFixture>
+Public Class ScreenTests
+
+    Private Const CompanyID As String = "TEST"
+    Private Const Logon As String = "SCR"
+    Private Const Password As String = "pw1"
+    Private Interop As ComInterop
+    Private App As Application
+    Private User As User
+    Private Session As Session
+    Private Tag As String
+
+    <OneTimeSetUp>
+    Public Sub OpenSession()
+        Dim Folder = MakeInstallationFolder("ScreenTests", CompanyID)
+        Interop = New ComInterop
+        App = Interop.NewApplication2(Interop.NewApplicationConfiguration3("Acctivate", "1.0", Folder), ENAllocApplicationLicense.ALLOCATION)
+        AddUser(App, CompanyID, Logon, Password)
+        User = CType(App.OpenUser(CompanyID, Logon, Password, Environment.MachineName, True), User)
+        Session = CType(User.OpenSession(), Session)
+    End Sub
+
+    <OneTimeTearDown>
+    Public Sub CloseApplication()
+        If Session IsNot Nothing Then Session.Dispose()
+        If User IsNot Nothing Then User.Dispose()
+        If App IsNot Nothing Then App.Close()
+    End Sub
+
+    <SetUp>
+    Public Sub NewTag()
+        Tag = "S" & Guid.NewGuid().ToString("N").Substring(0, 6).ToUpper()
+    End Sub
+
+    ' Shows a screen in a window, as the host does, and runs the message loop while the test works.
+    Private Function Shown(Of T As Windows.Forms.Control)(ByVal Screen As T) As T
+        Dim Window As New Windows.Forms.Form With {.Width = 1024, .Height = 700}
+        Screen.Dock = Windows.Forms.DockStyle.Fill
+        Window.Controls.Add(Screen)
+        Window.Show()
+        Windows.Forms.Application.DoEvents()
+        Return Screen
+    End Function
+
+    ' Runs the message loop until the screen's asynchronous work is done.
+    Private Sub WaitFor(ByVal Done As Func(Of Boolean))
+        Dim Until = Now.AddSeconds(30)
+        While Not Done() AndAlso Now < Until
+            Windows.Forms.Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        End While
+        Assert.IsTrue(Done(), "timed out")
+    End Sub
+
+    Private Function Find(Of T As Windows.Forms.Control)(ByVal Screen As Windows.Forms.Control, ByVal Name As String) As T
+        Return CType(Screen.Controls.Find(Name, True)(0), T)
+    End Function
+
+    Private Sub AddCustomers(ParamArray Holds As Integer())
+        For I As Integer = 0 To Holds.Length - 1
+            Session.Connections.ExecuteADODotNetCommand("INSERT INTO tbCustomer (GUIDCustomer, CustId, Name, CreditHold) VALUES (NEWID(), '" & Tag & I & "', 'Screen Tests', " & Holds(I) & ")")
+        Next
+    End Sub
+
+#Region "Ad-hoc query"
+    Private Function AdhocQuery() As AdhocQueryControl
+        Dim Query = Shown(New AdhocQueryControl)
+        Query.Start(User)
+        Return Query
+    End Function
+
+    Private Sub WaitForData(ByVal Query As AdhocQueryControl, ByVal Action As Action)
+        Dim Loaded As Boolean, Thrown As Exception = Nothing
+        Dim Handler As AdhocQueryControl.DataLoadedEventHandler = Sub(All) Loaded = True
+        Dim Failed As AdhocQueryControl.ExceptionThrownByEventHandlerEventHandler = Sub(Ex) Thrown = CType(Ex, Exception)
+        AddHandler Query.DataLoaded, Handler
+        AddHandler Query.ExceptionThrownByEventHandler, Failed
+        Action()
+        WaitFor(Function() Loaded OrElse Thrown IsNot Nothing)
+        RemoveHandler Query.DataLoaded, Handler
+        RemoveHandler Query.ExceptionThrownByEventHandler, Failed
+        If Thrown IsNot Nothing Then Throw New Exception("the screen failed", Thrown)
+    End Sub
+
+    <Test>
+    Public Sub AdhocQueryShowsAViewAsAGridAndFiltersIt()
+        AddCustomers(0, 1, 0)
+        Dim Query = AdhocQuery()
+        WaitForData(Query, Sub() Query.NewQuery("Grid", "CustomerCreditStatus"))
+        WaitForData(Query, Sub() Query.ActiveFilterString = "StartsWith([CustId], '" & Tag & "') And [CreditStatus] = 'Credit Hold'")
+        Assert.AreEqual(1, Query.RowCount)
+        Assert.AreEqual(Tag & "1", CType(Query.DataSource, DataTable).Rows(0)("CustId"))
+    End Sub
+
+    <Test>
+    Public Sub AdhocQuerySummarisesAViewAsAPivot()
+        AddCustomers(0, 1, 0)
+        Dim Query = AdhocQuery()
+        WaitForData(Query, Sub() Query.ReportDefinition = "<Query><View>Pivot</View><DataSet>CustomerCreditStatus</DataSet><Pivot>" &
+            "<Field><FieldName>CreditStatus</FieldName><SummaryType>Custom</SummaryType><Width>100</Width><Area>RowArea</Area><AreaIndex>0</AreaIndex></Field>" &
+            "<Field><FieldName>CustId</FieldName><SummaryType>Custom</SummaryType><Width>100</Width><Area>ColumnArea</Area><AreaIndex>0</AreaIndex></Field>" &
+            "<Field><FieldName>__RowCount</FieldName><SummaryType>Sum</SummaryType><Width>100</Width><Area>DataArea</Area><AreaIndex>0</AreaIndex></Field>" &
+            "<CriteriaString>StartsWith([field,CustId,Custom], '" & Tag & "')</CriteriaString></Pivot></Query>")
+        ' grouped by status and customer, filtered to this test's customers
+        Dim Counts = CType(Query.DataSource, DataTable).Rows.Cast(Of DataRow).GroupBy(Function(R) CStr(R("CreditStatus,Custom"))).ToDictionary(Function(G) G.Key, Function(G) G.Sum(Function(R) CInt(R("__RowCount,Sum"))))
+        Assert.AreEqual(2, Counts(""))
+        Assert.AreEqual(1, Counts("Credit Hold"))
+    End Sub
+
+    <Test>
+    Public Sub AdhocQueryIsSavedWithWhoMaySeeItAndLoadedBack()
+        Dim Query = AdhocQuery()
+        WaitForData(Query, Sub() Query.NewQuery("Grid", "CustomerCreditStatus"))
+        Find(Of Windows.Forms.TextBox)(Query, "QueryIDText").Text = Tag
+        Find(Of Windows.Forms.TextBox)(Query, "DescriptionText").Text = "Credit status"
+        Assert.IsTrue(Query.SaveQuery())
+        Dim Loaded = AdhocQuery()
+        WaitForData(Loaded, Sub() Assert.IsTrue(Loaded.LoadQuery(Tag)))
+        Assert.AreEqual("Credit status", Loaded.Query.Description)
+        StringAssert.AreEqualIgnoringCase("CustomerCreditStatus", Loaded.QueryTable)
+        Assert.AreEqual("M", Loaded.Query.GetPermission(Logon))
+        Assert.AreEqual("N", Loaded.Query.GetPermission("ADM"))
+    End Sub
+#End Region
+
+End Class
