@@ -1036,7 +1036,9 @@ Namespace DevExpress.XtraGrid.Views.Base
                     tc.HeaderCell.SortGlyphDirection = If(s Is Nothing, SortOrder.None, If(s.SortOrder = ColumnSortOrder.Descending, SortOrder.Descending, SortOrder.Ascending))
                 Next
                 ApplyOptions(t)
-                If t.RowCount <> m_Rows.Count Then t.RowCount = m_Rows.Count
+                ' a table without columns holds no rows
+                Dim n = If(t.Columns.Count = 0, 0, m_Rows.Count)
+                If t.RowCount <> n Then t.RowCount = n
                 t.Invalidate()
             Finally
                 m_Filling = False

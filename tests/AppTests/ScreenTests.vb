@@ -126,6 +126,37 @@ Public Class ScreenTests
         Assert.AreEqual("M", Loaded.Query.GetPermission(Logon))
         Assert.AreEqual("N", Loaded.Query.GetPermission("ADM"))
     End Sub
+
+    <Test>
+    Public Sub DetailGridGivesTheCheckedRowsKeys()
+        AddCustomers(0, 1, 0)
+        Dim Grid = Shown(New DetailGrid With {.User = User})
+        Grid.SetDataSource(Session.Connections.ReturnDataTable("SELECT CustId, Name FROM tbCustomer WHERE CustId LIKE '" & Tag & "%' ORDER BY CustId", "tbCustomer"), False)
+        Grid.PopulateColumns()
+        Grid.PrimaryKey = "CustId"
+        Grid.CheckByPrimaryKeyStrings({Tag & "0", Tag & "2"})
+        Assert.AreEqual(2, Grid.GetCheckedCount())
+        Assert.AreEqual("'" & Tag & "0', '" & Tag & "2'", Grid.GetCheckedSqlValueList())
+    End Sub
+#End Region
+
+#Region "Lookup list paging"
+    <Test>
+    Public Sub PagingDatasourceLoadsTheNextPageAndCountsTheRows()
+        AddCustomers(0, 0, 0, 0, 0)
+        Dim Paging = Shown(New AsyncPagingDatasource)
+        Dim Loaded As Boolean
+        AddHandler Paging.DataLoaded, Sub() Loaded = True
+        AddHandler Paging.ExceptionThrown, Sub(Ex) Assert.Fail(Ex.ToString())
+        Paging.Run(User, False, "SELECT CustId, Name FROM tbCustomer", "CustId, Name", "CustId LIKE '" & Tag & "%'", "CustId", 0, 2)
+        WaitFor(Function() Loaded AndAlso Not Paging.Running)
+        Assert.AreEqual({Tag & "0", Tag & "1"}, CType(Paging.DataTable, DataTable).Rows.Cast(Of DataRow).Select(Function(R) R("CustId")).ToArray())
+        Assert.AreEqual(5, Paging.RecordCount)
+        Loaded = False
+        Assert.IsTrue(Paging.LoadRange(False, 2, 2))
+        WaitFor(Function() Loaded AndAlso Not Paging.Running)
+        Assert.AreEqual(Tag & "3", CType(Paging.GetRow(3, False), DataRow)("CustId"))
+    End Sub
 #End Region
 
 End Class
