@@ -138,6 +138,22 @@ Public Class ScreenTests
         Assert.AreEqual(2, Grid.GetCheckedCount())
         Assert.AreEqual("'" & Tag & "0', '" & Tag & "2'", Grid.GetCheckedSqlValueList())
     End Sub
+    <Test>
+    Public Sub PermissionGridGivesAUserMaintainWithView()
+        Dim Other = "Q" & Tag.Substring(1, 2)
+        AddUser(App, CompanyID, Other, "pw")
+        Dim Grid = Shown(New PermissionGridControl)
+        Grid.Start(User)
+        Grid.Query = New Documents.AdhocQuery(Session)
+        Grid.Locked = False
+        Dim Control As Object = Find(Of Windows.Forms.Control)(Grid, "PermissionGrid")
+        Dim View As Object = Control.MainView
+        Dim Row = Enumerable.Range(0, View.RowCount).First(Function(I) View.GetRowCellValue(I, "Name") = Other)
+        Assert.AreEqual("N", View.GetRowCellValue(Row, "Option"))
+        View.SetRowCellValue(Row, "CanMaintain", True)
+        Assert.AreEqual(True, View.GetRowCellValue(Row, "CanView"))
+        Assert.AreEqual("M", View.GetRowCellValue(Row, "Option"))
+    End Sub
 #End Region
 
 #Region "Lookup list paging"
