@@ -175,4 +175,25 @@ Public Class ScreenTests
     End Sub
 #End Region
 
+#Region "Notes and e-mails"
+    <Test>
+    Public Sub NoteGridSavesANewNoteOnADocument()
+        Dim Link = Guid.NewGuid()
+        Dim Notes = Shown(New NoteGrid)
+        Notes.LoadGrid(User, "C", Link)
+        Notes.Locked = False
+        Dim Table = CType(Find(Of Windows.Forms.DataGridView)(Notes, "NoteGridView").DataSource, DataTable)
+        Dim Row = Table.NewRow()
+        Row("Note") = "Call back " & Tag
+        Row("AssignedTo") = Logon
+        Table.Rows.Add(Row)
+        Assert.IsTrue(Notes.SaveGrid(Session))
+        Notes = Shown(New NoteGrid)
+        Notes.LoadGrid(User, "C", Link)
+        Table = CType(Find(Of Windows.Forms.DataGridView)(Notes, "NoteGridView").DataSource, DataTable)
+        Assert.AreEqual("Call back " & Tag, Table.Rows(0)("Note"))
+        Assert.AreEqual(Logon, Table.Rows(0)("AddedBy"))
+    End Sub
+#End Region
+
 End Class
