@@ -194,6 +194,50 @@ Public Class ScreenTests
         Assert.AreEqual("Call back " & Tag, Table.Rows(0)("Note"))
         Assert.AreEqual(Logon, Table.Rows(0)("AddedBy"))
     End Sub
+    Private Function AddNote(ByVal Link As Guid, ByVal DocType As String, ByVal Text As String, ByVal Subject As String, ByVal Completed As Integer) As DataRow
+        Dim GUIDNotes = Guid.NewGuid()
+        Session.Connections.ExecuteADODotNetCommand("INSERT INTO tbNotes (GUIDNotes, GUIDLink, NoteType, DocType, DateAdded, AddedBy, AssignedTo, Note, EmailSubject, EmailFrom, Completed) VALUES ('" &
+            GUIDNotes.ToString() & "', '" & Link.ToString() & "', 'C', '" & DocType & "', GETDATE(), '" & Logon & "', '" & Logon & "', '" & Text & "', '" & Subject & "', 'buyer@example.com', " & Completed & ")")
+        Return Session.Connections.ReturnDataTable("SELECT * FROM tbNotes WHERE GUIDNotes = '" & GUIDNotes.ToString() & "'", "tbNotes").Rows(0)
+    End Function
+
+    <Test>
+    Public Sub EmailGridListsADocumentsEmailsWithThePreviewAndDeletesThem()
+        Dim Link = Guid.NewGuid()
+        AddNote(Link, "E", "Please confirm the date.", "Delivery " & Tag, 0)
+        AddNote(Link, "E", "Thanks.", "Re: Delivery " & Tag, 1)
+        Dim Emails = Shown(New EmailGridInterop)
+        Emails.InstantiateGrid()
+        Emails.Locked = False
+        Emails.LoadGrid(User, "C", Link.ToString(), "E")
+        Assert.AreEqual("Delivery " & Tag, Emails.GetRowValue("EmailSubject"))
+        Assert.AreEqual("Delivery " & Tag, Find(Of Windows.Forms.Control)(Emails, "SubjectText").Text)
+        Emails.DeleteAll()
+        Assert.AreEqual(0, Session.Connections.ReturnDataTable("SELECT * FROM tbNotes WHERE GUIDLink = '" & Link.ToString() & "'", "tbNotes").Rows.Count)
+        Assert.AreEqual(DBNull.Value, Emails.GetRowValue("EmailSubject"))
+    End Sub
+
+    <Test>
+    Public Sub NoteControlPreviewsACompletedNote()
+        Dim Note = AddNote(Guid.NewGuid(), "N", "Sent the price list " & Tag, "", 1)
+        Dim Preview = Shown(New NoteControl)
+        Preview.LoadFromRow(Session, Note, Nothing)
+        Assert.AreEqual("Sent the price list " & Tag, Find(Of Windows.Forms.Control)(Preview, "BodyText").Text)
+        Assert.AreEqual(Logon, Find(Of Windows.Forms.Control)(Preview, "FollowupByText").Text)
+        Assert.IsTrue(Find(Of Windows.Forms.Control)(Preview, "NoticePanel").Visible)
+    End Sub
+
+    <Test>
+    Public Sub DroppedInternetMessageIsRead()
+        Dim Path = IO.Path.GetTempFileName()
+        IO.File.WriteAllText(Path, "From: buyer@example.com" & vbCrLf & "To: sales@example.com" & vbCrLf & "Subject: Order " & Tag & vbCrLf &
+            "Content-Type: multipart/alternative; boundary=""b1""" & vbCrLf & vbCrLf & "--b1" & vbCrLf & "Content-Type: text/plain; charset=utf-8" & vbCrLf &
+            "Content-Transfer-Encoding: base64" & vbCrLf & vbCrLf & Convert.ToBase64String(Text.Encoding.UTF8.GetBytes("Ten boxes, please.")) & vbCrLf & "--b1--" & vbCrLf)
+        Dim Message As New MimeMessage(Path)
+        Assert.AreEqual("Order " & Tag, Message.Subject)
+        Assert.AreEqual("buyer@example.com", Message.FromLine)
+        Assert.AreEqual("Ten boxes, please.", Message.Body)
+    End Sub
 #End Region
 
 End Class
