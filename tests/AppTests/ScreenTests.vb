@@ -204,14 +204,16 @@ Public Class ScreenTests
     <Test>
     Public Sub EmailGridListsADocumentsEmailsWithThePreviewAndDeletesThem()
         Dim Link = Guid.NewGuid()
-        AddNote(Link, "E", "Please confirm the date.", "Delivery " & Tag, 0)
+        Dim Email = AddNote(Link, "E", "Please confirm the date.", "Delivery " & Tag, 0)
         AddNote(Link, "E", "Thanks.", "Re: Delivery " & Tag, 1)
+        Session.Connections.ExecuteADODotNetCommand("INSERT INTO tbDocument (GUIDLink, LinkType, FileName, FileSize, DateAdded) VALUES ('" & Email("GUIDNotes").ToString() & "', 'N', 'order.pdf', 10, GETDATE())")
         Dim Emails = Shown(New EmailGridInterop)
         Emails.InstantiateGrid()
         Emails.Locked = False
         Emails.LoadGrid(User, "C", Link.ToString(), "E")
         Assert.AreEqual("Delivery " & Tag, Emails.GetRowValue("EmailSubject"))
         Assert.AreEqual("Delivery " & Tag, Find(Of Windows.Forms.Control)(Emails, "SubjectText").Text)
+        Assert.AreEqual("order.pdf", Find(Of Windows.Forms.ListView)(Find(Of AttachmentListControl)(Emails, "AttachList"), "AttachList").Items(0).Text)
         Emails.DeleteAll()
         Assert.AreEqual(0, Session.Connections.ReturnDataTable("SELECT * FROM tbNotes WHERE GUIDLink = '" & Link.ToString() & "'", "tbNotes").Rows.Count)
         Assert.AreEqual(DBNull.Value, Emails.GetRowValue("EmailSubject"))
@@ -237,6 +239,33 @@ Public Class ScreenTests
         Assert.AreEqual("Order " & Tag, Message.Subject)
         Assert.AreEqual("buyer@example.com", Message.FromLine)
         Assert.AreEqual("Ten boxes, please.", Message.Body)
+    End Sub
+#End Region
+
+#Region "Attachments"
+    <Test>
+    Public Sub AttachmentsListNoServiceWithoutTheSmartVaultLicence()
+        Dim Model = CType(Interop.NewAttachmentsModel(), AttachmentsModel)
+        Model.SetAttachmentLocation(User, "Customer", Tag, Tag, "Screen Tests", Tag)
+        WaitFor(Function() Not Model.Busy)
+        Assert.IsFalse(App.IsAuthorized(LicenseOption.SmartVault))
+        Assert.IsEmpty(Model.Services)
+        Dim Panel = Shown(New Attachments)
+        Panel.Model = Model
+        Assert.AreEqual(0, Panel.AttachmentCount)
+    End Sub
+    <Test>
+    Public Sub AttachmentListShowsANotesFilesWithTheirSizes()
+        Dim Note = Guid.NewGuid()
+        For Each File In {"prices.pdf,1536", "photo.jpg,1"}
+            Session.Connections.ExecuteADODotNetCommand("INSERT INTO tbDocument (GUIDLink, LinkType, FileName, FileSize, DateAdded, AddedBy) VALUES ('" & Note.ToString() & "', 'N', '" & File.Split(","c)(0) & "', " & File.Split(","c)(1) & ", GETDATE(), '" & Logon & "')")
+        Next
+        Dim Files = Session.Connections.ReturnDataTable("SELECT * FROM tbDocument WHERE GUIDLink = '" & Note.ToString() & "' ORDER BY FileSize DESC", "tbDocument")
+        Dim List = Shown(New AttachmentListControl)
+        List.LoadData(New DataView(Files, "", "GUIDLink", DataViewRowState.CurrentRows), Note)
+        Dim Items = Find(Of Windows.Forms.ListView)(List, "AttachList").Items.Cast(Of Windows.Forms.ListViewItem).Select(Function(I) I.Text & " " & I.SubItems(1).Text)
+        Assert.AreEqual({"prices.pdf 1.50 KB", "photo.jpg 1 byte"}, Items.ToArray())
+        Assert.Greater(List.GetHeight(), 0)
     End Sub
 #End Region
 
