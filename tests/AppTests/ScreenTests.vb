@@ -14,10 +14,11 @@ Public Class ScreenTests
     Private User As User
     Private Session As Session
     Private Tag As String
+    Private Folder As String
 
     <OneTimeSetUp>
     Public Sub OpenSession()
-        Dim Folder = MakeInstallationFolder("ScreenTests", CompanyID)
+        Folder = MakeInstallationFolder("ScreenTests", CompanyID)
         Interop = New ComInterop
         App = Interop.NewApplication2(Interop.NewApplicationConfiguration3("Acctivate", "1.0", Folder), ENAllocApplicationLicense.ALLOCATION)
         AddUser(App, CompanyID, Logon, Password)
@@ -266,6 +267,39 @@ Public Class ScreenTests
         Dim Items = Find(Of Windows.Forms.ListView)(List, "AttachList").Items.Cast(Of Windows.Forms.ListViewItem).Select(Function(I) I.Text & " " & I.SubItems(1).Text)
         Assert.AreEqual({"prices.pdf 1.50 KB", "photo.jpg 1 byte"}, Items.ToArray())
         Assert.Greater(List.GetHeight(), 0)
+    End Sub
+#End Region
+
+#Region "Reports"
+    ' A report definition with one criterion, and its report file in the company's report folder.
+    Private Sub AddReport(ByVal PermissionGroup As String)
+        IO.Directory.CreateDirectory(IO.Path.Combine(Folder, "Reports"))
+        IO.File.WriteAllText(IO.Path.Combine(Folder, "Reports", Tag & ".rpt"), "")
+        Session.Connections.ExecuteADODotNetCommand("INSERT INTO tbReportDefinition (Module, ReportID, ReportFileName, Description, ReportType, PermissionGroup) VALUES ('Customers', '" & Tag & "', '" & Tag & ".rpt', 'Customer list', 'R', '" & PermissionGroup & "'); " &
+            "INSERT INTO tbReportParameters (ReportID, Sequence, Name, DBField, Type) VALUES ('" & Tag & "', 1, 'Customer', 'tbCustomer.CustId', 'Customer ID')")
+    End Sub
+
+    <Test>
+    Public Sub ReportIsViewedWithItsCriterionAndExported()
+        AddReport("CustomerInfo")
+        Dim Criteria = CType(Interop.NewRptCriteria(), RptCriteria)
+        Criteria.Add("Customer", "=", "C100")
+        Dim Settings = CType(Interop.NewReportSettings(Session, Tag), ReportSettings)
+        Assert.AreEqual("Customer list", Settings.ReportTitle)
+        Assert.IsTrue(Settings.CheckLicense())
+        Dim Viewer = Shown(New CrystalReportsControl)
+        Viewer.Report = Interop.NewReport(Settings, Criteria)
+        CType(Viewer.Report, Report).PrepareForPreview()
+        Dim Pdf = IO.Path.Combine(Folder, Tag & ".pdf")
+        Viewer.Export(Pdf)
+        StringAssert.Contains("Selection: {tbCustomer.CustId}='C100'", IO.File.ReadAllText(Pdf))
+        Viewer.PrintReport()
+    End Sub
+
+    <Test>
+    Public Sub ReportOfAnUnlicensedGroupIsRefused()
+        AddReport("JobMgmt")
+        Assert.IsFalse(CType(Interop.NewReportSettings(Session, Tag), ReportSettings).CheckLicense())
     End Sub
 #End Region
 
