@@ -6,7 +6,8 @@
 ' method that takes the session).
 ' usage: Host.exe <screen class or ProgId | ComInterop job> [LogonID] [Password] [Member[=value;value] ...]
 ' The arguments after the password are the host's calls on the shown screen, in turn: a method
-' (parameters of the user's or session's type get the logged-on ones) or a property to set.
+' (parameters of the user's or session's type get the logged-on ones) or a property to set (to
+' text, or to what the ComInterop factory named first makes of the values that follow).
 Imports System.Configuration
 
 Public Module Host
@@ -45,7 +46,7 @@ Public Module Host
             Dim Window As New Form With {.Text = Args(0) & " - " & LogonID, .Width = 1024, .Height = 700}
             Control.Dock = DockStyle.Fill
             Window.Controls.Add(Control)
-            AddHandler Window.Shown, Sub() CallMembers(Control, Args.Skip(3), User, Session)
+            AddHandler Window.Shown, Sub() CallMembers(Control, Args.Skip(3), Interop, User, Session)
             Windows.Forms.Application.Run(Window)
         ElseIf Args.Length > 0 Then
             Console.WriteLine(Args(0) & ": " & Convert.ToString(CallByName(Interop, Args(0), CallType.Method, Session)))
@@ -55,33 +56,40 @@ Public Module Host
         App.Close()
     End Sub
 
-    Private Sub CallMembers(ByVal Screen As Object, ByVal Calls As IEnumerable(Of String), ByVal User As Object, ByVal Session As Object)
+    Private Sub CallMembers(ByVal Screen As Object, ByVal Calls As IEnumerable(Of String), ByVal Interop As Object, ByVal User As Object, ByVal Session As Object)
         For Each C In Calls
             Dim Name = C.Split("="c)(0)
             Dim Values = If(C.Contains("="), C.Substring(Name.Length + 1).Split(";"c), New String() {})
-            Dim Given = Function(P As Reflection.ParameterInfo) P.ParameterType.IsInstanceOfType(User) OrElse P.ParameterType.IsInstanceOfType(Session)
-            Dim Method = Screen.GetType().GetMethods().FirstOrDefault(Function(M) M.Name = Name AndAlso M.GetParameters().Count(Function(P) Not Given(P)) >= Values.Length AndAlso M.GetParameters().Count(Function(P) Not Given(P) AndAlso Not P.IsOptional) <= Values.Length)
-            If Method Is Nothing Then
-                Dim Prop = Screen.GetType().GetProperty(Name)
-                Prop.SetValue(Screen, ComponentModel.TypeDescriptor.GetConverter(Prop.PropertyType).ConvertFromInvariantString(Values(0)))
-                Continue For
+            Dim Prop = Screen.GetType().GetProperty(Name)
+            If Prop IsNot Nothing AndAlso Prop.CanWrite Then
+                ' a property's value is text, or what the ComInterop factory named there makes
+                Prop.SetValue(Screen, If(Interop.GetType().GetMethod(Values(0)) IsNot Nothing, CallMember(Interop, Values(0), Values.Skip(1).ToArray(), User, Session),
+                    ComponentModel.TypeDescriptor.GetConverter(Prop.PropertyType).ConvertFromInvariantString(Values(0))))
+            Else
+                Console.WriteLine(Name & ": " & Convert.ToString(CallMember(Screen, Name, Values, User, Session)))
             End If
-            Dim Params = Method.GetParameters()
-            Dim Arguments(Params.Length - 1) As Object
-            Dim I As Integer = 0
-            For J As Integer = 0 To Params.Length - 1
-                If Given(Params(J)) Then
-                    Arguments(J) = If(Params(J).ParameterType.IsInstanceOfType(User), User, Session)
-                ElseIf I < Values.Length Then
-                    Arguments(J) = ComponentModel.TypeDescriptor.GetConverter(Params(J).ParameterType).ConvertFromInvariantString(Values(I))
-                    I += 1
-                Else
-                    Arguments(J) = Params(J).DefaultValue
-                End If
-            Next
-            Console.WriteLine(Name & ": " & Convert.ToString(Method.Invoke(Screen, Arguments)))
         Next
     End Sub
+
+    Private Function CallMember(ByVal Target As Object, ByVal Name As String, ByVal Values As String(), ByVal User As Object, ByVal Session As Object) As Object
+        Dim Given = Function(P As Reflection.ParameterInfo) P.ParameterType.IsInstanceOfType(User) OrElse P.ParameterType.IsInstanceOfType(Session)
+        Dim Method = Target.GetType().GetMethods().FirstOrDefault(Function(M) M.Name = Name AndAlso M.GetParameters().Count(Function(P) Not Given(P)) >= Values.Length AndAlso M.GetParameters().Count(Function(P) Not Given(P) AndAlso Not P.IsOptional) <= Values.Length)
+        Dim Params = Method.GetParameters()
+        Dim Arguments(Params.Length - 1) As Object
+        Dim I As Integer = 0
+        For J As Integer = 0 To Params.Length - 1
+            If Given(Params(J)) Then
+                Arguments(J) = If(Params(J).ParameterType.IsInstanceOfType(User), User, Session)
+            ElseIf I < Values.Length Then
+                ' an empty value passes no object
+                If Values(I) <> "" OrElse Params(J).ParameterType Is GetType(String) Then Arguments(J) = ComponentModel.TypeDescriptor.GetConverter(Params(J).ParameterType).ConvertFromInvariantString(Values(I))
+                I += 1
+            ElseIf Params(J).IsOptional Then
+                Arguments(J) = Params(J).DefaultValue
+            End If
+        Next
+        Return Method.Invoke(Target, Arguments)
+    End Function
 
     ''' <summary>
     ''' CreateObject by ProgId: there is no COM registry under Mono, so the class is looked up in the
