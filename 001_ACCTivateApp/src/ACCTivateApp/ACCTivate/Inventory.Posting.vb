@@ -5,11 +5,12 @@ Partial Public Class Inventory
 
     ''' <summary>
     ''' Posts an inventory session to inventory through the routine of its register's Source:
-    ''' V balance adjustment, X transfer, C count, A adjustment, I issue.
+    ''' R receipt, V balance adjustment, X transfer, C count, A adjustment, I issue.
     ''' </summary>
     Public Shared Sub PostInventoryTransaction(ByVal Session As Session, ByVal RegNumber As Integer, ByVal Process As BackgroundProcessReporter)
         Dim Source As String = Common.CStr2(RegisterValue(Session, RegNumber, "Source"))
         Select Case Source
+            Case "R" : PostReceipts(Session, RegNumber, Process)
             Case "V" : PostBalanceAdjustments(Session, RegNumber, Process)
             Case "X" : PostTransfers(Session, RegNumber, Process)
             Case "C" : PostCount(Session, RegNumber, Process)
@@ -17,6 +18,45 @@ Partial Public Class Inventory
             Case "I" : PostIssues(Session, RegNumber, Process)
             Case Else : Throw New ACCTivateException("Inventory session " & RegNumber & " of type '" & Source & "' cannot be posted.")
         End Select
+    End Sub
+
+    ''' <summary>
+    ''' Posts receipts: each line comes into its transaction's warehouse as a cost layer of its own
+    ''' (CostReceipt), which also counts it as received on its PO line; the transaction is stamped
+    ''' posted with the warehouse's inventory and purchase accounts.
+    ''' </summary>
+    Private Shared Sub PostReceipts(ByVal Session As Session, ByVal RegNumber As Integer, ByVal Process As BackgroundProcessReporter)
+        If Not CheckLotSerials(Session, RegNumber) Then Return
+        CheckLocations(Session, RegNumber)
+        Dim Decimals As Integer = Session.Company.GetMaxDecimalsForCosts
+        Using Trans As Transaction = Session.Connections.BeginTransaction()
+            Dim rsReg As ADODB.Recordset = INVRegister_Get(Session, RegNumber)
+            Dim rsTrans As ADODB.Recordset = Nothing
+            Dim ErrorMessage As String = ""
+            If Not INVTransaction_Get(Session, rsTrans, RegNumber, ErrorMessage) Then Throw New ACCTivateException(ErrorMessage)
+            Do While Not rsTrans.EOF
+                Dim drWarehouse As DataRow = Session.Company.GetWarehouseRowFromGUIDWarehouse(rsTrans.Fields("GUIDWarehouse").Value)
+                If drWarehouse Is Nothing Then Throw New ACCTivateException("Warehouse is invalid--cannot post.")
+                Dim rsDetail As ADODB.Recordset = OpenRegisterRecordset(Session, "SELECT * FROM tbINVTransactionDetail WHERE RegNumber = ? AND TransactionNumber = ? ORDER BY TransactionLine", RegNumber, CInt(rsTrans.Fields("TransactionNumber").Value))
+                Do While Not rsDetail.EOF
+                    rsDetail.Fields("GUIDWarehouse").Value = rsTrans.Fields("GUIDWarehouse").Value
+                    rsDetail.Fields("PONumber").Value = rsTrans.Fields("PONumber").Value
+                    rsDetail.Fields("TransactionPeriod").Value = rsReg.Fields("TransactionPeriod").Value
+                    rsDetail.Fields("TransactionYear").Value = rsReg.Fields("TransactionYear").Value
+                    CostReceipt(Session, RegNumber, rsReg.Fields("TransactionDate").Value, rsDetail, Decimals, True, Process)
+                    rsDetail.MoveNext()
+                Loop
+                rsDetail.Close()
+                rsTrans.Fields("PostedToINV").Value = True
+                rsTrans.Fields("PostedToGL").Value = Not Session.Company.GetOptionBool("Inventory", "UpdateCYMAGLInventory")
+                rsTrans.Fields("GUIDGLInventoryAccount").Value = Common.DBGUIDToString(drWarehouse("GUIDInventoryAccount"))
+                rsTrans.Fields("GUIDGLOffsetAccount").Value = Common.DBGUIDToString(drWarehouse("GUIDPurchaseAccount"))
+                rsTrans.Update()
+                rsTrans.MoveNext()
+            Loop
+            rsReg.Update()
+            Trans.Commit()
+        End Using
     End Sub
 
     Private Shared Function RegisterValue(ByVal Session As Session, ByVal RegNumber As Integer, ByVal ColumnName As String) As Object
@@ -60,10 +100,12 @@ Partial Public Class Inventory
         Return True
     End Function
 
-    Private Shared Function OpenRegisterRecordset(ByVal Session As Session, ByVal Sql As String, ByVal RegNumber As Integer) As ADODB.Recordset
+    Private Shared Function OpenRegisterRecordset(ByVal Session As Session, ByVal Sql As String, ParamArray Numbers() As Integer) As ADODB.Recordset
         Dim Cmd As New ADODB.Command
         Cmd.CommandText = Sql
-        Cmd.Parameters.Append(Cmd.CreateParameter("RegNumber", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, , RegNumber))
+        For Each Number As Integer In Numbers
+            Cmd.Parameters.Append(Cmd.CreateParameter("", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, , Number))
+        Next
         Return Session.Connections.ReturnRS(Cmd, ADODB.CursorTypeEnum.adOpenStatic, ADODB.CursorLocationEnum.adUseClient, ADODB.LockTypeEnum.adLockOptimistic, ADODB.CommandTypeEnum.adCmdText)
     End Function
 
