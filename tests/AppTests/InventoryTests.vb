@@ -16,6 +16,7 @@ Public Class InventoryTests
     Private User As User
     Private Session As Session
     Private Warehouse As Guid = Guid.NewGuid()
+    Private ToWarehouse As Guid = Guid.NewGuid()
 
     <OneTimeSetUp>
     Public Sub OpenSession()
@@ -24,6 +25,7 @@ Public Class InventoryTests
         App = Interop.NewApplication2(Interop.NewApplicationConfiguration3("Acctivate", "1.0", Folder), ENAllocApplicationLicense.ALLOCATION)
         AddUser(App, CompanyID, Logon, Password)
         Execute("INSERT INTO tbWarehouse (GUIDWarehouse, WarehouseID, Description, Active, MaintainInventory) VALUES (@G, @ID, 'Inventory Tests', 1, 1)", "@G", Warehouse, "@ID", "IT" & Warehouse.ToString("N").Substring(0, 6))
+        Execute("INSERT INTO tbWarehouse (GUIDWarehouse, WarehouseID, Description, Active, MaintainInventory) VALUES (@G, @ID, 'Inventory Tests 2', 1, 1)", "@G", ToWarehouse, "@ID", "IT" & ToWarehouse.ToString("N").Substring(0, 6))
         Execute("INSERT INTO tbNumbers (NumberType, Prefix, NextNumber, LowNumber, HighNumber, NoWrap) SELECT 'Inventory', '', 1, 1, 999999, 1 WHERE NOT EXISTS (SELECT * FROM tbNumbers WHERE NumberType = 'Inventory')")
         User = CType(App.OpenUser(CompanyID, Logon, Password, Environment.MachineName, True), User)
         Session = CType(User.OpenSession(), Session)
@@ -56,8 +58,19 @@ Public Class InventoryTests
         Return GUIDProduct
     End Function
 
-    Private Function OnHand(ByVal GUIDProduct As Guid) As Decimal
-        Return CDec(Session.Connections.ReturnValue("SELECT COALESCE(SUM(Quantity), 0) FROM tbINVTransactionDetail WHERE PostedToINV = 1 AND GUIDProduct = '" & GUIDProduct.ToString & "'", Nothing))
+    Private Function OnHand(ByVal GUIDProduct As Guid, Optional ByVal InWarehouse As Guid? = Nothing) As Decimal
+        Return CDec(Session.Connections.ReturnValue("SELECT COALESCE(SUM(Quantity), 0) FROM tbINVTransactionDetail WHERE PostedToINV = 1 AND GUIDProduct = '" & GUIDProduct.ToString & "' AND GUIDWarehouse = '" & If(InWarehouse, Warehouse).ToString & "'", Nothing))
+    End Function
+
+    ' A session as the host's entry screens store it: a register of the Source given, one
+    ' transaction in the test warehouse, one line of the product with the column given set.
+    Private Function StoredSession(ByVal Source As String, ByVal GUIDProduct As Guid, ByVal Column As String, ByVal Value As Decimal) As Integer
+        Dim RegNumber = CInt(App.OpenCompanyConnectionInformation(CompanyID).GetNextNumber("Inventory"))
+        Execute("INSERT INTO tbINVRegister (GUIDINVRegister, RegNumber, RegDate, TransactionDate, Source, OpenedBy, TransactionPeriod, TransactionYear) VALUES (NEWID(), @R, @D, @D, @S, @U, 1, 2000);" &
+                "INSERT INTO tbINVTransaction (GUIDINVTransaction, RegNumber, TransactionNumber, GUIDWarehouse, DocumentType) VALUES (NEWID(), @R, 1, @W, @S);" &
+                "INSERT INTO tbINVTransactionDetail (RegNumber, TransactionNumber, TransactionType, GUIDProduct, Unit, TransactionLine, " & Column & ") VALUES (@R, 1, @S, @P, 'ea', 1, @V)",
+                "@R", RegNumber, "@D", Today, "@S", Source, "@U", Logon, "@W", Warehouse, "@P", GUIDProduct, "@V", Value)
+        Return RegNumber
     End Function
 
     ' A posted receipt of Quantity at UnitCost; returns its register number.
@@ -85,6 +98,69 @@ Public Class InventoryTests
         Inventory.VoidInventorySession(Session, RegNumber, POInvoices, Nothing)
         Assert.AreEqual(0D, OnHand(Product))
         StringAssert.Contains("already been voided", Inventory.CanVoidInventorySession(Session, RegNumber))
+    End Sub
+
+    <Test>
+    Public Sub TransferMovesStockToTheOtherWarehouse()
+        Dim Product = NewProduct()
+        Execute("INSERT INTO tbProductWarehouse (GUIDProduct, GUIDWarehouse, Location) VALUES (@P, @W, 'B1')", "@P", Product, "@W", ToWarehouse)
+        Receive(Product, 10D, 3D)
+        Dim Transfer As New InventoryTransferSession(Session)
+        Dim Transaction = Transfer.CreateTransaction()
+        Transaction.GUIDWarehouse = Warehouse.ToString("B")
+        Transaction.GUIDToWarehouse = ToWarehouse.ToString("B")
+        Dim Line = Transaction.CreateDetail()
+        Line.GUIDProduct = Product.ToString("B")
+        Line.Quantity = 4D
+        Transfer.Update()
+        Inventory.PostInventoryTransaction(Session, Transfer.RegNumber, Nothing)
+        Assert.AreEqual(6D, OnHand(Product))
+        Assert.AreEqual(4D, OnHand(Product, ToWarehouse))
+    End Sub
+
+    <Test>
+    Public Sub BalanceAdjustmentSetsTheCountedQuantity()
+        Dim Product = NewProduct()
+        Receive(Product, 10D, 2D)
+        Dim Adjustment As New InventoryBalanceAdjSession(Session)
+        Dim Transaction = Adjustment.CreateTransaction()
+        Transaction.GUIDWarehouse = Warehouse.ToString("B")
+        Dim Line = Transaction.CreateDetail()
+        Line.GUIDProduct = Product.ToString("B")
+        Line.PhysicalCount = 7D
+        Line.ValueDiscrepancy = 14D
+        Adjustment.Update()
+        Inventory.PostInventoryTransaction(Session, Adjustment.RegNumber, Nothing)
+        Assert.AreEqual(7D, OnHand(Product))
+    End Sub
+
+    <Test>
+    Public Sub CountPostsTheDifferenceFromTheFrozenQuantity()
+        Dim Product = NewProduct()
+        Receive(Product, 10D, 2D)
+        Dim RegNumber = StoredSession("C", Product, "PhysicalCount", 8D)
+        Execute("UPDATE tbINVTransactionDetail SET FreezeCount = 10 WHERE RegNumber = @R", "@R", RegNumber)
+        Inventory.PostInventoryTransaction(Session, RegNumber, Nothing)
+        Assert.AreEqual(8D, OnHand(Product))
+    End Sub
+
+    <Test>
+    Public Sub AdjustmentTakesStockOutAtItsLayerCost()
+        Dim Product = NewProduct()
+        Receive(Product, 10D, 2D)
+        Dim RegNumber = StoredSession("A", Product, "Quantity", -3D)
+        Inventory.PostInventoryTransaction(Session, RegNumber, Nothing)
+        Assert.AreEqual(7D, OnHand(Product))
+        Assert.AreEqual(-6D, CDec(Session.Connections.ReturnValue("SELECT SUM(Amount) FROM tbINVTransactionDetail WHERE RegNumber = " & RegNumber, Nothing)))
+    End Sub
+
+    <Test>
+    Public Sub IssueTakesItsQuantityOut()
+        Dim Product = NewProduct()
+        Receive(Product, 10D, 2D)
+        Dim RegNumber = StoredSession("I", Product, "Quantity", 4D)
+        Inventory.PostInventoryTransaction(Session, RegNumber, Nothing)
+        Assert.AreEqual(6D, OnHand(Product))
     End Sub
 
 End Class

@@ -23,6 +23,9 @@ CREATE VIEW CustomerCreditStatus AS
   SELECT GUIDCustomer, CustId, (CASE WHEN COALESCE(CreditHold, 0) <> 0 THEN 'Credit Hold' ELSE '' END)::citext AS CreditStatus
   FROM tbCustomer;
 
+-- Product: the products as the program's queries read them.
+CREATE VIEW Product AS SELECT * FROM tbProduct;
+
 -- ImpExpDocumentColumn: the columns of the import/export documents, as the imports read them.
 CREATE VIEW ImpExpDocumentColumn AS SELECT * FROM tbImpExpDocumentColumn;
 
