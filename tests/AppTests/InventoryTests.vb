@@ -26,7 +26,9 @@ Public Class InventoryTests
         AddUser(App, CompanyID, Logon, Password)
         Execute("INSERT INTO tbWarehouse (GUIDWarehouse, WarehouseID, Description, Active, MaintainInventory) VALUES (@G, @ID, 'Inventory Tests', 1, 1)", "@G", Warehouse, "@ID", "IT" & Warehouse.ToString("N").Substring(0, 6))
         Execute("INSERT INTO tbWarehouse (GUIDWarehouse, WarehouseID, Description, Active, MaintainInventory) VALUES (@G, @ID, 'Inventory Tests 2', 1, 1)", "@G", ToWarehouse, "@ID", "IT" & ToWarehouse.ToString("N").Substring(0, 6))
-        Execute("INSERT INTO tbNumbers (NumberType, Prefix, NextNumber, LowNumber, HighNumber, NoWrap) SELECT 'Inventory', '', 1, 1, 999999, 1 WHERE NOT EXISTS (SELECT * FROM tbNumbers WHERE NumberType = 'Inventory')")
+        For Each NumberType In {"Inventory", "Trace"}
+            Execute("INSERT INTO tbNumbers (NumberType, Prefix, NextNumber, LowNumber, HighNumber, NoWrap) SELECT @T, '', 1, 1, 999999, 1 WHERE NOT EXISTS (SELECT * FROM tbNumbers WHERE NumberType = @T)", "@T", NumberType)
+        Next
         User = CType(App.OpenUser(CompanyID, Logon, Password, Environment.MachineName, True), User)
         Session = CType(User.OpenSession(), Session)
     End Sub
@@ -161,6 +163,48 @@ Public Class InventoryTests
         Dim RegNumber = StoredSession("I", Product, "Quantity", 4D)
         Inventory.PostInventoryTransaction(Session, RegNumber, Nothing)
         Assert.AreEqual(6D, OnHand(Product))
+    End Sub
+
+    <Test>
+    Public Sub BackgroundPostPostsTheSession()
+        Dim Product = NewProduct()
+        Receive(Product, 10D, 2D)
+        Dim RegNumber = StoredSession("I", Product, "Quantity", 1D)
+        Dim Post = CType(Interop.NewBackgroundInventoryPost(User), BackgroundInventoryPost)
+        Post.StartPostInventoryTransaction(RegNumber, False)
+        Dim Until = Now.AddSeconds(30)
+        Do Until Post.Completed OrElse Now > Until
+            Threading.Thread.Sleep(100)
+        Loop
+        Assert.AreEqual(0, Post.Log.Errors.Count)
+        Assert.AreEqual(9D, OnHand(Product))
+    End Sub
+
+    <Test>
+    Public Sub LotNumberIsSavedAndFoundAgain()
+        Dim Product = NewProduct("L")
+        Dim Lots = CType(Interop.NewInventoryLotSerials1(Session), InventoryLotSerials)
+        Dim Lot = Lots.FindByNumber(Product.ToString("B"), "LOT-1", True, True)
+        Lot.Reference = "Mill 7"
+        Lot.ExpirationDate = #1/31/2030#
+        Lots.Update()
+        Dim Found = New InventoryLotSerials(Session).FindByNumber(Product.ToString("B"), "LOT-1", True, False)
+        Assert.AreEqual(Lot.GUIDINVLotSerial, Found.GUIDINVLotSerial)
+        Assert.AreEqual("Mill 7", Found.Reference)
+    End Sub
+
+    <Test>
+    Public Sub LotTraceIsRunAndSaved()
+        Dim Product = NewProduct("L")
+        Dim RegNumber = Receive(Product, 5D, 1D, "LOT-T")
+        Dim Trace As New InventoryLotSerialTrace With {.Session = Session, .GUIDProduct = Product}
+        Trace.GUIDINVLotSerial = Guid.Parse(New InventoryLotSerials(Session).FindByNumber(Product.ToString("B"), "LOT-T", True, False).GUIDINVLotSerial)
+        Trace.Run()
+        Trace.Update()
+        Dim Saved As New InventoryLotSerialTrace(Session, Tables.tbINVLotSerialTraceDataRow.OpenByGUIDINVLotSerialTrace(Session.Connections, Trace.GUIDINVLotSerialTrace.ToString("B")))
+        Assert.AreEqual(1, Saved.DetailTable.Rows.Count)
+        Assert.AreEqual("R", Saved.DetailTable.Rows(0)("DocType"))
+        Assert.AreEqual(RegNumber & "-1", Saved.DetailTable.Rows(0)("DocID"))
     End Sub
 
 End Class

@@ -45,3 +45,43 @@ CREATE VIEW ProductAltUnit AS
 
 -- The administrator the host example logs on as (host/App.config), with an empty password.
 INSERT INTO tbAccess (ID, Name, Password, Active) VALUES ('ADM', 'Administrator', '', 1);
+
+-- fnLotSerialTrackAndTrace(Level, GUIDINVLotSerial, GUIDProduct, GUIDWarehouse, StartDate, EndDate,
+-- Trace, Track): the posted inventory lines of a lot (or of every lot of a product) at Level, and
+-- through assemblies: with Track the lines of the lots assembled from it (Level + 1, on), with Trace
+-- those of the lots it was assembled from (Level - 1, on). A warehouse and dates narrow the lines.
+-- RecordType: AP assembled product, AC assembly component, else the line's TransactionType.
+CREATE FUNCTION fnLotSerialTrackAndTrace(integer, uuid, uuid, uuid, timestamp, timestamp, integer, integer)
+RETURNS TABLE (Level integer, RecordType citext, GUIDRecord uuid) LANGUAGE sql STABLE AS $$
+  WITH RECURSIVE lots(Level, GUIDProduct, GUIDINVLotSerial, Dir) AS (
+    SELECT $1, ls.GUIDProduct, ls.GUIDINVLotSerial, 0 FROM tbINVLotSerial ls
+    WHERE ($2 IS NULL OR ls.GUIDINVLotSerial = $2) AND ($3 IS NULL OR ls.GUIDProduct = $3)
+    UNION
+    SELECT l.Level + CASE WHEN x.TransactionType = 'P' THEN 1 ELSE -1 END, x.GUIDProduct, x.GUIDINVLotSerial, CASE WHEN x.TransactionType = 'P' THEN 1 ELSE -1 END
+    FROM lots l
+    JOIN tbINVTransactionDetail d ON d.GUIDProduct = l.GUIDProduct AND d.GUIDINVLotSerial = l.GUIDINVLotSerial AND d.PostedToINV = 1
+    JOIN tbINVTransactionDetail x ON x.RegNumber = d.RegNumber AND x.TransactionNumber = d.TransactionNumber AND x.PostedToINV = 1 AND x.GUIDINVLotSerial IS NOT NULL
+    WHERE (d.TransactionType = 'C' AND x.TransactionType = 'P' AND $8 <> 0 AND l.Dir >= 0)
+       OR (d.TransactionType = 'P' AND x.TransactionType = 'C' AND $7 <> 0 AND l.Dir <= 0))
+  SELECT l.Level, (CASE d.TransactionType WHEN 'P' THEN 'AP' WHEN 'C' THEN 'AC' ELSE d.TransactionType END)::citext, d.GUIDINVTransactionDetail
+  FROM lots l JOIN tbINVTransactionDetail d ON d.GUIDProduct = l.GUIDProduct AND d.GUIDINVLotSerial = l.GUIDINVLotSerial AND d.PostedToINV = 1
+  WHERE ($4 IS NULL OR d.GUIDWarehouse = $4) AND ($5 IS NULL OR d.TransactionDate >= $5) AND ($6 IS NULL OR d.TransactionDate < $6 + interval '1 day')
+$$;
+
+-- fnTraceRecordInfo(RecordType, GUIDRecord): the document, product, lot and place of a traced
+-- inventory line. DocType A (assembly) or R (receipt) with DocID "RegNumber-TransactionNumber",
+-- I for other inventory sessions.
+CREATE FUNCTION fnTraceRecordInfo(citext, uuid)
+RETURNS TABLE (LineType citext, DocType citext, DocID citext, DocDate timestamp, DocLineNumber integer, Qty numeric, GUIDWarehouse uuid, WarehouseID citext,
+  GUIDWHLocation uuid, Location citext, GUIDProduct uuid, ProductID citext, GUIDINVLotSerial uuid, LotNumber citext) LANGUAGE sql STABLE AS $$
+  SELECT (CASE $1 WHEN 'R' THEN 'Received' WHEN 'AP' THEN 'Assembled' WHEN 'AC' THEN 'Used in assembly' ELSE 'Inventory' END)::citext,
+    (CASE WHEN $1 IN ('AP', 'AC') THEN 'A' WHEN $1 = 'R' THEN 'R' ELSE 'I' END)::citext, (d.RegNumber || '-' || d.TransactionNumber)::citext,
+    d.TransactionDate, d.TransactionLine, d.Quantity, d.GUIDWarehouse, w.WarehouseID::citext, d.GUIDWHLocation, d.Location::citext, d.GUIDProduct, p.ProductID::citext, d.GUIDINVLotSerial, l.Number::citext
+  FROM tbINVTransactionDetail d LEFT JOIN tbWarehouse w ON w.GUIDWarehouse = d.GUIDWarehouse LEFT JOIN tbProduct p ON p.GUIDProduct = d.GUIDProduct
+  LEFT JOIN tbINVLotSerial l ON l.GUIDINVLotSerial = d.GUIDINVLotSerial
+  WHERE d.GUIDINVTransactionDetail = $2
+$$;
+
+-- INVLotSerialTraceDetail: the saved lines of a track-and-trace with what fnTraceRecordInfo tells of them.
+CREATE VIEW INVLotSerialTraceDetail AS
+  SELECT t.*, i.* FROM tbINVLotSerialTraceDetail t LEFT JOIN LATERAL fnTraceRecordInfo(t.RecordType, t.GUIDRecord) i ON true;
