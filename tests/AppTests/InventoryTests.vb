@@ -75,6 +75,17 @@ Public Class InventoryTests
         Return RegNumber
     End Function
 
+    ' A purchase order of Quantity of the product at Price for the test warehouse, its totals not
+    ' yet balanced; returns its GUID.
+    Private Function NewPurchaseOrder(ByVal PONumber As String, ByVal GUIDProduct As Guid, ByVal Quantity As Decimal, ByVal Price As Decimal, Optional ByVal GUIDTaxCode As Object = Nothing) As Guid
+        Dim GUIDPO = Guid.NewGuid(), Vendor = Guid.NewGuid()
+        Execute("INSERT INTO tbVendor (GUIDVendor, VendorID, Name, Active) VALUES (@V, @N, 'Test Supplier', 1);" &
+                "INSERT INTO tbPO (GUIDPO, PONumber, GUIDVendor, GUIDWarehouse, ExchangeRate, TaxIncluded) VALUES (@PO, @N, @V, @W, 1, 0);" &
+                "INSERT INTO tbPODetail (GUIDPO, GUIDProduct, LineNumber, LineType, QuantityOrdered, DisplayUnitFactor, PriceRequested, DisplayPrice, DisplayAmount, LineAmount, AmountApproved, GUIDTaxCode, Complete) VALUES (@PO, @P, 1, 'P', @Q, 1, @Price, @Price, @A, @A, @A, @T, 0)",
+                "@V", Vendor, "@N", PONumber, "@PO", GUIDPO, "@W", Warehouse, "@P", GUIDProduct, "@Q", Quantity, "@Price", Price, "@A", Quantity * Price, "@T", If(GUIDTaxCode, DBNull.Value))
+        Return GUIDPO
+    End Function
+
     ' A posted receipt of Quantity at UnitCost; returns its register number.
     Private Function Receive(ByVal GUIDProduct As Guid, ByVal Quantity As Decimal, ByVal UnitCost As Decimal, Optional ByVal LotNumber As String = "") As Integer
         Dim Receipt As New InventoryReceiptSession(Session)
@@ -205,6 +216,48 @@ Public Class InventoryTests
         Assert.AreEqual(1, Saved.DetailTable.Rows.Count)
         Assert.AreEqual("R", Saved.DetailTable.Rows(0)("DocType"))
         Assert.AreEqual(RegNumber & "-1", Saved.DetailTable.Rows(0)("DocID"))
+    End Sub
+
+    <Test>
+    Public Sub ReceiptFromAPurchaseOrderReceivesItsLines()
+        Dim Product = NewProduct()
+        Dim PONumber = "PO" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        NewPurchaseOrder(PONumber, Product, 6D, 4D)
+        Dim Receipt As New InventoryReceiptSession(Session)
+        Receipt.CreateTransaction().PONumber = PONumber
+        Receipt.Update()
+        Inventory.PostInventoryTransaction(Session, Receipt.RegNumber, Nothing)
+        Assert.AreEqual(6D, OnHand(Product))
+        Dim Line = PO.GetPODetailsByPONumber(Session, PONumber).Tables("PODetail").Rows(0)
+        Assert.AreEqual(6D, CDec(Line("QuantityReceived")))
+        Assert.AreEqual(0D, CDec(Line("QuantityOutstanding")))
+    End Sub
+
+    <Test>
+    Public Sub PurchaseOrderTotalsAreCheckedAndCorrected()
+        Dim GUIDPO = NewPurchaseOrder("PO" & Guid.NewGuid().ToString("N").Substring(0, 8), NewProduct(), 2D, 25D)
+        Dim Header = Session.Connections.ReturnRS("SELECT * FROM tbPO WHERE GUIDPO = '" & GUIDPO.ToString & "'", ADODB.CursorTypeEnum.adOpenStatic, ADODB.CursorLocationEnum.adUseClient, ADODB.LockTypeEnum.adLockBatchOptimistic)
+        Dim Lines = PO.PODetailRS(Session, 0, 0, Warehouse.ToString("B"), GUIDPO.ToString("B"))
+        Dim Message As String = Nothing
+        Assert.IsFalse(Interop.NewPO().PO_CheckTotals(Session, Header, Lines, Message))
+        StringAssert.Contains("TotalAmount", Message)
+        Assert.AreEqual(50D, CDec(Header.Fields("TotalAmount").Value))
+        Assert.IsTrue(Interop.NewPO().PO_CheckTotals(Session, Header, Lines, Message))
+    End Sub
+
+    <Test>
+    Public Sub PurchaseOrderTaxIsRecomputedAtThePurchaseRate()
+        Dim Category = Guid.NewGuid(), TaxID = Guid.NewGuid(), TaxCode = Guid.NewGuid()
+        Execute("INSERT INTO tbTaxID (GUIDTaxID, TaxID, TaxRate, Active) VALUES (@I, 'VAT20', 20, 1); INSERT INTO tbTaxCatDefinition (GUIDTaxCategory, GUIDTaxID) VALUES (@C, @I);" &
+                "INSERT INTO tbTaxCode (GUIDTaxCode, Name, Active, Taxable, PurchaseGUIDTaxCategory) VALUES (@T, 'V20', 1, 1, @C)", "@I", TaxID, "@C", Category, "@T", TaxCode)
+        Dim GUIDPO = NewPurchaseOrder("PO" & Guid.NewGuid().ToString("N").Substring(0, 8), NewProduct(), 4D, 25D, TaxCode)
+        Session.Company.SetOption("System", "CountryEdition", "UK")
+        Try
+            Interop.NewPO().RecalcPODetailTax(Session, GUIDPO.ToString("B"))
+        Finally
+            Session.Company.SetOption("System", "CountryEdition", "")
+        End Try
+        Assert.AreEqual(20D, CDec(Session.Connections.ReturnValue("SELECT SalesTaxAmountApproved FROM tbPODetail WHERE GUIDPO = '" & GUIDPO.ToString & "'", Nothing)))
     End Sub
 
 End Class

@@ -36,12 +36,19 @@ CREATE FUNCTION fnCustomerFullName(GUIDCustomer uuid) RETURNS citext LANGUAGE sq
   FROM tbCustomer c WHERE c.GUIDCustomer = fnCustomerFullName.GUIDCustomer
 $$;
 
--- ProductAltUnit: each product's units with their factors to its stocking unit, the stocking
--- unit itself with factor 1.
+-- ProductAltUnit: each product's units with their factors (and factor basis and discreteness)
+-- to its stocking unit, the stocking unit itself with factor 1.
 CREATE VIEW ProductAltUnit AS
-  SELECT p.GUIDProduct, p.Unit AS StockingUnits, p.Unit, 1::numeric AS Factor FROM tbProduct p
-  UNION ALL SELECT p.GUIDProduct, pu.BaseUnit, pu.Unit, pu.Factor
+  SELECT p.GUIDProduct, p.Unit AS StockingUnits, p.Unit, 1::numeric AS Factor, NULL AS FactorBasis, NULL AS Discrete FROM tbProduct p
+  UNION ALL SELECT p.GUIDProduct, pu.BaseUnit, pu.Unit, pu.Factor, pu.FactorBasis, pu.Discrete
   FROM tbProduct p INNER JOIN tbProductUnit pu ON pu.BaseUnit = p.Unit AND pu.Unit <> p.Unit;
+
+-- PODetail: the PO lines with their product's ID and unit, and the quantity still to receive:
+-- what was ordered less the posted receipts, not below 0.
+CREATE VIEW PODetail AS
+  SELECT pod.*, p.ProductID, p.Unit, GREATEST(COALESCE(pod.QuantityOrdered, 0) - COALESCE((SELECT SUM(itd.Quantity) FROM tbINVTransactionDetail itd
+    WHERE itd.GUIDPODetail = pod.GUIDPODetail AND itd.PostedToINV = 1), 0), 0) AS QuantityOutstanding
+  FROM tbPODetail pod LEFT JOIN tbProduct p ON p.GUIDProduct = pod.GUIDProduct;
 
 -- The administrator the host example logs on as (host/App.config), with an empty password.
 INSERT INTO tbAccess (ID, Name, Password, Active) VALUES ('ADM', 'Administrator', '', 1);
