@@ -110,16 +110,11 @@ Public Class BatchRunner
             Done(0, 0, False)
             Return
         End If
-        ' SET options that sp_executesql's batch sets end with it, as a procedure's do
-        Dim Settings = (m_NoCount, m_Browse, m_FmtOnly)
         Guarded(Sub()
                     For Each B As TSqlBatch In Script.Batches
                         RunStatements(B.Statements)
                     Next
                 End Sub)
-        If InProc Then
-            m_NoCount = Settings.Item1 : m_Browse = Settings.Item2 : m_FmtOnly = Settings.Item3
-        End If
         For Each Name As String In m_TableVars
             NonQuery("DROP TABLE IF EXISTS " & TSqlRewriter.FoldedName(Name), New List(Of Object))
         Next
