@@ -110,11 +110,14 @@ Public Class BatchRunner
             Done(0, 0, False)
             Return
         End If
+        ' SET options that sp_executesql's batch changes revert when it ends, as in a module.
+        Dim Saved = (m_NoCount, m_Browse, m_FmtOnly)
         Guarded(Sub()
                     For Each B As TSqlBatch In Script.Batches
                         RunStatements(B.Statements)
                     Next
                 End Sub)
+        If InProc Then m_NoCount = Saved.Item1 : m_Browse = Saved.Item2 : m_FmtOnly = Saved.Item3
         For Each Name As String In m_TableVars
             NonQuery("DROP TABLE IF EXISTS " & TSqlRewriter.FoldedName(Name), New List(Of Object))
         Next

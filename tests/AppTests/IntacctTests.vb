@@ -74,7 +74,6 @@ Public Class IntacctTests
         Assert.IsInstanceOf(Of Integer)(Run(Cn, "SELECT TxnID FROM tbPOInvoice WHERE GUIDPOInvoice=@B", "@B", Bill))
     End Sub
 
-    <Ignore("on a freshly made database SyncARTerms brings no term back (the row appears only after a later full sync); to follow up")>
     <Test>
     Public Sub TermsAndClassesComeBackIntoTheDatabase()
         Dim Sync = NewIntacct("admin-secret")
