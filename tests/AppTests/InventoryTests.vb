@@ -260,4 +260,26 @@ Public Class InventoryTests
         Assert.AreEqual(20D, CDec(Session.Connections.ReturnValue("SELECT SalesTaxAmountApproved FROM tbPODetail WHERE GUIDPO = '" & GUIDPO.ToString & "'", Nothing)))
     End Sub
 
+    <Test>
+    Public Sub AvaTaxConnectionTestChecksTheCredentials()
+        Tax.AvalaraTaxCalculator.TestConnection(Session, "1100000000", "KEY", "https://avatax.invalid", "TEST")
+        StringAssert.Contains("authenticated", Assert.Throws(Of ACCTivateException)(Sub() Tax.AvalaraTaxCalculator.TestConnection(Session, "1100000000", "", "https://avatax.invalid", "TEST")).Message)
+    End Sub
+
+    <Test>
+    Public Sub AvaTaxIsNotUsedWithoutItsLicence()
+        For Each OptionAndValue In {({"AccountNumber", "1100000000"}), ({"LicenseKey", "KEY"}), ({"URL", "https://avatax.invalid"})}
+            Session.Company.SetOption("Avalara", OptionAndValue(0), OptionAndValue(1))
+        Next
+        Try
+            Assert.IsFalse(App.IsAuthorized(LicenseOption.AvaTax))
+            Assert.AreEqual("", Tax.Operations.TaxCalculatorMethod(Session, "AvaTax"))
+            Assert.IsInstanceOf(Of Tax.DefaultTaxCalculator)(Tax.Operations.OpenTaxCalculator(Session, "AvaTax", False))
+        Finally
+            For Each OptionName In {"AccountNumber", "LicenseKey", "URL"}
+                Session.Company.SetOption("Avalara", OptionName, "")
+            Next
+        End Try
+    End Sub
+
 End Class
