@@ -282,4 +282,39 @@ Public Class InventoryTests
         End Try
     End Sub
 
+    <Test>
+    Public Sub ShipmentIsViewedWithItsOrdersAndPacks()
+        Dim GUIDShipment = Guid.NewGuid(), ShipmentOrder = Guid.NewGuid(), Pack = Guid.NewGuid()
+        Execute("INSERT INTO tbShipment (GUIDShipment, ShipmentNumber, ShipmentStatus, ShipmentDate) VALUES (@S, 'SH-1', 'O', @D);" &
+                "INSERT INTO tbShipmentOrder (GUIDShipmentOrder, GUIDShipment, GUIDOrder) VALUES (@O, @S, NEWID());" &
+                "INSERT INTO tbShipmentPack (GUIDShipmentPack, GUIDShipment, PackNumber, QtyShipped) VALUES (@P, @S, 1, 3);" &
+                "INSERT INTO tbShipmentItem (GUIDShipmentOrder, GUIDShipmentPack, LineNumber, QtyShipped) VALUES (@O, @P, 1, 3)",
+                "@S", GUIDShipment, "@O", ShipmentOrder, "@P", Pack, "@D", Today)
+        Dim Shipment = Documents.Shipment.Load(Session, GUIDShipment)
+        Assert.AreEqual("SH-1", Shipment.ShipmentNumber)
+        Assert.AreEqual(1, Shipment.Data.ShipmentOrderTable.Rows.Count)
+        Assert.AreEqual(1, Shipment.Data.ShipmentItemTable.Rows.Count)
+        Assert.IsNull(Documents.Shipment.Load(Session, Guid.NewGuid()))
+    End Sub
+
+    <Test>
+    Public Sub NoteIsAddedAndListed()
+        Dim Link = Guid.NewGuid()
+        Note.AddNote(Session, Link, "N", Now, Logon, Today, "", "Counted twice")
+        Dim Notes = Note.GetNotes(Session, Link, 0, 10, "Note, AddedBy").Tables("tbNotes")
+        Assert.AreEqual(1, Notes.Rows.Count)
+        Assert.AreEqual("Counted twice", Notes.Rows(0)("Note"))
+    End Sub
+
+    <Test>
+    Public Sub OrderManagementBarIsSavedAndLoadedBack()
+        Dim Bars = CType(Interop.NewOrderManagementBars(Session), OrderManagementBars)
+        Dim Bar = Bars.NewBar()
+        Bar.Description = "Bar " & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Bars.Update()
+        Dim Loaded = New OrderManagementBars(Session).Single(Function(B) B.Description = Bar.Description)
+        Assert.AreEqual(Bar.Count, Loaded.Count)
+        Assert.AreEqual(Bar.Definition, Loaded.Definition)
+    End Sub
+
 End Class
