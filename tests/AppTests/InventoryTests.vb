@@ -317,4 +317,16 @@ Public Class InventoryTests
         Assert.AreEqual(Bar.Definition, Loaded.Definition)
     End Sub
 
+    <Test>
+    Public Sub AssemblyTurnsComponentsIntoTheProductAtTheirCost()
+        Dim Component = NewProduct(), Assembled = NewProduct()
+        Receive(Component, 10D, 3D)
+        Dim RegNumber = StoredSession("P", Assembled, "Quantity", 2D)
+        Execute("INSERT INTO tbINVTransactionDetail (RegNumber, TransactionNumber, TransactionType, GUIDProduct, Unit, TransactionLine, Quantity) VALUES (@R, 1, 'C', @P, 'ea', 2, -4)", "@R", RegNumber, "@P", Component)
+        Inventory.PostInventoryTransaction(Session, RegNumber, Nothing)
+        Assert.AreEqual(6D, OnHand(Component))
+        Assert.AreEqual(2D, OnHand(Assembled))
+        Assert.AreEqual(12D, CDec(Session.Connections.ReturnValue("SELECT Amount FROM tbINVTransactionDetail WHERE TransactionType = 'P' AND RegNumber = " & RegNumber, Nothing)))
+    End Sub
+
 End Class

@@ -5,12 +5,13 @@ Partial Public Class Inventory
 
     ''' <summary>
     ''' Posts an inventory session to inventory through the routine of its register's Source:
-    ''' R receipt, V balance adjustment, X transfer, C count, A adjustment, I issue.
+    ''' R receipt, P assembly, V balance adjustment, X transfer, C count, A adjustment, I issue.
     ''' </summary>
     Public Shared Sub PostInventoryTransaction(ByVal Session As Session, ByVal RegNumber As Integer, ByVal Process As BackgroundProcessReporter)
         Dim Source As String = Common.CStr2(RegisterValue(Session, RegNumber, "Source"))
         Select Case Source
             Case "R" : PostReceipts(Session, RegNumber, Process)
+            Case "P" : PostAssemblies(Session, RegNumber, Process)
             Case "V" : PostBalanceAdjustments(Session, RegNumber, Process)
             Case "X" : PostTransfers(Session, RegNumber, Process)
             Case "C" : PostCount(Session, RegNumber, Process)
@@ -51,6 +52,64 @@ Partial Public Class Inventory
                 rsTrans.Fields("PostedToGL").Value = Not Session.Company.GetOptionBool("Inventory", "UpdateCYMAGLInventory")
                 rsTrans.Fields("GUIDGLInventoryAccount").Value = Common.DBGUIDToString(drWarehouse("GUIDInventoryAccount"))
                 rsTrans.Fields("GUIDGLOffsetAccount").Value = Common.DBGUIDToString(drWarehouse("GUIDPurchaseAccount"))
+                rsTrans.Update()
+                rsTrans.MoveNext()
+            Loop
+            rsReg.Update()
+            Trans.Commit()
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Posts assemblies: each transaction's components (lines of type C, their quantity negative,
+    ''' each in its own warehouse or else the transaction's) go out at their cost (CostTransaction),
+    ''' and its assembled products (type P) come into the transaction's warehouse (CostReceipt) with
+    ''' that cost, shared by their quantities.
+    ''' </summary>
+    Private Shared Sub PostAssemblies(ByVal Session As Session, ByVal RegNumber As Integer, ByVal Process As BackgroundProcessReporter)
+        If Not CheckLotSerials(Session, RegNumber) Then Return
+        CheckLocations(Session, RegNumber)
+        Dim Decimals As Integer = Session.Company.GetMaxDecimalsForCosts
+        Using Trans As Transaction = Session.Connections.BeginTransaction()
+            Dim rsReg As ADODB.Recordset = INVRegister_Get(Session, RegNumber)
+            Dim rsTrans As ADODB.Recordset = Nothing
+            Dim ErrorMessage As String = ""
+            If Not INVTransaction_Get(Session, rsTrans, RegNumber, ErrorMessage) Then Throw New ACCTivateException(ErrorMessage)
+            Do While Not rsTrans.EOF
+                Dim drWarehouse As DataRow = Session.Company.GetWarehouseRowFromGUIDWarehouse(rsTrans.Fields("GUIDWarehouse").Value)
+                If drWarehouse Is Nothing Then Throw New ACCTivateException("Warehouse is invalid--cannot post.")
+                Dim ComponentCost As Decimal = 0D
+                For Each LineType As String In {"C", "P"}
+                    Dim rsDetail As ADODB.Recordset = OpenRegisterRecordset(Session, "SELECT * FROM tbINVTransactionDetail WHERE RegNumber = ? AND TransactionNumber = ? AND TransactionType = '" & LineType & "' ORDER BY TransactionLine", RegNumber, CInt(rsTrans.Fields("TransactionNumber").Value))
+                    Dim Built As Decimal = 0D
+                    If LineType = "P" AndAlso Not rsDetail.EOF Then
+                        Do While Not rsDetail.EOF
+                            Built += Common.CDec2(rsDetail.Fields("Quantity").Value, 0D)
+                            rsDetail.MoveNext()
+                        Loop
+                        rsDetail.MoveFirst()
+                    End If
+                    Do While Not rsDetail.EOF
+                        If LineType = "P" OrElse IsDBNull(rsDetail.Fields("GUIDWarehouse").Value) Then rsDetail.Fields("GUIDWarehouse").Value = rsTrans.Fields("GUIDWarehouse").Value
+                        rsDetail.Fields("TransactionPeriod").Value = rsReg.Fields("TransactionPeriod").Value
+                        rsDetail.Fields("TransactionYear").Value = rsReg.Fields("TransactionYear").Value
+                        If LineType = "C" Then
+                            Dim Cost As Decimal
+                            CostTransaction(Session, RegNumber, rsReg.Fields("TransactionDate").Value, rsDetail, Decimals, Cost)
+                            ComponentCost += Cost
+                            rsDetail.Update()
+                        Else
+                            rsDetail.Fields("Amount").Value = If(Built = 0D, 0D, Common.SymArithRound(ComponentCost * Common.CDec2(rsDetail.Fields("Quantity").Value, 0D) / Built, 2))
+                            CostReceipt(Session, RegNumber, rsReg.Fields("TransactionDate").Value, rsDetail, Decimals, True, Process)
+                        End If
+                        rsDetail.MoveNext()
+                    Loop
+                    rsDetail.Close()
+                Next
+                rsTrans.Fields("PostedToINV").Value = True
+                rsTrans.Fields("PostedToGL").Value = Not Session.Company.GetOptionBool("Inventory", "UpdateCYMAGLInventory")
+                rsTrans.Fields("GUIDGLInventoryAccount").Value = Common.DBGUIDToString(drWarehouse("GUIDInventoryAccount"))
+                rsTrans.Fields("GUIDGLOffsetAccount").Value = Common.DBGUIDToString(drWarehouse("GUIDInventoryAccount"))
                 rsTrans.Update()
                 rsTrans.MoveNext()
             Loop
