@@ -114,6 +114,18 @@ Public Class InventoryTests
     End Sub
 
     <Test>
+    Public Sub UnpostedSessionIsNotVoidedNorAPostedOnePostedAgain()
+        Dim Product = NewProduct()
+        Receive(Product, 5D, 1D)
+        Dim RegNumber = StoredSession("I", Product, "Quantity", 1D)
+        StringAssert.Contains("has not been posted", Inventory.CanVoidInventorySession(Session, RegNumber))
+        Assert.Throws(Of ACCTivateWarningException)(Sub() Inventory.VoidInventorySession(Session, RegNumber, Nothing, Nothing))
+        Inventory.PostInventoryTransaction(Session, RegNumber, Nothing)
+        StringAssert.Contains("already been posted", Assert.Throws(Of ACCTivateException)(Sub() Inventory.PostInventoryTransaction(Session, RegNumber, Nothing)).Message)
+        Assert.AreEqual(4D, OnHand(Product))
+    End Sub
+
+    <Test>
     Public Sub TransferMovesStockToTheOtherWarehouse()
         Dim Product = NewProduct()
         Execute("INSERT INTO tbProductWarehouse (GUIDProduct, GUIDWarehouse, Location) VALUES (@P, @W, 'B1')", "@P", Product, "@W", ToWarehouse)
