@@ -5,7 +5,7 @@ Imports System.Windows
 ''' that were set stay as base values and return when Visible becomes True.
 ''' </summary>
 Public Class ColumnDefinitionExtended
-    Inherits Controls.ColumnDefinition
+    Inherits System.Windows.Controls.ColumnDefinition
 
     ''' <summary>
     ''' The default is False, so a column is hidden until Visible is set to True.

@@ -137,6 +137,7 @@ Public Module PresentationCommands
     Public OpenProduct As RoutedCommand = New RoutedCommand("OpenProduct", GetType(PresentationCommands))
     Public OpenPO As RoutedCommand = New RoutedCommand("OpenPO", GetType(PresentationCommands))
     Public OpenVendor As RoutedCommand = New RoutedCommand("OpenVendor", GetType(PresentationCommands))
+    Public OpenContactVendor As RoutedCommand = New RoutedCommand("OpenContactVendor", GetType(PresentationCommands))
     Public OpenTransaction As RoutedCommand = New RoutedCommand("OpenTransaction", GetType(PresentationCommands))
     Public OpenInvoice As RoutedCommand = New RoutedCommand("OpenInvoice", GetType(PresentationCommands))
     Public OpenPOInvoice As RoutedCommand = New RoutedCommand("OpenPOInvoice", GetType(PresentationCommands))

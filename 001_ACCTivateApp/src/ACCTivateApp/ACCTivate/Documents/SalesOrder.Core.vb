@@ -563,6 +563,20 @@ Namespace ACCTivateApp.ACCTivate.Documents
         Private Sub RecheckHoldStatus()
             If mg.ManualHold AndAlso mg.HoldReleasedBy <> "" AndAlso Not IsNothing(NothingIfNull(mg.HoldReleasedDate)) Then mg.ManualHold = False
         End Sub
+
+        ''' <summary>
+        ''' The order's hold: the customer's credit status with this order's unpaid amount (0 none,
+        ''' 1 over limit, 2 overdue, 3 credit hold; a manual hold counts as 3). 0 when nothing holds
+        ''' it; for a paid-up order the status itself (1 holds nothing, 2 and 3 are covered by the
+        ''' prepayment); else 4 plus the status (5 to 7, a credit hold).
+        ''' </summary>
+        Public ReadOnly Property HoldStatus As Integer
+            Get
+                Dim Status As Integer = If(ManualHold, 3, Math.Max(0, CInt(Customer.GetCustomerCreditStatus(Session, GUIDCustomer, TotalAmount - AmtPaid, GUIDOrder))))
+                If Status = 0 OrElse AmtPaid >= TotalAmount Then Return Status
+                Return 4 + Status
+            End Get
+        End Property
 #End Region
 
 #Region "IBusinessLogicObject"
