@@ -5,8 +5,7 @@ Imports ACCTivateApp.ACCTivateAppInterfaces
 ''' </summary>
 Public NotInheritable Class DetailScreenHelper
     ''' <summary>
-    ''' The panels a detail screen of ItemType shows: the types of record it lists beside the
-    ''' record itself (the same as its timeline offers).
+    ''' The panels a detail screen of ItemType shows: each shows the one panel of its own type.
     ''' </summary>
     Public Shared Function GetVisiblePanels(ItemType As DataPresentationTypes) As List(Of DataPresentationTypes)
         Return New List(Of DataPresentationTypes) From {ItemType}

@@ -172,6 +172,8 @@ Public Class TSqlRewriter
             Case "@@SERVERNAME" : Return "'" & Net.Dns.GetHostName().ToUpperInvariant().Replace("'", "''") & "'"
         End Select
         If m_Runner.IsTableVariable(Name) Then Return FoldedName(Name)
+        ' a NULL value goes as the literal: a parameter that is only tested with IS NULL has no type PostgreSQL can infer
+        If IsDBNull(m_Runner.Variable(Name)) Then Return "NULL"
         Dim Index As Integer
         If Not m_ParamIndex.TryGetValue(Name, Index) Then
             Parameters.Add(m_Runner.Variable(Name))

@@ -1,0 +1,135 @@
+Imports System.Data
+Imports System.Data.SqlClient
+Imports ACCTivateApp.ACCTivate
+Imports ACCTivateApp.ACCTivate.DataPresentation
+Imports ACCTivateApp.ACCTivateAppInterfaces
+
+' The list and detail browser's queries (DataPresentation.Queries, which the ValnoTix view models
+' run) on records the test makes, against the SQL Server stand-in.
+<TestFixture>
+Public Class ValnoTixTests
+
+    Private Const CompanyID As String = "TEST"
+    Private Const Logon As String = "VNT"
+    Private Const Password As String = "pw1"
+    Private Interop As ComInterop
+    Private App As Application
+    Private User As User
+    Private Session As Session
+
+    <OneTimeSetUp>
+    Public Sub OpenSession()
+        Interop = New ComInterop
+        App = Interop.NewApplication2(Interop.NewApplicationConfiguration3("Acctivate", "1.0", MakeInstallationFolder("ValnoTixTests", CompanyID)), ENAllocApplicationLicense.ALLOCATION)
+        AddUser(App, CompanyID, Logon, Password)
+        Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet(), Cmd As New SqlCommand("INSERT INTO tbAccessPermission (GUIDAccess, PermissionGroup, Permission, [Option]) SELECT GUIDAccess, 'Purchasing', 'PurchaseOrder', 'Y' FROM tbAccess WHERE ID=@ID", Cn)
+            Cmd.Parameters.AddWithValue("@ID", Logon)
+            Cmd.ExecuteNonQuery()
+        End Using
+        User = App.OpenUser(CompanyID, Logon, Password, Environment.MachineName, True)
+        Session = User.OpenSession()
+    End Sub
+
+    <OneTimeTearDown>
+    Public Sub CloseSession()
+        If Session IsNot Nothing Then Session.Dispose()
+        If User IsNot Nothing Then User.Dispose()
+        If App IsNot Nothing Then App.Close()
+    End Sub
+
+    ''' <summary>Runs SQL with parameters @P0, @P1... on the session's connection.</summary>
+    Private Sub Exec(Sql As String, ParamArray Values() As Object)
+        Using Cmd As New SqlCommand(Sql, Session.Connections.ConnectionADODotNet)
+            For I = 0 To Values.Length - 1
+                Cmd.Parameters.AddWithValue("@P" & I, Values(I))
+            Next
+            Cmd.ExecuteNonQuery()
+        End Using
+    End Sub
+
+    ''' <summary>A vendor with a purchase order, and a product it supplies.</summary>
+    Private Function MakeVendor(ByRef GUIDPO As Guid, ByRef GUIDProduct As Guid) As Guid
+        Dim GUIDVendor = Guid.NewGuid(), ID = "V" & GUIDVendor.ToString("N").Substring(0, 8)
+        GUIDPO = Guid.NewGuid() : GUIDProduct = Guid.NewGuid()
+        Exec("INSERT INTO tbVendor (GUIDVendor, VendorID, Name, Active, Balance) VALUES (@P0, @P1, @P2, 1, 125.5)", GUIDVendor, ID, "Paper Mill " & ID)
+        Exec("INSERT INTO tbProduct (GUIDProduct, ProductID, Description, Unit, Status, Discontinued, ProductPriceCategory) VALUES (@P0, @P1, 'Copy paper', 'EA', 1, 0, '')", GUIDProduct, "P" & ID)
+        Exec("INSERT INTO tbProductSupplier (GUIDProduct, GUIDVendor, VendorProductID, Unit, VendorPrice) VALUES (@P0, @P1, 'CP-1', 'EA', 3.25)", GUIDProduct, GUIDVendor)
+        Exec("INSERT INTO tbPO (GUIDPO, PONumber, GUIDVendor, POStatus, DateEntered, TotalAmount) VALUES (@P0, @P1, @P2, 'I', '2026-03-01', 65)", GUIDPO, "PO" & ID, GUIDVendor)
+        Exec("INSERT INTO tbPODetail (GUIDPODetail, GUIDPO, GUIDProduct, Description, QuantityOrdered, DisplayUnit, DisplayUnitFactor, PriceRequested) VALUES (NEWID(), @P0, @P1, 'Copy paper', 20, 'EA', 1, 3.25)", GUIDPO, GUIDProduct)
+        Return GUIDVendor
+    End Function
+
+    <Test>
+    Public Sub VendorListFindsTheVendorBySearch()
+        Dim GUIDPO, GUIDProduct As Guid
+        Dim GUIDVendor = MakeVendor(GUIDPO, GUIDProduct)
+        Dim Q As New Queries(User)
+        Dim Found = Q.GetVendorListAsync(0, 50, True, "Paper Mill V" & GUIDVendor.ToString("N").Substring(0, 8), Nothing, Threading.CancellationToken.None).Result
+        Assert.AreEqual(GUIDVendor, Found.First().ItemKey)
+        Assert.AreEqual(Found.Count, Q.GetVendorCountAsync("Paper Mill V" & GUIDVendor.ToString("N").Substring(0, 8), Nothing, Threading.CancellationToken.None).Result)
+    End Sub
+
+    <Test>
+    Public Sub DetailsHoldTheRecordAndItsLines()
+        Dim GUIDPO, GUIDProduct As Guid
+        Dim GUIDVendor = MakeVendor(GUIDPO, GUIDProduct)
+        Dim Q As New Queries(User)
+        Dim GUIDBill = Guid.NewGuid(), GUIDReceipt = Guid.NewGuid(), RegNumber = New Random().Next(100000, Integer.MaxValue)
+        Exec("INSERT INTO tbPOInvoice (GUIDPOInvoice, GUIDVendor, GUIDPO, InvoiceNumber, Amount, Balance, ExchangeRate) VALUES (@P0, @P1, @P2, 'B1', 65, 65, 2)", GUIDBill, GUIDVendor, GUIDPO)
+        Exec("INSERT INTO tbPOInvoiceDetail (GUIDPOInvoice, Quantity, Price, LineAmount) VALUES (@P0, 20, 3.25, 65)", GUIDBill)
+        Exec("INSERT INTO tbINVRegister (RegNumber, Source, PostedToINV) VALUES (@P0, 'R', 1)", RegNumber)
+        Exec("INSERT INTO tbINVTransaction (GUIDINVTransaction, RegNumber, TransactionNumber, GUIDVendor) VALUES (@P0, @P1, 1, @P2)", GUIDReceipt, RegNumber, GUIDVendor)
+        Exec("INSERT INTO tbINVTransactionDetail (RegNumber, TransactionNumber, TransactionType, GUIDProduct, Quantity, UnitCost, Unit, TransactionDate) VALUES (@P0, 1, 'R', @P1, 20, 3.1, 'EA', '2026-03-05')", RegNumber, GUIDProduct)
+
+        Dim Vendor = Q.GetVendorDetailAsync(GUIDVendor).Result
+        Assert.AreEqual(125.5D, Vendor.Tables("Vendor").Rows(0)("Balance"))
+        Assert.AreEqual("CP-1", Vendor.Tables("Products").Rows(0)("VendorProductID"))
+        Assert.AreEqual(20D, Vendor.Tables("Products").Rows(0)("LastPurchaseQty"))
+        Assert.AreEqual(3.1D, Vendor.Tables("Products").Rows(0)("LastPrice"))
+
+        Dim Bill = Q.GetPOInvoiceDetailAsync(GUIDBill).Result
+        Assert.AreEqual(32.5D, Bill.Tables("POInvoice").Rows(0)("ForeignBalance"))
+        Assert.AreEqual(1.625D, Bill.Tables("POInvoiceDetail").Rows(0)("ForeignPrice"))
+
+        Dim Receipt = Q.GetTransactionDetailAsync(GUIDReceipt).Result
+        Assert.AreEqual("Receipt", Receipt.Tables("Transaction").Rows(0)("TransactionRegDesc"))
+        Assert.AreEqual(20D, Receipt.Tables("Detail").Rows.Cast(Of DataRow)().Single()("Quantity"))
+
+        Dim PO = Q.GetPODetailAsync(GUIDPO).Result
+        Assert.AreEqual("Issued", PO.Tables("PO").Rows(0)("POStatusDescription"))
+        Assert.AreEqual(65D, PO.Tables("PODetail").Rows(0)("DisplayAmount"))
+
+        Exec("INSERT INTO tbProductPrice (GUIDProduct, PriceCode, PriceType, Price, PriceUnit) VALUES (@P0, 'A', 'P', 4.75, 'EA')", GUIDProduct)
+        Dim Product = Q.GetProductDetailAsync(GUIDProduct).Result
+        Assert.AreEqual("Copy paper", Product.Tables("Product").Rows(0)("Description"))
+        Assert.AreEqual(1, Product.Tables("Vendors").Rows.Count)
+        Assert.AreEqual(4.75D, Q.GetProductPriceListAsync(GUIDProduct).Result.Single().PriceInfo.Price)
+
+        Dim GUIDCustomer = Guid.NewGuid(), GUIDInvoice = Guid.NewGuid(), GUIDOrder = Guid.NewGuid()
+        Exec("INSERT INTO tbCustomer (GUIDCustomer, CustId, CompanyName, Status) VALUES (@P0, @P1, 'Print Shop', 1)", GUIDCustomer, "C" & GUIDCustomer.ToString("N").Substring(0, 8))
+        Exec("INSERT INTO tbInvoice (GUIDInvoice, GUIDCustomer, InvoiceNumber, InvoiceDate, Type, TotalAmount, AmtPaid, FromOther) VALUES (@P0, @P1, 'I1', '2026-03-02', 'O', 95, 20, 0)", GUIDInvoice, GUIDCustomer)
+        Exec("INSERT INTO tbInvoiceDetail (GUIDInvoiceDetail, GUIDInvoice, LineNumber, GUIDProduct, ProductID, QtyShipped, DisplayUnitFactor, DisplayUnit, DisplayPrice, Amount) VALUES (NEWID(), @P0, 1, @P1, 'Paper', 20, 1, 'EA', 4.75, 95)", GUIDInvoice, GUIDProduct)
+        Exec("INSERT INTO tbOrders (GUIDOrder, OrderNumber, Type, GUIDCustomer, SubTotal, TotalAmount, ExchangeRate) VALUES (@P0, 'O1', 'O', @P1, 95, 95, 2)", GUIDOrder, GUIDCustomer)
+        Exec("INSERT INTO tbOrderDetail (GUIDOrderDetail, GUIDOrder, LineNumber, ProductID, Price, Amount) VALUES (NEWID(), @P0, 1, 'Paper', 4.75, 95)", GUIDOrder)
+
+        Dim Customer = Q.GetCustomerDetailAsync(GUIDCustomer).Result
+        Assert.AreEqual(75D, Customer.Tables("Customer").Rows(0)("BalDue"))
+        Assert.AreEqual(1, Customer.Tables("Customer").Rows(0)("TotalInvoiceCount"))
+        Assert.AreEqual(20D, Customer.Tables("Products").Rows(0)("DisplayQtyShipped"))
+
+        Dim Order = Q.GetOrderDetailAsync(GUIDOrder).Result
+        Assert.AreEqual(47.5D, Order.Tables("Order").Rows(0)("ForeignTotalAmount"))
+        Assert.AreEqual(95D, Order.Tables("OrderDetail").Rows(0)("Amount"))
+    End Sub
+
+    <Test>
+    Public Sub VendorTimelineShowsItsPurchaseOrder()
+        Dim GUIDPO, GUIDProduct As Guid
+        Dim GUIDVendor = MakeVendor(GUIDPO, GUIDProduct)
+        Dim Q As New Queries(User)
+        Dim Timeline = Q.GetVendorTimelineAsync(GUIDVendor, Nothing, Nothing, 0, 50).Result
+        Assert.AreEqual(GUIDPO, Timeline.Cast(Of DataRowView)().Single()("GUID"))
+        Assert.AreEqual(1, CInt(Q.GetVendorTimelineCountAsync(GUIDVendor, Nothing, Nothing).Result))
+    End Sub
+
+End Class
