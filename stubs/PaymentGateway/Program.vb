@@ -1,5 +1,5 @@
 ' Payment gateway stand-in (replaces the Authorize.Net transaction API, which can't be had here).
-' Listens on http://127.0.0.1:<port>/ (port: first argument, else PAYMENT_GATEWAY_PORT, else 14340)
+' Listens on http://127.0.0.1:<port>/ (port: first argument, else PAYMENT_GATEWAY_PORT, else 14350)
 ' and answers createTransactionRequest JSON posts: authOnlyTransaction, authCaptureTransaction,
 ' priorAuthCaptureTransaction and voidTransaction. A card is approved unless its expiration date
 ' (YYYY-MM or MMYY) lies before the current month, or its number fails the Luhn check: those are
@@ -14,7 +14,7 @@ Module Program
     Private NextTransID As Long = 60000000000
 
     Sub Main(args As String())
-        Dim Port As String = If(args.Length > 0, args(0), If(Environment.GetEnvironmentVariable("PAYMENT_GATEWAY_PORT"), "14340"))
+        Dim Port As String = If(args.Length > 0, args(0), If(Environment.GetEnvironmentVariable("PAYMENT_GATEWAY_PORT"), "14350"))
         Dim Listener As New HttpListener()
         Listener.Prefixes.Add("http://127.0.0.1:" & Port & "/")
         Listener.Start()

@@ -5,7 +5,9 @@ Imports ACCTivateApp.ACCTivate.DataPresentation
 Imports ACCTivateApp.ACCTivateAppInterfaces
 
 ' The list and detail browser's queries (DataPresentation.Queries, which the ValnoTix view models
-' run) on records the test makes, against the SQL Server stand-in.
+' run) on records the test makes, against the SQL Server stand-in; card processing through
+' ComInterop.NewProcessCreditCard against the payment gateway stand-in (stubs/PaymentGateway, port
+' PAYMENT_GATEWAY_PORT), and its settings panel ConfigCCProcessing.
 <TestFixture>
 Public Class ValnoTixTests
 
@@ -28,6 +30,13 @@ Public Class ValnoTixTests
         End Using
         User = App.OpenUser(CompanyID, Logon, Password, Environment.MachineName, True)
         Session = User.OpenSession()
+        ' Authorize.Net in test mode, pointed at the stand-in
+        With Session.Company
+            .SetOption("OrderProcessing", "CCProcessor", "1")
+            .SetOption("AuthorizeDotNet", "LoginID", Common.EncryptPassword("merchant", "DISK_PASSPHRASE_PLACEHOLDER"))
+            .SetOption("AuthorizeDotNet", "TransactionKey", Common.EncryptPassword("key-1", "DISK_PASSPHRASE_PLACEHOLDER"))
+            .SetOption("AuthorizeDotNet", "TestURL", "http://127.0.0.1:" & If(Environment.GetEnvironmentVariable("PAYMENT_GATEWAY_PORT"), "14350") & "/")
+        End With
     End Sub
 
     <OneTimeTearDown>
@@ -130,6 +139,65 @@ Public Class ValnoTixTests
         Dim Timeline = Q.GetVendorTimelineAsync(GUIDVendor, Nothing, Nothing, 0, 50).Result
         Assert.AreEqual(GUIDPO, Timeline.Cast(Of DataRowView)().Single()("GUID"))
         Assert.AreEqual(1, CInt(Q.GetVendorTimelineCountAsync(GUIDVendor, Nothing, Nothing).Result))
+    End Sub
+
+    ''' <summary>An order of a new customer, and a card that expires in ExpirationYear.</summary>
+    Private Function NewCard(CC As IProcessCreditCard, ExpirationYear As Integer, ByRef GUIDOrder As Guid) As ICreditCard
+        GUIDOrder = Guid.NewGuid()
+        Exec("INSERT INTO tbOrders (GUIDOrder, OrderNumber, Type, SoldToName, TotalAmount) VALUES (@P0, @P1, 'O', 'Print Shop', 95)", GUIDOrder, "O" & GUIDOrder.ToString("N").Substring(0, 8))
+        Dim Card = CC.NewCCInfo()
+        Card.Number = "4111111111111111" : Card.ExpirationMonth = 12 : Card.ExpirationYear = ExpirationYear : Card.CVV = "123"
+        Card.NameOnCard = "Pat Printer" : Card.Address = "1 Main St" : Card.PostalCode = "30301"
+        Return Card
+    End Function
+
+    <Test>
+    Public Sub CardIsAuthorizedCapturedAndVoided()
+        Dim CC = Interop.NewProcessCreditCard(Session, CType(-1, ENCCProcessor), True)
+        Assert.AreEqual(ENCCProcessor.ANet, CC.Processor)
+        Dim GUIDOrder As Guid
+        CC.Authorize(NewCard(CC, Date.Today.Year + 2, GUIDOrder), GUIDOrder.ToString, "A1", 95D, 0D)
+        Dim Authorized = CC.GetAuthorizeResponse()
+        Assert.IsTrue(Authorized.Success, Authorized.StatusMessage)
+        CC.Capture("C1", "I1", Authorized.CCTransID, 95D)
+        Dim Captured = CC.GetCaptureResponse()
+        Assert.IsTrue(Captured.Success, Captured.StatusMessage)
+        Assert.AreEqual(Authorized.CCTransID, Captured.CCTransID)
+        CC.Void(Captured.CCTransID, "V1")
+        Assert.IsTrue(CC.GetVoidResponse().Success)
+        CC.Void(Captured.CCTransID, "V2")
+        Assert.IsFalse(CC.GetVoidResponse().Success)
+    End Sub
+
+    <Test>
+    Public Sub ExpiredCardIsDeclined()
+        Dim CC = Interop.NewProcessCreditCard(Session, CType(-1, ENCCProcessor), True)
+        Dim GUIDOrder As Guid
+        CC.Authorize(NewCard(CC, Date.Today.Year - 1, GUIDOrder), GUIDOrder.ToString, "A2", 95D, 0D)
+        Dim Declined = CC.GetAuthorizeResponse()
+        Assert.IsFalse(Declined.Success)
+        Assert.AreEqual("10401", Declined.StatusCode)
+        StringAssert.StartsWith("The transaction was declined.", Declined.StatusMessage)
+    End Sub
+
+    <Test>
+    Public Sub ConfigCCProcessingSavesAuthorizeNet()
+        Using Panel As New ValnoTix.ConfigCCProcessing, Host As New Windows.Forms.Form With {.Width = 900, .Height = 600}
+            Panel.User = User
+            Host.Controls.Add(Panel)
+            Host.Show()
+            Panel.EditButton = True
+            Dim Find = Function(Name As String) Panel.Controls.Find(Name, True)(0)
+            CType(Find("cmbCCProcessor"), Windows.Forms.ComboBox).SelectedIndex = 0
+            CType(Find("btnConfigCC"), Windows.Forms.Button).PerformClick()
+            Find("txtANetLoginID").Text = "merchant"
+            Find("txtANetTransactionKey").Text = "key-1"
+            Windows.Forms.Application.DoEvents()
+            Assert.IsTrue(Find("pnlANet").Visible)
+            Panel.SaveButton = True
+        End Using
+        Assert.AreEqual("1", Session.Company.GetOptionStr("OrderProcessing", "CCProcessor"))
+        Assert.AreEqual("key-1", Common.DecryptPassword(Session.Company.GetOptionStr("AuthorizeDotNet", "TransactionKey"), "DISK_PASSPHRASE_PLACEHOLDER"))
     End Sub
 
 End Class
