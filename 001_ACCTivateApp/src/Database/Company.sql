@@ -40,5 +40,58 @@ CREATE VIEW ProductAltUnit AS
   UNION ALL SELECT p.GUIDProduct, pu.BaseUnit, pu.Unit, pu.Factor
   FROM tbProduct p INNER JOIN tbProductUnit pu ON pu.BaseUnit = p.Unit AND pu.Unit <> p.Unit;
 
+-- fnCustomerHoldStatus(GUIDCustomer, Extra, GUIDOrderToIgnore): 3 credit hold, 2 an invoice past due,
+-- 1 over its credit limit with Extra and its open orders (but the one ignored), else 0; -1 for an
+-- unknown customer.
+CREATE FUNCTION fnCustomerHoldStatus(GUIDCustomer uuid, Extra numeric, GUIDOrderToIgnore uuid) RETURNS integer LANGUAGE sql STABLE AS $$
+  SELECT COALESCE((SELECT CASE WHEN COALESCE(c.CreditHold, 0) <> 0 THEN 3
+    WHEN EXISTS (SELECT 1 FROM tbInvoice i WHERE i.GUIDCustomer = c.GUIDCustomer AND i.DueDate < localtimestamp AND i.TotalAmount > COALESCE(i.AmtPaid, 0)) THEN 2
+    WHEN COALESCE(c.CreditLimit, 0) > 0 AND COALESCE(Extra, 0)
+      + COALESCE((SELECT SUM(i.TotalAmount - COALESCE(i.AmtPaid, 0)) FROM tbInvoice i WHERE i.GUIDCustomer = c.GUIDCustomer), 0)
+      + COALESCE((SELECT SUM(o.TotalAmount - COALESCE(o.AmtPaid, 0)) FROM tbOrders o WHERE o.GUIDCustomer = c.GUIDCustomer AND o.Type = 'O'
+          AND COALESCE(o.Completed, 0) = 0 AND o.GUIDOrder IS DISTINCT FROM GUIDOrderToIgnore), 0) > c.CreditLimit THEN 1
+    ELSE 0 END FROM tbCustomer c WHERE c.GUIDCustomer = fnCustomerHoldStatus.GUIDCustomer), -1)
+$$;
+
+-- The browser's lists and details read these views: each table with the IDs, names and amounts
+-- of the records it points to; Foreign amounts are in the document's currency (divided by its
+-- exchange rate).
+CREATE VIEW Customer AS
+  SELECT c.*, fnCustomerFullName(c.GUIDCustomer) AS FullName, cur.CurrencyCode,
+    (SELECT SUM(i.TotalAmount - COALESCE(i.AmtPaid, 0)) FROM tbInvoice i WHERE i.GUIDCustomer = c.GUIDCustomer) AS BalDue
+  FROM tbCustomer c LEFT JOIN tbCurrency cur ON cur.GUIDCurrency = c.GUIDCurrency;
+
+CREATE VIEW Invoice AS
+  SELECT i.*, i.TotalAmount - COALESCE(i.AmtPaid, 0) AS Balance, right(repeat('0', 40) || i.InvoiceNumber, 40)::citext AS InvoiceNumberSort,
+    concat_ws(E'\n', i.BillToAddress1, i.BillToAddress2, i.BillToAddress3, i.BillToAddress4, concat_ws(' ', i.BillToCity, i.BillToState, i.BillToZip), i.BillToCountry)::citext AS BillToAddress,
+    concat_ws(E'\n', i.ShipToAddress1, i.ShipToAddress2, i.ShipToAddress3, i.ShipToAddress4, concat_ws(' ', i.ShipToCity, i.ShipToState, i.ShipToZip), i.ShipToCountry)::citext AS ShipToAddress,
+    COALESCE(i.SubTotal / NULLIF(i.ExchangeRate, 0), i.SubTotal) AS ForeignSubTotal,
+    COALESCE(i.DiscountAmount / NULLIF(i.ExchangeRate, 0), i.DiscountAmount) AS ForeignDiscountAmount,
+    COALESCE(i.SalesTax / NULLIF(i.ExchangeRate, 0), i.SalesTax) AS ForeignSalesTax,
+    COALESCE(i.ShippingCharge / NULLIF(i.ExchangeRate, 0), i.ShippingCharge) AS ForeignShippingCharge,
+    COALESCE(i.TotalAmount / NULLIF(i.ExchangeRate, 0), i.TotalAmount) AS ForeignTotalAmount,
+    COALESCE(i.DiscountAvailable / NULLIF(i.ExchangeRate, 0), i.DiscountAvailable) AS ForeignDiscountAvailable,
+    COALESCE(i.AmtPaid / NULLIF(i.ExchangeRate, 0), i.AmtPaid) AS ForeignAmtPaid,
+    COALESCE((i.TotalAmount - COALESCE(i.AmtPaid, 0)) / NULLIF(i.ExchangeRate, 0), i.TotalAmount - COALESCE(i.AmtPaid, 0)) AS ForeignBalance,
+    cur.CurrencyCode, cur.CurrencyCode AS CurrencyName
+  FROM tbInvoice i LEFT JOIN tbCustomer c ON c.GUIDCustomer = i.GUIDCustomer LEFT JOIN tbCurrency cur ON cur.GUIDCurrency = c.GUIDCurrency;
+
+CREATE VIEW InvoiceDetail AS SELECT * FROM tbInvoiceDetail;
+
+CREATE VIEW Orders AS
+  SELECT o.*, c.CustId AS CustomerID, cur.CurrencyCode,
+    (CASE o.OrderStatus WHEN 'Q' THEN 'Quote' WHEN '?' THEN 'Rejected' WHEN 'B' THEN 'Booked' WHEN 'S' THEN 'Scheduled' WHEN 'K' THEN 'Backordered' WHEN 'C' THEN 'Completed' WHEN 'X' THEN 'Cancelled' ELSE '' END)::citext AS OrderStatusDescription
+  FROM tbOrders o LEFT JOIN tbCustomer c ON c.GUIDCustomer = o.GUIDCustomer LEFT JOIN tbCurrency cur ON cur.GUIDCurrency = c.GUIDCurrency;
+
+CREATE VIEW PO AS
+  SELECT p.*, v.VendorID, v.Name AS SupplierName, v.Address1 AS SupplierAddress1, v.Address2 AS SupplierAddress2, v.City AS SupplierCity, v.State AS SupplierState,
+    v.Zip AS SupplierZip, v.Country AS SupplierCountry, o.OrderNumber AS SalesOrderNumber, cur.CurrencyCode,
+    (CASE p.POStatus WHEN 'E' THEN 'Entered' WHEN 'Q' THEN 'Quote' WHEN 'A' THEN 'Pending Approval' WHEN 'I' THEN 'Issued' WHEN 'C' THEN 'Completed' WHEN 'X' THEN 'Cancelled' ELSE '' END)::citext AS POStatusDescription
+  FROM tbPO p LEFT JOIN tbVendor v ON v.GUIDVendor = p.GUIDVendor LEFT JOIN tbOrders o ON o.GUIDOrder = p.GUIDOrder LEFT JOIN tbCurrency cur ON cur.GUIDCurrency = v.GUIDCurrency;
+
+CREATE VIEW POInvoice AS
+  SELECT i.*, v.VendorID, v.Name AS SupplierName, p.PONumber, cur.CurrencyCode
+  FROM tbPOInvoice i LEFT JOIN tbVendor v ON v.GUIDVendor = i.GUIDVendor LEFT JOIN tbPO p ON p.GUIDPO = i.GUIDPO LEFT JOIN tbCurrency cur ON cur.GUIDCurrency = v.GUIDCurrency;
+
 -- The administrator the host example logs on as (host/App.config), with an empty password.
 INSERT INTO tbAccess (ID, Name, Password, Active) VALUES ('ADM', 'Administrator', '', 1);
