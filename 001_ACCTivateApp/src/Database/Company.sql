@@ -73,8 +73,9 @@ CREATE VIEW Invoice AS
     COALESCE(i.DiscountAvailable / NULLIF(i.ExchangeRate, 0), i.DiscountAvailable) AS ForeignDiscountAvailable,
     COALESCE(i.AmtPaid / NULLIF(i.ExchangeRate, 0), i.AmtPaid) AS ForeignAmtPaid,
     COALESCE((i.TotalAmount - COALESCE(i.AmtPaid, 0)) / NULLIF(i.ExchangeRate, 0), i.TotalAmount - COALESCE(i.AmtPaid, 0)) AS ForeignBalance,
-    cur.CurrencyCode, cur.CurrencyCode AS CurrencyName
-  FROM tbInvoice i LEFT JOIN tbCustomer c ON c.GUIDCustomer = i.GUIDCustomer LEFT JOIN tbCurrency cur ON cur.GUIDCurrency = c.GUIDCurrency;
+    cur.CurrencyCode, cur.CurrencyCode AS CurrencyName, d.DimensionID AS Class
+  FROM tbInvoice i LEFT JOIN tbCustomer c ON c.GUIDCustomer = i.GUIDCustomer LEFT JOIN tbCurrency cur ON cur.GUIDCurrency = c.GUIDCurrency
+    LEFT JOIN tbDimension d ON d.GUIDDimension = i.GUIDClass;
 
 CREATE VIEW InvoiceDetail AS SELECT * FROM tbInvoiceDetail;
 
@@ -92,6 +93,14 @@ CREATE VIEW PO AS
 CREATE VIEW POInvoice AS
   SELECT i.*, v.VendorID, v.Name AS SupplierName, p.PONumber, cur.CurrencyCode
   FROM tbPOInvoice i LEFT JOIN tbVendor v ON v.GUIDVendor = i.GUIDVendor LEFT JOIN tbPO p ON p.GUIDPO = i.GUIDPO LEFT JOIN tbCurrency cur ON cur.GUIDCurrency = v.GUIDCurrency;
+
+CREATE VIEW Product AS
+  SELECT p.*, pc.ProductClassID, v.VendorID AS PreferredVendorID,
+    (SELECT min(a.AltProductID) FROM tbProductAlt a WHERE a.GUIDProduct = p.GUIDProduct AND a.XrefType = 'ALT') AS AlternateProductID,
+    (SELECT min(a.AltProductID) FROM tbProductAlt a WHERE a.GUIDProduct = p.GUIDProduct AND a.XrefType = 'UPC') AS UPC,
+    (CASE p.MaintainInventoryType WHEN 0 THEN 'Non-inventoried' WHEN 1 THEN 'Inventoried' WHEN 2 THEN 'Drop Ship only' WHEN 3 THEN 'Special Order only'
+      WHEN 100 THEN 'Labor' WHEN 101 THEN 'Other charge' WHEN 102 THEN 'Shipping' END)::citext AS ItemType
+  FROM tbProduct p LEFT JOIN tbProductClass pc ON pc.GUIDProductClass = p.GUIDProductClass LEFT JOIN tbVendor v ON v.GUIDVendor = p.GUIDPreferredVendor;
 
 -- The administrator the host example logs on as (host/App.config), with an empty password.
 INSERT INTO tbAccess (ID, Name, Password, Active) VALUES ('ADM', 'Administrator', '', 1);
