@@ -64,7 +64,7 @@ Public Class ValnoTixTests
         Exec("INSERT INTO tbProduct (GUIDProduct, ProductID, Description, Unit, Status, Discontinued, ProductPriceCategory) VALUES (@P0, @P1, 'Copy paper', 'EA', 1, 0, '')", GUIDProduct, "P" & ID)
         Exec("INSERT INTO tbProductSupplier (GUIDProduct, GUIDVendor, VendorProductID, Unit, VendorPrice) VALUES (@P0, @P1, 'CP-1', 'EA', 3.25)", GUIDProduct, GUIDVendor)
         Exec("INSERT INTO tbPO (GUIDPO, PONumber, GUIDVendor, POStatus, DateEntered, TotalAmount) VALUES (@P0, @P1, @P2, 'I', '2026-03-01', 65)", GUIDPO, "PO" & ID, GUIDVendor)
-        Exec("INSERT INTO tbPODetail (GUIDPODetail, GUIDPO, GUIDProduct, Description, QuantityOrdered, DisplayUnit, DisplayUnitFactor, PriceRequested) VALUES (NEWID(), @P0, @P1, 'Copy paper', 20, 'EA', 1, 3.25)", GUIDPO, GUIDProduct)
+        Exec("INSERT INTO tbPODetail (GUIDPODetail, GUIDPO, GUIDProduct, Description, QuantityOrdered, DisplayUnit, DisplayUnitFactor, PriceRequested, DisplayPrice, DisplayAmount) VALUES (NEWID(), @P0, @P1, 'Copy paper', 20, 'EA', 1, 3.25, 3.25, 65)", GUIDPO, GUIDProduct)
         Return GUIDVendor
     End Function
 

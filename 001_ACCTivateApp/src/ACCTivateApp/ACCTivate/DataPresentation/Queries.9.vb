@@ -110,9 +110,9 @@ Partial Public Class Queries
                 & ",COALESCE(p.TotalAmount/NULLIF(p.ExchangeRate,0),p.TotalAmount) AS ForeignTotalAmount" _
                 & " FROM tbPO AS p LEFT JOIN tbVendor AS v ON v.GUIDVendor=p.GUIDVendor LEFT JOIN tbWarehouse AS w ON w.GUIDWarehouse=p.GUIDWarehouse" _
                 & " LEFT JOIN tbCurrency AS cur ON cur.GUIDCurrency=v.GUIDCurrency WHERE p.GUIDPO=@GUIDPO", "@GUIDPO", GUIDPO).ConfigureAwait(False)
-            Await LoadDetailTableAsync(cn, result, "PODetail", "SELECT d.*,pr.ProductID,d.PriceRequested*COALESCE(d.DisplayUnitFactor,1) AS DisplayPrice,d.QuantityOrdered*d.PriceRequested AS DisplayAmount" _
-                & ",COALESCE(d.PriceRequested*COALESCE(d.DisplayUnitFactor,1)/NULLIF(p.ExchangeRate,0),d.PriceRequested*COALESCE(d.DisplayUnitFactor,1)) AS ForeignDisplayPrice" _
-                & ",COALESCE(d.QuantityOrdered*d.PriceRequested/NULLIF(p.ExchangeRate,0),d.QuantityOrdered*d.PriceRequested) AS ForeignDisplayAmount" _
+            Await LoadDetailTableAsync(cn, result, "PODetail", "SELECT d.*,pr.ProductID" _
+                & ",COALESCE(d.DisplayPrice/NULLIF(p.ExchangeRate,0),d.DisplayPrice) AS ForeignDisplayPrice" _
+                & ",COALESCE(d.DisplayAmount/NULLIF(p.ExchangeRate,0),d.DisplayAmount) AS ForeignDisplayAmount" _
                 & " FROM tbPODetail AS d INNER JOIN tbPO AS p ON p.GUIDPO=d.GUIDPO LEFT JOIN tbProduct AS pr ON pr.GUIDProduct=d.GUIDProduct WHERE d.GUIDPO=@GUIDPO", "@GUIDPO", GUIDPO).ConfigureAwait(False)
             Await LoadCustomFieldsAsync(cn, result, "PO", "GUIDPO", GUIDPO, "PODetail").ConfigureAwait(False)
         End Using
