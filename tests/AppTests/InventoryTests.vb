@@ -60,6 +60,14 @@ Public Class InventoryTests
         Return GUIDProduct
     End Function
 
+    ' A product assembled (type A) in the test warehouse from Quantity of the component.
+    Private Function NewAssembledProduct(ByVal Component As Guid, ByVal Quantity As Decimal) As Guid
+        Dim Assembled = NewProduct()
+        Execute("UPDATE tbProduct SET AssemblyType = 'A' WHERE GUIDProduct = @P; INSERT INTO tbProductComponent (GUIDProduct, ComponentGUIDProduct, GUIDComponentWarehouse, ComponentType, Quantity, VariableQuantity, Sequence) VALUES (@P, @C, @W, 'P', @Q, 0, 1)",
+                "@P", Assembled, "@C", Component, "@W", Warehouse, "@Q", Quantity)
+        Return Assembled
+    End Function
+
     Private Function OnHand(ByVal GUIDProduct As Guid, Optional ByVal InWarehouse As Guid? = Nothing) As Decimal
         Return CDec(Session.Connections.ReturnValue("SELECT COALESCE(SUM(Quantity), 0) FROM tbINVTransactionDetail WHERE PostedToINV = 1 AND GUIDProduct = '" & GUIDProduct.ToString & "' AND GUIDWarehouse = '" & If(InWarehouse, Warehouse).ToString & "'", Nothing))
     End Function
@@ -331,10 +339,16 @@ Public Class InventoryTests
 
     <Test>
     Public Sub AssemblyTurnsComponentsIntoTheProductAtTheirCost()
-        Dim Component = NewProduct(), Assembled = NewProduct()
+        Dim Component = NewProduct(), Assembled = NewAssembledProduct(Component, 2D)
         Receive(Component, 10D, 3D)
-        Dim RegNumber = StoredSession("P", Assembled, "Quantity", 2D)
-        Execute("INSERT INTO tbINVTransactionDetail (RegNumber, TransactionNumber, TransactionType, GUIDProduct, Unit, TransactionLine, Quantity) VALUES (@R, 1, 'C', @P, 'ea', 2, -4)", "@R", RegNumber, "@P", Component)
+        Dim Assembly As New InventoryAssemblySession(Session)
+        With Assembly.CreateTransaction()
+            .GUIDWarehouse = Warehouse.ToString("B")
+            .GUIDProduct = Assembled.ToString("B")
+            .AssemblyQuantity = 2D
+        End With
+        Assembly.Update()
+        Dim RegNumber = Assembly.RegNumber
         Inventory.PostInventoryTransaction(Session, RegNumber, Nothing)
         Assert.AreEqual(6D, OnHand(Component))
         Assert.AreEqual(2D, OnHand(Assembled))
