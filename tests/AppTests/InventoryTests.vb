@@ -355,4 +355,23 @@ Public Class InventoryTests
         Assert.AreEqual(12D, CDec(Session.Connections.ReturnValue("SELECT Amount FROM tbINVTransactionDetail WHERE TransactionType = 'P' AND RegNumber = " & RegNumber, Nothing)))
     End Sub
 
+    <Test>
+    Public Sub WorkOrderForABackorderBecomesAnAssemblySession()
+        Dim Component = NewProduct(), Assembled = NewAssembledProduct(Component, 2D), GUIDOrder = Guid.NewGuid()
+        Execute("INSERT INTO tbOrders (GUIDOrder, OrderNumber, Type, OrderStatus) VALUES (@O, @N, 'O', 'S');" &
+                "INSERT INTO tbOrderDetail (GUIDOrderDetail, GUIDOrder, LineNumber, LineType, GUIDProduct, GUIDWarehouse, QtyOrdered, QtyBackordered) VALUES (NEWID(), @O, 1, 'P', @P, @W, 3, 3)",
+                "@O", GUIDOrder, "@N", "WO" & GUIDOrder.ToString("N").Substring(0, 8), "@P", Assembled, "@W", Warehouse)
+        Dim WorkOrders = CType(Interop.NewWorkOrderDataSet(Session), WorkOrderDataSet)
+        WorkOrders.Resync(True)
+        Dim Row = CType(WorkOrders.Table, DataTable).Select("GUIDProduct = '" & Assembled.ToString & "'").Single()
+        Row("Qty") = 3D
+        Row("BuildChecked") = True
+        Dim Message As String = Nothing
+        Dim RegNumber = WorkOrders.CreateAssemblySession(Message, Nothing)
+        Assert.AreEqual("", Message)
+        Dim Assembly As New InventoryAssemblySession(Session, RegNumber)
+        Assert.AreEqual(-6D, CDec(Assembly.Transactions.Single().Details.Single().Quantity))
+        Assert.AreEqual(0D, CDec(CType(WorkOrders.Table, DataTable).Select("GUIDProduct = '" & Assembled.ToString & "'").Single()("Qty")))
+    End Sub
+
 End Class

@@ -109,6 +109,43 @@ CREATE VIEW Product AS
       WHEN 100 THEN 'Labor' WHEN 101 THEN 'Other charge' WHEN 102 THEN 'Shipping' END)::citext AS ItemType
   FROM tbProduct p LEFT JOIN tbProductClass pc ON pc.GUIDProductClass = p.GUIDProductClass LEFT JOIN tbVendor v ON v.GUIDVendor = p.GUIDPreferredVendor;
 
+-- ProductWarehouseSummary: each product's warehouse row with its product and warehouse IDs and
+-- its stock: QtyOnHand from the posted inventory transactions, QtyReserved and QtyBackordered from
+-- the lines of open orders, Available, what is on hand and not reserved, and QuantityOnOrder, what
+-- open POs of the warehouse have still to bring.
+CREATE VIEW ProductWarehouseSummary AS
+  SELECT pw.*, s.QtyOnHand, r.QtyReserved, r.QtyBackordered, s.QtyOnHand - r.QtyReserved AS Available,
+    p.ProductID, p.Description, w.WarehouseID AS Warehouse, po.QuantityOnOrder
+  FROM tbProductWarehouse pw
+  LEFT JOIN tbProduct p ON p.GUIDProduct = pw.GUIDProduct LEFT JOIN tbWarehouse w ON w.GUIDWarehouse = pw.GUIDWarehouse
+  CROSS JOIN LATERAL (SELECT COALESCE(SUM(d.Quantity), 0) AS QtyOnHand FROM tbINVTransactionDetail d
+    WHERE d.GUIDProduct = pw.GUIDProduct AND d.GUIDWarehouse = pw.GUIDWarehouse AND d.PostedToINV = 1) s
+  CROSS JOIN LATERAL (SELECT COALESCE(SUM(od.QtyScheduled), 0) AS QtyReserved, COALESCE(SUM(od.QtyBackordered), 0) AS QtyBackordered
+    FROM tbOrderDetail od INNER JOIN tbOrders o ON o.GUIDOrder = od.GUIDOrder WHERE od.GUIDProduct = pw.GUIDProduct
+    AND od.GUIDWarehouse = pw.GUIDWarehouse AND od.LineType IN ('P', 'S') AND COALESCE(o.Type, 'O') IN ('S', 'O')
+    AND COALESCE(o.OrderStatus, 'S') NOT IN ('C', 'X')) r
+  CROSS JOIN LATERAL (SELECT COALESCE(SUM(pod.QuantityOutstanding), 0) AS QuantityOnOrder FROM PODetail pod INNER JOIN tbPO h ON h.GUIDPO = pod.GUIDPO
+    WHERE pod.GUIDProduct = pw.GUIDProduct AND h.GUIDWarehouse = pw.GUIDWarehouse AND COALESCE(h.POStatus, 'I') NOT IN ('C', 'X')
+    AND COALESCE(pod.Complete, 0) = 0) po;
+
+-- OrderManagementSummary: each order with HoldStatus, '' when nothing holds it: a manual hold,
+-- else (until its credit is approved or its hold released) its customer's hold status; and
+-- CreditWarningIcon, 1 while that customer's hold status holds it.
+CREATE VIEW OrderManagementSummary AS
+  SELECT o.*, (CASE WHEN COALESCE(o.ManualHold, 0) <> 0 THEN 'Manual Hold'
+    WHEN o.CreditApprovalDate IS NOT NULL OR o.HoldReleasedDate IS NOT NULL THEN ''
+    ELSE CASE fnCustomerHoldStatus(o.GUIDCustomer, 0, NULL) WHEN 3 THEN 'Credit Hold' WHEN 2 THEN 'Overdue' WHEN 1 THEN 'Over Limit' ELSE '' END END)::citext AS HoldStatus,
+    (CASE WHEN o.CreditApprovalDate IS NULL AND o.HoldReleasedDate IS NULL AND fnCustomerHoldStatus(o.GUIDCustomer, 0, NULL) > 0 THEN 1 ELSE 0 END) AS CreditWarningIcon
+  FROM tbOrders o;
+
+-- UnpostedComponentSummary: what the unposted assemblies of unvoided sessions will take of each
+-- component in each warehouse.
+CREATE VIEW UnpostedComponentSummary AS
+  SELECT d.GUIDProduct, d.GUIDWarehouse, -SUM(d.Quantity) AS Quantity
+  FROM tbINVTransactionDetail d INNER JOIN tbINVRegister r ON r.RegNumber = d.RegNumber
+  WHERE d.TransactionType = 'C' AND COALESCE(d.PostedToINV, 0) = 0 AND r.VoidedBy IS NULL
+  GROUP BY d.GUIDProduct, d.GUIDWarehouse;
+
 -- The administrator the host example logs on as (host/App.config), with an empty password.
 INSERT INTO tbAccess (ID, Name, Password, Active) VALUES ('ADM', 'Administrator', '', 1);
 
