@@ -313,6 +313,45 @@ Public Class TSqlRewriter
             End If
         End Sub
 
+        ' UNION: PostgreSQL types a column pairwise from the left, so NULL in the first two branches
+        ' becomes text and then clashes with a typed branch. A second branch that reads no row
+        ' (WHERE false) takes each column from the first later branch that does not select NULL.
+        Private ReadOnly Handled As New HashSet(Of TSqlFragment)
+
+        Public Overrides Sub Visit(Node As BinaryQueryExpression)
+            Dim Specs As New List(Of QuerySpecification)
+            If Handled.Contains(Node) OrElse Not Flatten(Node, Specs) OrElse Specs.Count < 3 Then Return
+            Dim N As Integer = Specs(0).SelectElements.Count
+            If Specs.Any(Function(S) S.SelectElements.Count <> N OrElse S.SelectElements.Any(Function(E) Not TypeOf E Is SelectScalarExpression)) Then Return
+            Dim IsNull = Function(S As QuerySpecification, J As Integer) TypeOf DirectCast(S.SelectElements(J), SelectScalarExpression).Expression Is NullLiteral
+            If Not Enumerable.Range(0, N).Any(Function(J) IsNull(Specs(0), J) AndAlso IsNull(Specs(1), J) AndAlso Specs.Any(Function(S) Not IsNull(S, J))) Then Return
+            Dim Cols As New List(Of String), Used As New SortedSet(Of Integer)
+            For J As Integer = 0 To N - 1
+                Dim K As Integer = Specs.FindIndex(1, Function(S) Not IsNull(S, J))
+                Dim E As SelectScalarExpression = If(K < 0, Nothing, DirectCast(Specs(K).SelectElements(J), SelectScalarExpression))
+                Dim Name As String = If(E?.ColumnName?.Value, TryCast(E?.Expression, ColumnReferenceExpression)?.MultiPartIdentifier.Identifiers.Last().Value)
+                If Name Is Nothing Then Cols.Add("NULL") Else Cols.Add("u" & K & "." & FoldedName(Name)) : Used.Add(K)
+            Next
+            Dim At As Integer = Specs(0).LastTokenIndex
+            R.Append(At, " UNION ALL SELECT " & String.Join(",", Cols) & " FROM ")
+            For Each K As Integer In Used
+                R.Append(At, If(K = Used.Min, "(", ",("))
+                R.Append(At, Tuple.Create(Specs(K).FirstTokenIndex, Specs(K).LastTokenIndex))
+                R.Append(At, ") AS u" & K)
+            Next
+            R.Append(At, " WHERE false")
+        End Sub
+
+        Private Function Flatten(Q As QueryExpression, Specs As List(Of QuerySpecification)) As Boolean
+            Dim B As BinaryQueryExpression = TryCast(Q, BinaryQueryExpression)
+            If B Is Nothing Then
+                If TypeOf Q Is QuerySpecification Then Specs.Add(DirectCast(Q, QuerySpecification))
+                Return TypeOf Q Is QuerySpecification
+            End If
+            Handled.Add(B)
+            Return B.BinaryQueryExpressionType = BinaryQueryExpressionType.Union AndAlso Flatten(B.FirstQueryExpression, Specs) AndAlso Flatten(B.SecondQueryExpression, Specs)
+        End Function
+
         ' alias = expr, and 'alias' as a string
         Public Overrides Sub Visit(Node As SelectScalarExpression)
             If Node.ColumnName Is Nothing Then Return

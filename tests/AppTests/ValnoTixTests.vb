@@ -24,7 +24,7 @@ Public Class ValnoTixTests
         Interop = New ComInterop
         App = Interop.NewApplication2(Interop.NewApplicationConfiguration3("Acctivate", "1.0", MakeInstallationFolder("ValnoTixTests", CompanyID)), ENAllocApplicationLicense.ALLOCATION)
         AddUser(App, CompanyID, Logon, Password)
-        Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet(), Cmd As New SqlCommand("INSERT INTO tbAccessPermission (GUIDAccess, PermissionGroup, Permission, [Option]) SELECT GUIDAccess, 'Purchasing', 'PurchaseOrder', 'Y' FROM tbAccess WHERE ID=@ID", Cn)
+        Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet(), Cmd As New SqlCommand("INSERT INTO tbAccessPermission (GUIDAccess, PermissionGroup, Permission, [Option]) SELECT GUIDAccess, 'Purchasing', 'PurchaseOrder', 'Y' FROM tbAccess WHERE ID=@ID; INSERT INTO tbAccessPermission (GUIDAccess, PermissionGroup, Permission, [Option]) SELECT GUIDAccess, 'OrderProcessing', 'ViewInvoice', 'Y' FROM tbAccess WHERE ID=@ID", Cn)
             Cmd.Parameters.AddWithValue("@ID", Logon)
             Cmd.ExecuteNonQuery()
         End Using
@@ -139,6 +139,59 @@ Public Class ValnoTixTests
         Dim Timeline = Q.GetVendorTimelineAsync(GUIDVendor, Nothing, Nothing, 0, 50).Result
         Assert.AreEqual(GUIDPO, Timeline.Cast(Of DataRowView)().Single()("GUID"))
         Assert.AreEqual(1, CInt(Q.GetVendorTimelineCountAsync(GUIDVendor, Nothing, Nothing).Result))
+    End Sub
+
+    <Test>
+    Public Sub ActivityListDetailAndTimeline()
+        Dim GUIDIssue = Guid.NewGuid(), GUIDCustomer = Guid.NewGuid(), GUIDType = Guid.NewGuid(), ID = "A" & GUIDIssue.ToString("N").Substring(0, 8)
+        Exec("INSERT INTO tbCustomer (GUIDCustomer, CustId, CompanyName, Status) VALUES (@P0, @P1, 'Print Shop', 1)", GUIDCustomer, "C" & ID)
+        Exec("INSERT INTO tbIssueType (GUIDIssueType, IssueType, Description, Active) VALUES (@P0, 'SVC', 'Service call', 1)", GUIDType)
+        Exec("INSERT INTO tbIssue (GUIDIssue, IssueID, GUIDIssueType, Description, Completed, DateOpened, DateDue) VALUES (@P0, @P1, @P2, 'Jammed press', 0, '2026-03-01', '2026-03-02')", GUIDIssue, ID, GUIDType)
+        Exec("INSERT INTO tbIssueXref (GUIDIssue, GUIDLink, XrefType, PrimaryReference, TreePosition, ContactName) VALUES (@P0, @P1, 'C', 1, 1, 'Pat Printer')", GUIDIssue, GUIDCustomer)
+        Exec("INSERT INTO tbIssueLog (GUIDIssue, [DateTime], ChangedBy, DataChanged, ChangedTo) VALUES (@P0, '2026-03-03', 'VNT', 'Status', 'Open')", GUIDIssue)
+        Exec("INSERT INTO tbNotes (GUIDLink, NoteType, DocType, DateAdded, Note, Completed) VALUES (@P0, 'S', 'N', '2026-03-04', 'Called back', 0)", GUIDIssue)
+        Dim Q As New Queries(User)
+
+        Dim Found = Q.GetActivityListAsync(0, 50, True, ID, Nothing, Threading.CancellationToken.None).Result.Single()
+        Assert.AreEqual(GUIDIssue, Found.ItemKey)
+        Assert.AreEqual("Overdue", Found.LowerRight)
+        Dim Activity = Q.GetActivityDetailAsync(GUIDIssue).Result
+        Assert.AreEqual("Service call", Activity.Tables("Activity").Rows(0)("ActivityType"))
+        Assert.AreEqual("Print Shop", Activity.Tables("RelatedItems").Rows(0)("RelatedItemDescription"))
+
+        Dim Timeline = Q.GetActivityTimelineAsync(GUIDIssue, Nothing, Nothing, 0, 50).Result
+        Assert.AreEqual({"N", "L"}, Timeline.Cast(Of DataRowView)().Select(Function(r) CStr(r("RecordType"))).ToArray())
+        Assert.AreEqual(2, CInt(Q.GetActivityTimelineCountAsync(GUIDIssue, Nothing, Nothing).Result))
+    End Sub
+
+    <Test>
+    Public Sub CustomerAndInvoiceTimelinesShowThePayment()
+        Dim GUIDCustomer = Guid.NewGuid(), GUIDInvoice = Guid.NewGuid(), GUIDPayment = Guid.NewGuid(), GUIDMethod = Guid.NewGuid()
+        Exec("INSERT INTO tbCustomer (GUIDCustomer, CustId, CompanyName, Status) VALUES (@P0, @P1, 'Print Shop', 1)", GUIDCustomer, "C" & GUIDCustomer.ToString("N").Substring(0, 8))
+        Exec("INSERT INTO tbInvoice (GUIDInvoice, GUIDCustomer, InvoiceNumber, InvoiceDate, Type, TotalAmount, AmtPaid) VALUES (@P0, @P1, 'I1', '2026-03-02', 'O', 95, 40)", GUIDInvoice, GUIDCustomer)
+        Exec("INSERT INTO tbPaymentMethod (GUIDPaymentMethod, Name) VALUES (@P0, 'Check')", GUIDMethod)
+        Exec("INSERT INTO tbCustomerPayment (GUIDCustomerPayment, GUIDCustomer, GUIDPaymentMethod, TotalAmount, TxnDate, RefNumber) VALUES (@P0, @P1, @P2, 50, '2026-03-09', '1001')", GUIDPayment, GUIDCustomer, GUIDMethod)
+        Exec("INSERT INTO tbCustomerPaymentInvoice (GUIDCustomerPayment, GUIDInvoice, PaymentAmount) VALUES (@P0, @P1, 40)", GUIDPayment, GUIDInvoice)
+        Dim Q As New Queries(User)
+
+        Dim Rows = Q.GetCustomerTimelineAsync(GUIDCustomer, Nothing, Nothing, 0, 50).Result.Cast(Of DataRowView)().ToList()
+        Assert.AreEqual({GUIDPayment, GUIDInvoice}, Rows.Select(Function(r) r("GUID")).ToArray())
+        Assert.AreEqual("Check", Rows(0)("PayMethod"))
+        Assert.AreEqual(10D, Rows(0)("Balance"))
+        Assert.AreEqual(55D, Rows(1)("Balance"))
+        Assert.AreEqual(2, CInt(Q.GetCustomerTimelineCountAsync(GUIDCustomer, Nothing, Nothing).Result))
+        Assert.AreEqual("Check", Q.GetInvoiceTimelineAsync(GUIDInvoice, Nothing, Nothing, 0, 50).Result.Cast(Of DataRowView)().Single()("PayMethod"))
+    End Sub
+
+    <Test>
+    Public Sub EveryListOffersItsFilterColumns()
+        Dim Q As New Queries(User), None = Threading.CancellationToken.None
+        For Each Columns In {Q.GetActivityFilterColumnsAsync(None), Q.GetCustomerFilterColumnsAsync(None), Q.GetInvoiceFilterColumnsAsync(None),
+                             Q.GetOrderFilterColumnsAsync(None), Q.GetPOFilterColumnsAsync(None), Q.GetPOInvoiceFilterColumnsAsync(None),
+                             Q.GetProductFilterColumnsAsync(None), Q.GetTransactionFilterColumnsAsync(None), Q.GetVendorFilterColumnsAsync(None)}
+            Assert.AreEqual(0, Columns.Result.Rows.Count)
+            Assert.Greater(Columns.Result.Columns.Count, 20)
+        Next
     End Sub
 
     ''' <summary>An order of a new customer, and a card that expires in ExpirationYear.</summary>

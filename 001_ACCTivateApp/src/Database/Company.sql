@@ -58,8 +58,24 @@ $$;
 -- exchange rate).
 CREATE VIEW Customer AS
   SELECT c.*, fnCustomerFullName(c.GUIDCustomer) AS FullName, cur.CurrencyCode,
-    (SELECT SUM(i.TotalAmount - COALESCE(i.AmtPaid, 0)) FROM tbInvoice i WHERE i.GUIDCustomer = c.GUIDCustomer) AS BalDue
-  FROM tbCustomer c LEFT JOIN tbCurrency cur ON cur.GUIDCurrency = c.GUIDCurrency;
+    (SELECT SUM(i.TotalAmount - COALESCE(i.AmtPaid, 0)) FROM tbInvoice i WHERE i.GUIDCustomer = c.GUIDCustomer) AS BalDue,
+    concat_ws(E'\n', c.Address, c.Address2, c.Address3, c.Address4, concat_ws(' ', c.City, c.State, c.Zip), c.Country)::citext AS FullAddress,
+    ci.WebAddress, ci.DateOpened, ci.LastCreditReview, ci.OwnershipStyle, ci.AnnualSales, ci.CreditRating, ci.CreditRatingSource, ci.ClosingAgeHistory,
+    ci.PriceCode, ci.TradeDiscountPct, ci.InvoiceText, ci.Login, ci.DefaultReference, ci.DefaultReference2, ci.AlternateCustomerID, ci.MarketingCode,
+    ci.IgnoreOverdueInvoices, ci.WebCustomerID, gl.Account AS ARAcntId, b.BranchID, b.Name AS BranchName, ct.CustomerType, sp.SalespersonID,
+    sp.Name AS SalespersonName, rc.CustId AS ReferredBy, tc.Name AS TaxCodeName, tc.Description AS TaxCodeDescription, tc.Taxable, t.TermsCode,
+    cur.CurrencyCode AS CurrencyName, tpl.TemplateID, sa.CustId AS SyncAsCustomerID,
+    (SELECT COUNT(*) FROM tbOrders o WHERE o.GUIDCustomer = c.GUIDCustomer AND o.Type = 'O')::integer AS OrderCount,
+    (SELECT MAX(o.OrderDate) FROM tbOrders o WHERE o.GUIDCustomer = c.GUIDCustomer AND o.Type = 'O') AS LastSalesOrderDate,
+    (SELECT MIN(i.InvoiceDate) FROM tbInvoice i WHERE i.GUIDCustomer = c.GUIDCustomer) AS FirstInvoiceDate,
+    (SELECT AVG(date_part('day', p.TxnDate - i.InvoiceDate))::numeric FROM tbInvoice i INNER JOIN tbCustomerPaymentInvoice cpi ON cpi.GUIDInvoice = i.GUIDInvoice
+      INNER JOIN tbCustomerPayment p ON p.GUIDCustomerPayment = cpi.GUIDCustomerPayment WHERE i.GUIDCustomer = c.GUIDCustomer) AS AvgCollectionDays
+  FROM tbCustomer c LEFT JOIN tbCurrency cur ON cur.GUIDCurrency = c.GUIDCurrency LEFT JOIN tbCustomerInfo ci ON ci.GUIDCustomer = c.GUIDCustomer
+    LEFT JOIN tbBranch b ON b.GUIDBranch = ci.GUIDBranch LEFT JOIN tbGLAccount gl ON gl.GUIDAccount = b.GUIDARAccount
+    LEFT JOIN tbCustomerTypeInfo ct ON ct.GUIDCustomerType = c.GUIDCustomerType LEFT JOIN tbSalespersonInfo sp ON sp.GUIDSalesperson = c.GUIDSalesperson
+    LEFT JOIN tbCustomer rc ON rc.GUIDCustomer = ci.GUIDReferredBy LEFT JOIN tbTaxCode tc ON tc.GUIDTaxCode = c.GUIDTaxCode
+    LEFT JOIN tbTermsCode t ON t.GUIDTerms = c.GUIDTerms LEFT JOIN tbImport tpl ON tpl.GUIDTemplate = ci.GUIDTemplate
+    LEFT JOIN tbCustomer sa ON sa.GUIDCustomer = c.SyncAsGUIDCustomer;
 
 CREATE VIEW Invoice AS
   SELECT i.*, i.TotalAmount - COALESCE(i.AmtPaid, 0) AS Balance, right(repeat('0', 40) || i.InvoiceNumber, 40)::citext AS InvoiceNumberSort,
@@ -81,18 +97,59 @@ CREATE VIEW InvoiceDetail AS SELECT * FROM tbInvoiceDetail;
 
 CREATE VIEW Orders AS
   SELECT o.*, c.CustId AS CustomerID, cur.CurrencyCode,
-    (CASE o.OrderStatus WHEN 'Q' THEN 'Quote' WHEN '?' THEN 'Rejected' WHEN 'B' THEN 'Booked' WHEN 'S' THEN 'Scheduled' WHEN 'K' THEN 'Backordered' WHEN 'C' THEN 'Completed' WHEN 'X' THEN 'Cancelled' ELSE '' END)::citext AS OrderStatusDescription
-  FROM tbOrders o LEFT JOIN tbCustomer c ON c.GUIDCustomer = o.GUIDCustomer LEFT JOIN tbCurrency cur ON cur.GUIDCurrency = c.GUIDCurrency;
+    (CASE o.OrderStatus WHEN 'Q' THEN 'Quote' WHEN '?' THEN 'Rejected' WHEN 'B' THEN 'Booked' WHEN 'S' THEN 'Scheduled' WHEN 'K' THEN 'Backordered' WHEN 'C' THEN 'Completed' WHEN 'X' THEN 'Cancelled' ELSE '' END)::citext AS OrderStatusDescription,
+    concat_ws(E'\n', o.SoldToAddress1, o.SoldToAddress2, o.SoldToAddress3, o.SoldToAddress4, concat_ws(' ', o.SoldToCity, o.SoldToState, o.SoldToZip), o.SoldToCountry)::citext AS SoldToAddress,
+    concat_ws(E'\n', o.ShipToAddress1, o.ShipToAddress2, o.ShipToAddress3, o.ShipToAddress4, concat_ws(' ', o.ShipToCity, o.ShipToState, o.ShipToZip), o.ShipToCountry)::citext AS ShipToAddress,
+    COALESCE((SELECT SUM(i.ShippingCharge) FROM tbInvoice i WHERE i.GUIDOrder = o.GUIDOrder), 0) + COALESCE(o.PendingShippingCharges, 0) AS TotalShippingCharges,
+    ro.OrderNumber AS RelatedOrderNumber, b.BranchID, cs.LocationID, tcat.TaxCatID, t.TermsCode, w.Description AS WorkFlowStatus, r.Route, tpl.TemplateID,
+    (CASE WHEN o.WebOrderNumber IS NULL THEN 0 ELSE 1 END)::smallint AS WebOrder, sp.Name AS SalespersonName, d.DimensionID AS Class
+  FROM tbOrders o LEFT JOIN tbCustomer c ON c.GUIDCustomer = o.GUIDCustomer LEFT JOIN tbCurrency cur ON cur.GUIDCurrency = c.GUIDCurrency
+    LEFT JOIN tbOrders ro ON ro.GUIDOrder = o.GUIDRelatedOrder LEFT JOIN tbBranch b ON b.GUIDBranch = o.GUIDBranch LEFT JOIN tbCustomerShip cs ON cs.GUIDLocation = o.GUIDLocation
+    LEFT JOIN tbTaxCategory tcat ON tcat.GUIDTaxCategory = o.GUIDTaxCategory LEFT JOIN tbTermsCode t ON t.GUIDTerms = o.GUIDTerms
+    LEFT JOIN tbOrderWorkFlowStatus w ON w.GUIDOrderWorkFlowStatus = o.GUIDOrderWorkFlowStatus LEFT JOIN tbRoute r ON r.GUIDRoute = o.GUIDRoute
+    LEFT JOIN tbImport tpl ON tpl.GUIDTemplate = o.GUIDTemplate LEFT JOIN tbSalespersonInfo sp ON sp.GUIDSalesperson = o.GUIDSalesperson
+    LEFT JOIN tbDimension d ON d.GUIDDimension = o.GUIDClass;
 
 CREATE VIEW PO AS
   SELECT p.*, v.VendorID, v.Name AS SupplierName, v.Address1 AS SupplierAddress1, v.Address2 AS SupplierAddress2, v.City AS SupplierCity, v.State AS SupplierState,
     v.Zip AS SupplierZip, v.Country AS SupplierCountry, o.OrderNumber AS SalesOrderNumber, cur.CurrencyCode,
-    (CASE p.POStatus WHEN 'E' THEN 'Entered' WHEN 'Q' THEN 'Quote' WHEN 'A' THEN 'Pending Approval' WHEN 'I' THEN 'Issued' WHEN 'C' THEN 'Completed' WHEN 'X' THEN 'Cancelled' ELSE '' END)::citext AS POStatusDescription
-  FROM tbPO p LEFT JOIN tbVendor v ON v.GUIDVendor = p.GUIDVendor LEFT JOIN tbOrders o ON o.GUIDOrder = p.GUIDOrder LEFT JOIN tbCurrency cur ON cur.GUIDCurrency = v.GUIDCurrency;
+    (CASE p.POStatus WHEN 'E' THEN 'Entered' WHEN 'Q' THEN 'Quote' WHEN 'A' THEN 'Pending Approval' WHEN 'I' THEN 'Issued' WHEN 'C' THEN 'Completed' WHEN 'X' THEN 'Cancelled' ELSE '' END)::citext AS POStatusDescription,
+    v.Address3 AS SupplierAddress3, v.Address4 AS SupplierAddress4, v.VendCustID, vt.Name AS VendorType, t.TermsCode AS Terms, ap.Account AS APAccountID, pa.Account AS PurchaseAccountID, w.WarehouseID AS Warehouse,
+    v.Address1 AS SupplierBillAddress1, v.Address2 AS SupplierBillAddress2, v.Address3 AS SupplierBillAddress3, v.Address4 AS SupplierBillAddress4,
+    v.City AS SupplierBillCity, v.State AS SupplierBillState, v.Zip AS SupplierBillZip, v.Country AS SupplierBillCountry,
+    concat_ws(E'\n', v.Address1, v.Address2, v.Address3, v.Address4, concat_ws(' ', v.City, v.State, v.Zip), v.Country)::citext AS SupplierAddress,
+    concat_ws(E'\n', v.Address1, v.Address2, v.Address3, v.Address4, concat_ws(' ', v.City, v.State, v.Zip), v.Country)::citext AS SupplierBillAddress,
+    concat_ws(E'\n', p.ShipToAddress1, p.ShipToAddress2, p.ShipToAddress3, p.ShipToAddress4, concat_ws(' ', p.ShipToCity, p.ShipToState, p.ShipToZip), p.ShipToCountry)::citext AS ShipToAddress,
+    r.Received AS TotalAmountReceived, p.TotalAmount - COALESCE(r.Received, 0) AS TotalAmountOutstanding,
+    (SELECT SUM(pi.Amount) FROM tbPOInvoice pi WHERE pi.GUIDPO = p.GUIDPO) AS TotalAmountInvoiced,
+    COALESCE(p.TotalAmount / NULLIF(p.ExchangeRate, 0), p.TotalAmount) AS ForeignTotalAmount,
+    COALESCE(p.TotalAmountApproved / NULLIF(p.ExchangeRate, 0), p.TotalAmountApproved) AS ForeignTotalAmountApproved,
+    COALESCE(p.SubTotalAmountApproved / NULLIF(p.ExchangeRate, 0), p.SubTotalAmountApproved) AS ForeignSubTotalAmountApproved,
+    COALESCE(p.ApprovedInvoiceDiscountAmount / NULLIF(p.ExchangeRate, 0), p.ApprovedInvoiceDiscountAmount) AS ForeignApprovedInvoiceDiscountAmount,
+    COALESCE((SELECT SUM(pi.Amount) FROM tbPOInvoice pi WHERE pi.GUIDPO = p.GUIDPO) / NULLIF(p.ExchangeRate, 0), (SELECT SUM(pi.Amount) FROM tbPOInvoice pi WHERE pi.GUIDPO = p.GUIDPO)) AS ForeignTotalAmountInvoiced,
+    COALESCE(r.Received / NULLIF(p.ExchangeRate, 0), r.Received) AS ForeignTotalAmountReceived,
+    COALESCE((p.TotalAmount - COALESCE(r.Received, 0)) / NULLIF(p.ExchangeRate, 0), p.TotalAmount - COALESCE(r.Received, 0)) AS ForeignTotalAmountOutstanding,
+    COALESCE(p.TotalOtherAmount / NULLIF(p.ExchangeRate, 0), p.TotalOtherAmount) AS ForeignTotalOtherAmount,
+    COALESCE(p.SalesTax / NULLIF(p.ExchangeRate, 0), p.SalesTax) AS ForeignSalesTax,
+    COALESCE(p.SalesTaxAmountApproved / NULLIF(p.ExchangeRate, 0), p.SalesTaxAmountApproved) AS ForeignSalesTaxAmountApproved
+  FROM tbPO p LEFT JOIN tbVendor v ON v.GUIDVendor = p.GUIDVendor LEFT JOIN tbOrders o ON o.GUIDOrder = p.GUIDOrder LEFT JOIN tbCurrency cur ON cur.GUIDCurrency = v.GUIDCurrency
+    LEFT JOIN tbVendorType vt ON vt.GUIDVendorType = v.GUIDVendorType LEFT JOIN tbTermsCode t ON t.GUIDTerms = p.GUIDTerms
+    LEFT JOIN tbGLAccount ap ON ap.GUIDAccount = p.GUIDAPAccount LEFT JOIN tbGLAccount pa ON pa.GUIDAccount = p.GUIDPurchaseAccount LEFT JOIN tbWarehouse w ON w.GUIDWarehouse = p.GUIDWarehouse
+    LEFT JOIN LATERAL (SELECT SUM(td.Amount) AS Received FROM tbINVTransactionDetail td INNER JOIN tbPODetail pd ON pd.GUIDPODetail = td.GUIDPODetail
+      WHERE pd.GUIDPO = p.GUIDPO AND td.TransactionType = 'R') r ON true;
 
 CREATE VIEW POInvoice AS
-  SELECT i.*, v.VendorID, v.Name AS SupplierName, p.PONumber, cur.CurrencyCode
-  FROM tbPOInvoice i LEFT JOIN tbVendor v ON v.GUIDVendor = i.GUIDVendor LEFT JOIN tbPO p ON p.GUIDPO = i.GUIDPO LEFT JOIN tbCurrency cur ON cur.GUIDCurrency = v.GUIDCurrency;
+  SELECT i.*, v.VendorID, v.Name AS SupplierName, p.PONumber, cur.CurrencyCode, cur.CurrencyCode AS CurrencyName,
+    v.Address1 AS SupplierAddress1, v.Address2 AS SupplierAddress2, v.Address3 AS SupplierAddress3, v.Address4 AS SupplierAddress4,
+    v.City AS SupplierCity, v.State AS SupplierState, v.Zip AS SupplierZip, v.Country AS SupplierCountry,
+    concat_ws(E'\n', v.Address1, v.Address2, v.Address3, v.Address4, concat_ws(' ', v.City, v.State, v.Zip), v.Country)::citext AS SupplierAddress,
+    concat_ws(E'\n', i.ShipToAddress1, i.ShipToAddress2, i.ShipToAddress3, i.ShipToAddress4, concat_ws(' ', i.ShipToCity, i.ShipToState, i.ShipToZip), i.ShipToCountry)::citext AS ShipToAddress,
+    vt.Name AS VendorType, t.TermsCode AS Terms, ap.Account AS APAccountID, w.WarehouseID AS Warehouse,
+    COALESCE(i.Amount / NULLIF(i.ExchangeRate, 0), i.Amount) AS ForeignAmount,
+    COALESCE(i.DiscountAmount / NULLIF(i.ExchangeRate, 0), i.DiscountAmount) AS ForeignDiscountAmount
+  FROM tbPOInvoice i LEFT JOIN tbVendor v ON v.GUIDVendor = i.GUIDVendor LEFT JOIN tbPO p ON p.GUIDPO = i.GUIDPO LEFT JOIN tbCurrency cur ON cur.GUIDCurrency = v.GUIDCurrency
+    LEFT JOIN tbVendorType vt ON vt.GUIDVendorType = v.GUIDVendorType LEFT JOIN tbTermsCode t ON t.GUIDTerms = i.GUIDTerms
+    LEFT JOIN tbGLAccount ap ON ap.GUIDAccount = i.GUIDAPAccount LEFT JOIN tbWarehouse w ON w.GUIDWarehouse = i.GUIDWarehouse;
 
 CREATE VIEW Product AS
   SELECT p.*, pc.ProductClassID, v.VendorID AS PreferredVendorID,
@@ -101,6 +158,48 @@ CREATE VIEW Product AS
     (CASE p.MaintainInventoryType WHEN 0 THEN 'Non-inventoried' WHEN 1 THEN 'Inventoried' WHEN 2 THEN 'Drop Ship only' WHEN 3 THEN 'Special Order only'
       WHEN 100 THEN 'Labor' WHEN 101 THEN 'Other charge' WHEN 102 THEN 'Shipping' END)::citext AS ItemType
   FROM tbProduct p LEFT JOIN tbProductClass pc ON pc.GUIDProductClass = p.GUIDProductClass LEFT JOIN tbVendor v ON v.GUIDVendor = p.GUIDPreferredVendor;
+
+-- Customer payments with their method and what is left to apply (ForeignUnappliedAmount, in the
+-- payment's currency); the customer's statement: its invoices and credit memos (DocumentTypeID
+-- 'I' and 'C') and its payments ('P', as credits), a credit with a balance below zero.
+CREATE VIEW CustomerPayment AS
+  SELECT p.*, m.Name AS PaymentMethod, COALESCE(p.TotalAmount / NULLIF(p.ExchangeRate, 0), p.TotalAmount) AS ForeignTotalAmount,
+    COALESCE(a.Unapplied / NULLIF(p.ExchangeRate, 0), a.Unapplied) AS ForeignUnappliedAmount
+  FROM tbCustomerPayment p LEFT JOIN tbPaymentMethod m ON m.GUIDPaymentMethod = p.GUIDPaymentMethod
+    LEFT JOIN LATERAL (SELECT p.TotalAmount - COALESCE(SUM(cpi.PaymentAmount), 0) AS Unapplied FROM tbCustomerPaymentInvoice cpi
+      WHERE cpi.GUIDCustomerPayment = p.GUIDCustomerPayment) a ON true;
+
+CREATE VIEW CustomerStatement AS
+  SELECT i.GUIDCustomer, i.GUIDInvoice AS GUIDTransaction, (CASE WHEN i.Type = 'C' THEN 'C' ELSE 'I' END)::citext AS DocumentTypeID,
+    (CASE WHEN i.Type = 'C' THEN 'Credit Memo' ELSE 'Invoice' END)::citext AS DocumentType, i.InvoiceDate AS TransactionDate, i.InvoiceNumber AS DocumentID,
+    i.DueDate, i.ForeignTotalAmount AS ForeignAmount, i.ForeignBalance, i.ForeignBalance AS ForeignBalanceWithVoided
+  FROM Invoice i
+  UNION ALL SELECT p.GUIDCustomer, p.GUIDCustomerPayment, 'P', 'Payment', p.TxnDate, p.RefNumber, NULL, -p.ForeignTotalAmount, -p.ForeignUnappliedAmount, -p.ForeignUnappliedAmount
+  FROM CustomerPayment p;
+
+-- Business activities (tbIssue) with their type, code, priority, resolution and status
+-- descriptions, the names of the users they are assigned to and closed by, and their last log
+-- entry; their related items (tbIssueXref) with the ID and name of the record each links to, or
+-- the item's own description (a web link's address).
+CREATE VIEW BusinessActivity AS
+  SELECT i.*, i.IssueID AS ActivityID, it.Description AS ActivityType, ic.Description AS CodeDescription, pc.Description AS Priority,
+    rc.Description AS Resolution, sc.Description AS Status, aa.Name AS AssignedToName, ca.Name AS ClosedByName,
+    l.DateTime AS LastActionDate, l.ChangedBy AS LastActionBy, l.Note AS LastAction, l.DataChanged AS LastActionType
+  FROM tbIssue i LEFT JOIN tbIssueType it ON it.GUIDIssueType = i.GUIDIssueType LEFT JOIN tbIssueCode ic ON ic.GUIDIssueCode = i.GUIDIssueCode
+    LEFT JOIN tbIssuePriorityCode pc ON pc.GUIDPriorityCode = i.GUIDPriorityCode LEFT JOIN tbIssueResolutionCode rc ON rc.GUIDResolutionCode = i.GUIDResolutionCode
+    LEFT JOIN tbIssueStatusCode sc ON sc.GUIDStatusCode = i.GUIDStatusCode LEFT JOIN tbAccess aa ON aa.ID = i.AssignedTo LEFT JOIN tbAccess ca ON ca.ID = i.ClosedBy
+    LEFT JOIN LATERAL (SELECT * FROM tbIssueLog x WHERE x.GUIDIssue = i.GUIDIssue ORDER BY x.DateTime DESC LIMIT 1) l ON true;
+
+CREATE VIEW BusinessActivityRelatedItems AS
+  SELECT x.*, r.RelatedItem, COALESCE(r.RelatedItemDescription, x.Description) AS RelatedItemDescription, COALESCE(r.RelatedItemDescription, x.Description) AS Name
+  FROM tbIssueXref x LEFT JOIN LATERAL (
+    SELECT CustId, fnCustomerFullName(GUIDCustomer) FROM tbCustomer WHERE x.XrefType = 'C' AND GUIDCustomer = x.GUIDLink
+    UNION ALL SELECT LocationID, LocationName FROM tbCustomerShip WHERE x.XrefType = 'CL' AND GUIDLocation = x.GUIDLink
+    UNION ALL SELECT OrderNumber, SoldToName FROM tbOrders WHERE x.XrefType = 'O' AND GUIDOrder = x.GUIDLink
+    UNION ALL SELECT ProductID, Description FROM tbProduct WHERE x.XrefType = 'P' AND GUIDProduct = x.GUIDLink
+    UNION ALL SELECT PONumber, NULL FROM tbPO WHERE x.XrefType = 'PO' AND GUIDPO = x.GUIDLink
+    UNION ALL SELECT VendorID, Name FROM tbVendor WHERE x.XrefType = 'V' AND GUIDVendor = x.GUIDLink
+    UNION ALL SELECT IssueID, Description FROM tbIssue WHERE x.XrefType = 'I' AND GUIDIssue = x.GUIDLink) r (RelatedItem, RelatedItemDescription) ON true;
 
 -- The administrator the host example logs on as (host/App.config), with an empty password.
 INSERT INTO tbAccess (ID, Name, Password, Active) VALUES ('ADM', 'Administrator', '', 1);
