@@ -305,8 +305,9 @@ Public Class BatchRunner
                     Result.Rows.Add(Row)
                 End While
             End Using
-        Catch ex As PostgresException When ex.SqlState = "42P18" AndAlso Not AsText
-            Return Query(Sql, Values, True)
+        Catch ex As PostgresException When (ex.SqlState = "42P18" OrElse ex.SqlState = "42P08") AndAlso Not AsText
+            Dim Tested As String = NullTestsOfValues(Sql, Values)
+            Return If(Tested <> Sql, Query(Tested, Values), Query(Sql, Values, True))
         End Try
         Return Result
     End Function
@@ -316,9 +317,17 @@ Public Class BatchRunner
             Using Cmd As NpgsqlCommand = NewCommand(Sql, Values, AsText)
                 Return Math.Max(Cmd.ExecuteNonQuery(), 0)
             End Using
-        Catch ex As PostgresException When ex.SqlState = "42P18" AndAlso Not AsText
-            Return NonQuery(Sql, Values, True)
+        Catch ex As PostgresException When (ex.SqlState = "42P18" OrElse ex.SqlState = "42P08") AndAlso Not AsText
+            Dim Tested As String = NullTestsOfValues(Sql, Values)
+            Return If(Tested <> Sql, NonQuery(Tested, Values), NonQuery(Sql, Values, True))
         End Try
+    End Function
+
+    ' "(@p IS NULL OR col = @p)": PostgreSQL cannot type a parameter whose first use is a bare null
+    ' test, so such a test becomes the constant it has for the value passed.
+    Private Shared Function NullTestsOfValues(Sql As String, Values As List(Of Object)) As String
+        Return Text.RegularExpressions.Regex.Replace(Sql, "(?<=(\(|\b(WHERE|AND|OR|WHEN|ON))\s*)\$(\d+)\s+IS\s+(NOT\s+)?NULL\b",
+            Function(M) If(IsDBNull(Values(CInt(M.Groups(3).Value) - 1)) Xor M.Groups(4).Success, "TRUE", "FALSE"), Text.RegularExpressions.RegexOptions.IgnoreCase)
     End Function
 
     Public Class QueryResult

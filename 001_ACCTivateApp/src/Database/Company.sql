@@ -40,5 +40,25 @@ CREATE VIEW ProductAltUnit AS
   UNION ALL SELECT p.GUIDProduct, pu.BaseUnit, pu.Unit, pu.Factor
   FROM tbProduct p INNER JOIN tbProductUnit pu ON pu.BaseUnit = p.Unit AND pu.Unit <> p.Unit;
 
+-- PicklistOrder: each order on a pick list with the list's status, and NothingPicked (1 while no
+-- line of the order on that list has a quantity picked).
+CREATE VIEW PicklistOrder AS
+  SELECT plo.*, pl.PicklistStatus, CASE WHEN EXISTS (SELECT * FROM tbPicklistDetail pld WHERE pld.GUIDPicklist = plo.GUIDPicklist
+    AND pld.GUIDOrder = plo.GUIDOrder AND COALESCE(pld.QtyPicked, 0) <> 0) THEN 0 ELSE 1 END AS NothingPicked
+  FROM tbPicklistOrder plo INNER JOIN tbPicklist pl ON pl.GUIDPicklist = plo.GUIDPicklist;
+
+-- ProductWarehouseSummary: each product's warehouse row with its stock: QtyOnHand from the posted
+-- inventory transactions, QtyReserved and QtyBackordered from the lines of open orders, and
+-- Available, what is on hand and not reserved.
+CREATE VIEW ProductWarehouseSummary AS
+  SELECT pw.*, s.QtyOnHand, r.QtyReserved, r.QtyBackordered, s.QtyOnHand - r.QtyReserved AS Available
+  FROM tbProductWarehouse pw
+  CROSS JOIN LATERAL (SELECT COALESCE(SUM(d.Quantity), 0) AS QtyOnHand FROM tbINVTransactionDetail d
+    WHERE d.GUIDProduct = pw.GUIDProduct AND d.GUIDWarehouse = pw.GUIDWarehouse AND d.PostedToINV = 1) s
+  CROSS JOIN LATERAL (SELECT COALESCE(SUM(od.QtyScheduled), 0) AS QtyReserved, COALESCE(SUM(od.QtyBackordered), 0) AS QtyBackordered
+    FROM tbOrderDetail od INNER JOIN tbOrders o ON o.GUIDOrder = od.GUIDOrder WHERE od.GUIDProduct = pw.GUIDProduct
+    AND od.GUIDWarehouse = pw.GUIDWarehouse AND od.LineType IN ('P', 'S') AND COALESCE(o.Type, 'O') IN ('S', 'O')
+    AND COALESCE(o.OrderStatus, 'S') NOT IN ('C', 'X')) r;
+
 -- The administrator the host example logs on as (host/App.config), with an empty password.
 INSERT INTO tbAccess (ID, Name, Password, Active) VALUES ('ADM', 'Administrator', '', 1);

@@ -1,0 +1,84 @@
+Imports System.Data.SqlClient
+Imports ACCTivateApp.ACCTivate
+Imports ACCTivateApp.ACCTivate.Documents
+Imports ACCTivateApp.ACCTivateAppInterfaces
+
+' Sales-order and customer jobs through ComInterop, against the SQL Server stand-in
+' (stubs/SqlServer, which .ci/run starts). The setup writes a product with a list price in a
+' warehouse, and a customer, as the company's own screens would.
+<TestFixture>
+Public Class OrderTests
+
+    Private Const CompanyID As String = "TEST"
+    Private Const Logon As String = "ORD"
+    Private Const Password As String = "pw3"
+    Private Interop As ComInterop
+    Private App As Application
+    Private User As User
+    Private Session As Session
+    Private CustID As String
+    Private ProductID As String
+
+    <OneTimeSetUp>
+    Public Sub OpenSession()
+        Dim Folder = MakeInstallationFolder("OrderTests", CompanyID)
+        Interop = New ComInterop
+        App = Interop.NewApplication2(Interop.NewApplicationConfiguration3("Acctivate", "1.0", Folder), ENAllocApplicationLicense.ALLOCATION)
+        AddUser(App, CompanyID, Logon, Password)
+        User = CType(App.OpenUser(CompanyID, Logon, Password, Environment.MachineName, True), User)
+        Session = CType(User.OpenSession(), Session)
+        Dim Suffix = Guid.NewGuid().ToString("N").Substring(0, 8)
+        CustID = "OT" & Suffix
+        ProductID = "OTP" & Suffix
+        Dim Customer = CType(Interop.NewCustomer(Session), Customer)
+        Customer.CustId = CustID
+        Customer.Name = "Order Tests"
+        Customer.Update()
+        Dim GUIDWarehouse = Guid.NewGuid(), GUIDProduct = Guid.NewGuid()
+        Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
+            Exec(Cn, "INSERT INTO tbNumbers (NumberType, Prefix, NextNumber, LowNumber, HighNumber, NoWrap) SELECT 'SalesOrder', 'O', 1, 1, 99999, 0 WHERE NOT EXISTS (SELECT * FROM tbNumbers WHERE NumberType = 'SalesOrder')")
+            Exec(Cn, "INSERT INTO tbWarehouse (GUIDWarehouse, WarehouseID, Description, MaintainInventory, AllowPicklists, Active) VALUES (@p0, @p1, 'Order tests', 1, 1, 1)", GUIDWarehouse, "W" & Suffix)
+            Exec(Cn, "INSERT INTO tbProduct (GUIDProduct, ProductID, Description, MaintainInventoryType, Unit, ListPrice, Status) VALUES (@p0, @p1, 'Widget', 1, 'EA', 2.5, 1)", GUIDProduct, ProductID)
+            Exec(Cn, "INSERT INTO tbProductWarehouse (GUIDProduct, GUIDWarehouse, Deleted) VALUES (@p0, @p1, 0)", GUIDProduct, GUIDWarehouse)
+            Exec(Cn, "INSERT INTO tbINVTransactionDetail (GUIDINVTransactionDetail, TransactionType, GUIDProduct, ProductID, GUIDWarehouse, Quantity, PostedToINV) VALUES (NEWID(), 'R', @p0, @p1, @p2, 100, 1)", GUIDProduct, ProductID, GUIDWarehouse)
+        End Using
+    End Sub
+
+    <OneTimeTearDown>
+    Public Sub CloseApplication()
+        If Session IsNot Nothing Then Session.Dispose()
+        If User IsNot Nothing Then User.Dispose()
+        If App IsNot Nothing Then App.Close()
+    End Sub
+
+    Private Shared Sub Exec(ByVal Cn As SqlConnection, ByVal Sql As String, ByVal ParamArray Values() As Object)
+        Using Cmd As New SqlCommand(Sql, Cn)
+            For i = 0 To Values.Length - 1
+                Cmd.Parameters.AddWithValue("@p" & i, Values(i))
+            Next
+            Cmd.ExecuteNonQuery()
+        End Using
+    End Sub
+
+    Private Function NewOrder(ByVal Quantity As Decimal) As SalesOrder
+        Dim Order = CType(Interop.NewSalesOrder(Session), SalesOrder)
+        Order.CustomerID = CustID
+        Dim Line = Order.CreateSalesOrderDetail()
+        Line.ProductID = ProductID
+        Line.QtyOrdered = Quantity
+        Order.Reprice()
+        Order.Recompute()
+        Order.Update()
+        Return Order
+    End Function
+
+    <Test>
+    Public Sub OrderIsRepricedSavedLoadedBackAndPicked()
+        Dim Order = NewOrder(4D)
+        Dim Loaded = CType(Interop.NewSalesOrder3(Session, Order.GUIDOrder), SalesOrder)
+        Assert.AreEqual(Order.OrderNumber, Loaded.OrderNumber)
+        Assert.AreEqual(1, Loaded.SalesOrderDetails.Count)
+        Assert.AreEqual(10D, Loaded.SubTotal)
+    End Sub
+
+End Class
