@@ -108,6 +108,9 @@ Public Class TSqlRewriter
                     End If
                 Case TSqlTokenType.UnicodeStringLiteral
                     m_Replace(I) = T.Text.Substring(1)
+                Case TSqlTokenType.AsciiStringLiteral
+                    ' SQL Server compares strings without their trailing spaces: ' ' is ''
+                    If T.Text.Trim("'"c, " "c) = "" Then m_Replace(I) = "''"
                 Case TSqlTokenType.Like
                     m_Replace(I) = "ILIKE"
                 Case TSqlTokenType.Insert

@@ -18,6 +18,7 @@ Public Class OrderTests
     Private Session As Session
     Private CustID As String
     Private ProductID As String
+    Private GUIDBranch As Guid
 
     <OneTimeSetUp>
     Public Sub OpenSession()
@@ -30,18 +31,22 @@ Public Class OrderTests
         Dim Suffix = Guid.NewGuid().ToString("N").Substring(0, 8)
         CustID = "OT" & Suffix
         ProductID = "OTP" & Suffix
-        Dim Customer = CType(Interop.NewCustomer(Session), Customer)
-        Customer.CustId = CustID
-        Customer.Name = "Order Tests"
-        Customer.Update()
         Dim GUIDWarehouse = Guid.NewGuid(), GUIDProduct = Guid.NewGuid()
+        GUIDBranch = Guid.NewGuid()
         Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
-            Exec(Cn, "INSERT INTO tbNumbers (NumberType, Prefix, NextNumber, LowNumber, HighNumber, NoWrap) SELECT 'SalesOrder', 'O', 1, 1, 99999, 0 WHERE NOT EXISTS (SELECT * FROM tbNumbers WHERE NumberType = 'SalesOrder')")
+            For Each Numbers In {"SalesOrder|O", "Picklist|P"}
+                Exec(Cn, "INSERT INTO tbNumbers (NumberType, Prefix, NextNumber, LowNumber, HighNumber, NoWrap) SELECT @p0, @p1, 1, 1, 99999, 0 WHERE NOT EXISTS (SELECT * FROM tbNumbers WHERE NumberType = @p0)", Numbers.Split("|"c)(0), Numbers.Split("|"c)(1))
+            Next
             Exec(Cn, "INSERT INTO tbWarehouse (GUIDWarehouse, WarehouseID, Description, MaintainInventory, AllowPicklists, Active) VALUES (@p0, @p1, 'Order tests', 1, 1, 1)", GUIDWarehouse, "W" & Suffix)
             Exec(Cn, "INSERT INTO tbProduct (GUIDProduct, ProductID, Description, MaintainInventoryType, Unit, ListPrice, Status) VALUES (@p0, @p1, 'Widget', 1, 'EA', 2.5, 1)", GUIDProduct, ProductID)
             Exec(Cn, "INSERT INTO tbProductWarehouse (GUIDProduct, GUIDWarehouse, Deleted) VALUES (@p0, @p1, 0)", GUIDProduct, GUIDWarehouse)
             Exec(Cn, "INSERT INTO tbINVTransactionDetail (GUIDINVTransactionDetail, TransactionType, GUIDProduct, ProductID, GUIDWarehouse, Quantity, PostedToINV) VALUES (NEWID(), 'R', @p0, @p1, @p2, 100, 1)", GUIDProduct, ProductID, GUIDWarehouse)
+            Exec(Cn, "INSERT INTO tbBranch (GUIDBranch, BranchID, Name) VALUES (@p0, @p1, 'Order tests')", GUIDBranch, "B" & Suffix)
         End Using
+        Dim Customer = CType(Interop.NewCustomer(Session), Customer)
+        Customer.CustId = CustID
+        Customer.Name = "Order Tests"
+        Customer.Update()
     End Sub
 
     <OneTimeTearDown>
@@ -63,10 +68,12 @@ Public Class OrderTests
     Private Function NewOrder(ByVal Quantity As Decimal) As SalesOrder
         Dim Order = CType(Interop.NewSalesOrder(Session), SalesOrder)
         Order.CustomerID = CustID
+        Order.GUIDBranch = GUIDBranch.ToString("B").ToUpper()
         Dim Line = Order.CreateSalesOrderDetail()
         Line.ProductID = ProductID
         Line.QtyOrdered = Quantity
         Order.Reprice()
+        Order.Schedule()
         Order.Recompute()
         Order.Update()
         Return Order
@@ -79,6 +86,17 @@ Public Class OrderTests
         Assert.AreEqual(Order.OrderNumber, Loaded.OrderNumber)
         Assert.AreEqual(1, Loaded.SalesOrderDetails.Count)
         Assert.AreEqual(10D, Loaded.SubTotal)
+
+        Dim Made = Picklist.CreateAndUpdatePicklists(Session, {Guid.Parse(Order.GUIDOrder)}, "", False)
+        Assert.AreEqual(1, Made.Count)
+        Dim Pick = CType(Interop.NewPicklist(Session, Made(0).GUIDPicklist.ToString()), Picklist)
+        Assert.AreEqual(4D, Pick.Details(0).QtyToPick)
+        Picklist.MarkBeingPicked(Session, Pick, Nothing, "'" & Pick.PicklistID & "'", True)
+        Assert.AreEqual(Picklist.Status.BeingPicked, Pick.PicklistStatus)
+        Picklist.MarkPackaging(Session, "'" & Pick.PicklistID & "'")
+        Pick.Cancel()
+        Pick.Update()
+        Assert.AreEqual(Picklist.Status.Cancelled, CType(Interop.NewPicklist(Session, Made(0).GUIDPicklist.ToString()), Picklist).PicklistStatus)
     End Sub
 
 End Class

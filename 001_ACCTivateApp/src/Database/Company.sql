@@ -43,7 +43,7 @@ CREATE VIEW ProductAltUnit AS
 -- PicklistOrder: each order on a pick list with the list's status, and NothingPicked (1 while no
 -- line of the order on that list has a quantity picked).
 CREATE VIEW PicklistOrder AS
-  SELECT plo.*, pl.PicklistStatus, CASE WHEN EXISTS (SELECT * FROM tbPicklistDetail pld WHERE pld.GUIDPicklist = plo.GUIDPicklist
+  SELECT plo.*, pl.PicklistID, pl.PicklistStatus, CASE WHEN EXISTS (SELECT * FROM tbPicklistDetail pld WHERE pld.GUIDPicklist = plo.GUIDPicklist
     AND pld.GUIDOrder = plo.GUIDOrder AND COALESCE(pld.QtyPicked, 0) <> 0) THEN 0 ELSE 1 END AS NothingPicked
   FROM tbPicklistOrder plo INNER JOIN tbPicklist pl ON pl.GUIDPicklist = plo.GUIDPicklist;
 
@@ -59,6 +59,60 @@ CREATE VIEW ProductWarehouseSummary AS
     FROM tbOrderDetail od INNER JOIN tbOrders o ON o.GUIDOrder = od.GUIDOrder WHERE od.GUIDProduct = pw.GUIDProduct
     AND od.GUIDWarehouse = pw.GUIDWarehouse AND od.LineType IN ('P', 'S') AND COALESCE(o.Type, 'O') IN ('S', 'O')
     AND COALESCE(o.OrderStatus, 'S') NOT IN ('C', 'X')) r;
+
+-- fnCustomerHoldStatus(GUIDCustomer, Extra, GUIDOrderToIgnore): what holds a customer's orders:
+-- 3 credit hold, 2 an invoice past its due date unpaid, 1 over its credit limit with the unpaid
+-- invoices, the open orders (but GUIDOrderToIgnore) and Extra, 0 nothing; -1 for no such customer.
+CREATE FUNCTION fnCustomerHoldStatus(GUIDCustomer uuid, Extra numeric, GUIDOrderToIgnore uuid) RETURNS integer LANGUAGE sql STABLE AS $$
+  SELECT COALESCE((SELECT CASE WHEN COALESCE(c.CreditHold, 0) <> 0 THEN 3
+    WHEN EXISTS (SELECT * FROM tbInvoice i WHERE i.GUIDCustomer = c.GUIDCustomer AND i.DueDate < now()
+      AND COALESCE(i.TotalAmount, 0) - COALESCE(i.AmtPaid, 0) > 0) THEN 2
+    WHEN COALESCE(c.CreditLimit, 0) > 0 AND COALESCE(Extra, 0)
+      + (SELECT COALESCE(SUM(COALESCE(i.TotalAmount, 0) - COALESCE(i.AmtPaid, 0)), 0) FROM tbInvoice i WHERE i.GUIDCustomer = c.GUIDCustomer)
+      + (SELECT COALESCE(SUM(o.TotalAmount), 0) FROM tbOrders o WHERE o.GUIDCustomer = c.GUIDCustomer AND COALESCE(o.Type, 'O') IN ('O', 'S')
+        AND COALESCE(o.OrderStatus, '') NOT IN ('C', 'X') AND o.GUIDOrder IS DISTINCT FROM GUIDOrderToIgnore) > c.CreditLimit THEN 1
+    ELSE 0 END FROM tbCustomer c WHERE c.GUIDCustomer = fnCustomerHoldStatus.GUIDCustomer), -1)
+$$;
+
+-- OrderManagementSummary: each order with HoldStatus, '' when nothing holds it: a manual hold,
+-- else (until its credit is approved or its hold released) its customer's hold status.
+CREATE VIEW OrderManagementSummary AS
+  SELECT o.*, (CASE WHEN COALESCE(o.ManualHold, 0) <> 0 THEN 'Manual Hold'
+    WHEN o.CreditApprovalDate IS NOT NULL OR o.HoldReleasedDate IS NOT NULL THEN ''
+    ELSE CASE fnCustomerHoldStatus(o.GUIDCustomer, 0, NULL) WHEN 3 THEN 'Credit Hold' WHEN 2 THEN 'Overdue' WHEN 1 THEN 'Over Limit' ELSE '' END END)::citext AS HoldStatus
+  FROM tbOrders o;
+
+-- LotSerialLocation: where each lot/serial number is in stock: its warehouse and bin location,
+-- with the quantity there from the posted inventory transactions.
+CREATE VIEW LotSerialLocation AS
+  SELECT d.GUIDINVLotSerial, d.GUIDWarehouse, d.GUIDWHLocation, SUM(d.Quantity) AS Quantity
+  FROM tbINVTransactionDetail d WHERE d.PostedToINV = 1 AND d.GUIDINVLotSerial IS NOT NULL
+  GROUP BY d.GUIDINVLotSerial, d.GUIDWarehouse, d.GUIDWHLocation HAVING SUM(d.Quantity) > 0;
+
+-- LocationSummary: each product's stock at each bin location of a warehouse (posted inventory
+-- transactions), Available to pick.
+CREATE VIEW LocationSummary AS
+  SELECT d.GUIDProduct, d.GUIDWarehouse, d.GUIDWHLocation, SUM(d.Quantity) AS Available
+  FROM tbINVTransactionDetail d WHERE d.PostedToINV = 1 GROUP BY d.GUIDProduct, d.GUIDWarehouse, d.GUIDWHLocation;
+
+-- Orders: each order with its customer's ID and name.
+CREATE VIEW Orders AS
+  SELECT o.*, c.CustId AS CustomerID, fnCustomerFullName(o.GUIDCustomer) AS CustomerName
+  FROM tbOrders o LEFT JOIN tbCustomer c ON c.GUIDCustomer = o.GUIDCustomer;
+
+-- Product: each product with its primary UPC (tbProductAlt, XrefType 'UPC').
+CREATE VIEW Product AS
+  SELECT p.*, (SELECT pa.AltProductID FROM tbProductAlt pa WHERE pa.GUIDProduct = p.GUIDProduct AND pa.XrefType = 'UPC'
+    ORDER BY pa.Primary DESC LIMIT 1) AS UPC
+  FROM tbProduct p;
+
+-- ShipmentPicklistDetail: the shipments made from each pick list line (the shipment's items of
+-- the line's order detail), ShipmentNumberSort ordering the numbers by length, then text.
+CREATE VIEW ShipmentPicklistDetail AS
+  SELECT DISTINCT s.*, pld.GUIDPicklist, pld.GUIDPicklistDetail, lpad(s.ShipmentNumber, 25, '0') AS ShipmentNumberSort
+  FROM tbShipment s INNER JOIN tbShipmentOrder so ON so.GUIDShipment = s.GUIDShipment
+  INNER JOIN tbShipmentItem si ON si.GUIDShipmentOrder = so.GUIDShipmentOrder
+  INNER JOIN tbPicklistDetail pld ON pld.GUIDOrderDetail = si.GUIDOrderDetail;
 
 -- The administrator the host example logs on as (host/App.config), with an empty password.
 INSERT INTO tbAccess (ID, Name, Password, Active) VALUES ('ADM', 'Administrator', '', 1);

@@ -2656,6 +2656,13 @@ Public Module ObjectExtensions
         Return Common.ToGuid(This)
     End Function
 
+    ''' <summary>
+    ''' Common.ToGuid for the callers in this namespace, who find this module's ToGuid before it.
+    ''' </summary>
+    Public Function ToGuid(g As Object) As Guid
+        Return Common.ToGuid(g)
+    End Function
+
 
     ''' <summary>
     ''' returns this as an adodb.legacy string
