@@ -99,4 +99,38 @@ Public Class OrderTests
         Assert.AreEqual(Picklist.Status.Cancelled, CType(Interop.NewPicklist(Session, Made(0).GUIDPicklist.ToString()), Picklist).PicklistStatus)
     End Sub
 
+    <Test>
+    Public Sub CustomerCreditStatusFollowsLimitAndHold()
+        Dim Customer = CType(Interop.NewCustomer(Session), Customer)
+        Customer.CustId = "OC" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Customer.CreditLimit = 20D
+        Customer.Update()
+        Assert.AreEqual(0, CInt(Customer.GetCustomerCreditStatus(Session, Customer.GUIDCustomer, 5D, "")))
+        Assert.AreEqual(1, CInt(Customer.GetCustomerCreditStatus(Session, Customer.GUIDCustomer, 25D, "")))
+        Dim Held = Customer.LoadByCustomerID(Session, Customer.CustId)
+        Held.CreditHold = True
+        Held.Update()
+        Assert.AreEqual(3, CInt(Customer.GetCustomerCreditStatus(Session, Customer.GUIDCustomer, 0D, "")))
+        Assert.AreEqual(CreditStatus.UnknownCustomer, Customer.GetCustomerCreditStatus(Session, Guid.NewGuid().ToString(), 0D, ""))
+    End Sub
+
+    <Test>
+    Public Sub OrderIsOpenedFromAServiceIssue()
+        Dim GUIDIssue = Guid.NewGuid()
+        Dim Customer = Documents.Customer.LoadByCustomerID(Session, CustID)
+        Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
+            Exec(Cn, "INSERT INTO tbIssue (GUIDIssue, IssueID, DateOpened) VALUES (@p0, @p1, GETDATE())", GUIDIssue, "I" & GUIDIssue.ToString("N").Substring(0, 8))
+            Exec(Cn, "INSERT INTO tbIssueXref (GUIDIssue, GUIDLink, XrefType, PrimaryReference) VALUES (@p0, @p1, 'CL', 1)", GUIDIssue, Guid.Parse(Customer.GUIDCustomer))
+            Exec(Cn, "INSERT INTO tbOrderDetail (GUIDOrderDetail, GUIDIssue, LineNumber, LineType, Description, QtyOrdered, GUIDEmployee) VALUES (NEWID(), @p0, 1, 'N', 'Labor', 2, NEWID()), (NEWID(), @p0, 2, 'N', 'Parts', 1, NULL)", GUIDIssue)
+        End Using
+        Dim Time = CType(Interop.NewSalesOrderTimeFromIssue(Session, GUIDIssue.ToString()), SalesOrder)
+        Assert.AreEqual(CustID, Time.CustomerID)
+        Assert.AreEqual("Labor", Time.SalesOrderDetails.Single().Description)
+        Dim Materials = CType(Interop.NewSalesOrderMaterialsFromIssue(Session, GUIDIssue.ToString()), SalesOrder)
+        Assert.AreEqual("Parts", Materials.SalesOrderDetails.Single().Description)
+        Materials.CreateSalesOrderDetail().ProductID = ProductID
+        Materials.Update()
+        Assert.AreEqual(3, CInt(Session.Connections.ReturnValue("SELECT COUNT(*) FROM tbOrderDetail WHERE GUIDOrder IS NULL AND GUIDIssue = '" & GUIDIssue.ToString() & "'", Nothing)))
+    End Sub
+
 End Class

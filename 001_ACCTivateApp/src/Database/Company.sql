@@ -114,5 +114,12 @@ CREATE VIEW ShipmentPicklistDetail AS
   INNER JOIN tbShipmentItem si ON si.GUIDShipmentOrder = so.GUIDShipmentOrder
   INNER JOIN tbPicklistDetail pld ON pld.GUIDOrderDetail = si.GUIDOrderDetail;
 
+-- CustomerFullName: each customer's ID as a path from its top parent, "Parent:Child".
+CREATE VIEW CustomerFullName AS
+  WITH RECURSIVE n (GUIDCustomer, FullName) AS (
+    SELECT GUIDCustomer, CustId::text FROM tbCustomer WHERE GUIDParent IS NULL
+    UNION ALL SELECT c.GUIDCustomer, n.FullName || ':' || c.CustId FROM tbCustomer c INNER JOIN n ON c.GUIDParent = n.GUIDCustomer)
+  SELECT GUIDCustomer, FullName::citext AS FullName FROM n;
+
 -- The administrator the host example logs on as (host/App.config), with an empty password.
 INSERT INTO tbAccess (ID, Name, Password, Active) VALUES ('ADM', 'Administrator', '', 1);

@@ -606,19 +606,22 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
         ''' <summary>
         ''' A new order takes the next SalesOrder number here. Lot serial records come first and
-        ''' the header before its lines, except on delete, when the lines go first.
+        ''' the header before its lines, except on delete, when the lines go first. A document
+        ''' opened from a business activity has no header: only its lines are saved.
         ''' </summary>
         Public Sub GenerateUpdateStatements(ByVal Statements As ArrayList) Implements IBusinessLogicObject.GenerateUpdateStatements
             If Not mg.MarkedAsDeleted Then
-                If mg.OrderNumber = "" Then mg.OrderNumber = GetNextNumber(Session, "SalesOrder")
-                If Not ManualUpdatedDate Then mg.UpdatedDate = Now()
-                mg.UpdatedBy = Session.User.LogonID
                 m_INVLotSerials.GenerateUpdateStatements(Statements)
-                Statements.Add(mg.GenerateUpdateStatement(False))
+                If GUIDIssue = "" Then
+                    If mg.OrderNumber = "" Then mg.OrderNumber = GetNextNumber(Session, "SalesOrder")
+                    If Not ManualUpdatedDate Then mg.UpdatedDate = Now()
+                    mg.UpdatedBy = Session.User.LogonID
+                    Statements.Add(mg.GenerateUpdateStatement(False))
+                End If
             End If
             SalesOrderDetails.GenerateUpdateStatements(Statements)
             PaymentAuthorizationList.GenerateUpdateStatements(Statements)
-            If mg.MarkedAsDeleted Then Statements.Add(mg.GenerateUpdateStatement(False))
+            If mg.MarkedAsDeleted AndAlso GUIDIssue = "" Then Statements.Add(mg.GenerateUpdateStatement(False))
         End Sub
 
         ''' <summary>
