@@ -34,7 +34,7 @@ Public Class OrderTests
         Dim GUIDWarehouse = Guid.NewGuid(), GUIDProduct = Guid.NewGuid()
         GUIDBranch = Guid.NewGuid()
         Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
-            For Each Numbers In {"SalesOrder|O", "Picklist|P"}
+            For Each Numbers In {"SalesOrder|O", "Picklist|P", "Inventory|"}
                 Exec(Cn, "INSERT INTO tbNumbers (NumberType, Prefix, NextNumber, LowNumber, HighNumber, NoWrap) SELECT @p0, @p1, 1, 1, 99999, 0 WHERE NOT EXISTS (SELECT * FROM tbNumbers WHERE NumberType = @p0)", Numbers.Split("|"c)(0), Numbers.Split("|"c)(1))
             Next
             Exec(Cn, "INSERT INTO tbWarehouse (GUIDWarehouse, WarehouseID, Description, MaintainInventory, AllowPicklists, Active) VALUES (@p0, @p1, 'Order tests', 1, 1, 1)", GUIDWarehouse, "W" & Suffix)
@@ -131,6 +131,67 @@ Public Class OrderTests
         Materials.CreateSalesOrderDetail().ProductID = ProductID
         Materials.Update()
         Assert.AreEqual(3, CInt(Session.Connections.ReturnValue("SELECT COUNT(*) FROM tbOrderDetail WHERE GUIDOrder IS NULL AND GUIDIssue = '" & GUIDIssue.ToString() & "'", Nothing)))
+    End Sub
+
+    <Test>
+    Public Sub BulkOrderChangesRunInTheBackground()
+        Dim First = NewOrder(1D), Second = NewOrder(2D)
+        Dim Changes = CType(Interop.NewBackgroundOrderChanges(User), BackgroundOrderChanges)
+        Dim Task = Changes.QueueOrderChanges({First.GUIDOrder, Second.GUIDOrder}, New String(,) {{"Reference", "Bulk"}}, False, False)
+        Dim Started = Now
+        While Not Task.Completed AndAlso (Now - Started).TotalSeconds < 60
+            Threading.Thread.Sleep(100)
+        End While
+        Changes.RequestStop()
+        Assert.AreEqual(0, Changes.LogRowCount)
+        Assert.AreEqual("2 orders changed.", CType(Changes.GetResult(), BackgroundResultDocumentNotification).Message)
+        Assert.AreEqual("Bulk", CType(Interop.NewSalesOrder3(Session, Second.GUIDOrder), SalesOrder).Reference)
+    End Sub
+
+    <Test>
+    Public Sub InvoiceTaxStaysLocalWithoutTheAvaTaxLicence()
+        Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
+            Exec(Cn, "DELETE FROM tbTaxCategory WHERE TaxCatID = 'AvaTax'; INSERT INTO tbTaxCategory (GUIDTaxCategory, TaxCatID, Description, ExemptForFreight) VALUES (NEWID(), 'AvaTax', 'AvaTax', 0)")
+        End Using
+        For Each Setting In {"AccountNumber|1100", "LicenseKey|KEY", "URL|https://avatax.invalid"}
+            Session.Company.SetOption("Avalara", Setting.Split("|"c)(0), Setting.Split("|"c)(1))
+        Next
+        Try
+            Dim Order = NewOrder(3D)
+            Order.TaxCategoryID = "AvaTax"
+            ' The trial licence lacks AvaTax, so the invoice is not committed at the service and
+            ' a second submit of the same number is no duplicate there.
+            Assert.IsFalse(App.IsAuthorized(LicenseOption.AvaTax))
+            Dim InvoiceNumber = "T" & Guid.NewGuid().ToString("N").Substring(0, 8)
+            Order.SubmitInvoice(InvoiceNumber, Today)
+            Order.SubmitInvoice(InvoiceNumber, Today)
+            Assert.AreEqual(7.5D, Order.SchedSubTotal)
+        Finally
+            Session.Company.SetOption("Avalara", "AccountNumber", "")
+        End Try
+    End Sub
+
+    <Test>
+    Public Sub AssembliesAreBuiltForOrders()
+        Dim GUIDAssembly = Guid.NewGuid()
+        Dim AssemblyID = "OTA" & GUIDAssembly.ToString("N").Substring(0, 8)
+        Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
+            Exec(Cn, "INSERT INTO tbProduct (GUIDProduct, ProductID, Description, MaintainInventoryType, AssemblyType, Unit, ListPrice, Status) VALUES (@p0, @p1, 'Assembled', 1, 'A', 'EA', 9, 1)", GUIDAssembly, AssemblyID)
+            Exec(Cn, "INSERT INTO tbProductWarehouse (GUIDProduct, GUIDWarehouse, Deleted) SELECT @p0, GUIDWarehouse, 0 FROM tbProductWarehouse WHERE GUIDProduct = (SELECT GUIDProduct FROM tbProduct WHERE ProductID = @p1)", GUIDAssembly, ProductID)
+        End Using
+        Dim Order = CType(Interop.NewSalesOrder(Session), SalesOrder)
+        Order.CustomerID = CustID
+        Order.GUIDBranch = GUIDBranch.ToString("B").ToUpper()
+        Order.CreateSalesOrderDetail().ProductID = AssemblyID
+        Order.SalesOrderDetails(0).QtyOrdered = 2D
+        Order.Schedule()
+        Order.Recompute()
+        Order.Update()
+        Dim Message As String = ""
+        Dim RegNumbers = CType(Interop.NewCommon(), Common).SalesOrder_CreateAssemblies(User, {Order.GUIDOrder}, True, Message)
+        Assert.AreEqual("", Message)
+        Assert.Greater(RegNumbers(0), 0)
+        Assert.AreEqual(2D, CDec(Session.Connections.ReturnValue("SELECT SUM(d.AssemblyQuantity) FROM tbINVTransaction t INNER JOIN tbINVTransactionDetail d ON d.RegNumber = t.RegNumber AND d.TransactionNumber = t.TransactionNumber WHERE t.RegNumber = " & RegNumbers(0), Nothing)))
     End Sub
 
 End Class

@@ -121,5 +121,18 @@ CREATE VIEW CustomerFullName AS
     UNION ALL SELECT c.GUIDCustomer, n.FullName || ':' || c.CustId FROM tbCustomer c INNER JOIN n ON c.GUIDParent = n.GUIDCustomer)
   SELECT GUIDCustomer, FullName::citext AS FullName FROM n;
 
+-- OrderPendingAssemblies: the lines of open orders whose assembled product (types A, C, V) is
+-- backordered, with the AssemblyQuantity still to build: the backorder less what assembly
+-- transactions made for the line already hold.
+CREATE VIEW OrderPendingAssemblies AS
+  SELECT o.GUIDOrder, o.OrderNumber, od.GUIDOrderDetail, od.LineNumber, od.ProductID, od.GUIDProduct, od.GUIDWarehouse,
+    od.QtyBackordered - COALESCE((SELECT SUM(d.AssemblyQuantity) FROM tbINVTransaction t INNER JOIN tbINVTransactionDetail d
+      ON d.RegNumber = t.RegNumber AND d.TransactionNumber = t.TransactionNumber WHERE t.GUIDOrderDetail = od.GUIDOrderDetail), 0) AS AssemblyQuantity
+  FROM tbOrders o INNER JOIN tbOrderDetail od ON od.GUIDOrder = o.GUIDOrder INNER JOIN tbProduct p ON p.GUIDProduct = od.GUIDProduct
+  WHERE COALESCE(o.Type, 'O') IN ('S', 'O') AND COALESCE(o.OrderStatus, '') NOT IN ('C', 'X') AND od.LineType = 'P'
+    AND p.AssemblyType IN ('A', 'C', 'V') AND od.QtyBackordered - COALESCE((SELECT SUM(d.AssemblyQuantity) FROM tbINVTransaction t
+      INNER JOIN tbINVTransactionDetail d ON d.RegNumber = t.RegNumber AND d.TransactionNumber = t.TransactionNumber
+      WHERE t.GUIDOrderDetail = od.GUIDOrderDetail), 0) > 0;
+
 -- The administrator the host example logs on as (host/App.config), with an empty password.
 INSERT INTO tbAccess (ID, Name, Password, Active) VALUES ('ADM', 'Administrator', '', 1);
