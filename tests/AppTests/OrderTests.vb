@@ -41,6 +41,7 @@ Public Class OrderTests
             Exec(Cn, "INSERT INTO tbProduct (GUIDProduct, ProductID, Description, MaintainInventoryType, Unit, ListPrice, Status) VALUES (@p0, @p1, 'Widget', 1, 'EA', 2.5, 1)", GUIDProduct, ProductID)
             Exec(Cn, "INSERT INTO tbProductWarehouse (GUIDProduct, GUIDWarehouse, Deleted) VALUES (@p0, @p1, 0)", GUIDProduct, GUIDWarehouse)
             Exec(Cn, "INSERT INTO tbINVTransactionDetail (GUIDINVTransactionDetail, TransactionType, GUIDProduct, ProductID, GUIDWarehouse, Quantity, PostedToINV) VALUES (NEWID(), 'R', @p0, @p1, @p2, 100, 1)", GUIDProduct, ProductID, GUIDWarehouse)
+            Exec(Cn, "INSERT INTO tbTaxCategory (GUIDTaxCategory, TaxCatID, Description, ExemptForFreight) SELECT NEWID(), 'AvaTax', 'AvaTax', 0 WHERE NOT EXISTS (SELECT * FROM tbTaxCategory WHERE TaxCatID = 'AvaTax')")
             Exec(Cn, "INSERT INTO tbBranch (GUIDBranch, BranchID, Name) VALUES (@p0, @p1, 'Order tests')", GUIDBranch, "B" & Suffix)
         End Using
         Dim Customer = CType(Interop.NewCustomer(Session), Customer)
@@ -150,9 +151,6 @@ Public Class OrderTests
 
     <Test>
     Public Sub InvoiceTaxStaysLocalWithoutTheAvaTaxLicence()
-        Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
-            Exec(Cn, "DELETE FROM tbTaxCategory WHERE TaxCatID = 'AvaTax'; INSERT INTO tbTaxCategory (GUIDTaxCategory, TaxCatID, Description, ExemptForFreight) VALUES (NEWID(), 'AvaTax', 'AvaTax', 0)")
-        End Using
         For Each Setting In {"AccountNumber|1100", "LicenseKey|KEY", "URL|https://avatax.invalid"}
             Session.Company.SetOption("Avalara", Setting.Split("|"c)(0), Setting.Split("|"c)(1))
         Next
