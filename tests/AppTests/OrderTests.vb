@@ -81,7 +81,7 @@ Public Class OrderTests
     End Function
 
     <Test>
-    Public Sub OrderIsRepricedSavedLoadedBackAndPicked()
+    Public Sub OrderIsRepricedSavedLoadedBackPickedAndDeleted()
         Dim Order = NewOrder(4D)
         Dim Loaded = CType(Interop.NewSalesOrder3(Session, Order.GUIDOrder), SalesOrder)
         Assert.AreEqual(Order.OrderNumber, Loaded.OrderNumber)
@@ -98,6 +98,10 @@ Public Class OrderTests
         Pick.Cancel()
         Pick.Update()
         Assert.AreEqual(Picklist.Status.Cancelled, CType(Interop.NewPicklist(Session, Made(0).GUIDPicklist.ToString()), Picklist).PicklistStatus)
+
+        Loaded.Delete()
+        Loaded.Update()
+        Assert.IsNull(SalesOrder.LoadOrder(Session, Order.GUIDOrder))
     End Sub
 
     <Test>
