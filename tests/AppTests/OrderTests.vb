@@ -196,4 +196,16 @@ Public Class OrderTests
         Assert.AreEqual(2D, CDec(Session.Connections.ReturnValue("SELECT SUM(d.AssemblyQuantity) FROM tbINVTransaction t INNER JOIN tbINVTransactionDetail d ON d.RegNumber = t.RegNumber AND d.TransactionNumber = t.TransactionNumber WHERE t.RegNumber = " & RegNumbers(0), Nothing)))
     End Sub
 
+    <Test>
+    Public Sub OrderIsEditedThroughTheHostsRecordsets()
+        Dim Order = NewOrder(1D)
+        Dim Where = " WHERE GUIDOrder = '" & Order.GUIDOrder & "'"
+        Dim Edited = CType(Interop.NewSalesOrder2(Session, Session.Connections.ReturnRS("SELECT * FROM tbOrders" & Where),
+            Session.Connections.ReturnRS("SELECT * FROM tbOrderDetail" & Where), Session.Connections.ReturnRS("SELECT * FROM tbOrderDetailLot WHERE 1 = 0")), SalesOrder)
+        Edited.SalesOrderDetails(0).QtyOrdered = 6D
+        Edited.Recompute()
+        Edited.Update()
+        Assert.AreEqual(15D, CType(Interop.NewSalesOrder3(Session, Order.GUIDOrder), SalesOrder).SubTotal)
+    End Sub
+
 End Class
