@@ -110,7 +110,7 @@ Public Class TSqlRewriter
                     m_Replace(I) = T.Text.Substring(1)
                 Case TSqlTokenType.AsciiStringLiteral
                     ' SQL Server compares strings without their trailing spaces: ' ' is ''
-                    If T.Text.Trim("'"c, " "c) = "" Then m_Replace(I) = "''"
+                    If T.Text.Length > 2 AndAlso T.Text.Substring(1, T.Text.Length - 2).Trim(" "c) = "" Then m_Replace(I) = "''"
                 Case TSqlTokenType.Like
                     m_Replace(I) = "ILIKE"
                 Case TSqlTokenType.Insert
@@ -175,6 +175,8 @@ Public Class TSqlRewriter
             Case "@@SERVERNAME" : Return "'" & Net.Dns.GetHostName().ToUpperInvariant().Replace("'", "''") & "'"
         End Select
         If m_Runner.IsTableVariable(Name) Then Return FoldedName(Name)
+        ' a NULL value goes as the literal: a parameter that is only tested with IS NULL has no type PostgreSQL can infer
+        If IsDBNull(m_Runner.Variable(Name)) Then Return "NULL"
         Dim Index As Integer
         If Not m_ParamIndex.TryGetValue(Name, Index) Then
             Parameters.Add(m_Runner.Variable(Name))
