@@ -56,7 +56,7 @@ Public Class DocumentTests
     End Sub
 
     <Test>
-    Public Sub CustomerIsSavedAndLoadedBackWithAShipTo()
+    Public Sub CustomerIsSavedAndLoadedBackWithAShipToAndAContact()
         Dim ID = "DT" & Guid.NewGuid().ToString("N").Substring(0, 8)
         Dim Customer = CType(Interop.NewCustomer(Session), Customer)
         Customer.CustId = ID
@@ -64,10 +64,12 @@ Public Class DocumentTests
         Dim ShipTo = Customer.CreateCustomerShipTo()
         ShipTo.LocationID = "Dock"
         ShipTo.City = "Springfield"
+        Customer.CreateCustomerContact().Name = "Pat Buyer"
         Customer.Update()
         Dim Loaded = Customer.LoadByCustomerID(Session, ID)
         Assert.AreEqual("Document Tests", Loaded.Name)
         Assert.AreEqual("Springfield", Loaded.FindShipTo("Dock").City)
+        Assert.AreEqual("Pat Buyer", Loaded.CustomerContacts.Single().Name)
     End Sub
 
 End Class
