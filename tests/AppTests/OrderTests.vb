@@ -19,6 +19,7 @@ Public Class OrderTests
     Private CustID As String
     Private ProductID As String
     Private GUIDBranch As Guid
+    Private GUIDPacked As Guid
 
     <OneTimeSetUp>
     Public Sub OpenSession()
@@ -33,6 +34,7 @@ Public Class OrderTests
         ProductID = "OTP" & Suffix
         Dim GUIDWarehouse = Guid.NewGuid(), GUIDProduct = Guid.NewGuid()
         GUIDBranch = Guid.NewGuid()
+        GUIDPacked = Guid.NewGuid()
         Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
             For Each Numbers In {"SalesOrder|O", "Picklist|P", "Inventory|"}
                 Exec(Cn, "INSERT INTO tbNumbers (NumberType, Prefix, NextNumber, LowNumber, HighNumber, NoWrap) SELECT @p0, @p1, 1, 1, 99999, 0 WHERE NOT EXISTS (SELECT * FROM tbNumbers WHERE NumberType = @p0)", Numbers.Split("|"c)(0), Numbers.Split("|"c)(1))
@@ -42,6 +44,7 @@ Public Class OrderTests
             Exec(Cn, "INSERT INTO tbProductWarehouse (GUIDProduct, GUIDWarehouse, Deleted) VALUES (@p0, @p1, 0)", GUIDProduct, GUIDWarehouse)
             Exec(Cn, "INSERT INTO tbINVTransactionDetail (GUIDINVTransactionDetail, TransactionType, GUIDProduct, ProductID, GUIDWarehouse, Quantity, PostedToINV) VALUES (NEWID(), 'R', @p0, @p1, @p2, 100, 1)", GUIDProduct, ProductID, GUIDWarehouse)
             Exec(Cn, "INSERT INTO tbTaxCategory (GUIDTaxCategory, TaxCatID, Description, ExemptForFreight) SELECT NEWID(), 'AvaTax', 'AvaTax', 0 WHERE NOT EXISTS (SELECT * FROM tbTaxCategory WHERE TaxCatID = 'AvaTax')")
+            Exec(Cn, "INSERT INTO tbOrderWorkFlowStatus (GUIDOrderWorkFlowStatus, WorkFlowStatus, Description) VALUES (@p0, 'P', 'Packed')", GUIDPacked)
             Exec(Cn, "INSERT INTO tbBranch (GUIDBranch, BranchID, Name) VALUES (@p0, @p1, 'Order tests')", GUIDBranch, "B" & Suffix)
         End Using
         Dim Customer = CType(Interop.NewCustomer(Session), Customer)
@@ -94,7 +97,10 @@ Public Class OrderTests
         Assert.AreEqual(4D, Pick.Details(0).QtyToPick)
         Picklist.MarkBeingPicked(Session, Pick, Nothing, "'" & Pick.PicklistID & "'", True)
         Assert.AreEqual(Picklist.Status.BeingPicked, Pick.PicklistStatus)
+        Session.Company.SetOption("OrderProcessing", "DefaultPackListPrintedWorkflowStatus", GUIDPacked.ToString("B"))
         Picklist.MarkPackaging(Session, "'" & Pick.PicklistID & "'")
+        Session.Company.SetOption("OrderProcessing", "DefaultPackListPrintedWorkflowStatus", "")
+        Assert.AreEqual(GUIDPacked, CType(Session.Connections.ReturnValue("SELECT GUIDOrderWorkFlowStatus FROM tbOrders WHERE GUIDOrder = '" & Order.GUIDOrder & "'", Nothing), Guid))
         Pick.Cancel()
         Pick.Update()
         Assert.AreEqual(Picklist.Status.Cancelled, CType(Interop.NewPicklist(Session, Made(0).GUIDPicklist.ToString()), Picklist).PicklistStatus)
