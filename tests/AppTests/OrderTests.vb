@@ -148,14 +148,22 @@ Public Class OrderTests
     Public Sub BulkOrderChangesRunInTheBackground()
         Dim First = NewOrder(1D), Second = NewOrder(2D)
         Dim Changes = CType(Interop.NewBackgroundOrderChanges(User), BackgroundOrderChanges)
-        Dim Task = Changes.QueueOrderChanges({First.GUIDOrder, Second.GUIDOrder}, New String(,) {{"Reference", "Bulk"}}, False, False)
-        Dim Started = Now
-        While Not Task.Completed AndAlso (Now - Started).TotalSeconds < 60
-            Threading.Thread.Sleep(100)
-        End While
-        Changes.RequestStop()
+        For Each Setting In {"Inventory|MultipleBinLocations", "OrderProcessing|AdvancedPicking"}
+            Session.Company.SetOption(Setting.Split("|"c)(0), Setting.Split("|"c)(1), "True")
+        Next
+        Try
+            Dim Task = Changes.QueueOrderChanges({First.GUIDOrder, Second.GUIDOrder}, New String(,) {{"Reference", "Bulk"}}, True, True)
+            Dim Started = Now
+            While Not Task.Completed AndAlso (Now - Started).TotalSeconds < 60
+                Threading.Thread.Sleep(100)
+            End While
+            Changes.RequestStop()
+        Finally
+            Session.Company.SetOption("OrderProcessing", "AdvancedPicking", "")
+            Session.Company.SetOption("Inventory", "MultipleBinLocations", "")
+        End Try
         Assert.AreEqual(0, Changes.LogRowCount)
-        Assert.AreEqual("2 orders changed.", CType(Changes.GetResult(), BackgroundResultDocumentNotification).Message)
+        Assert.AreEqual("2 orders changed.  1 picklist created.", CType(Changes.GetResult(), BackgroundResultDocumentNotification).Message)
         Assert.AreEqual("Bulk", CType(Interop.NewSalesOrder3(Session, Second.GUIDOrder), SalesOrder).Reference)
     End Sub
 
