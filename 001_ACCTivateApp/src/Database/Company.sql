@@ -166,6 +166,13 @@ CREATE VIEW Product AS
       WHEN 100 THEN 'Labor' WHEN 101 THEN 'Other charge' WHEN 102 THEN 'Shipping' END)::citext AS ItemType
   FROM tbProduct p LEFT JOIN tbProductClass pc ON pc.GUIDProductClass = p.GUIDProductClass LEFT JOIN tbVendor v ON v.GUIDVendor = p.GUIDPreferredVendor;
 
+-- PicklistOrder: each order on a pick list with the list's status, and NothingPicked (1 while no
+-- line of the order on that list has a quantity picked).
+CREATE VIEW PicklistOrder AS
+  SELECT plo.*, pl.PicklistID, pl.PicklistStatus, CASE WHEN EXISTS (SELECT * FROM tbPicklistDetail pld WHERE pld.GUIDPicklist = plo.GUIDPicklist
+    AND pld.GUIDOrder = plo.GUIDOrder AND COALESCE(pld.QtyPicked, 0) <> 0) THEN 0 ELSE 1 END AS NothingPicked
+  FROM tbPicklistOrder plo INNER JOIN tbPicklist pl ON pl.GUIDPicklist = plo.GUIDPicklist;
+
 -- ProductWarehouseSummary: each product's warehouse row with its product and warehouse IDs and
 -- its stock: QtyOnHand from the posted inventory transactions, QtyReserved and QtyBackordered from
 -- the lines of open orders, Available, what is on hand and not reserved, and QuantityOnOrder, what
@@ -244,6 +251,47 @@ CREATE VIEW BusinessActivityRelatedItems AS
     UNION ALL SELECT PONumber, NULL FROM tbPO WHERE x.XrefType = 'PO' AND GUIDPO = x.GUIDLink
     UNION ALL SELECT VendorID, Name FROM tbVendor WHERE x.XrefType = 'V' AND GUIDVendor = x.GUIDLink
     UNION ALL SELECT IssueID, Description FROM tbIssue WHERE x.XrefType = 'I' AND GUIDIssue = x.GUIDLink) r (RelatedItem, RelatedItemDescription) ON true;
+
+-- LotSerialLocation: where each lot/serial number is in stock: its warehouse and bin location,
+-- with the quantity there from the posted inventory transactions.
+CREATE VIEW LotSerialLocation AS
+  SELECT d.GUIDINVLotSerial, d.GUIDWarehouse, d.GUIDWHLocation, SUM(d.Quantity) AS Quantity
+  FROM tbINVTransactionDetail d WHERE d.PostedToINV = 1 AND d.GUIDINVLotSerial IS NOT NULL
+  GROUP BY d.GUIDINVLotSerial, d.GUIDWarehouse, d.GUIDWHLocation HAVING SUM(d.Quantity) > 0;
+
+-- LocationSummary: each product's stock at each bin location of a warehouse (posted inventory
+-- transactions), Available to pick.
+CREATE VIEW LocationSummary AS
+  SELECT d.GUIDProduct, d.GUIDWarehouse, d.GUIDWHLocation, SUM(d.Quantity) AS Available
+  FROM tbINVTransactionDetail d WHERE d.PostedToINV = 1 GROUP BY d.GUIDProduct, d.GUIDWarehouse, d.GUIDWHLocation;
+
+-- ShipmentPicklistDetail: the shipments made from each pick list line (the shipment's items of
+-- the line's order detail), ShipmentNumberSort ordering the numbers by length, then text.
+CREATE VIEW ShipmentPicklistDetail AS
+  SELECT DISTINCT s.*, pld.GUIDPicklist, pld.GUIDPicklistDetail, lpad(s.ShipmentNumber, 25, '0') AS ShipmentNumberSort
+  FROM tbShipment s INNER JOIN tbShipmentOrder so ON so.GUIDShipment = s.GUIDShipment
+  INNER JOIN tbShipmentItem si ON si.GUIDShipmentOrder = so.GUIDShipmentOrder
+  INNER JOIN tbPicklistDetail pld ON pld.GUIDOrderDetail = si.GUIDOrderDetail;
+
+-- CustomerFullName: each customer's ID as a path from its top parent, "Parent:Child".
+CREATE VIEW CustomerFullName AS
+  WITH RECURSIVE n (GUIDCustomer, FullName) AS (
+    SELECT GUIDCustomer, CustId::text FROM tbCustomer WHERE GUIDParent IS NULL
+    UNION ALL SELECT c.GUIDCustomer, n.FullName || ':' || c.CustId FROM tbCustomer c INNER JOIN n ON c.GUIDParent = n.GUIDCustomer)
+  SELECT GUIDCustomer, FullName::citext AS FullName FROM n;
+
+-- OrderPendingAssemblies: the lines of open orders whose assembled product (types A, C, V) is
+-- backordered, with the AssemblyQuantity still to build: the backorder less what assembly
+-- transactions made for the line already hold.
+CREATE VIEW OrderPendingAssemblies AS
+  SELECT o.GUIDOrder, o.OrderNumber, od.GUIDOrderDetail, od.LineNumber, od.ProductID, od.GUIDProduct, od.GUIDWarehouse,
+    od.QtyBackordered - COALESCE((SELECT SUM(d.AssemblyQuantity) FROM tbINVTransaction t INNER JOIN tbINVTransactionDetail d
+      ON d.RegNumber = t.RegNumber AND d.TransactionNumber = t.TransactionNumber WHERE t.GUIDOrderDetail = od.GUIDOrderDetail), 0) AS AssemblyQuantity
+  FROM tbOrders o INNER JOIN tbOrderDetail od ON od.GUIDOrder = o.GUIDOrder INNER JOIN tbProduct p ON p.GUIDProduct = od.GUIDProduct
+  WHERE COALESCE(o.Type, 'O') IN ('S', 'O') AND COALESCE(o.OrderStatus, '') NOT IN ('C', 'X') AND od.LineType = 'P'
+    AND p.AssemblyType IN ('A', 'C', 'V') AND od.QtyBackordered - COALESCE((SELECT SUM(d.AssemblyQuantity) FROM tbINVTransaction t
+      INNER JOIN tbINVTransactionDetail d ON d.RegNumber = t.RegNumber AND d.TransactionNumber = t.TransactionNumber
+      WHERE t.GUIDOrderDetail = od.GUIDOrderDetail), 0) > 0;
 
 -- The administrator the host example logs on as (host/App.config), with an empty password.
 INSERT INTO tbAccess (ID, Name, Password, Active) VALUES ('ADM', 'Administrator', '', 1);

@@ -1,0 +1,225 @@
+Imports System.Data.SqlClient
+Imports ACCTivateApp.ACCTivate
+Imports ACCTivateApp.ACCTivate.Documents
+Imports ACCTivateApp.ACCTivateAppInterfaces
+
+' Sales-order and customer jobs through ComInterop, against the SQL Server stand-in
+' (stubs/SqlServer, which .ci/run starts). The setup writes a product with a list price in a
+' warehouse, and a customer, as the company's own screens would.
+<TestFixture>
+Public Class OrderTests
+
+    Private Const CompanyID As String = "TEST"
+    Private Const Logon As String = "ORD"
+    Private Const Password As String = "pw3"
+    Private Interop As ComInterop
+    Private App As Application
+    Private User As User
+    Private Session As Session
+    Private CustID As String
+    Private ProductID As String
+    Private GUIDBranch As Guid
+    Private GUIDPacked As Guid
+
+    <OneTimeSetUp>
+    Public Sub OpenSession()
+        Dim Folder = MakeInstallationFolder("OrderTests", CompanyID)
+        Interop = New ComInterop
+        App = Interop.NewApplication2(Interop.NewApplicationConfiguration3("Acctivate", "1.0", Folder), ENAllocApplicationLicense.ALLOCATION)
+        AddUser(App, CompanyID, Logon, Password)
+        User = CType(App.OpenUser(CompanyID, Logon, Password, Environment.MachineName, True), User)
+        Session = CType(User.OpenSession(), Session)
+        Dim Suffix = Guid.NewGuid().ToString("N").Substring(0, 8)
+        CustID = "OT" & Suffix
+        ProductID = "OTP" & Suffix
+        Dim GUIDWarehouse = Guid.NewGuid(), GUIDProduct = Guid.NewGuid()
+        GUIDBranch = Guid.NewGuid()
+        GUIDPacked = Guid.NewGuid()
+        Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
+            For Each Numbers In {"SalesOrder|O", "Picklist|P", "Inventory|"}
+                Exec(Cn, "INSERT INTO tbNumbers (NumberType, Prefix, NextNumber, LowNumber, HighNumber, NoWrap) SELECT @p0, @p1, 1, 1, 99999, 0 WHERE NOT EXISTS (SELECT * FROM tbNumbers WHERE NumberType = @p0)", Numbers.Split("|"c)(0), Numbers.Split("|"c)(1))
+            Next
+            Exec(Cn, "INSERT INTO tbWarehouse (GUIDWarehouse, WarehouseID, Description, MaintainInventory, AllowPicklists, Active) VALUES (@p0, @p1, 'Order tests', 1, 1, 1)", GUIDWarehouse, "W" & Suffix)
+            Exec(Cn, "INSERT INTO tbProduct (GUIDProduct, ProductID, Description, MaintainInventoryType, Unit, ListPrice, Status) VALUES (@p0, @p1, 'Widget', 1, 'EA', 2.5, 1)", GUIDProduct, ProductID)
+            Exec(Cn, "INSERT INTO tbProductWarehouse (GUIDProduct, GUIDWarehouse, Deleted) VALUES (@p0, @p1, 0)", GUIDProduct, GUIDWarehouse)
+            Exec(Cn, "INSERT INTO tbINVTransactionDetail (GUIDINVTransactionDetail, TransactionType, GUIDProduct, ProductID, GUIDWarehouse, Quantity, PostedToINV) VALUES (NEWID(), 'R', @p0, @p1, @p2, 100, 1)", GUIDProduct, ProductID, GUIDWarehouse)
+            Exec(Cn, "INSERT INTO tbTaxCategory (GUIDTaxCategory, TaxCatID, Description, ExemptForFreight) SELECT NEWID(), 'AvaTax', 'AvaTax', 0 WHERE NOT EXISTS (SELECT * FROM tbTaxCategory WHERE TaxCatID = 'AvaTax')")
+            Exec(Cn, "INSERT INTO tbOrderWorkFlowStatus (GUIDOrderWorkFlowStatus, WorkFlowStatus, Description) VALUES (@p0, 'P', 'Packed')", GUIDPacked)
+            Exec(Cn, "INSERT INTO tbBranch (GUIDBranch, BranchID, Name) VALUES (@p0, @p1, 'Order tests')", GUIDBranch, "B" & Suffix)
+        End Using
+        Dim Customer = CType(Interop.NewCustomer(Session), Customer)
+        Customer.CustId = CustID
+        Customer.Name = "Order Tests"
+        Customer.Update()
+    End Sub
+
+    <OneTimeTearDown>
+    Public Sub CloseApplication()
+        If Session IsNot Nothing Then Session.Dispose()
+        If User IsNot Nothing Then User.Dispose()
+        If App IsNot Nothing Then App.Close()
+    End Sub
+
+    Private Shared Sub Exec(ByVal Cn As SqlConnection, ByVal Sql As String, ByVal ParamArray Values() As Object)
+        Using Cmd As New SqlCommand(Sql, Cn)
+            For i = 0 To Values.Length - 1
+                Cmd.Parameters.AddWithValue("@p" & i, Values(i))
+            Next
+            Cmd.ExecuteNonQuery()
+        End Using
+    End Sub
+
+    Private Function NewOrder(ByVal Quantity As Decimal) As SalesOrder
+        Dim Order = CType(Interop.NewSalesOrder(Session), SalesOrder)
+        Order.CustomerID = CustID
+        Order.GUIDBranch = GUIDBranch.ToString("B").ToUpper()
+        Dim Line = Order.CreateSalesOrderDetail()
+        Line.ProductID = ProductID
+        Line.QtyOrdered = Quantity
+        Order.Reprice()
+        Order.Schedule()
+        Order.Recompute()
+        Order.Update()
+        Return Order
+    End Function
+
+    <Test>
+    Public Sub OrderIsRepricedSavedLoadedBackPickedAndDeleted()
+        Dim Order = NewOrder(4D)
+        Dim Loaded = CType(Interop.NewSalesOrder3(Session, Order.GUIDOrder), SalesOrder)
+        Assert.AreEqual(Order.OrderNumber, Loaded.OrderNumber)
+        Assert.AreEqual(1, Loaded.SalesOrderDetails.Count)
+        Assert.AreEqual(10D, Loaded.SubTotal)
+
+        Dim Made = Picklist.CreateAndUpdatePicklists(Session, {Guid.Parse(Order.GUIDOrder)}, "", False)
+        Assert.AreEqual(1, Made.Count)
+        Dim Pick = CType(Interop.NewPicklist(Session, Made(0).GUIDPicklist.ToString()), Picklist)
+        Assert.AreEqual(4D, Pick.Details(0).QtyToPick)
+        Picklist.MarkBeingPicked(Session, Pick, Nothing, "'" & Pick.PicklistID & "'", True)
+        Assert.AreEqual(Picklist.Status.BeingPicked, Pick.PicklistStatus)
+        Session.Company.SetOption("OrderProcessing", "DefaultPackListPrintedWorkflowStatus", GUIDPacked.ToString("B"))
+        Picklist.MarkPackaging(Session, "'" & Pick.PicklistID & "'")
+        Session.Company.SetOption("OrderProcessing", "DefaultPackListPrintedWorkflowStatus", "")
+        Assert.AreEqual(GUIDPacked, CType(Session.Connections.ReturnValue("SELECT GUIDOrderWorkFlowStatus FROM tbOrders WHERE GUIDOrder = '" & Order.GUIDOrder & "'", Nothing), Guid))
+        Pick.Cancel()
+        Pick.Update()
+        Assert.AreEqual(Picklist.Status.Cancelled, CType(Interop.NewPicklist(Session, Made(0).GUIDPicklist.ToString()), Picklist).PicklistStatus)
+
+        Loaded.Delete()
+        Loaded.Update()
+        Assert.IsNull(SalesOrder.LoadOrder(Session, Order.GUIDOrder))
+    End Sub
+
+    <Test>
+    Public Sub CustomerCreditStatusFollowsLimitAndHold()
+        Dim Customer = CType(Interop.NewCustomer(Session), Customer)
+        Customer.CustId = "OC" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Customer.CreditLimit = 20D
+        Customer.Update()
+        Assert.AreEqual(0, CInt(Customer.GetCustomerCreditStatus(Session, Customer.GUIDCustomer, 5D, "")))
+        Assert.AreEqual(1, CInt(Customer.GetCustomerCreditStatus(Session, Customer.GUIDCustomer, 25D, "")))
+        Dim Held = Customer.LoadByCustomerID(Session, Customer.CustId)
+        Held.CreditHold = True
+        Held.Update()
+        Assert.AreEqual(3, CInt(Customer.GetCustomerCreditStatus(Session, Customer.GUIDCustomer, 0D, "")))
+        Assert.AreEqual(CreditStatus.UnknownCustomer, Customer.GetCustomerCreditStatus(Session, Guid.NewGuid().ToString(), 0D, ""))
+    End Sub
+
+    <Test>
+    Public Sub OrderIsOpenedFromAServiceIssue()
+        Dim GUIDIssue = Guid.NewGuid()
+        Dim Customer = Documents.Customer.LoadByCustomerID(Session, CustID)
+        Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
+            Exec(Cn, "INSERT INTO tbIssue (GUIDIssue, IssueID, DateOpened) VALUES (@p0, @p1, GETDATE())", GUIDIssue, "I" & GUIDIssue.ToString("N").Substring(0, 8))
+            Exec(Cn, "INSERT INTO tbIssueXref (GUIDIssue, GUIDLink, XrefType, PrimaryReference) VALUES (@p0, @p1, 'CL', 1)", GUIDIssue, Guid.Parse(Customer.GUIDCustomer))
+            Exec(Cn, "INSERT INTO tbOrderDetail (GUIDOrderDetail, GUIDIssue, LineNumber, LineType, Description, QtyOrdered, GUIDEmployee) VALUES (NEWID(), @p0, 1, 'N', 'Labor', 2, NEWID()), (NEWID(), @p0, 2, 'N', 'Parts', 1, NULL)", GUIDIssue)
+        End Using
+        Dim Time = CType(Interop.NewSalesOrderTimeFromIssue(Session, GUIDIssue.ToString()), SalesOrder)
+        Assert.AreEqual(CustID, Time.CustomerID)
+        Assert.AreEqual("Labor", Time.SalesOrderDetails.Single().Description)
+        Dim Materials = CType(Interop.NewSalesOrderMaterialsFromIssue(Session, GUIDIssue.ToString()), SalesOrder)
+        Assert.AreEqual("Parts", Materials.SalesOrderDetails.Single().Description)
+        Materials.CreateSalesOrderDetail().ProductID = ProductID
+        Materials.Update()
+        Assert.AreEqual(3, CInt(Session.Connections.ReturnValue("SELECT COUNT(*) FROM tbOrderDetail WHERE GUIDOrder IS NULL AND GUIDIssue = '" & GUIDIssue.ToString() & "'", Nothing)))
+    End Sub
+
+    <Test>
+    Public Sub BulkOrderChangesRunInTheBackground()
+        Dim First = NewOrder(1D), Second = NewOrder(2D)
+        Dim Changes = CType(Interop.NewBackgroundOrderChanges(User), BackgroundOrderChanges)
+        For Each Setting In {"Inventory|MultipleBinLocations", "OrderProcessing|AdvancedPicking"}
+            Session.Company.SetOption(Setting.Split("|"c)(0), Setting.Split("|"c)(1), "True")
+        Next
+        Try
+            Dim Task = Changes.QueueOrderChanges({First.GUIDOrder, Second.GUIDOrder}, New String(,) {{"Reference", "Bulk"}}, True, True)
+            Dim Started = Now
+            While Not Task.Completed AndAlso (Now - Started).TotalSeconds < 60
+                Threading.Thread.Sleep(100)
+            End While
+            Changes.RequestStop()
+        Finally
+            Session.Company.SetOption("OrderProcessing", "AdvancedPicking", "")
+            Session.Company.SetOption("Inventory", "MultipleBinLocations", "")
+        End Try
+        Assert.AreEqual(0, Changes.LogRowCount)
+        Assert.AreEqual("2 orders changed.  1 picklist created.", CType(Changes.GetResult(), BackgroundResultDocumentNotification).Message)
+        Assert.AreEqual("Bulk", CType(Interop.NewSalesOrder3(Session, Second.GUIDOrder), SalesOrder).Reference)
+    End Sub
+
+    <Test>
+    Public Sub InvoiceTaxStaysLocalWithoutTheAvaTaxLicence()
+        For Each Setting In {"AccountNumber|1100", "LicenseKey|KEY", "URL|https://avatax.invalid"}
+            Session.Company.SetOption("Avalara", Setting.Split("|"c)(0), Setting.Split("|"c)(1))
+        Next
+        Try
+            Dim Order = NewOrder(3D)
+            Order.TaxCategoryID = "AvaTax"
+            ' The trial licence lacks AvaTax, so the invoice is not committed at the service and
+            ' a second submit of the same number is no duplicate there.
+            Assert.IsFalse(App.IsAuthorized(LicenseOption.AvaTax))
+            Dim InvoiceNumber = "T" & Guid.NewGuid().ToString("N").Substring(0, 8)
+            Order.SubmitInvoice(InvoiceNumber, Today)
+            Order.SubmitInvoice(InvoiceNumber, Today)
+            Assert.AreEqual(7.5D, Order.SchedSubTotal)
+        Finally
+            Session.Company.SetOption("Avalara", "AccountNumber", "")
+        End Try
+    End Sub
+
+    <Test>
+    Public Sub AssembliesAreBuiltForOrders()
+        Dim GUIDAssembly = Guid.NewGuid()
+        Dim AssemblyID = "OTA" & GUIDAssembly.ToString("N").Substring(0, 8)
+        Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
+            Exec(Cn, "INSERT INTO tbProduct (GUIDProduct, ProductID, Description, MaintainInventoryType, AssemblyType, Unit, ListPrice, Status) VALUES (@p0, @p1, 'Assembled', 1, 'A', 'EA', 9, 1)", GUIDAssembly, AssemblyID)
+            Exec(Cn, "INSERT INTO tbProductWarehouse (GUIDProduct, GUIDWarehouse, Deleted) SELECT @p0, GUIDWarehouse, 0 FROM tbProductWarehouse WHERE GUIDProduct = (SELECT GUIDProduct FROM tbProduct WHERE ProductID = @p1)", GUIDAssembly, ProductID)
+        End Using
+        Dim Order = CType(Interop.NewSalesOrder(Session), SalesOrder)
+        Order.CustomerID = CustID
+        Order.GUIDBranch = GUIDBranch.ToString("B").ToUpper()
+        Order.CreateSalesOrderDetail().ProductID = AssemblyID
+        Order.SalesOrderDetails(0).QtyOrdered = 2D
+        Order.Schedule()
+        Order.Recompute()
+        Order.Update()
+        Dim Message As String = ""
+        Dim RegNumbers = CType(Interop.NewCommon(), Common).SalesOrder_CreateAssemblies(User, {Order.GUIDOrder}, True, Message)
+        Assert.AreEqual("", Message)
+        Assert.Greater(RegNumbers(0), 0)
+        Assert.AreEqual(2D, CDec(Session.Connections.ReturnValue("SELECT SUM(d.AssemblyQuantity) FROM tbINVTransaction t INNER JOIN tbINVTransactionDetail d ON d.RegNumber = t.RegNumber AND d.TransactionNumber = t.TransactionNumber WHERE t.RegNumber = " & RegNumbers(0), Nothing)))
+    End Sub
+
+    <Test>
+    Public Sub OrderIsEditedThroughTheHostsRecordsets()
+        Dim Order = NewOrder(1D)
+        Dim Where = " WHERE GUIDOrder = '" & Order.GUIDOrder & "'"
+        Dim Edited = CType(Interop.NewSalesOrder2(Session, Session.Connections.ReturnRS("SELECT * FROM tbOrders" & Where),
+            Session.Connections.ReturnRS("SELECT * FROM tbOrderDetail" & Where), Session.Connections.ReturnRS("SELECT * FROM tbOrderDetailLot WHERE 1 = 0")), SalesOrder)
+        Edited.SalesOrderDetails(0).QtyOrdered = 6D
+        Edited.Recompute()
+        Edited.Update()
+        Assert.AreEqual(15D, CType(Interop.NewSalesOrder3(Session, Order.GUIDOrder), SalesOrder).SubTotal)
+    End Sub
+
+End Class
