@@ -127,23 +127,19 @@ CREATE VIEW PO AS
     concat_ws(E'\n', v.Address1, v.Address2, v.Address3, v.Address4, concat_ws(' ', v.City, v.State, v.Zip), v.Country)::citext AS SupplierAddress,
     concat_ws(E'\n', v.Address1, v.Address2, v.Address3, v.Address4, concat_ws(' ', v.City, v.State, v.Zip), v.Country)::citext AS SupplierBillAddress,
     concat_ws(E'\n', p.ShipToAddress1, p.ShipToAddress2, p.ShipToAddress3, p.ShipToAddress4, concat_ws(' ', p.ShipToCity, p.ShipToState, p.ShipToZip), p.ShipToCountry)::citext AS ShipToAddress,
-    r.Received AS TotalAmountReceived, p.TotalAmount - COALESCE(r.Received, 0) AS TotalAmountOutstanding,
-    (SELECT SUM(pi.Amount) FROM tbPOInvoice pi WHERE pi.GUIDPO = p.GUIDPO) AS TotalAmountInvoiced,
     COALESCE(p.TotalAmount / NULLIF(p.ExchangeRate, 0), p.TotalAmount) AS ForeignTotalAmount,
     COALESCE(p.TotalAmountApproved / NULLIF(p.ExchangeRate, 0), p.TotalAmountApproved) AS ForeignTotalAmountApproved,
     COALESCE(p.SubTotalAmountApproved / NULLIF(p.ExchangeRate, 0), p.SubTotalAmountApproved) AS ForeignSubTotalAmountApproved,
     COALESCE(p.ApprovedInvoiceDiscountAmount / NULLIF(p.ExchangeRate, 0), p.ApprovedInvoiceDiscountAmount) AS ForeignApprovedInvoiceDiscountAmount,
-    COALESCE((SELECT SUM(pi.Amount) FROM tbPOInvoice pi WHERE pi.GUIDPO = p.GUIDPO) / NULLIF(p.ExchangeRate, 0), (SELECT SUM(pi.Amount) FROM tbPOInvoice pi WHERE pi.GUIDPO = p.GUIDPO)) AS ForeignTotalAmountInvoiced,
-    COALESCE(r.Received / NULLIF(p.ExchangeRate, 0), r.Received) AS ForeignTotalAmountReceived,
-    COALESCE((p.TotalAmount - COALESCE(r.Received, 0)) / NULLIF(p.ExchangeRate, 0), p.TotalAmount - COALESCE(r.Received, 0)) AS ForeignTotalAmountOutstanding,
+    COALESCE(p.TotalAmountInvoiced / NULLIF(p.ExchangeRate, 0), p.TotalAmountInvoiced) AS ForeignTotalAmountInvoiced,
+    COALESCE(p.TotalAmountReceived / NULLIF(p.ExchangeRate, 0), p.TotalAmountReceived) AS ForeignTotalAmountReceived,
+    COALESCE(p.TotalAmountOutstanding / NULLIF(p.ExchangeRate, 0), p.TotalAmountOutstanding) AS ForeignTotalAmountOutstanding,
     COALESCE(p.TotalOtherAmount / NULLIF(p.ExchangeRate, 0), p.TotalOtherAmount) AS ForeignTotalOtherAmount,
     COALESCE(p.SalesTax / NULLIF(p.ExchangeRate, 0), p.SalesTax) AS ForeignSalesTax,
     COALESCE(p.SalesTaxAmountApproved / NULLIF(p.ExchangeRate, 0), p.SalesTaxAmountApproved) AS ForeignSalesTaxAmountApproved
   FROM tbPO p LEFT JOIN tbVendor v ON v.GUIDVendor = p.GUIDVendor LEFT JOIN tbOrders o ON o.GUIDOrder = p.GUIDOrder LEFT JOIN tbCurrency cur ON cur.GUIDCurrency = v.GUIDCurrency
     LEFT JOIN tbVendorType vt ON vt.GUIDVendorType = v.GUIDVendorType LEFT JOIN tbTermsCode t ON t.GUIDTerms = p.GUIDTerms
-    LEFT JOIN tbGLAccount ap ON ap.GUIDAccount = p.GUIDAPAccount LEFT JOIN tbGLAccount pa ON pa.GUIDAccount = p.GUIDPurchaseAccount LEFT JOIN tbWarehouse w ON w.GUIDWarehouse = p.GUIDWarehouse
-    LEFT JOIN LATERAL (SELECT SUM(td.Amount) AS Received FROM tbINVTransactionDetail td INNER JOIN tbPODetail pd ON pd.GUIDPODetail = td.GUIDPODetail
-      WHERE pd.GUIDPO = p.GUIDPO AND td.TransactionType = 'R') r ON true;
+    LEFT JOIN tbGLAccount ap ON ap.GUIDAccount = p.GUIDAPAccount LEFT JOIN tbGLAccount pa ON pa.GUIDAccount = p.GUIDPurchaseAccount LEFT JOIN tbWarehouse w ON w.GUIDWarehouse = p.GUIDWarehouse;
 
 CREATE VIEW POInvoice AS
   SELECT i.*, v.VendorID, v.Name AS SupplierName, p.PONumber, cur.CurrencyCode, cur.CurrencyCode AS CurrencyName,
