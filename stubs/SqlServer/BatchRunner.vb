@@ -240,7 +240,7 @@ Public Class BatchRunner
     End Sub
 
     ' Values are passed as $n parameters of unknown type, so PostgreSQL infers their types as it does
-    ' for literals; numbers and dates go with their own type, binary values as bytea. An indeterminate type (a bare "$1 IS NULL") is retried as text.
+    ' for literals; numbers, dates and GUIDs go with their own type, binary values as bytea. An indeterminate type (a bare "$1 IS NULL") is retried as text.
     Private Function NewCommand(Sql As String, Values As List(Of Object), Optional AsText As Boolean = False) As NpgsqlCommand
         If Environment.GetEnvironmentVariable("SQLSERVER_TRACE") = "1" Then Console.WriteLine(DateTime.Now.ToString("ss.fff") & "  -> " & Sql)
         Dim Cmd As New NpgsqlCommand(Sql, m_S.Pg, m_S.Tx)
@@ -249,6 +249,8 @@ Public Class BatchRunner
                 Cmd.Parameters.Add(New NpgsqlParameter With {.NpgsqlDbType = NpgsqlDbType.Bytea, .Value = Value})
             ElseIf TypeOf Value Is Integer OrElse TypeOf Value Is Long OrElse TypeOf Value Is Decimal OrElse TypeOf Value Is Double Then
                 Cmd.Parameters.Add(New NpgsqlParameter With {.Value = Value})
+            ElseIf TypeOf Value Is Guid Then
+                Cmd.Parameters.Add(New NpgsqlParameter With {.NpgsqlDbType = NpgsqlDbType.Uuid, .Value = Value})
             ElseIf TypeOf Value Is DateTime Then
                 Cmd.Parameters.Add(New NpgsqlParameter With {.NpgsqlDbType = NpgsqlDbType.Timestamp, .Value = DateTime.SpecifyKind(CDate(Value), DateTimeKind.Unspecified)})
             Else

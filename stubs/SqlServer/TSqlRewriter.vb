@@ -172,6 +172,8 @@ Public Class TSqlRewriter
             Case "@@SERVERNAME" : Return "'" & Net.Dns.GetHostName().ToUpperInvariant().Replace("'", "''") & "'"
         End Select
         If m_Runner.IsTableVariable(Name) Then Return FoldedName(Name)
+        ' A null goes as NULL, typed where it stands: a null $n can't be typed in "@p IS NULL OR c = @p".
+        If IsDBNull(m_Runner.Variable(Name)) Then Return "NULL"
         Dim Index As Integer
         If Not m_ParamIndex.TryGetValue(Name, Index) Then
             Parameters.Add(m_Runner.Variable(Name))
@@ -314,6 +316,8 @@ Public Class TSqlRewriter
         ' alias = expr, and 'alias' as a string
         Public Overrides Sub Visit(Node As SelectScalarExpression)
             If Node.ColumnName Is Nothing Then Return
+            ' NULL AS GUIDx is a uuid, as the schema's GUID columns are (a bare NULL in a derived table is text, which a UNION with them refuses)
+            If TypeOf Node.Expression Is NullLiteral AndAlso Node.ColumnName.Value.StartsWith("GUID", StringComparison.OrdinalIgnoreCase) Then R.Append(Node.Expression.LastTokenIndex, "::uuid")
             Dim AliasText As String = FoldedName(Node.ColumnName.Value)
             If Node.ColumnName.FirstTokenIndex < Node.Expression.FirstTokenIndex Then
                 R.Drop(Node.ColumnName.FirstTokenIndex, Node.Expression.FirstTokenIndex - 1)

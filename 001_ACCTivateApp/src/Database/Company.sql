@@ -40,5 +40,26 @@ CREATE VIEW ProductAltUnit AS
   UNION ALL SELECT p.GUIDProduct, pu.BaseUnit, pu.Unit, pu.Factor
   FROM tbProduct p INNER JOIN tbProductUnit pu ON pu.BaseUnit = p.Unit AND pu.Unit <> p.Unit;
 
+-- PicklistOrder: each order on a pick list with the list's status; NothingPicked is 1 while no
+-- line of the order on that list is picked.
+CREATE VIEW PicklistOrder AS
+  SELECT plo.*, pl.PicklistStatus, (CASE WHEN EXISTS (SELECT 1 FROM tbPicklistDetail d WHERE d.GUIDPicklist = plo.GUIDPicklist
+    AND d.GUIDOrder = plo.GUIDOrder AND COALESCE(d.QtyPicked, 0) <> 0) THEN 0 ELSE 1 END) AS NothingPicked
+  FROM tbPicklistOrder plo INNER JOIN tbPicklist pl ON pl.GUIDPicklist = plo.GUIDPicklist;
+
+-- Orders and Product: the orders with their ship-to location's ID, and the products, as the
+-- shipment and inventory exports read them.
+CREATE VIEW Orders AS
+  SELECT o.*, l.LocationID FROM tbOrders o LEFT JOIN tbCustomerShip l ON l.GUIDLocation = o.GUIDLocation;
+CREATE VIEW Product AS SELECT * FROM tbProduct;
+
+-- ProductAvailabilityByTemplate: for each import template, every product with the quantity its
+-- inventory transactions bring in (in stocking and in sales units alike).
+CREATE VIEW ProductAvailabilityByTemplate AS
+  SELECT i.TemplateID, p.GUIDProduct, p.ProductID, COALESCE(q.Available, 0) AS Available, COALESCE(q.Available, 0) AS AvailableInSalesUnits,
+    NULL::timestamp AS LastTransactionDate, NULL::timestamp AS LastModifiedDate
+  FROM tbImport i CROSS JOIN tbProduct p
+  LEFT JOIN (SELECT GUIDProduct, SUM(Quantity) AS Available FROM tbINVTransactionDetail GROUP BY GUIDProduct) q ON q.GUIDProduct = p.GUIDProduct;
+
 -- The administrator the host example logs on as (host/App.config), with an empty password.
 INSERT INTO tbAccess (ID, Name, Password, Active) VALUES ('ADM', 'Administrator', '', 1);

@@ -1,0 +1,172 @@
+Imports System.Data.SqlClient
+Imports ACCTivateApp.ACCTivate
+Imports ACCTivateApp.ACCTivate.DataExchange
+Imports ACCTivateApp.ACCTivateAppInterfaces
+
+' The REST store connectors, each synced from the start through ComInterop against its stand-in in
+' stubs/StoreServer (which .ci/run starts; it writes each upload it takes to STORESERVER_UPLOADS).
+' A web store template per connector points at the stand-in through its URL and maps the store's
+' own order XML to the order columns; the web document definition is written as in SyncTests.
+<TestFixture>
+Public Class ConnectorTests
+
+    Private Const CompanyID As String = "TEST"
+    Private Const Logon As String = "CON"
+    Private Const Password As String = "pw3"
+    Private Interop As ComInterop
+    Private App As Application
+    Private ReadOnly Port As Integer = CInt(If(Environment.GetEnvironmentVariable("STORESERVER_PORT"), "8091"))
+    Private ReadOnly Uploads As String = If(Environment.GetEnvironmentVariable("STORESERVER_UPLOADS"), IO.Path.Combine(IO.Path.GetTempPath(), "storeserver-uploads"))
+
+    <OneTimeSetUp>
+    Public Sub MakeCompany()
+        Interop = New ComInterop
+        App = Interop.NewApplication2(Interop.NewApplicationConfiguration3("Acctivate", "1.0", MakeInstallationFolder("ConnectorTests", CompanyID)), ENAllocApplicationLicense.ALLOCATION)
+        AddUser(App, CompanyID, Logon, Password)
+        Exec("DELETE FROM tbCustomer WHERE CustId = 'WEBSHOP'; INSERT INTO tbCustomer (GUIDCustomer, CustId, CompanyName) VALUES (NEWID(), 'WEBSHOP', 'Web shoppers')")
+        Exec("DELETE FROM tbWarehouse WHERE WarehouseID = 'WEB'; INSERT INTO tbWarehouse (GUIDWarehouse, WarehouseID, Description, MaintainInventory, Active) VALUES (NEWID(), 'WEB', 'Web', 1, 1)")
+        For Each Product In {"WIDGET-1", "GADGET-2"}
+            Exec("DELETE FROM tbProduct WHERE ProductID = @p0; INSERT INTO tbProduct (GUIDProduct, ProductID, Description, MaintainInventoryType, Unit, Status) VALUES (NEWID(), @p0, @p0, 1, 'EA', 1); " &
+                 "INSERT INTO tbProductWarehouse (GUIDProduct, GUIDWarehouse) SELECT p.GUIDProduct, w.GUIDWarehouse FROM tbProduct p, tbWarehouse w WHERE p.ProductID = @p0 AND w.WarehouseID = 'WEB'", Product)
+        Next
+        Exec("INSERT INTO tbNumbers (NumberType, Prefix, NextNumber, LowNumber, HighNumber, NoWrap) SELECT 'SalesOrder', 'W', 1, 1, 99999, 0 WHERE NOT EXISTS (SELECT * FROM tbNumbers WHERE NumberType = 'SalesOrder')")
+        For Each Table In {"tbImpExpDocumentType", "tbImpExpSubdocument", "tbImpExpDocumentTable", "tbImpExpDocumentColumn", "tbImpExpFileType", "tbImportDocumentOptions"}
+            Exec("DELETE FROM " & Table & " WHERE DocumentID = 'web'")
+        Next
+        Exec("INSERT INTO tbImpExpDocumentType (DocumentID, Description, AllowInsert, AllowUpdateIgnoringBlanks, AllowUpdateIncludingBlanks) VALUES ('web', 'Web store', 1, 1, 0)")
+        Exec("INSERT INTO tbImpExpSubdocument (DocumentID, SubdocumentID, Description) VALUES ('web', 'order', 'Orders')")
+        Exec("INSERT INTO tbImpExpDocumentTable (DocumentID, SubdocumentID, [Table], TableDescription, TableNumber, ParentTableNumber, XPath, AllowInsert, AllowUpdate) VALUES " &
+             "('web', 'order', 'tbOrders', 'Order', 1, NULL, 'Orders/Order', 1, 1), ('web', 'order', 'tbOrderDetail', 'Order line', 2, 1, 'Orders/Order/OrderLines/OrderLine', 1, 1)")
+        For Each Column In Columns
+            Exec("INSERT INTO tbImpExpDocumentColumn (DocumentID, SubdocumentID, [Table], InternalName, ExternalName, FieldType, ValuesAreFromSql, ConstrainValuesToList) VALUES ('web', 'order', @p0, @p1, @p1, 'O', 0, 0)", Column.Split("."c)(0), Column.Split("."c)(1))
+        Next
+    End Sub
+
+    <OneTimeTearDown>
+    Public Sub CloseApplication()
+        If App IsNot Nothing Then App.Close()
+    End Sub
+
+    ' The columns each store's order fields are mapped to, in the order of the Selects given to Sync.
+    Private Shared ReadOnly Columns As String() = {"tbOrders.WebOrderNumber", "tbOrders.WebOrderID", "tbOrders.OrderDate", "tbOrders.CustomerID",
+                                                  "tbOrderDetail.VendorProductID", "tbOrderDetail.DisplayQtyOrdered", "tbOrderDetail.DisplayPrice", "tbOrderDetail.LineID"}
+
+    Private Const WebShopOrders As String = "GUIDCustomer IN (SELECT GUIDCustomer FROM tbCustomer WHERE CustId = 'WEBSHOP')"
+
+    Private Sub Exec(Sql As String, ParamArray Values() As Object)
+        Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
+            Using Cmd As New SqlCommand(Sql, Cn)
+                For i = 0 To Values.Length - 1
+                    Cmd.Parameters.AddWithValue("@p" & i, Values(i))
+                Next
+                Cmd.ExecuteNonQuery()
+            End Using
+        End Using
+    End Sub
+
+    Private Function Count(Sql As String, ParamArray Values() As Object) As Integer
+        Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
+            Using Cmd As New SqlCommand(Sql, Cn)
+                For i = 0 To Values.Length - 1
+                    Cmd.Parameters.AddWithValue("@p" & i, Values(i))
+                Next
+                Return CInt(Cmd.ExecuteScalar())
+            End Using
+        End Using
+    End Function
+
+    ''' <summary>
+    ''' Makes the template FileType (its ID) at the stand-in's Url (a path on the store server, or
+    ''' ":1/..." for the port + 1) with the store account. Orders are the nodes at OrderPath and
+    ''' lines at LinePath below them; Selects are the XPaths of the order number, ID and date and the
+    ''' line's SKU, quantity, price and ID. ByDate asks for orders since a timestamp (the connector
+    ''' downloads by date range), else since order number 0.
+    ''' </summary>
+    Private Sub MakeTemplate(FileType As String, Url As String, Username As String, StorePassword As String, ByDate As Boolean,
+                             OrderPath As String, LinePath As String, ParamArray Selects() As String)
+        Dim TemplateID = UCase(Left(FileType, 15))
+        For Each Table In {"tbImport", "tbImportSourceFile", "tbImportSourceFields", "tbImportTemplateOptions", "tbImportMap", "tbImportTable", "tbImportNamespace"}
+            Exec("DELETE FROM " & Table & " WHERE TemplateID = @p0", TemplateID)
+        Next
+        Exec("DELETE FROM tbOrderDetail WHERE GUIDOrder IN (SELECT GUIDOrder FROM tbOrders WHERE " & WebShopOrders & "); DELETE FROM tbOrders WHERE " & WebShopOrders)
+        Exec("INSERT INTO tbImpExpFileType (DocumentID, FileType, Description, SupportsOrderIds, SupportsOrderNumberRanges) VALUES ('web', @p0, @p0, 0, 0)", FileType)
+        If ByDate Then Exec("INSERT INTO tbImportDocumentOptions (DocumentID, FileType, OptionGroup, [Option], DataType) VALUES ('web', @p0, 'Source', 'LastOrderTimestamp', 'String')", FileType)
+        Dim PortOffset = If(Url.StartsWith(":"), CInt(Url.Substring(1, 1)), 0)
+        Exec("INSERT INTO tbImport (GUIDTemplate, TemplateID, TemplateName, Description, DocumentID, [Add], [Update], UpdateWithBlanks, Active) VALUES (NEWID(), @p0, @p0, @p0, 'web', 1, 1, 0, 1)", TemplateID)
+        Exec("INSERT INTO tbImportSourceFile (TemplateID, Source, FileType, FilePath, Username) VALUES (@p0, 0, @p1, @p2, @p3)", TemplateID, FileType,
+             "http://127.0.0.1:" & (Port + PortOffset) & "/" & If(PortOffset > 0, Url.Substring(3), Url), Username)
+        For Each OptionRow In {"Order|ImportOrders|True", "Inventory|ExportInventory|True", "Shipment|ExportShipments|True", "Order|ExportStatusChanges|True",
+                               If(ByDate, "Source|LastOrderTimestamp|2026-01-01 00:00:00Z", "Source|LastOrder|0")}
+            Dim Parts = OptionRow.Split("|"c)
+            Exec("INSERT INTO tbImportTemplateOptions (TemplateID, OptionGroup, [Option], [Value]) VALUES (@p0, @p1, @p2, @p3)", TemplateID, Parts(0), Parts(1), Parts(2))
+        Next
+        Exec("INSERT INTO tbImportNamespace (TemplateID, SubdocumentID, Source, Prefix, URI) VALUES (@p0, 'order', 0, 'a', 'http://www.acctivate.com/xmlschema/')", TemplateID)
+        Exec("INSERT INTO tbImportTable (TemplateID, SubdocumentID, Source, TableName, XPath) VALUES (@p0, 'order', 0, 'tbOrders', @p1), (@p0, 'order', 0, 'tbOrderDetail', @p2)", TemplateID, OrderPath, LinePath)
+        For i = 0 To Columns.Length - 1
+            ' Every order goes to the customer WEBSHOP (a:Split makes a node of the text).
+            Dim Select_ = If(i = 3, "a:Split('WEBSHOP', ',')", Selects(If(i > 3, i - 1, i)))
+            Exec("INSERT INTO tbImportSourceFields (TemplateID, SubdocumentID, Source, Name, Match, [Select], Active) VALUES (@p0, 'order', 0, @p1, @p2, @p3, 1)",
+                 TemplateID, Columns(i), If(i < 4, OrderPath, OrderPath & "/" & LinePath), Select_)
+            Exec("INSERT INTO tbImportMap (TemplateID, SubdocumentID, Source, SourceField, Destination) VALUES (@p0, 'order', 0, @p1, @p1)", TemplateID, Columns(i))
+        Next
+        Using AppUser = App.OpenUser(CompanyID, Logon, Password, Environment.MachineName, True)
+            Using Session = AppUser.OpenSession()
+                ' The password is kept as the template keeps it (encrypted).
+                Dim Template = DirectCast(Interop.NewShoppingCartTemplate2(Session, TemplateID), ShoppingCartTemplate)
+                Template.Password = StorePassword
+                Template.Update(Session)
+            End Using
+        End Using
+    End Sub
+
+    ''' <summary>Runs a sync of the template from the start and returns its log notes.</summary>
+    Private Function Sync(TemplateID As String) As List(Of String)
+        Using AppUser = App.OpenUser(CompanyID, Logon, Password, Environment.MachineName, True)
+            Dim Job = DirectCast(Interop.NewWebShoppingCartSync3(AppUser, TemplateID), WebShoppingCartSync)
+            Job.StartSync()
+            Dim Until = Now.AddMinutes(2)
+            Do While Job.Running AndAlso Now < Until
+                Threading.Thread.Sleep(100)
+            Loop
+            Dim Notes As New List(Of String)
+            For i = 0 To Job.LogRowCount - 1
+                Dim Time As Date, Line As String = "", Note As String = "", Type As Integer, Ex As Exception = Nothing
+                Job.GetLogRow(i, Time, Line, Note, Type, Ex)
+                Notes.Add(Note & If(Ex Is Nothing, "", " " & Ex.ToString()))
+            Next
+            Return Notes
+        End Using
+    End Function
+
+    ''' <summary>
+    ''' Syncs the template: two orders come down; then, with the first line of the first order
+    ''' shipped in a package with tracking number 1Z999, a second sync uploads. Returns the uploads
+    ''' the stand-in recorded for the store.
+    ''' </summary>
+    Private Function SyncTwice(TemplateID As String, Store As String) As List(Of String)
+        Dim Start = Date.UtcNow.AddSeconds(-1)
+        Dim Notes = Sync(TemplateID)
+        Assert.AreEqual(2, Count("SELECT COUNT(*) FROM tbOrders WHERE " & WebShopOrders), String.Join(vbLf, Notes))
+        Exec("DECLARE @Shipment uniqueidentifier = NEWID(), @Order uniqueidentifier, @Detail uniqueidentifier, @Pack uniqueidentifier = NEWID() " &
+             "SELECT TOP 1 @Order = o.GUIDOrder, @Detail = d.GUIDOrderDetail FROM tbOrders o INNER JOIN tbOrderDetail d ON d.GUIDOrder = o.GUIDOrder WHERE o." & WebShopOrders & " ORDER BY o.WebOrderNumber " &
+             "INSERT INTO tbShipment (GUIDShipment, ShipmentNumber, ShipmentStatus, Carrier, ShipmentDate) VALUES (@Shipment, 'S1', 'S', 'UPS', GETDATE()) " &
+             "INSERT INTO tbShipmentOrder (GUIDShipment, GUIDOrder) VALUES (@Shipment, @Order) " &
+             "INSERT INTO tbShipmentPack (GUIDShipmentPack, GUIDShipment, PackNumber, CarrierPackageID, Voided) VALUES (@Pack, @Shipment, 1, '1Z999', 0) " &
+             "INSERT INTO tbShipmentItem (GUIDShipmentPack, GUIDOrderDetail, QtyShipped) VALUES (@Pack, @Detail, 1)")
+        Notes.AddRange(Sync(TemplateID))
+        Dim Sent = IO.Directory.GetFiles(Uploads, Store & "-*.txt").Where(Function(F) IO.File.GetLastWriteTimeUtc(F) >= Start).Select(Function(F) IO.File.ReadAllText(F)).ToList()
+        Notes.AddRange(Sent)
+        Assert.IsTrue(Sent.Any(Function(S) S.Contains("1Z999")), String.Join(vbLf, Notes))
+        Return Sent
+    End Function
+
+    <Test>
+    Public Sub ShopifySyncDownloadsOrdersAndUploads()
+        MakeTemplate("Shopify", "shopify/admin/", "", "secret", True, "/orders/order", "line-items/line-item",
+                     "order-number", "id", "created-at", "sku", "quantity", "price", "id")
+        Dim Sent = SyncTwice("SHOPIFY", "shopify")
+        Assert.IsTrue(Sent.Any(Function(S) S.Contains("inventory_levels")))
+        Assert.IsTrue(Sent.Any(Function(S) S.Contains("fulfillments") AndAlso S.Contains("<id type=""integer"">466157049</id>")))
+    End Sub
+
+End Class
