@@ -106,7 +106,7 @@ Public Class BigCommerceStore
     Private Sub ListOrders(Context As HttpListenerContext)
         Dim Query = Context.Request.QueryString
         Dim MinDate As Date? = QueryDate(Context, "min_date_created"), MaxDate As Date? = QueryDate(Context, "max_date_created")
-        Dim MinID As Long = If(Query("min_id") Is Nothing, Long.MinValue, CLng(Query("min_id"))), MaxID As Long = If(Query("max_id") Is Nothing, Long.MaxValue, CLng(Query("max_id")))
+        Dim MinID As Long = If(String.IsNullOrEmpty(Query("min_id")), Long.MinValue, CLng(Query("min_id"))), MaxID As Long = If(String.IsNullOrEmpty(Query("max_id")), Long.MaxValue, CLng(Query("max_id")))
         Dim Limit As Integer = If(Query("limit") Is Nothing, 50, CInt(Query("limit"))), Page As Integer = If(Query("page") Is Nothing, 1, CInt(Query("page")))
         Dim Base As String = Context.Request.Url.GetLeftPart(UriPartial.Authority) & Regex.Replace(Context.Request.Url.AbsolutePath, "\.xml$", "")
         Dim Found = Orders().Where(Function(X) CLng(X.Element("id")) >= MinID AndAlso CLng(X.Element("id")) <= MaxID AndAlso InRange(Created(X), MinDate, MaxDate)).

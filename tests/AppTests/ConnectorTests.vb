@@ -49,7 +49,7 @@ Public Class ConnectorTests
 
     ' The columns each store's order fields are mapped to, in the order of the Selects given to Sync.
     Private Shared ReadOnly Columns As String() = {"tbOrders.WebOrderNumber", "tbOrders.WebOrderID", "tbOrders.OrderDate", "tbOrders.CustomerID",
-                                                  "tbOrderDetail.VendorProductID", "tbOrderDetail.DisplayQtyOrdered", "tbOrderDetail.DisplayPrice", "tbOrderDetail.LineID"}
+                                                  "tbOrderDetail.VendorProductID", "tbOrderDetail.DisplayQtyOrdered", "tbOrderDetail.DisplayPrice", "tbOrderDetail.LineID", "tbOrders.Reference2"}
 
     Private Const WebShopOrders As String = "GUIDCustomer IN (SELECT GUIDCustomer FROM tbCustomer WHERE CustId = 'WEBSHOP')"
 
@@ -79,8 +79,8 @@ Public Class ConnectorTests
     ''' Makes the template FileType (its ID) at the stand-in's Url (a path on the store server, or
     ''' ":1/..." for the port + 1) with the store account. Orders are the nodes at OrderPath and
     ''' lines at LinePath below them; Selects are the XPaths of the order number, ID and date and the
-    ''' line's SKU, quantity, price and ID. ByDate asks for orders since a timestamp (the connector
-    ''' downloads by date range), else since order number 0.
+    ''' line's SKU, quantity, price and ID, and optionally the order's Reference2. ByDate asks for orders
+    ''' since a timestamp (the connector downloads by date range), else since order number 0.
     ''' </summary>
     Private Sub MakeTemplate(FileType As String, Url As String, Username As String, StorePassword As String, ByDate As Boolean,
                              OrderPath As String, LinePath As String, ParamArray Selects() As String)
@@ -95,7 +95,7 @@ Public Class ConnectorTests
         Exec("INSERT INTO tbImport (GUIDTemplate, TemplateID, TemplateName, Description, DocumentID, [Add], [Update], UpdateWithBlanks, Active) VALUES (NEWID(), @p0, @p0, @p0, 'web', 1, 1, 0, 1)", TemplateID)
         Exec("INSERT INTO tbImportSourceFile (TemplateID, Source, FileType, FilePath, Username) VALUES (@p0, 0, @p1, @p2, @p3)", TemplateID, FileType,
              "http://127.0.0.1:" & (Port + PortOffset) & "/" & If(PortOffset > 0, Url.Substring(3), Url), Username)
-        For Each OptionRow In {"Order|ImportOrders|True", "Inventory|ExportInventory|True", "Shipment|ExportShipments|True", "Order|ExportStatusChanges|True",
+        For Each OptionRow In {"Order|ImportOrders|True", "Shipment|ExportItems|True", "Inventory|ExportInventory|True", "Shipment|ExportShipments|True", "Order|ExportStatusChanges|True",
                                If(ByDate, "Source|LastOrderTimestamp|2026-01-01 00:00:00Z", "Source|LastOrder|0")}
             Dim Parts = OptionRow.Split("|"c)
             Exec("INSERT INTO tbImportTemplateOptions (TemplateID, OptionGroup, [Option], [Value]) VALUES (@p0, @p1, @p2, @p3)", TemplateID, Parts(0), Parts(1), Parts(2))
@@ -104,9 +104,10 @@ Public Class ConnectorTests
         Exec("INSERT INTO tbImportTable (TemplateID, SubdocumentID, Source, TableName, XPath) VALUES (@p0, 'order', 0, 'tbOrders', @p1), (@p0, 'order', 0, 'tbOrderDetail', @p2)", TemplateID, OrderPath, LinePath)
         For i = 0 To Columns.Length - 1
             ' Every order goes to the customer WEBSHOP (a:Split makes a node of the text).
-            Dim Select_ = If(i = 3, "a:Split('WEBSHOP', ',')", Selects(If(i > 3, i - 1, i)))
+            Dim Select_ = If(i = 3, "a:Split('WEBSHOP', ',')", If(i > 3, If(i > Selects.Length, "", Selects(i - 1)), Selects(i)))
+            If Select_ = "" Then Continue For
             Exec("INSERT INTO tbImportSourceFields (TemplateID, SubdocumentID, Source, Name, Match, [Select], Active) VALUES (@p0, 'order', 0, @p1, @p2, @p3, 1)",
-                 TemplateID, Columns(i), If(i < 4, OrderPath, OrderPath & "/" & LinePath), Select_)
+                 TemplateID, Columns(i), If(Columns(i).StartsWith("tbOrders."), OrderPath, OrderPath & "/" & LinePath), Select_)
             Exec("INSERT INTO tbImportMap (TemplateID, SubdocumentID, Source, SourceField, Destination) VALUES (@p0, 'order', 0, @p1, @p1)", TemplateID, Columns(i))
         Next
         Using AppUser = App.OpenUser(CompanyID, Logon, Password, Environment.MachineName, True)
@@ -140,23 +141,23 @@ Public Class ConnectorTests
 
     ''' <summary>
     ''' Syncs the template: two orders come down; then, with the first line of the first order
-    ''' shipped in a package with tracking number 1Z999, a second sync uploads. Returns the uploads
+    ''' shipped in a package with a new tracking number, a second sync uploads. Returns the uploads
     ''' the stand-in recorded for the store.
     ''' </summary>
     Private Function SyncTwice(TemplateID As String, Store As String) As List(Of String)
-        Dim Start = Date.UtcNow.AddSeconds(-1)
+        Dim Start = Date.UtcNow.AddSeconds(-1), Tracking = "1Z" & Now.Ticks
         Dim Notes = Sync(TemplateID)
         Assert.AreEqual(2, Count("SELECT COUNT(*) FROM tbOrders WHERE " & WebShopOrders), String.Join(vbLf, Notes))
         Exec("DECLARE @Shipment uniqueidentifier = NEWID(), @Order uniqueidentifier, @Detail uniqueidentifier, @Pack uniqueidentifier = NEWID() " &
              "SELECT TOP 1 @Order = o.GUIDOrder, @Detail = d.GUIDOrderDetail FROM tbOrders o INNER JOIN tbOrderDetail d ON d.GUIDOrder = o.GUIDOrder WHERE o." & WebShopOrders & " ORDER BY o.WebOrderNumber " &
              "INSERT INTO tbShipment (GUIDShipment, ShipmentNumber, ShipmentStatus, Carrier, ShipmentDate) VALUES (@Shipment, 'S1', 'S', 'UPS', GETDATE()) " &
              "INSERT INTO tbShipmentOrder (GUIDShipment, GUIDOrder) VALUES (@Shipment, @Order) " &
-             "INSERT INTO tbShipmentPack (GUIDShipmentPack, GUIDShipment, PackNumber, CarrierPackageID, Voided) VALUES (@Pack, @Shipment, 1, '1Z999', 0) " &
-             "INSERT INTO tbShipmentItem (GUIDShipmentPack, GUIDOrderDetail, QtyShipped) VALUES (@Pack, @Detail, 1)")
+             "INSERT INTO tbShipmentPack (GUIDShipmentPack, GUIDShipment, PackNumber, CarrierPackageID, Voided) VALUES (@Pack, @Shipment, 1, @p0, 0) " &
+             "INSERT INTO tbShipmentItem (GUIDShipmentPack, GUIDOrderDetail, QtyShipped) VALUES (@Pack, @Detail, 1)", Tracking)
         Notes.AddRange(Sync(TemplateID))
         Dim Sent = IO.Directory.GetFiles(Uploads, Store & "-*.txt").Where(Function(F) IO.File.GetLastWriteTimeUtc(F) >= Start).Select(Function(F) IO.File.ReadAllText(F)).ToList()
         Notes.AddRange(Sent)
-        Assert.IsTrue(Sent.Any(Function(S) S.Contains("1Z999")), String.Join(vbLf, Notes))
+        Assert.IsTrue(Sent.Any(Function(S) S.Contains(Tracking)), String.Join(vbLf, Notes))
         Return Sent
     End Function
 
@@ -167,6 +168,31 @@ Public Class ConnectorTests
         Dim Sent = SyncTwice("SHOPIFY", "shopify")
         Assert.IsTrue(Sent.Any(Function(S) S.Contains("inventory_levels")))
         Assert.IsTrue(Sent.Any(Function(S) S.Contains("fulfillments") AndAlso S.Contains("<id type=""integer"">466157049</id>")))
+    End Sub
+
+    <Test>
+    Public Sub WooCommerceSyncDownloadsOrdersAndUploads()
+        MakeTemplate("WooCommerce", "woocommerce/", "api", "secret", True, "/root/item", "line_items/item",
+                     "number", "id", "date_created", "sku", "quantity", "price", "id")
+        Dim Sent = SyncTwice("WOOCOMMERCE", "woocommerce")
+        Assert.IsTrue(Sent.Any(Function(S) S.Contains("products/batch")))
+        Assert.IsTrue(Sent.Any(Function(S) S.StartsWith("PUT") AndAlso S.Contains("completed")))
+    End Sub
+
+    <Test>
+    Public Sub SparkPaySyncDownloadsOrdersAndUploads()
+        MakeTemplate("SparkPay", ":2/", "", "secret", True, "/root/orders/item", "items/item",
+                     "id", "id", "ordered_at", "item_number", "quantity", "price", "id")
+        Dim Sent = SyncTwice("SPARKPAY", "sparkpay")
+        Assert.IsTrue(Sent.Any(Function(S) S.Contains("inventory/set")))
+    End Sub
+
+    <Test>
+    Public Sub BigCommerceSyncDownloadsOrdersAndUploads()
+        MakeTemplate("BigcommerceV2", "bigcommerce/", "api", "secret", False, "/orders/order", "products/product",
+                     "id", "id", "date_created", "sku", "quantity", "base_price", "id", "shipping_addresses/address/id")
+        Dim Sent = SyncTwice("BIGCOMMERCEV2", "bigcommerce")
+        Assert.IsTrue(Sent.Any(Function(S) S.StartsWith("PUT /bigcommerce/api/v2/products/")))
     End Sub
 
 End Class

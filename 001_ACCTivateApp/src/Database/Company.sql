@@ -47,6 +47,19 @@ CREATE VIEW PicklistOrder AS
     AND d.GUIDOrder = plo.GUIDOrder AND COALESCE(d.QtyPicked, 0) <> 0) THEN 0 ELSE 1 END) AS NothingPicked
   FROM tbPicklistOrder plo INNER JOIN tbPicklist pl ON pl.GUIDPicklist = plo.GUIDPicklist;
 
+-- ProductWarehouseSummary: each product in each warehouse it is stocked in, with the quantity on
+-- hand and average cost its inventory transactions bring, what open order lines schedule and
+-- backorder of it, and what is left available.
+CREATE VIEW ProductWarehouseSummary AS
+  SELECT pw.GUIDProduct, pw.GUIDWarehouse, COALESCE(q.QtyOnHand, 0) AS QtyOnHand, q.AvgCost,
+    COALESCE(q.QtyOnHand, 0) - COALESCE(o.QtyScheduled, 0) AS Available, COALESCE(o.QtyBackordered, 0) AS QtyBackordered
+  FROM tbProductWarehouse pw
+  LEFT JOIN (SELECT GUIDProduct, GUIDWarehouse, SUM(Quantity) AS QtyOnHand, SUM(Quantity * UnitCost) / NULLIF(SUM(Quantity), 0) AS AvgCost
+    FROM tbINVTransactionDetail GROUP BY GUIDProduct, GUIDWarehouse) q ON q.GUIDProduct = pw.GUIDProduct AND q.GUIDWarehouse = pw.GUIDWarehouse
+  LEFT JOIN (SELECT GUIDProduct, GUIDWarehouse, SUM(QtyScheduled) AS QtyScheduled, SUM(QtyBackordered) AS QtyBackordered
+    FROM tbOrderDetail GROUP BY GUIDProduct, GUIDWarehouse) o ON o.GUIDProduct = pw.GUIDProduct AND o.GUIDWarehouse = pw.GUIDWarehouse
+  WHERE pw.Deleted = 0;
+
 -- Orders and Product: the orders with their ship-to location's ID, and the products, as the
 -- shipment and inventory exports read them.
 CREATE VIEW Orders AS

@@ -602,7 +602,14 @@ Namespace ACCTivateApp.ACCTivate
         Public Shared Function ReadAllBytes(Stream As IO.Stream) As Byte()
             ' The stream is rewound before and after, so the whole content is read from any
             ' position and the caller gets the stream back at its start. CInt limits the size to
-            ' Int32.MaxValue bytes, and an empty stream gives an empty array.
+            ' Int32.MaxValue bytes, and an empty stream gives an empty array. A stream without a
+            ' length (an error response's under Mono) is read to its end.
+            If Not Stream.CanSeek Then
+                Using Buffer As New IO.MemoryStream
+                    Stream.CopyTo(Buffer)
+                    Return Buffer.ToArray()
+                End Using
+            End If
             If Stream.CanSeek Then Stream.Seek(0, IO.SeekOrigin.Begin)
             Dim Result(CInt(Stream.Length - 1)) As Byte
             Stream.Read(Result, 0, CInt(Stream.Length))
