@@ -195,4 +195,16 @@ Public Class ConnectorTests
         Assert.IsTrue(Sent.Any(Function(S) S.StartsWith("PUT /bigcommerce/api/v2/products/")))
     End Sub
 
+    ''' <summary>
+    ''' ShipStation uploads nothing through the web sync: its one upload, ready-to-ship orders, goes
+    ''' through the shipping workstation sync, which the licence (ShipWorkstation) keeps off here.
+    ''' </summary>
+    <Test>
+    Public Sub ShipStationSyncDownloadsOrders()
+        MakeTemplate("ShipStation", ":1/", "api", "secret", True, "/root/orders/item", "items/item",
+                     "orderNumber", "orderId", "createDate", "sku", "quantity", "unitPrice", "orderItemId")
+        Dim Notes = Sync("SHIPSTATION")
+        Assert.AreEqual(2, Count("SELECT COUNT(*) FROM tbOrders WHERE " & WebShopOrders), String.Join(vbLf, Notes))
+    End Sub
+
 End Class

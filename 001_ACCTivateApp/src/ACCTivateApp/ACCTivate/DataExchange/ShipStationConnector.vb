@@ -339,7 +339,12 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
                     ' The Windows zone ID "Pacific Standard Time" applies both standard and
                     ' daylight rules, so one instance serves PST and PDT. It is cached once for
                     ' all instances.
-                    m_PSTPDT = TimeZoneInfo.FindSystemTimeZoneById("Pacific Standard Time")
+                    Try
+                        m_PSTPDT = TimeZoneInfo.FindSystemTimeZoneById("Pacific Standard Time")
+                    Catch ex As TimeZoneNotFoundException
+                        ' Mono off Windows knows the zone by its IANA ID only.
+                        m_PSTPDT = TimeZoneInfo.FindSystemTimeZoneById("America/Los_Angeles")
+                    End Try
                 End If
                 Return m_PSTPDT
             End Get
