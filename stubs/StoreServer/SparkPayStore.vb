@@ -71,7 +71,7 @@ Public Class SparkPayStore
         If Page * Count < Records.Count Then
             NextPage = Regex.Replace(Context.Request.Url.AbsoluteUri, "&page=\d+", "") & "&page=" & (Page + 1)
         End If
-        Dim Answer As New JsonObject From {{If(ListNames.ContainsKey(Collection), ListNames(Collection), Collection), New JsonArray(Records.Skip((Page - 1) * Count).Take(Count).ToArray())},
+        Dim Answer As New JsonObject From {{If(ListNames.ContainsKey(Collection), ListNames(Collection), Collection), New JsonArray(Records.Skip((Page - 1) * Count).Take(Count).Select(Function(X) X.DeepClone()).ToArray())},
                                            {"total_count", Records.Count}, {"next_page", NextPage}}
         Reply(Context, 200, "application/json", Answer.ToJsonString())
     End Sub

@@ -23,6 +23,7 @@ Public Class ConnectorTests
         Interop = New ComInterop
         App = Interop.NewApplication2(Interop.NewApplicationConfiguration3("Acctivate", "1.0", MakeInstallationFolder("ConnectorTests", CompanyID)), ENAllocApplicationLicense.ALLOCATION)
         AddUser(App, CompanyID, Logon, Password)
+        Exec("DELETE FROM tbOrderDetail WHERE GUIDOrder IN (SELECT GUIDOrder FROM tbOrders WHERE " & WebShopOrders & "); DELETE FROM tbOrders WHERE " & WebShopOrders)
         Exec("DELETE FROM tbCustomer WHERE CustId = 'WEBSHOP'; INSERT INTO tbCustomer (GUIDCustomer, CustId, CompanyName) VALUES (NEWID(), 'WEBSHOP', 'Web shoppers')")
         Exec("DELETE FROM tbWarehouse WHERE WarehouseID = 'WEB'; INSERT INTO tbWarehouse (GUIDWarehouse, WarehouseID, Description, MaintainInventory, Active) VALUES (NEWID(), 'WEB', 'Web', 1, 1)")
         For Each Product In {"WIDGET-1", "GADGET-2"}
@@ -141,20 +142,24 @@ Public Class ConnectorTests
 
     ''' <summary>
     ''' Syncs the template: two orders come down; then, with the first line of the first order
-    ''' shipped in a package with a new tracking number, a second sync uploads. Returns the uploads
+    ''' shipped in a package with a new tracking number and the order completed, a second sync uploads. Returns the uploads
     ''' the stand-in recorded for the store.
     ''' </summary>
     Private Function SyncTwice(TemplateID As String, Store As String) As List(Of String)
         Dim Start = Date.UtcNow.AddSeconds(-1), Tracking = "1Z" & Now.Ticks
         Dim Notes = Sync(TemplateID)
         Assert.AreEqual(2, Count("SELECT COUNT(*) FROM tbOrders WHERE " & WebShopOrders), String.Join(vbLf, Notes))
+        Assert.AreEqual("Complete", Notes.Last(), String.Join(vbLf, Notes))
         Exec("DECLARE @Shipment uniqueidentifier = NEWID(), @Order uniqueidentifier, @Detail uniqueidentifier, @Pack uniqueidentifier = NEWID() " &
              "SELECT TOP 1 @Order = o.GUIDOrder, @Detail = d.GUIDOrderDetail FROM tbOrders o INNER JOIN tbOrderDetail d ON d.GUIDOrder = o.GUIDOrder WHERE o." & WebShopOrders & " ORDER BY o.WebOrderNumber " &
              "INSERT INTO tbShipment (GUIDShipment, ShipmentNumber, ShipmentStatus, Carrier, ShipmentDate) VALUES (@Shipment, 'S1', 'S', 'UPS', GETDATE()) " &
              "INSERT INTO tbShipmentOrder (GUIDShipment, GUIDOrder) VALUES (@Shipment, @Order) " &
+             "UPDATE tbOrders SET Completed = 1, UpdatedDate = GETDATE() WHERE GUIDOrder = @Order " &
              "INSERT INTO tbShipmentPack (GUIDShipmentPack, GUIDShipment, PackNumber, CarrierPackageID, Voided) VALUES (@Pack, @Shipment, 1, @p0, 0) " &
              "INSERT INTO tbShipmentItem (GUIDShipmentPack, GUIDOrderDetail, QtyShipped) VALUES (@Pack, @Detail, 1)", Tracking)
-        Notes.AddRange(Sync(TemplateID))
+        Dim Second = Sync(TemplateID)
+        Notes.AddRange(Second)
+        Assert.AreEqual("Complete", Second.Last(), String.Join(vbLf, Notes))
         Dim Sent = IO.Directory.GetFiles(Uploads, Store & "-*.txt").Where(Function(F) IO.File.GetLastWriteTimeUtc(F) >= Start).Select(Function(F) IO.File.ReadAllText(F)).ToList()
         Notes.AddRange(Sent)
         Assert.IsTrue(Sent.Any(Function(S) S.Contains(Tracking)), String.Join(vbLf, Notes))
@@ -205,6 +210,15 @@ Public Class ConnectorTests
                      "orderNumber", "orderId", "createDate", "sku", "quantity", "unitPrice", "orderItemId")
         Dim Notes = Sync("SHIPSTATION")
         Assert.AreEqual(2, Count("SELECT COUNT(*) FROM tbOrders WHERE " & WebShopOrders), String.Join(vbLf, Notes))
+    End Sub
+
+    <Test>
+    Public Sub MagentoV2SyncDownloadsOrdersAndUploads()
+        MakeTemplate("MagentoV2", "magento2/", "", "secret", False, "/root/items/item", "items/item",
+                     "increment_id", "entity_id", "created_at", "sku", "qty_ordered", "price", "item_id")
+        Dim Sent = SyncTwice("MAGENTOV2", "magento2")
+        Assert.IsTrue(Sent.Any(Function(S) S.Contains("/stockItems/")))
+        Assert.IsTrue(Sent.Any(Function(S) S.Contains("/comments") AndAlso S.Contains("complete")))
     End Sub
 
 End Class
