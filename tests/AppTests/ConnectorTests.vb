@@ -48,7 +48,7 @@ Public Class ConnectorTests
         If App IsNot Nothing Then App.Close()
     End Sub
 
-    ' The columns each store's order fields are mapped to, in the order of the Selects given to Sync.
+    ' The columns each store's order fields are mapped to, in the order of the Selects given to MakeTemplate.
     Private Shared ReadOnly Columns As String() = {"tbOrders.WebOrderNumber", "tbOrders.WebOrderID", "tbOrders.OrderDate", "tbOrders.CustomerID",
                                                   "tbOrderDetail.VendorProductID", "tbOrderDetail.DisplayQtyOrdered", "tbOrderDetail.DisplayPrice", "tbOrderDetail.LineID", "tbOrders.Reference2"}
 
@@ -65,12 +65,9 @@ Public Class ConnectorTests
         End Using
     End Sub
 
-    Private Function Count(Sql As String, ParamArray Values() As Object) As Integer
+    Private Function Count(Sql As String) As Integer
         Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
             Using Cmd As New SqlCommand(Sql, Cn)
-                For i = 0 To Values.Length - 1
-                    Cmd.Parameters.AddWithValue("@p" & i, Values(i))
-                Next
                 Return CInt(Cmd.ExecuteScalar())
             End Using
         End Using
@@ -80,8 +77,8 @@ Public Class ConnectorTests
     ''' Makes the template FileType (its ID) at the stand-in's Url (a path on the store server, or
     ''' ":1/..." for the port + 1) with the store account. Orders are the nodes at OrderPath and
     ''' lines at LinePath below them; Selects are the XPaths of the order number, ID and date and the
-    ''' line's SKU, quantity, price and ID, and optionally the order's Reference2. ByDate asks for orders
-    ''' since a timestamp (the connector downloads by date range), else since order number 0.
+    ''' line's SKU, quantity, price and ID, and optionally the order's Reference2. ByDate asks for
+    ''' orders since a timestamp (the connector downloads by date range), else since order number 0.
     ''' </summary>
     Private Sub MakeTemplate(FileType As String, Url As String, Username As String, StorePassword As String, ByDate As Boolean,
                              OrderPath As String, LinePath As String, ParamArray Selects() As String)
@@ -142,8 +139,8 @@ Public Class ConnectorTests
 
     ''' <summary>
     ''' Syncs the template: two orders come down; then, with the first line of the first order
-    ''' shipped in a package with a new tracking number and the order completed, a second sync uploads. Returns the uploads
-    ''' the stand-in recorded for the store.
+    ''' shipped in a package with a new tracking number and that order completed, a second sync
+    ''' uploads. Returns the uploads the stand-in recorded for the store.
     ''' </summary>
     Private Function SyncTwice(TemplateID As String, Store As String) As List(Of String)
         Dim Start = Date.UtcNow.AddSeconds(-1), Tracking = "1Z" & Now.Ticks
@@ -219,6 +216,30 @@ Public Class ConnectorTests
         Dim Sent = SyncTwice("MAGENTOV2", "magento2")
         Assert.IsTrue(Sent.Any(Function(S) S.Contains("/stockItems/")))
         Assert.IsTrue(Sent.Any(Function(S) S.Contains("/comments") AndAlso S.Contains("complete")))
+    End Sub
+
+    ''' <summary>BigCommerce by OAuth (X-Auth-Client and X-Auth-Token) sends stock through the v3 catalogue.</summary>
+    <Test>
+    Public Sub BigCommerceOAuthSyncUploadsStockThroughV3()
+        MakeTemplate("BigcommerceV2", "bigcommerce/", "client", "secret", False, "/orders/order", "products/product",
+                     "id", "id", "date_created", "sku", "quantity", "base_price", "id", "shipping_addresses/address/id")
+        Exec("INSERT INTO tbImportTemplateOptions (TemplateID, OptionGroup, [Option], [Value]) VALUES ('BIGCOMMERCEV2', 'Source', 'UseOAuth', 'True')")
+        Dim Sent = SyncTwice("BIGCOMMERCEV2", "bigcommerce")
+        Assert.IsTrue(Sent.Any(Function(S) S.StartsWith("PUT /bigcommerce/api/v3/catalog/products/")))
+    End Sub
+
+    ''' <summary>A wrong password: each store refuses it and the connector reports the refusal its own way.</summary>
+    <TestCase("Shopify", "shopify/admin/", "", "Invalid API key or access token")>
+    <TestCase("WooCommerce", "woocommerce/", "api", "authentication is incorrect")>
+    <TestCase("SparkPay", ":2/", "", "The access token is missing or not valid")>
+    <TestCase("BigcommerceV2", "bigcommerce/", "api", "Status returned from web server: 401")>
+    <TestCase("ShipStation", ":1/", "api", "ShipStation returned an authentication error")>
+    <TestCase("MagentoV2", "magento2/", "", "The consumer isn't authorized")>
+    Public Sub WrongPasswordIsRefusedByTheStore(FileType As String, Url As String, Username As String, Message As String)
+        MakeTemplate(FileType, Url, Username, "wrong", True, "/*", "*", "*", "*", "*", "*", "*", "*", "*") ' nothing is to come down
+        Dim Notes = Sync(UCase(FileType))
+        Assert.IsTrue(Notes.Any(Function(Note) Note.Contains(Message)), String.Join(vbLf, Notes))
+        Assert.AreEqual(0, Count("SELECT COUNT(*) FROM tbOrders WHERE " & WebShopOrders))
     End Sub
 
 End Class
