@@ -110,11 +110,14 @@ Public Class BatchRunner
             Done(0, 0, False)
             Return
         End If
+        ' SET options that sp_executesql's batch changes revert when it ends, as in a module.
+        Dim Saved = (m_NoCount, m_Browse, m_FmtOnly)
         Guarded(Sub()
                     For Each B As TSqlBatch In Script.Batches
                         RunStatements(B.Statements)
                     Next
                 End Sub)
+        If InProc Then m_NoCount = Saved.Item1 : m_Browse = Saved.Item2 : m_FmtOnly = Saved.Item3
         For Each Name As String In m_TableVars
             NonQuery("DROP TABLE IF EXISTS " & TSqlRewriter.FoldedName(Name), New List(Of Object))
         Next
@@ -237,7 +240,7 @@ Public Class BatchRunner
     End Sub
 
     ' Values are passed as $n parameters of unknown type, so PostgreSQL infers their types as it does
-    ' for literals; numbers and dates go with their own type, binary values as bytea. An indeterminate type (a bare "$1 IS NULL") is retried as text.
+    ' for literals; numbers, dates and GUIDs go with their own type, binary values as bytea. An indeterminate type (a bare "$1 IS NULL") is retried as text.
     Private Function NewCommand(Sql As String, Values As List(Of Object), Optional AsText As Boolean = False) As NpgsqlCommand
         If Environment.GetEnvironmentVariable("SQLSERVER_TRACE") = "1" Then Console.WriteLine(DateTime.Now.ToString("ss.fff") & "  -> " & Sql)
         Dim Cmd As New NpgsqlCommand(Sql, m_S.Pg, m_S.Tx)
@@ -246,6 +249,8 @@ Public Class BatchRunner
                 Cmd.Parameters.Add(New NpgsqlParameter With {.NpgsqlDbType = NpgsqlDbType.Bytea, .Value = Value})
             ElseIf TypeOf Value Is Integer OrElse TypeOf Value Is Long OrElse TypeOf Value Is Decimal OrElse TypeOf Value Is Double Then
                 Cmd.Parameters.Add(New NpgsqlParameter With {.Value = Value})
+            ElseIf TypeOf Value Is Guid Then
+                Cmd.Parameters.Add(New NpgsqlParameter With {.NpgsqlDbType = NpgsqlDbType.Uuid, .Value = Value})
             ElseIf TypeOf Value Is DateTime Then
                 Cmd.Parameters.Add(New NpgsqlParameter With {.NpgsqlDbType = NpgsqlDbType.Timestamp, .Value = DateTime.SpecifyKind(CDate(Value), DateTimeKind.Unspecified)})
             Else
@@ -305,8 +310,9 @@ Public Class BatchRunner
                     Result.Rows.Add(Row)
                 End While
             End Using
-        Catch ex As PostgresException When ex.SqlState = "42P18" AndAlso Not AsText
-            Return Query(Sql, Values, True)
+        Catch ex As PostgresException When (ex.SqlState = "42P18" OrElse ex.SqlState = "42P08") AndAlso Not AsText
+            Dim Tested As String = NullTestsOfValues(Sql, Values)
+            Return If(Tested <> Sql, Query(Tested, Values), Query(Sql, Values, True))
         End Try
         Return Result
     End Function
@@ -316,9 +322,17 @@ Public Class BatchRunner
             Using Cmd As NpgsqlCommand = NewCommand(Sql, Values, AsText)
                 Return Math.Max(Cmd.ExecuteNonQuery(), 0)
             End Using
-        Catch ex As PostgresException When ex.SqlState = "42P18" AndAlso Not AsText
-            Return NonQuery(Sql, Values, True)
+        Catch ex As PostgresException When (ex.SqlState = "42P18" OrElse ex.SqlState = "42P08") AndAlso Not AsText
+            Dim Tested As String = NullTestsOfValues(Sql, Values)
+            Return If(Tested <> Sql, NonQuery(Tested, Values), NonQuery(Sql, Values, True))
         End Try
+    End Function
+
+    ' "(@p IS NULL OR col = @p)": PostgreSQL cannot type a parameter whose first use is a bare null
+    ' test, so such a test becomes the constant it has for the value passed.
+    Private Shared Function NullTestsOfValues(Sql As String, Values As List(Of Object)) As String
+        Return Text.RegularExpressions.Regex.Replace(Sql, "(?<=(\(|\b(WHERE|AND|OR|WHEN|ON))\s*)\$(\d+)\s+IS\s+(NOT\s+)?NULL\b",
+            Function(M) If(IsDBNull(Values(CInt(M.Groups(3).Value) - 1)) Xor M.Groups(4).Success, "TRUE", "FALSE"), Text.RegularExpressions.RegexOptions.IgnoreCase)
     End Function
 
     Public Class QueryResult
