@@ -38,6 +38,13 @@ Public Class ScreenTests
         Tag = "S" & Guid.NewGuid().ToString("N").Substring(0, 6).ToUpper()
     End Sub
 
+    <TearDown>
+    Public Sub CloseWindows()
+        For Each Window In Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form)().ToList()
+            Window.Close()
+        Next
+    End Sub
+
     ' Shows a screen in a window, as the host does, and runs the message loop while the test works.
     Private Function Shown(Of T As Windows.Forms.Control)(ByVal Screen As T) As T
         Dim Window As New Windows.Forms.Form With {.Width = 1024, .Height = 700}
@@ -139,6 +146,7 @@ Public Class ScreenTests
         Assert.AreEqual(2, Grid.GetCheckedCount())
         Assert.AreEqual("'" & Tag & "0', '" & Tag & "2'", Grid.GetCheckedSqlValueList())
     End Sub
+
     <Test>
     Public Sub PermissionGridGivesAUserMaintainWithView()
         Dim Other = "Q" & Tag.Substring(1, 2)
@@ -195,6 +203,7 @@ Public Class ScreenTests
         Assert.AreEqual("Call back " & Tag, Table.Rows(0)("Note"))
         Assert.AreEqual(Logon, Table.Rows(0)("AddedBy"))
     End Sub
+
     Private Function AddNote(ByVal Link As Guid, ByVal DocType As String, ByVal Text As String, ByVal Subject As String, ByVal Completed As Integer) As DataRow
         Dim GUIDNotes = Guid.NewGuid()
         Session.Connections.ExecuteADODotNetCommand("INSERT INTO tbNotes (GUIDNotes, GUIDLink, NoteType, DocType, DateAdded, AddedBy, AssignedTo, Note, EmailSubject, EmailFrom, Completed) VALUES ('" &
@@ -255,6 +264,7 @@ Public Class ScreenTests
         Panel.Model = Model
         Assert.AreEqual(0, Panel.AttachmentCount)
     End Sub
+
     <Test>
     Public Sub AttachmentListShowsANotesFilesWithTheirSizes()
         Dim Note = Guid.NewGuid()
