@@ -237,9 +237,12 @@ Public Class BatchRunner
     End Sub
 
     ' Values are passed as $n parameters of unknown type, so PostgreSQL infers their types as it does
-    ' for literals; numbers and dates go with their own type, binary values as bytea. An indeterminate type (a bare "$1 IS NULL") is retried as text.
+    ' for literals; numbers and dates go with their own type, binary values as bytea. An indeterminate type (a bare "$1 IS NULL", 42P18 or
+    ' 42P08) is retried with text, a uniqueidentifier as uuid and a bit as smallint.
     Private Function NewCommand(Sql As String, Values As List(Of Object), Optional AsText As Boolean = False) As NpgsqlCommand
         If Environment.GetEnvironmentVariable("SQLSERVER_TRACE") = "1" Then Console.WriteLine(DateTime.Now.ToString("ss.fff") & "  -> " & Sql)
+        ' On the retry a null stands in the statement as NULL, which PostgreSQL takes in any context.
+        If AsText Then Sql = Text.RegularExpressions.Regex.Replace(Sql, "\$(\d+)(?!\d)", Function(M) If(TypeOf Values(CInt(M.Groups(1).Value) - 1) Is DBNull, "NULL", M.Value))
         Dim Cmd As New NpgsqlCommand(Sql, m_S.Pg, m_S.Tx)
         For Each Value As Object In Values
             If TypeOf Value Is Byte() Then
@@ -248,6 +251,10 @@ Public Class BatchRunner
                 Cmd.Parameters.Add(New NpgsqlParameter With {.Value = Value})
             ElseIf TypeOf Value Is DateTime Then
                 Cmd.Parameters.Add(New NpgsqlParameter With {.NpgsqlDbType = NpgsqlDbType.Timestamp, .Value = DateTime.SpecifyKind(CDate(Value), DateTimeKind.Unspecified)})
+            ElseIf AsText AndAlso TypeOf Value Is Guid Then
+                Cmd.Parameters.Add(New NpgsqlParameter With {.NpgsqlDbType = NpgsqlDbType.Uuid, .Value = Value})
+            ElseIf AsText AndAlso TypeOf Value Is Boolean Then
+                Cmd.Parameters.Add(New NpgsqlParameter With {.NpgsqlDbType = NpgsqlDbType.Smallint, .Value = If(CBool(Value), 1S, 0S)})
             Else
                 Cmd.Parameters.Add(New NpgsqlParameter With {.NpgsqlDbType = If(AsText, NpgsqlDbType.Text, NpgsqlDbType.Unknown), .Value = If(TypeOf Value Is DBNull, Value, TextOf(Value))})
             End If
@@ -305,7 +312,7 @@ Public Class BatchRunner
                     Result.Rows.Add(Row)
                 End While
             End Using
-        Catch ex As PostgresException When ex.SqlState = "42P18" AndAlso Not AsText
+        Catch ex As PostgresException When (ex.SqlState = "42P18" OrElse ex.SqlState = "42P08") AndAlso Not AsText
             Return Query(Sql, Values, True)
         End Try
         Return Result
@@ -316,7 +323,7 @@ Public Class BatchRunner
             Using Cmd As NpgsqlCommand = NewCommand(Sql, Values, AsText)
                 Return Math.Max(Cmd.ExecuteNonQuery(), 0)
             End Using
-        Catch ex As PostgresException When ex.SqlState = "42P18" AndAlso Not AsText
+        Catch ex As PostgresException When (ex.SqlState = "42P18" OrElse ex.SqlState = "42P08") AndAlso Not AsText
             Return NonQuery(Sql, Values, True)
         End Try
     End Function

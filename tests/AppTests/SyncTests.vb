@@ -46,13 +46,7 @@ Public Class SyncTests
             Next
             Exec(Cn, "DELETE FROM tbWarehouse WHERE WarehouseID = 'MAIN'; INSERT INTO tbWarehouse (GUIDWarehouse, WarehouseID, Description, MaintainInventory, Active) VALUES (NEWID(), 'MAIN', 'Main', 1, 1)")
 
-            ' The document definitions: the web document's order and customer parts, and the receipt.
-            Exec(Cn, "INSERT INTO tbImpExpDocumentType (DocumentID, Description, AllowInsert, AllowUpdateIgnoringBlanks, AllowUpdateIncludingBlanks) VALUES ('web', 'Web store', 1, 1, 0), ('receipt', 'Inventory receipt', 1, 0, 0)")
-            Exec(Cn, "INSERT INTO tbImpExpSubdocument (DocumentID, SubdocumentID, Description) VALUES ('web', 'order', 'Orders'), ('web', 'customer', 'Customers')")
-            Exec(Cn, "INSERT INTO tbImpExpDocumentTable (DocumentID, SubdocumentID, [Table], TableDescription, TableNumber, ParentTableNumber, XPath, AllowInsert, AllowUpdate) VALUES " &
-                     "('web', 'order', 'tbOrders', 'Order', 1, NULL, 'Orders/Order', 1, 1), ('web', 'order', 'tbOrderDetail', 'Order line', 2, 1, 'Orders/Order/OrderLines/OrderLine', 1, 1), " &
-                     "('web', 'customer', 'tbCustomer', 'Customer', 1, NULL, 'Customers/Customer', 1, 1), ('receipt', '', 'tbINVTransaction', 'Receipt', 1, NULL, NULL, 1, 0)")
-            Exec(Cn, "INSERT INTO tbImpExpFileType (DocumentID, FileType, Description, SupportsOrderIds, SupportsOrderNumberRanges) VALUES ('web', 'File', 'File', 0, 0)")
+            AddWebDocument(Cn)
 
             ' The File template: the store file, its XPaths and the map from its fields to the columns.
             Exec(Cn, "INSERT INTO tbImport (GUIDTemplate, TemplateID, TemplateName, Description, DocumentID, [Add], [Update], UpdateWithBlanks, Active) VALUES (@p0, @p1, @p1, @p1, 'web', 1, 1, 0, 1)", GUIDTemplate, TemplateID)
@@ -84,15 +78,6 @@ Public Class SyncTests
     <OneTimeTearDown>
     Public Sub CloseApplication()
         If App IsNot Nothing Then App.Close()
-    End Sub
-
-    Private Shared Sub Exec(Cn As SqlConnection, Sql As String, ParamArray Values() As Object)
-        Using Cmd As New SqlCommand(Sql, Cn)
-            For i = 0 To Values.Length - 1
-                Cmd.Parameters.AddWithValue("@p" & i, Values(i))
-            Next
-            Cmd.ExecuteNonQuery()
-        End Using
     End Sub
 
     Private Function Count(Sql As String) As Integer

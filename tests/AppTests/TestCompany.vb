@@ -25,4 +25,28 @@ Public Module TestCompany
             End Using
         End Using
     End Sub
+    Public Sub Exec(ByVal Cn As Data.SqlClient.SqlConnection, ByVal Sql As String, ByVal ParamArray Values() As Object)
+        Using Cmd As New Data.SqlClient.SqlCommand(Sql, Cn)
+            For i = 0 To Values.Length - 1
+                Cmd.Parameters.AddWithValue("@p" & i, Values(i))
+            Next
+            Cmd.ExecuteNonQuery()
+        End Using
+    End Sub
+
+    ' The document definitions that a company database gets from its template database: the web
+    ' document's order and customer parts with the store file types, and the receipt.
+    Public Sub AddWebDocument(ByVal Cn As Data.SqlClient.SqlConnection, ByVal ParamArray FileTypes() As String)
+        For Each Table In {"tbImpExpDocumentType", "tbImpExpSubdocument", "tbImpExpDocumentTable", "tbImpExpFileType"}
+            Exec(Cn, "DELETE FROM " & Table & " WHERE DocumentID IN ('web', 'receipt')")
+        Next
+        Exec(Cn, "INSERT INTO tbImpExpDocumentType (DocumentID, Description, AllowInsert, AllowUpdateIgnoringBlanks, AllowUpdateIncludingBlanks) VALUES ('web', 'Web store', 1, 1, 0), ('receipt', 'Inventory receipt', 1, 0, 0)")
+        Exec(Cn, "INSERT INTO tbImpExpSubdocument (DocumentID, SubdocumentID, Description) VALUES ('web', 'order', 'Orders'), ('web', 'customer', 'Customers')")
+        Exec(Cn, "INSERT INTO tbImpExpDocumentTable (DocumentID, SubdocumentID, [Table], TableDescription, TableNumber, ParentTableNumber, XPath, AllowInsert, AllowUpdate) VALUES " &
+                 "('web', 'order', 'tbOrders', 'Order', 1, NULL, 'Orders/Order', 1, 1), ('web', 'order', 'tbOrderDetail', 'Order line', 2, 1, 'Orders/Order/OrderLines/OrderLine', 1, 1), " &
+                 "('web', 'customer', 'tbCustomer', 'Customer', 1, NULL, 'Customers/Customer', 1, 1), ('receipt', '', 'tbINVTransaction', 'Receipt', 1, NULL, NULL, 1, 0)")
+        For Each FileType In {"File"}.Concat(FileTypes)
+            Exec(Cn, "INSERT INTO tbImpExpFileType (DocumentID, FileType, Description, SupportsOrderIds, SupportsOrderNumberRanges) VALUES ('web', @p0, @p0, 0, 0)", FileType)
+        Next
+    End Sub
 End Module

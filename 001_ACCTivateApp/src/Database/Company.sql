@@ -40,5 +40,21 @@ CREATE VIEW ProductAltUnit AS
   UNION ALL SELECT p.GUIDProduct, pu.BaseUnit, pu.Unit, pu.Factor
   FROM tbProduct p INNER JOIN tbProductUnit pu ON pu.BaseUnit = p.Unit AND pu.Unit <> p.Unit;
 
+-- ProductAvailabilityByTemplate: what each web store template offers: the products available on
+-- the web, their quantity the sum of their inventory transactions (in stocking units, which are
+-- also the sales units here) and the date of their last one.
+CREATE VIEW ProductAvailabilityByTemplate AS
+  SELECT i.TemplateID, p.GUIDProduct, p.ProductID, p.Description, COALESCE(t.Available, 0) AS Available, COALESCE(t.Available, 0) AS AvailableInSalesUnits,
+    p.UpdatedDate AS LastModifiedDate, t.LastTransactionDate
+  FROM tbImport i CROSS JOIN tbProduct p
+  LEFT JOIN (SELECT GUIDProduct, SUM(Quantity) AS Available, MAX(TransactionDate) AS LastTransactionDate FROM tbINVTransactionDetail GROUP BY GUIDProduct) t ON t.GUIDProduct = p.GUIDProduct
+  WHERE i.DocumentID = 'web' AND COALESCE(p.AvailOnWeb, 0) <> 0;
+
+-- PicklistOrder: each order of a pick list with the list's status, NothingPicked 1 while none of
+-- the order's lines on the list has a quantity picked.
+CREATE VIEW PicklistOrder AS
+  SELECT plo.*, pl.PicklistStatus, (CASE WHEN EXISTS (SELECT * FROM tbPicklistDetail pld WHERE pld.GUIDPicklist = plo.GUIDPicklist AND pld.GUIDOrder = plo.GUIDOrder AND COALESCE(pld.QtyPicked, 0) <> 0) THEN 0 ELSE 1 END)::smallint AS NothingPicked
+  FROM tbPicklistOrder plo INNER JOIN tbPicklist pl ON pl.GUIDPicklist = plo.GUIDPicklist;
+
 -- The administrator the host example logs on as (host/App.config), with an empty password.
 INSERT INTO tbAccess (ID, Name, Password, Active) VALUES ('ADM', 'Administrator', '', 1);

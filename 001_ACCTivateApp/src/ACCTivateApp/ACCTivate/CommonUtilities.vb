@@ -374,8 +374,9 @@ Namespace ACCTivateApp.ACCTivate
             Return Date.TryParse(Value.Trim(), Culture, DateTimeStyles.None, Result)
         End Function
 
-        Public Shared Function FormatDate(ByVal Value As Date, ByVal Format As String, Optional ByVal Culture As CultureInfo = Nothing) As String
-            Return Value.ToString(Format, Culture)
+        ''' <summary>A missing date is empty text (FormatOptionDate of a template with no date yet).</summary>
+        Public Shared Function FormatDate(ByVal Value As Date?, ByVal Format As String, Optional ByVal Culture As CultureInfo = Nothing) As String
+            Return If(Value.HasValue, Value.Value.ToString(Format, Culture), "")
         End Function
 
 #End Region

@@ -494,7 +494,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
     Friend jb As tbOrderDetailDataRow
     Private m_Parent As SalesOrderDetail
     Private _SubLineCount As Integer
-    Private Const PRODUCT_COLUMNS As String = "GUIDProduct, ProductID, Description, Unit, GUIDProductClass, SalesCategory, InventoryControlType, VariableLength, VariableWeight, Length, Weight, AssemblyType, MaintainInventoryType, ProductPriceCategory, NotForResale, CostMethod, Popup, Note, HasSubstitutions, Color, Size, SalesGUIDTaxCode, Taxable"
+    Private Const PRODUCT_COLUMNS As String = "GUIDProduct, ProductID, Description, Unit, GUIDProductClass, SalesCategory, InventoryControlType, VariableLength, VariableWeight, Length, Weight, AssemblyType, MaintainInventoryType, ProductPriceCategory, NotForResale, CostMethod, Popup, Note, HasSubstitutions, Color, Size, SalesGUIDTaxCode, Taxable, SalesUnit"
     Friend Enum RefreshAction
       UpdateComponents
       RevertComponents

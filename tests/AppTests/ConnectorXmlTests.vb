@@ -1,0 +1,127 @@
+Imports System.Data.SqlClient
+Imports ACCTivateApp.ACCTivate
+Imports ACCTivateApp.ACCTivate.DataExchange
+Imports ACCTivateApp.ACCTivateAppInterfaces
+
+' The web-store sync from the start for the store connectors that speak XML, XML-RPC and SOAP, each
+' against its store in the store stand-in (stubs/StoreServer, which .ci/run starts, on
+' STORESERVER_PORT, writing uploads to STORESERVER_UPLOADS). The template's URL points the
+' connector at the stand-in; its XPaths read the store's own download, as no store XSLT ships.
+' A shipped order of the template stands in the database before each sync, so the shipment upload
+' has a package to send.
+<TestFixture>
+Public Class ConnectorXmlTests
+
+    Private Const CompanyID As String = "TEST"
+    Private Const Logon As String = "CXT"
+    Private Const Password As String = "pw3"
+    Private Const StorePassword As String = "secret"
+    Private Interop As ComInterop
+    Private App As Application
+    Private ReadOnly Port As String = If(Environment.GetEnvironmentVariable("STORESERVER_PORT"), "8091")
+    Private ReadOnly Uploads As String = If(Environment.GetEnvironmentVariable("STORESERVER_UPLOADS"), IO.Path.Combine(IO.Path.GetTempPath(), "storeserver-uploads"))
+
+    <OneTimeSetUp>
+    Public Sub MakeCompany()
+        Interop = New ComInterop
+        App = Interop.NewApplication2(Interop.NewApplicationConfiguration3("Acctivate", "1.0", MakeInstallationFolder("ConnectorXmlTests", CompanyID)), ENAllocApplicationLicense.ALLOCATION)
+        AddUser(App, CompanyID, Logon, Password)
+        Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
+            AddWebDocument(Cn, "Volusion", "BigCommerce", "CoreCommerce", "Overstock", "Ebay", "Amazon", "Magento", "3dcart", "ChannelAdvisor", "AspDotNetStorefront", "Znode")
+            For Each Column In {"tbOrders|WebOrderNumber", "tbOrders|OrderDate", "tbOrders|CustomerID", "tbOrderDetail|VendorProductID", "tbOrderDetail|DisplayQtyOrdered", "tbOrderDetail|DisplayPrice"}
+                Exec(Cn, "INSERT INTO tbImpExpDocumentColumn (DocumentID, SubdocumentID, [Table], InternalName, ExternalName, FieldType, ValuesAreFromSql, ConstrainValuesToList) SELECT 'web', 'order', @p0, @p1, @p1, 'O', 0, 0 " &
+                         "WHERE NOT EXISTS (SELECT * FROM tbImpExpDocumentColumn WHERE DocumentID = 'web' AND [Table] = @p0 AND InternalName = @p1)", Column.Split("|"c)(0), Column.Split("|"c)(1))
+            Next
+            Exec(Cn, "INSERT INTO tbNumbers (NumberType, Prefix, NextNumber, LowNumber, HighNumber, NoWrap) SELECT 'SalesOrder', 'W', 1, 1, 99999, 0 WHERE NOT EXISTS (SELECT * FROM tbNumbers WHERE NumberType = 'SalesOrder')")
+            ' The buyers of the stores' orders, by the IDs that the templates map.
+            For Each Buyer In {"91", "92", "55", "56", "11", "12", "7", "8", "ann_lee", "bo_diaz", "Ann Lee", "Bo Diaz"}
+                Exec(Cn, "DELETE FROM tbCustomer WHERE CustId = @p0; INSERT INTO tbCustomer (GUIDCustomer, CustId, CompanyName) VALUES (NEWID(), @p0, @p0)", Buyer)
+            Next
+            Exec(Cn, "DELETE FROM tbWarehouse WHERE WarehouseID = 'WEB'; INSERT INTO tbWarehouse (GUIDWarehouse, WarehouseID, Description, MaintainInventory, Active) VALUES (NEWID(), 'WEB', 'Web', 1, 1)")
+            For Each SKU In {"WIDGET-1", "GADGET-2"}
+                Exec(Cn, "DELETE FROM tbProduct WHERE ProductID = @p0; INSERT INTO tbProduct (GUIDProduct, ProductID, Description, MaintainInventoryType, Unit, Status, AvailOnWeb) VALUES (NEWID(), @p0, @p0, 0, 'EA', 1, 1)", SKU)
+                Exec(Cn, "INSERT INTO tbProductWarehouse (GUIDProduct, GUIDWarehouse) SELECT p.GUIDProduct, w.GUIDWarehouse FROM tbProduct p, tbWarehouse w WHERE p.ProductID = @p0 AND w.WarehouseID = 'WEB'", SKU)
+            Next
+        End Using
+    End Sub
+
+    <OneTimeTearDown>
+    Public Sub CloseApplication()
+        If App IsNot Nothing Then App.Close()
+    End Sub
+
+    ''' <summary>
+    ''' Makes the template of a store type (URL, account, the XPaths of its orders, the options),
+    ''' runs a sync from the start and returns its log. The template ID is the store's name.
+    ''' </summary>
+    Private Function Sync(FileType As String, Store As String, Secret As String, OrderMatch As String, NumberSelect As String, CustomerSelect As String, LineMatch As String, ProductSelect As String, QuantitySelect As String, PriceSelect As String, ParamArray Options() As String) As List(Of String)
+        Dim TemplateID = Store.ToUpper()
+        Dim GUIDTemplate = Guid.NewGuid()
+        Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
+            Exec(Cn, "DELETE FROM tbOrderDetail WHERE GUIDOrder IN (SELECT GUIDOrder FROM tbOrders WHERE GUIDTemplate IN (SELECT GUIDTemplate FROM tbImport WHERE TemplateID = @p0))", TemplateID)
+            Exec(Cn, "DELETE FROM tbOrders WHERE GUIDTemplate IN (SELECT GUIDTemplate FROM tbImport WHERE TemplateID = @p0)", TemplateID)
+            For Each Table In {"tbImport", "tbImportSourceFile", "tbImportSourceFields", "tbImportTemplateOptions", "tbImportMap", "tbImportNamespace", "tbImportTable"}
+                Exec(Cn, "DELETE FROM " & Table & " WHERE TemplateID = @p0", TemplateID)
+            Next
+            Exec(Cn, "INSERT INTO tbImport (GUIDTemplate, TemplateID, TemplateName, Description, DocumentID, [Add], [Update], UpdateWithBlanks, Active) VALUES (@p0, @p1, @p1, @p1, 'web', 1, 1, 0, 1)", GUIDTemplate, TemplateID)
+            Exec(Cn, "INSERT INTO tbImportSourceFile (TemplateID, Source, FileType, FilePath, Username) VALUES (@p0, 0, @p1, @p2, 'api')", TemplateID, FileType, "http://127.0.0.1:" & Port & "/" & Store & "/")
+            For Each OptionRow In {"Order|ImportOrders|True", "Inventory|ExportInventory|True", "Shipment|ExportShipments|True", "Order|ExportStatusChanges|True"}.Concat(Options)
+                Dim Parts = OptionRow.Split("|"c)
+                Exec(Cn, "INSERT INTO tbImportTemplateOptions (TemplateID, OptionGroup, [Option], [Value]) VALUES (@p0, @p1, @p2, @p3)", TemplateID, Parts(0), Parts(1), Parts(2))
+            Next
+            Exec(Cn, "INSERT INTO tbImportNamespace (TemplateID, SubdocumentID, Source, Prefix, URI) VALUES (@p0, 'order', 0, 'a', 'http://www.acctivate.com/xmlschema/')", TemplateID)
+            ' Table|Table XPath|Column|Field|Match|Select
+            For Each Entry In {"tbOrders|" & OrderMatch & "|WebOrderNumber|Number|" & OrderMatch & "|" & NumberSelect, "tbOrders||CustomerID|Customer|" & OrderMatch & "|" & CustomerSelect,
+                               "tbOrderDetail|" & LineMatch & "|VendorProductID|Product|" & OrderMatch & "/" & LineMatch & "|" & ProductSelect,
+                               "tbOrderDetail||DisplayQtyOrdered|Quantity|" & OrderMatch & "/" & LineMatch & "|" & QuantitySelect, "tbOrderDetail||DisplayPrice|Price|" & OrderMatch & "/" & LineMatch & "|" & PriceSelect}
+                Dim m = Entry.Split("|"c)
+                If m(1) <> "" Then Exec(Cn, "INSERT INTO tbImportTable (TemplateID, SubdocumentID, Source, TableName, XPath) VALUES (@p0, 'order', 0, @p1, @p2)", TemplateID, m(0), m(1))
+                Exec(Cn, "INSERT INTO tbImportSourceFields (TemplateID, SubdocumentID, Source, Name, Match, [Select], Active) VALUES (@p0, 'order', 0, @p1, @p2, @p3, 1)", TemplateID, m(3), m(4), m(5))
+                Exec(Cn, "INSERT INTO tbImportMap (TemplateID, SubdocumentID, Source, SourceField, Destination) VALUES (@p0, 'order', 0, @p1, @p2)", TemplateID, m(3), m(0) & "." & m(2))
+            Next
+        End Using
+        Using AppUser = App.OpenUser(CompanyID, Logon, Password, Environment.MachineName, True)
+            Using Session = AppUser.OpenSession()
+                Dim Template = DirectCast(Interop.NewShoppingCartTemplate2(Session, TemplateID), ShoppingCartTemplate)
+                Template.Password = Secret
+                Template.Update(Session)
+            End Using
+            Dim Job = DirectCast(Interop.NewWebShoppingCartSync3(AppUser, TemplateID), WebShoppingCartSync)
+            Job.StartSync()
+            Dim Until = Now.AddMinutes(2)
+            Do While Job.Running AndAlso Now < Until
+                Threading.Thread.Sleep(100)
+            Loop
+            Assert.IsFalse(Job.Running)
+            Dim Notes As New List(Of String)
+            For i = 0 To Job.LogRowCount - 1
+                Dim Time As Date, Line As String = "", Note As String = "", Type As Integer, Ex As Exception = Nothing
+                Job.GetLogRow(i, Time, Line, Note, Type, Ex)
+                Notes.Add(Note & If(Ex Is Nothing, "", " " & Ex.ToString()))
+            Next
+            Return Notes
+        End Using
+    End Function
+
+    Private Function OrderCount(Store As String) As Integer
+        Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
+            Using Cmd As New SqlCommand("SELECT COUNT(*) FROM tbOrders o INNER JOIN tbImport i ON i.GUIDTemplate = o.GUIDTemplate WHERE i.TemplateID = @p0", Cn)
+                Cmd.Parameters.AddWithValue("@p0", Store.ToUpper())
+                Return CInt(Cmd.ExecuteScalar())
+            End Using
+        End Using
+    End Function
+
+    ''' <summary>The uploads that the stand-in recorded for a store, as text.</summary>
+    Private Function Uploaded(Store As String) As String
+        Return String.Join(vbLf, IO.Directory.GetFiles(Uploads, Store & "-*.txt").Select(Function(F) IO.File.ReadAllText(F)))
+    End Function
+
+    <Test>
+    Public Sub VolusionSyncDownloadsOrdersAndUploadsStock()
+        Dim Notes = Sync("Volusion", "volusion", StorePassword, "/xmldata/Orders", "OrderID", "CustomerID", "OrderDetails", "ProductCode", "Quantity", "ProductPrice", "Source|LastOrder|5000")
+        Assert.AreEqual(2, OrderCount("volusion"), String.Join(vbLf, Notes))
+        StringAssert.Contains("<StockStatus>", Uploaded("volusion"), String.Join(vbLf, Notes))
+    End Sub
+
+End Class
