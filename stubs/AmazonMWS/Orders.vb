@@ -89,8 +89,15 @@ Namespace MarketplaceWebServiceOrders.Model
     Public MustInherit Class OrdersResponseBase
         Friend XML As String
 
+        ' The client reads the service's dates as DateTime and writes them back in its own form,
+        ' UTC as MM/dd/yyyy HH:mm:ss.
         Public Function ToXML() As String
-            Return XML
+            Dim Doc = System.Xml.Linq.XDocument.Parse(XML)
+            For Each E In Doc.Descendants().Where(Function(X) X.Name.LocalName.EndsWith("Date") AndAlso Not X.HasElements)
+                Dim D As DateTime
+                If DateTime.TryParse(E.Value, Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.AdjustToUniversal, D) Then E.Value = D.ToString("MM/dd/yyyy HH:mm:ss", Globalization.CultureInfo.InvariantCulture)
+            Next
+            Return Doc.ToString()
         End Function
     End Class
 

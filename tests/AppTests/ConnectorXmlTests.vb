@@ -7,8 +7,6 @@ Imports ACCTivateApp.ACCTivateAppInterfaces
 ' against its store in the store stand-in (stubs/StoreServer, which .ci/run starts, on
 ' STORESERVER_PORT, writing uploads to STORESERVER_UPLOADS). The template's URL points the
 ' connector at the stand-in; its XPaths read the store's own download, as no store XSLT ships.
-' A shipped order of the template stands in the database before each sync, so the shipment upload
-' has a package to send.
 <TestFixture>
 Public Class ConnectorXmlTests
 
@@ -28,9 +26,13 @@ Public Class ConnectorXmlTests
         AddUser(App, CompanyID, Logon, Password)
         Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
             AddWebDocument(Cn, "Volusion", "BigCommerce", "CoreCommerce", "Overstock", "Ebay", "Amazon", "Magento", "3dcart", "ChannelAdvisor", "AspDotNetStorefront", "Znode")
-            For Each Column In {"tbOrders|WebOrderNumber", "tbOrders|OrderDate", "tbOrders|CustomerID", "tbOrderDetail|VendorProductID", "tbOrderDetail|DisplayQtyOrdered", "tbOrderDetail|DisplayPrice"}
+            For Each Column In {"tbOrders|WebOrderNumber", "tbOrders|OrderDate", "tbOrders|CustomerID", "tbOrderDetail|VendorProductID", "tbOrderDetail|DisplayQtyOrdered", "tbOrderDetail|DisplayPrice", "tbOrderDetail|WebOrderLineID"}
                 Exec(Cn, "INSERT INTO tbImpExpDocumentColumn (DocumentID, SubdocumentID, [Table], InternalName, ExternalName, FieldType, ValuesAreFromSql, ConstrainValuesToList) SELECT 'web', 'order', @p0, @p1, @p1, 'O', 0, 0 " &
                          "WHERE NOT EXISTS (SELECT * FROM tbImpExpDocumentColumn WHERE DocumentID = 'web' AND [Table] = @p0 AND InternalName = @p1)", Column.Split("|"c)(0), Column.Split("|"c)(1))
+            Next
+            ' The stores that download by date sync by time stamp.
+            For Each FileType In {"CoreCommerce", "Overstock", "Ebay", "Amazon"}
+                Exec(Cn, "DELETE FROM tbImportDocumentOptions WHERE FileType = @p0; INSERT INTO tbImportDocumentOptions (DocumentID, FileType, OptionGroup, [Option]) VALUES ('web', @p0, 'Source', 'LastOrderTimestamp')", FileType)
             Next
             Exec(Cn, "INSERT INTO tbNumbers (NumberType, Prefix, NextNumber, LowNumber, HighNumber, NoWrap) SELECT 'SalesOrder', 'W', 1, 1, 99999, 0 WHERE NOT EXISTS (SELECT * FROM tbNumbers WHERE NumberType = 'SalesOrder')")
             ' The buyers of the stores' orders, by the IDs that the templates map.
@@ -54,8 +56,8 @@ Public Class ConnectorXmlTests
     ''' Makes the template of a store type (URL, account, the XPaths of its orders, the options),
     ''' runs a sync from the start and returns its log. The template ID is the store's name.
     ''' </summary>
-    Private Function Sync(FileType As String, Store As String, Secret As String, OrderMatch As String, NumberSelect As String, CustomerSelect As String, LineMatch As String, ProductSelect As String, QuantitySelect As String, PriceSelect As String, ParamArray Options() As String) As List(Of String)
-        Dim TemplateID = Store.ToUpper()
+    Private Function Sync(FileType As String, UrlPath As String, Secret As String, OrderMatch As String, NumberSelect As String, CustomerSelect As String, LineMatch As String, ProductSelect As String, QuantitySelect As String, PriceSelect As String, ParamArray Options() As String) As List(Of String)
+        Dim TemplateID = UrlPath.Split("/"c)(0).ToUpper()
         Dim GUIDTemplate = Guid.NewGuid()
         Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
             Exec(Cn, "DELETE FROM tbOrderDetail WHERE GUIDOrder IN (SELECT GUIDOrder FROM tbOrders WHERE GUIDTemplate IN (SELECT GUIDTemplate FROM tbImport WHERE TemplateID = @p0))", TemplateID)
@@ -64,12 +66,20 @@ Public Class ConnectorXmlTests
                 Exec(Cn, "DELETE FROM " & Table & " WHERE TemplateID = @p0", TemplateID)
             Next
             Exec(Cn, "INSERT INTO tbImport (GUIDTemplate, TemplateID, TemplateName, Description, DocumentID, [Add], [Update], UpdateWithBlanks, Active) VALUES (@p0, @p1, @p1, @p1, 'web', 1, 1, 0, 1)", GUIDTemplate, TemplateID)
-            Exec(Cn, "INSERT INTO tbImportSourceFile (TemplateID, Source, FileType, FilePath, Username) VALUES (@p0, 0, @p1, @p2, 'api')", TemplateID, FileType, "http://127.0.0.1:" & Port & "/" & Store & "/")
-            For Each OptionRow In {"Order|ImportOrders|True", "Inventory|ExportInventory|True", "Shipment|ExportShipments|True", "Order|ExportStatusChanges|True"}.Concat(Options)
-                Dim Parts = OptionRow.Split("|"c)
-                Exec(Cn, "INSERT INTO tbImportTemplateOptions (TemplateID, OptionGroup, [Option], [Value]) VALUES (@p0, @p1, @p2, @p3)", TemplateID, Parts(0), Parts(1), Parts(2))
+            Exec(Cn, "INSERT INTO tbImportSourceFile (TemplateID, Source, FileType, FilePath, Username) VALUES (@p0, 0, @p1, @p2, 'api')", TemplateID, FileType, "http://127.0.0.1:" & Port & "/" & UrlPath)
+            ' Options, "Namespace|prefix|URI" for the XPaths of a store whose XML has a namespace, and
+            ' "Line|column|select" for one more column of the order lines.
+            For Each OptionRow In {"Order|ImportOrders|True", "Inventory|ExportInventory|True", "Order|ExportStatusChanges|True", "Namespace|a|http://www.acctivate.com/xmlschema/"}.Concat(Options)
+                Dim Parts = OptionRow.Split({"|"c}, 3)
+                If Parts(0) = "Line" Then
+                    Exec(Cn, "INSERT INTO tbImportSourceFields (TemplateID, SubdocumentID, Source, Name, Match, [Select], Active) VALUES (@p0, 'order', 0, @p1, @p2, @p3, 1)", TemplateID, Parts(1), OrderMatch & "/" & LineMatch, Parts(2))
+                    Exec(Cn, "INSERT INTO tbImportMap (TemplateID, SubdocumentID, Source, SourceField, Destination) VALUES (@p0, 'order', 0, @p1, @p2)", TemplateID, Parts(1), "tbOrderDetail." & Parts(1))
+                ElseIf Parts(0) = "Namespace" Then
+                    Exec(Cn, "INSERT INTO tbImportNamespace (TemplateID, SubdocumentID, Source, Prefix, URI) VALUES (@p0, 'order', 0, @p1, @p2)", TemplateID, Parts(1), Parts(2))
+                Else
+                    Exec(Cn, "INSERT INTO tbImportTemplateOptions (TemplateID, OptionGroup, [Option], [Value]) VALUES (@p0, @p1, @p2, @p3)", TemplateID, Parts(0), Parts(1), Parts(2))
+                End If
             Next
-            Exec(Cn, "INSERT INTO tbImportNamespace (TemplateID, SubdocumentID, Source, Prefix, URI) VALUES (@p0, 'order', 0, 'a', 'http://www.acctivate.com/xmlschema/')", TemplateID)
             ' Table|Table XPath|Column|Field|Match|Select
             For Each Entry In {"tbOrders|" & OrderMatch & "|WebOrderNumber|Number|" & OrderMatch & "|" & NumberSelect, "tbOrders||CustomerID|Customer|" & OrderMatch & "|" & CustomerSelect,
                                "tbOrderDetail|" & LineMatch & "|VendorProductID|Product|" & OrderMatch & "/" & LineMatch & "|" & ProductSelect,
@@ -119,9 +129,51 @@ Public Class ConnectorXmlTests
 
     <Test>
     Public Sub VolusionSyncDownloadsOrdersAndUploadsStock()
-        Dim Notes = Sync("Volusion", "volusion", StorePassword, "/xmldata/Orders", "OrderID", "CustomerID", "OrderDetails", "ProductCode", "Quantity", "ProductPrice", "Source|LastOrder|5000")
+        Dim Notes = Sync("Volusion", "volusion/", StorePassword, "/xmldata/Orders", "OrderID", "CustomerID", "OrderDetails", "ProductCode", "Quantity", "ProductPrice", "Source|LastOrder|5000")
         Assert.AreEqual(2, OrderCount("volusion"), String.Join(vbLf, Notes))
         StringAssert.Contains("<StockStatus>", Uploaded("volusion"), String.Join(vbLf, Notes))
+    End Sub
+
+    Private Const Since As String = "Source|LastOrderTimestamp|2026-11-01 00:00:00Z"
+
+    <Test>
+    Public Sub CoreCommerceSyncDownloadsOrdersAndUploadsStock()
+        Dim Notes = Sync("CoreCommerce", "corecommerce/", StorePassword, "/Response/List/Order", "OrderNumber", "CustomerId", "Items/Item", "Sku", "Quantity", "Price", Since)
+        Assert.AreEqual(2, OrderCount("corecommerce"), String.Join(vbLf, Notes))
+        StringAssert.Contains("<InventoryLevel>", Uploaded("corecommerce"), String.Join(vbLf, Notes))
+    End Sub
+
+    <Test>
+    Public Sub OverstockSyncDownloadsOrders()
+        Dim Notes = Sync("Overstock", "overstock/", StorePassword, "//o:Order", "o:Id", "o:ShipToAddress/o:Name", "o:InvoiceLines/o:InvoiceLine", "o:VendorSku", "o:Quantity", "o:UnitCost", Since, "Namespace|o|http://www.overstock.com/shoppingApi", "Line|WebOrderLineID|o:InvoiceLineId")
+        Assert.AreEqual(2, OrderCount("overstock"), String.Join(vbLf, Notes))
+    End Sub
+
+    <Test>
+    Public Sub EbaySyncDownloadsOrdersAndUploadsStock()
+        Dim Notes = Sync("Ebay", "ebay/", StorePassword, "//e:Order", "e:OrderID", "e:BuyerUserID", "e:TransactionArray/e:Transaction", "e:Item/e:SKU", "e:QuantityPurchased", "e:TransactionPrice", Since, "Source|Token|" & StorePassword, "Namespace|e|urn:ebay:apis:eBLBaseComponents")
+        Assert.AreEqual(2, OrderCount("ebay"), String.Join(vbLf, Notes))
+        StringAssert.Contains("ReviseInventoryStatus", Uploaded("ebay"), String.Join(vbLf, Notes))
+    End Sub
+
+    <Test>
+    Public Sub AmazonSyncDownloadsOrdersAndUploadsStock()
+        Dim Notes = Sync("Amazon", "amazon/", StorePassword, "//m:Order", "m:AmazonOrderId", "m:ShippingAddress/m:Name", "m:OrderItems/m:OrderItem", "m:SellerSKU", "m:QuantityOrdered", "m:ItemPrice/m:Amount", Since, "Namespace|m|https://mws.amazonservices.com/Orders/2013-09-01")
+        Assert.AreEqual(2, OrderCount("amazon"), String.Join(vbLf, Notes))
+        StringAssert.Contains("SubmitFeed", Uploaded("amazon"), String.Join(vbLf, Notes))
+    End Sub
+
+    <Test>
+    Public Sub MagentoSyncDownloadsOrdersAndUploadsStock()
+        Dim Notes = Sync("Magento", "magento/", StorePassword, "//value[increment_id]", "increment_id", "customer_id", "items//value[sku]", "sku", "qty_ordered", "price")
+        Assert.AreEqual(2, OrderCount("magento"), String.Join(vbLf, Notes))
+        StringAssert.Contains("inventory", Uploaded("magento"), String.Join(vbLf, Notes))
+    End Sub
+
+    <Test>
+    Public Sub BigCommerceXmlSyncDownloadsOrders()
+        Dim Notes = Sync("BigCommerce", "bigcommerce/xml.php", StorePassword, "//order", "id", "customer_id", "products/product", "sku", "quantity", "base_price", "Source|LastOrder|99")
+        Assert.AreEqual(2, OrderCount("bigcommerce"), String.Join(vbLf, Notes))
     End Sub
 
 End Class

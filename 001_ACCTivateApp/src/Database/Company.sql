@@ -56,5 +56,10 @@ CREATE VIEW PicklistOrder AS
   SELECT plo.*, pl.PicklistStatus, (CASE WHEN EXISTS (SELECT * FROM tbPicklistDetail pld WHERE pld.GUIDPicklist = plo.GUIDPicklist AND pld.GUIDOrder = plo.GUIDOrder AND COALESCE(pld.QtyPicked, 0) <> 0) THEN 0 ELSE 1 END)::smallint AS NothingPicked
   FROM tbPicklistOrder plo INNER JOIN tbPicklist pl ON pl.GUIDPicklist = plo.GUIDPicklist;
 
+-- Orders and Product: the orders (with the ID of their ship-to location) and the products as the
+-- queries over them read them.
+CREATE VIEW Orders AS SELECT o.*, cs.LocationID FROM tbOrders o LEFT JOIN tbCustomerShip cs ON cs.GUIDLocation = o.GUIDLocation;
+CREATE VIEW Product AS SELECT * FROM tbProduct;
+
 -- The administrator the host example logs on as (host/App.config), with an empty password.
 INSERT INTO tbAccess (ID, Name, Password, Active) VALUES ('ADM', 'Administrator', '', 1);
