@@ -43,6 +43,7 @@ Module Program
         Stores.Add("sparkpay", New SparkPayStore(Path.Combine(DataFolder, "sparkpay")))
         Stores.Add("volusion", New VolusionStore(Path.Combine(DataFolder, "volusion")))
         Stores.Add("woocommerce", New WooCommerceStore(Path.Combine(DataFolder, "woocommerce")))
+        Stores.Add("aspdotnetstorefront", New AspDotNetStorefrontStore(Path.Combine(DataFolder, "aspdotnetstorefront")))
 
         Dim Listener As New HttpListener()
         Listener.Prefixes.Add("http://127.0.0.1:" & Port & "/")

@@ -176,4 +176,35 @@ Public Class ConnectorXmlTests
         Assert.AreEqual(2, OrderCount("bigcommerce"), String.Join(vbLf, Notes))
     End Sub
 
+    <Test>
+    Public Sub AspDotNetStorefrontSyncDownloadsOrdersAndUploadsStock()
+        Dim Notes = Sync("AspDotNetStorefront", "aspdotnetstorefront/", StorePassword, "/AspDotNetStorefrontImportResult/Get/Order", "OrderNumber", "CustomerID", "OrderItems/Item", "OrderedProductSKU", "Quantity", "OrderedProductPrice", "Source|LastOrder|4000")
+        Assert.AreEqual(2, OrderCount("aspdotnetstorefront"), String.Join(vbLf, Notes))
+        StringAssert.Contains("<Inventory>", Uploaded("aspdotnetstorefront"), String.Join(vbLf, Notes))
+    End Sub
+
+    ' A wrong account, where the store's refusal takes a path of its own: Overstock's authorization
+    ' gate (a new key that waits for the merchant), Magento's XML-RPC fault and the MWS client's
+    ' refused signature.
+    <Test>
+    Public Sub OverstockWithAnUnknownKeyIsNotAuthorized()
+        Dim Notes = Sync("Overstock", "overstock/", "wrong", "//o:Order", "o:Id", "o:ShipToAddress/o:Name", "o:InvoiceLines/o:InvoiceLine", "o:VendorSku", "o:Quantity", "o:UnitCost", Since, "Namespace|o|http://www.overstock.com/shoppingApi")
+        Assert.AreEqual(0, OrderCount("overstock"))
+        Assert.IsTrue(Notes.Any(Function(N) N.StartsWith("Not yet authorized by web store.")), String.Join(vbLf, Notes))
+    End Sub
+
+    <Test>
+    Public Sub MagentoRefusesAWrongPasswordWithAFault()
+        Dim Notes = Sync("Magento", "magento/", "wrong", "//value[increment_id]", "increment_id", "customer_id", "items//value[sku]", "sku", "qty_ordered", "price")
+        Assert.AreEqual(0, OrderCount("magento"))
+        Assert.IsTrue(Notes.Any(Function(N) N.StartsWith("XML-RPC webservice returned error")), String.Join(vbLf, Notes))
+    End Sub
+
+    <Test>
+    Public Sub AmazonRefusesAWrongSecretKey()
+        Dim Notes = Sync("Amazon", "amazon/", "wrong", "//m:Order", "m:AmazonOrderId", "m:ShippingAddress/m:Name", "m:OrderItems/m:OrderItem", "m:SellerSKU", "m:QuantityOrdered", "m:ItemPrice/m:Amount", Since, "Namespace|m|https://mws.amazonservices.com/Orders/2013-09-01")
+        Assert.AreEqual(0, OrderCount("amazon"))
+        Assert.IsTrue(Notes.Any(Function(N) N.StartsWith("The request signature we calculated does not match")), String.Join(vbLf, Notes))
+    End Sub
+
 End Class

@@ -22,7 +22,8 @@ Namespace My
         
         <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.SpecialSettingAttribute(Global.System.Configuration.SpecialSetting.WebServiceUrl)>  _
+         Global.System.Configuration.SpecialSettingAttribute(Global.System.Configuration.SpecialSetting.WebServiceUrl),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("http://localhost/")>  _
         Public ReadOnly Property ACCTivateApp_AspDotNetStorefront_AspDotNetStorefront_x0020_Import_x0020_WebService() As String
             Get
                 Return CType(Me("ACCTivateApp_AspDotNetStorefront_AspDotNetStorefront_x0020_Import_x0020_WebService"),String)
