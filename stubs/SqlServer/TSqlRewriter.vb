@@ -311,9 +311,11 @@ Public Class TSqlRewriter
             End If
         End Sub
 
-        ' alias = expr, and 'alias' as a string
+        ' alias = expr, and 'alias' as a string; NULL AS GUID... is a uniqueidentifier (PostgreSQL would
+        ' make a NULL column of a derived table text, which no UNION with a uuid column accepts)
         Public Overrides Sub Visit(Node As SelectScalarExpression)
             If Node.ColumnName Is Nothing Then Return
+            If TypeOf Node.Expression Is NullLiteral AndAlso Node.ColumnName.Value.StartsWith("GUID", StringComparison.OrdinalIgnoreCase) Then R.m_Replace(Node.Expression.FirstTokenIndex) = "CAST(NULL AS uuid)"
             Dim AliasText As String = FoldedName(Node.ColumnName.Value)
             If Node.ColumnName.FirstTokenIndex < Node.Expression.FirstTokenIndex Then
                 R.Drop(Node.ColumnName.FirstTokenIndex, Node.Expression.FirstTokenIndex - 1)

@@ -26,7 +26,7 @@ Public Class ConnectorXmlTests
         AddUser(App, CompanyID, Logon, Password)
         Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
             AddWebDocument(Cn, "Volusion", "BigCommerce", "CoreCommerce", "Overstock", "Ebay", "Amazon", "Magento", "3dcart", "ChannelAdvisor", "AspDotNetStorefront", "Znode")
-            For Each Column In {"tbOrders|WebOrderNumber", "tbOrders|OrderDate", "tbOrders|CustomerID", "tbOrderDetail|VendorProductID", "tbOrderDetail|DisplayQtyOrdered", "tbOrderDetail|DisplayPrice", "tbOrderDetail|WebOrderLineID"}
+            For Each Column In {"tbOrders|WebOrderNumber", "tbOrders|OrderDate", "tbOrders|CustomerID", "tbOrderDetail|VendorProductID", "tbOrderDetail|DisplayQtyOrdered", "tbOrderDetail|DisplayPrice", "tbOrderDetail|LineID", "tbOrders|WebOrderID"}
                 Exec(Cn, "INSERT INTO tbImpExpDocumentColumn (DocumentID, SubdocumentID, [Table], InternalName, ExternalName, FieldType, ValuesAreFromSql, ConstrainValuesToList) SELECT 'web', 'order', @p0, @p1, @p1, 'O', 0, 0 " &
                          "WHERE NOT EXISTS (SELECT * FROM tbImpExpDocumentColumn WHERE DocumentID = 'web' AND [Table] = @p0 AND InternalName = @p1)", Column.Split("|"c)(0), Column.Split("|"c)(1))
             Next
@@ -68,12 +68,12 @@ Public Class ConnectorXmlTests
             Exec(Cn, "INSERT INTO tbImport (GUIDTemplate, TemplateID, TemplateName, Description, DocumentID, [Add], [Update], UpdateWithBlanks, Active) VALUES (@p0, @p1, @p1, @p1, 'web', 1, 1, 0, 1)", GUIDTemplate, TemplateID)
             Exec(Cn, "INSERT INTO tbImportSourceFile (TemplateID, Source, FileType, FilePath, Username) VALUES (@p0, 0, @p1, @p2, 'api')", TemplateID, FileType, "http://127.0.0.1:" & Port & "/" & UrlPath)
             ' Options, "Namespace|prefix|URI" for the XPaths of a store whose XML has a namespace, and
-            ' "Line|column|select" for one more column of the order lines.
-            For Each OptionRow In {"Order|ImportOrders|True", "Inventory|ExportInventory|True", "Order|ExportStatusChanges|True", "Namespace|a|http://www.acctivate.com/xmlschema/"}.Concat(Options)
+            ' "tbOrders|column|select" or "tbOrderDetail|column|select" for one more column of the orders or their lines.
+            For Each OptionRow In {"Order|ImportOrders|True", "Inventory|ExportInventory|True", "Shipment|ExportShipments|True", "Order|ExportStatusChanges|True", "Namespace|a|http://www.acctivate.com/xmlschema/"}.Concat(Options)
                 Dim Parts = OptionRow.Split({"|"c}, 3)
-                If Parts(0) = "Line" Then
-                    Exec(Cn, "INSERT INTO tbImportSourceFields (TemplateID, SubdocumentID, Source, Name, Match, [Select], Active) VALUES (@p0, 'order', 0, @p1, @p2, @p3, 1)", TemplateID, Parts(1), OrderMatch & "/" & LineMatch, Parts(2))
-                    Exec(Cn, "INSERT INTO tbImportMap (TemplateID, SubdocumentID, Source, SourceField, Destination) VALUES (@p0, 'order', 0, @p1, @p2)", TemplateID, Parts(1), "tbOrderDetail." & Parts(1))
+                If Parts(0).StartsWith("tbOrder") Then
+                    Exec(Cn, "INSERT INTO tbImportSourceFields (TemplateID, SubdocumentID, Source, Name, Match, [Select], Active) VALUES (@p0, 'order', 0, @p1, @p2, @p3, 1)", TemplateID, Parts(1), If(Parts(0) = "tbOrders", OrderMatch, OrderMatch & "/" & LineMatch), Parts(2))
+                    Exec(Cn, "INSERT INTO tbImportMap (TemplateID, SubdocumentID, Source, SourceField, Destination) VALUES (@p0, 'order', 0, @p1, @p2)", TemplateID, Parts(1), Parts(0) & "." & Parts(1))
                 ElseIf Parts(0) = "Namespace" Then
                     Exec(Cn, "INSERT INTO tbImportNamespace (TemplateID, SubdocumentID, Source, Prefix, URI) VALUES (@p0, 'order', 0, @p1, @p2)", TemplateID, Parts(1), Parts(2))
                 Else
@@ -96,6 +96,13 @@ Public Class ConnectorXmlTests
                 Template.Password = Secret
                 Template.Update(Session)
             End Using
+        End Using
+        Return RunSync(TemplateID)
+    End Function
+
+    ''' <summary>Runs a sync of a template from the start, as the host's sync window does, and returns its log.</summary>
+    Private Function RunSync(TemplateID As String) As List(Of String)
+        Using AppUser = App.OpenUser(CompanyID, Logon, Password, Environment.MachineName, True)
             Dim Job = DirectCast(Interop.NewWebShoppingCartSync3(AppUser, TemplateID), WebShoppingCartSync)
             Job.StartSync()
             Dim Until = Now.AddMinutes(2)
@@ -113,6 +120,20 @@ Public Class ConnectorXmlTests
         End Using
     End Function
 
+    ''' <summary>
+    ''' Ships the store's first order (one package, tracking number 1Z999) and syncs again, so the
+    ''' shipment goes up; returns the log of that sync.
+    ''' </summary>
+    Private Function ShipFirstOrder(Store As String) As List(Of String)
+        Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
+            Dim GUIDShipment = Guid.NewGuid()
+            Exec(Cn, "INSERT INTO tbShipment (GUIDShipment, ShipmentNumber, ShipmentStatus, ShipmentDate, Carrier) VALUES (@p0, 1, 'S', GETDATE(), 'UPS')", GUIDShipment)
+            Exec(Cn, "INSERT INTO tbShipmentOrder (GUIDShipmentOrder, GUIDShipment, GUIDOrder) SELECT TOP 1 NEWID(), @p0, o.GUIDOrder FROM tbOrders o INNER JOIN tbImport i ON i.GUIDTemplate = o.GUIDTemplate WHERE i.TemplateID = @p1 ORDER BY o.WebOrderNumber", GUIDShipment, Store.ToUpper())
+            Exec(Cn, "INSERT INTO tbShipmentPack (GUIDShipmentPack, GUIDShipment, PackNumber, PackageID, CarrierPackageID, Voided) VALUES (NEWID(), @p0, 1, '1', '1Z999', 0)", GUIDShipment)
+        End Using
+        Return RunSync(Store.ToUpper())
+    End Function
+
     Private Function OrderCount(Store As String) As Integer
         Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
             Using Cmd As New SqlCommand("SELECT COUNT(*) FROM tbOrders o INNER JOIN tbImport i ON i.GUIDTemplate = o.GUIDTemplate WHERE i.TemplateID = @p0", Cn)
@@ -128,46 +149,61 @@ Public Class ConnectorXmlTests
     End Function
 
     <Test>
-    Public Sub VolusionSyncDownloadsOrdersAndUploadsStock()
+    Public Sub VolusionSyncDownloadsOrdersAndUploadsStockAndShipments()
         Dim Notes = Sync("Volusion", "volusion/", StorePassword, "/xmldata/Orders", "OrderID", "CustomerID", "OrderDetails", "ProductCode", "Quantity", "ProductPrice", "Source|LastOrder|5000")
         Assert.AreEqual(2, OrderCount("volusion"), String.Join(vbLf, Notes))
         StringAssert.Contains("<StockStatus>", Uploaded("volusion"), String.Join(vbLf, Notes))
+        Notes = ShipFirstOrder("volusion")
+        StringAssert.Contains("1Z999", Uploaded("volusion"), String.Join(vbLf, Notes))
     End Sub
 
     Private Const Since As String = "Source|LastOrderTimestamp|2026-11-01 00:00:00Z"
+    ' Stores whose shipments name the order lines send the ordered quantities of the lines not packed.
+    Private Const ByOrderedLines As String = "Shipment|DefaultItemSource|2"
 
     <Test>
-    Public Sub CoreCommerceSyncDownloadsOrdersAndUploadsStock()
+    Public Sub CoreCommerceSyncDownloadsOrdersAndUploadsStockAndShipments()
         Dim Notes = Sync("CoreCommerce", "corecommerce/", StorePassword, "/Response/List/Order", "OrderNumber", "CustomerId", "Items/Item", "Sku", "Quantity", "Price", Since)
         Assert.AreEqual(2, OrderCount("corecommerce"), String.Join(vbLf, Notes))
         StringAssert.Contains("<InventoryLevel>", Uploaded("corecommerce"), String.Join(vbLf, Notes))
+        Notes = ShipFirstOrder("corecommerce")
+        StringAssert.Contains("1Z999", Uploaded("corecommerce"), String.Join(vbLf, Notes))
     End Sub
 
     <Test>
-    Public Sub OverstockSyncDownloadsOrders()
-        Dim Notes = Sync("Overstock", "overstock/", StorePassword, "//o:Order", "o:Id", "o:ShipToAddress/o:Name", "o:InvoiceLines/o:InvoiceLine", "o:VendorSku", "o:Quantity", "o:UnitCost", Since, "Namespace|o|http://www.overstock.com/shoppingApi", "Line|WebOrderLineID|o:InvoiceLineId")
+    Public Sub OverstockSyncDownloadsOrdersAndUploadsAcknowledgmentsAndShipments()
+        Dim Notes = Sync("Overstock", "overstock/", StorePassword, "//o:Order", "o:Id", "o:ShipToAddress/o:Name", "o:InvoiceLines/o:InvoiceLine", "o:VendorSku", "o:Quantity", "o:UnitCost", Since, "Namespace|o|http://www.overstock.com/shoppingApi", "tbOrderDetail|LineID|o:InvoiceLineId", ByOrderedLines)
         Assert.AreEqual(2, OrderCount("overstock"), String.Join(vbLf, Notes))
+        StringAssert.Contains("<ProcessingOrders><InvoiceLineId>", Uploaded("overstock"), String.Join(vbLf, Notes))
+        Notes = ShipFirstOrder("overstock")
+        StringAssert.Contains("1Z999", Uploaded("overstock"), String.Join(vbLf, Notes))
     End Sub
 
     <Test>
-    Public Sub EbaySyncDownloadsOrdersAndUploadsStock()
-        Dim Notes = Sync("Ebay", "ebay/", StorePassword, "//e:Order", "e:OrderID", "e:BuyerUserID", "e:TransactionArray/e:Transaction", "e:Item/e:SKU", "e:QuantityPurchased", "e:TransactionPrice", Since, "Source|Token|" & StorePassword, "Namespace|e|urn:ebay:apis:eBLBaseComponents")
+    Public Sub EbaySyncDownloadsOrdersAndUploadsStockAndShipments()
+        Dim Notes = Sync("Ebay", "ebay/", StorePassword, "//e:Order", "e:OrderID", "e:BuyerUserID", "e:TransactionArray/e:Transaction", "e:Item/e:SKU", "e:QuantityPurchased", "e:TransactionPrice", Since, "Source|Token|" & StorePassword, "Namespace|e|urn:ebay:apis:eBLBaseComponents", "tbOrderDetail|LineID|e:OrderLineItemID", "tbOrders|WebOrderID|e:OrderID", ByOrderedLines)
         Assert.AreEqual(2, OrderCount("ebay"), String.Join(vbLf, Notes))
         StringAssert.Contains("ReviseInventoryStatus", Uploaded("ebay"), String.Join(vbLf, Notes))
+        Notes = ShipFirstOrder("ebay")
+        StringAssert.Contains("1Z999", Uploaded("ebay"), String.Join(vbLf, Notes))
     End Sub
 
     <Test>
-    Public Sub AmazonSyncDownloadsOrdersAndUploadsStock()
-        Dim Notes = Sync("Amazon", "amazon/", StorePassword, "//m:Order", "m:AmazonOrderId", "m:ShippingAddress/m:Name", "m:OrderItems/m:OrderItem", "m:SellerSKU", "m:QuantityOrdered", "m:ItemPrice/m:Amount", Since, "Namespace|m|https://mws.amazonservices.com/Orders/2013-09-01")
+    Public Sub AmazonSyncDownloadsOrdersAndUploadsStockAndShipments()
+        Dim Notes = Sync("Amazon", "amazon/", StorePassword, "//m:Order", "m:AmazonOrderId", "m:ShippingAddress/m:Name", "m:OrderItems/m:OrderItem", "m:SellerSKU", "m:QuantityOrdered", "m:ItemPrice/m:Amount", Since, "Namespace|m|https://mws.amazonservices.com/Orders/2013-09-01", "tbOrderDetail|LineID|m:OrderItemId", ByOrderedLines)
         Assert.AreEqual(2, OrderCount("amazon"), String.Join(vbLf, Notes))
         StringAssert.Contains("SubmitFeed", Uploaded("amazon"), String.Join(vbLf, Notes))
+        Notes = ShipFirstOrder("amazon")
+        StringAssert.Contains("1Z999", Uploaded("amazon"), String.Join(vbLf, Notes))
     End Sub
 
     <Test>
-    Public Sub MagentoSyncDownloadsOrdersAndUploadsStock()
+    Public Sub MagentoSyncDownloadsOrdersAndUploadsStockAndShipments()
         Dim Notes = Sync("Magento", "magento/", StorePassword, "//value[increment_id]", "increment_id", "customer_id", "items//value[sku]", "sku", "qty_ordered", "price")
         Assert.AreEqual(2, OrderCount("magento"), String.Join(vbLf, Notes))
         StringAssert.Contains("inventory", Uploaded("magento"), String.Join(vbLf, Notes))
+        Notes = ShipFirstOrder("magento")
+        StringAssert.Contains("1Z999", Uploaded("magento"), String.Join(vbLf, Notes))
     End Sub
 
     <Test>
@@ -177,10 +213,12 @@ Public Class ConnectorXmlTests
     End Sub
 
     <Test>
-    Public Sub AspDotNetStorefrontSyncDownloadsOrdersAndUploadsStock()
+    Public Sub AspDotNetStorefrontSyncDownloadsOrdersAndUploadsStockAndShipments()
         Dim Notes = Sync("AspDotNetStorefront", "aspdotnetstorefront/", StorePassword, "/AspDotNetStorefrontImportResult/Get/Order", "OrderNumber", "CustomerID", "OrderItems/Item", "OrderedProductSKU", "Quantity", "OrderedProductPrice", "Source|LastOrder|4000")
         Assert.AreEqual(2, OrderCount("aspdotnetstorefront"), String.Join(vbLf, Notes))
         StringAssert.Contains("<Inventory>", Uploaded("aspdotnetstorefront"), String.Join(vbLf, Notes))
+        Notes = ShipFirstOrder("aspdotnetstorefront")
+        StringAssert.Contains("1Z999", Uploaded("aspdotnetstorefront"), String.Join(vbLf, Notes))
     End Sub
 
     ' A wrong account, where the store's refusal takes a path of its own: Overstock's authorization
