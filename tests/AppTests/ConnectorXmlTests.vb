@@ -121,8 +121,8 @@ Public Class ConnectorXmlTests
     End Function
 
     ''' <summary>
-    ''' Ships the store's first order (one package, tracking number 1Z999) and syncs again, so the
-    ''' shipment goes up; returns the log of that sync.
+    ''' Ships and completes the store's first order (one package, tracking number 1Z999) and syncs
+    ''' again, so the shipment and the status change go up; returns the log of that sync.
     ''' </summary>
     Private Function ShipFirstOrder(Store As String) As List(Of String)
         Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
@@ -130,9 +130,18 @@ Public Class ConnectorXmlTests
             Exec(Cn, "INSERT INTO tbShipment (GUIDShipment, ShipmentNumber, ShipmentStatus, ShipmentDate, Carrier) VALUES (@p0, 1, 'S', GETDATE(), 'UPS')", GUIDShipment)
             Exec(Cn, "INSERT INTO tbShipmentOrder (GUIDShipmentOrder, GUIDShipment, GUIDOrder) SELECT TOP 1 NEWID(), @p0, o.GUIDOrder FROM tbOrders o INNER JOIN tbImport i ON i.GUIDTemplate = o.GUIDTemplate WHERE i.TemplateID = @p1 ORDER BY o.WebOrderNumber", GUIDShipment, Store.ToUpper())
             Exec(Cn, "INSERT INTO tbShipmentPack (GUIDShipmentPack, GUIDShipment, PackNumber, PackageID, CarrierPackageID, Voided) VALUES (NEWID(), @p0, 1, '1', '1Z999', 0)", GUIDShipment)
+            Exec(Cn, "UPDATE tbOrders SET Completed = 1, UpdatedDate = GETDATE() WHERE GUIDOrder IN (SELECT GUIDOrder FROM tbShipmentOrder WHERE GUIDShipment = @p0)", GUIDShipment)
         End Using
-        Return RunSync(Store.ToUpper())
+        Dim Notes = RunSync(Store.ToUpper())
+        CollectionAssert.Contains(Notes, "Complete", String.Join(vbLf, Notes))
+        Return Notes
     End Function
+
+    ''' <summary>The sync ran to its end without errors and brought the store's two orders in.</summary>
+    Private Sub AssertSynced(Notes As List(Of String), Store As String)
+        CollectionAssert.Contains(Notes, "Complete", String.Join(vbLf, Notes))
+        Assert.AreEqual(2, OrderCount(Store), String.Join(vbLf, Notes))
+    End Sub
 
     Private Function OrderCount(Store As String) As Integer
         Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
@@ -151,7 +160,7 @@ Public Class ConnectorXmlTests
     <Test>
     Public Sub VolusionSyncDownloadsOrdersAndUploadsStockAndShipments()
         Dim Notes = Sync("Volusion", "volusion/", StorePassword, "/xmldata/Orders", "OrderID", "CustomerID", "OrderDetails", "ProductCode", "Quantity", "ProductPrice", "Source|LastOrder|5000")
-        Assert.AreEqual(2, OrderCount("volusion"), String.Join(vbLf, Notes))
+        AssertSynced(Notes, "volusion")
         StringAssert.Contains("<StockStatus>", Uploaded("volusion"), String.Join(vbLf, Notes))
         Notes = ShipFirstOrder("volusion")
         StringAssert.Contains("1Z999", Uploaded("volusion"), String.Join(vbLf, Notes))
@@ -164,7 +173,7 @@ Public Class ConnectorXmlTests
     <Test>
     Public Sub CoreCommerceSyncDownloadsOrdersAndUploadsStockAndShipments()
         Dim Notes = Sync("CoreCommerce", "corecommerce/", StorePassword, "/Response/List/Order", "OrderNumber", "CustomerId", "Items/Item", "Sku", "Quantity", "Price", Since)
-        Assert.AreEqual(2, OrderCount("corecommerce"), String.Join(vbLf, Notes))
+        AssertSynced(Notes, "corecommerce")
         StringAssert.Contains("<InventoryLevel>", Uploaded("corecommerce"), String.Join(vbLf, Notes))
         Notes = ShipFirstOrder("corecommerce")
         StringAssert.Contains("1Z999", Uploaded("corecommerce"), String.Join(vbLf, Notes))
@@ -173,7 +182,7 @@ Public Class ConnectorXmlTests
     <Test>
     Public Sub OverstockSyncDownloadsOrdersAndUploadsAcknowledgmentsAndShipments()
         Dim Notes = Sync("Overstock", "overstock/", StorePassword, "//o:Order", "o:Id", "o:ShipToAddress/o:Name", "o:InvoiceLines/o:InvoiceLine", "o:VendorSku", "o:Quantity", "o:UnitCost", Since, "Namespace|o|http://www.overstock.com/shoppingApi", "tbOrderDetail|LineID|o:InvoiceLineId", ByOrderedLines)
-        Assert.AreEqual(2, OrderCount("overstock"), String.Join(vbLf, Notes))
+        AssertSynced(Notes, "overstock")
         StringAssert.Contains("<ProcessingOrders><InvoiceLineId>", Uploaded("overstock"), String.Join(vbLf, Notes))
         Notes = ShipFirstOrder("overstock")
         StringAssert.Contains("1Z999", Uploaded("overstock"), String.Join(vbLf, Notes))
@@ -182,7 +191,7 @@ Public Class ConnectorXmlTests
     <Test>
     Public Sub EbaySyncDownloadsOrdersAndUploadsStockAndShipments()
         Dim Notes = Sync("Ebay", "ebay/", StorePassword, "//e:Order", "e:OrderID", "e:BuyerUserID", "e:TransactionArray/e:Transaction", "e:Item/e:SKU", "e:QuantityPurchased", "e:TransactionPrice", Since, "Source|Token|" & StorePassword, "Namespace|e|urn:ebay:apis:eBLBaseComponents", "tbOrderDetail|LineID|e:OrderLineItemID", "tbOrders|WebOrderID|e:OrderID", ByOrderedLines)
-        Assert.AreEqual(2, OrderCount("ebay"), String.Join(vbLf, Notes))
+        AssertSynced(Notes, "ebay")
         StringAssert.Contains("ReviseInventoryStatus", Uploaded("ebay"), String.Join(vbLf, Notes))
         Notes = ShipFirstOrder("ebay")
         StringAssert.Contains("1Z999", Uploaded("ebay"), String.Join(vbLf, Notes))
@@ -191,31 +200,32 @@ Public Class ConnectorXmlTests
     <Test>
     Public Sub AmazonSyncDownloadsOrdersAndUploadsStockAndShipments()
         Dim Notes = Sync("Amazon", "amazon/", StorePassword, "//m:Order", "m:AmazonOrderId", "m:ShippingAddress/m:Name", "m:OrderItems/m:OrderItem", "m:SellerSKU", "m:QuantityOrdered", "m:ItemPrice/m:Amount", Since, "Namespace|m|https://mws.amazonservices.com/Orders/2013-09-01", "tbOrderDetail|LineID|m:OrderItemId", ByOrderedLines)
-        Assert.AreEqual(2, OrderCount("amazon"), String.Join(vbLf, Notes))
+        AssertSynced(Notes, "amazon")
         StringAssert.Contains("SubmitFeed", Uploaded("amazon"), String.Join(vbLf, Notes))
         Notes = ShipFirstOrder("amazon")
         StringAssert.Contains("1Z999", Uploaded("amazon"), String.Join(vbLf, Notes))
     End Sub
 
     <Test>
-    Public Sub MagentoSyncDownloadsOrdersAndUploadsStockAndShipments()
+    Public Sub MagentoSyncDownloadsOrdersAndUploadsStockShipmentsAndStatus()
         Dim Notes = Sync("Magento", "magento/", StorePassword, "//value[increment_id]", "increment_id", "customer_id", "items//value[sku]", "sku", "qty_ordered", "price")
-        Assert.AreEqual(2, OrderCount("magento"), String.Join(vbLf, Notes))
+        AssertSynced(Notes, "magento")
         StringAssert.Contains("inventory", Uploaded("magento"), String.Join(vbLf, Notes))
         Notes = ShipFirstOrder("magento")
         StringAssert.Contains("1Z999", Uploaded("magento"), String.Join(vbLf, Notes))
+        StringAssert.Contains("sales_order.addComment", Uploaded("magento"), String.Join(vbLf, Notes))
     End Sub
 
     <Test>
     Public Sub BigCommerceXmlSyncDownloadsOrders()
         Dim Notes = Sync("BigCommerce", "bigcommerce/xml.php", StorePassword, "//order", "id", "customer_id", "products/product", "sku", "quantity", "base_price", "Source|LastOrder|99")
-        Assert.AreEqual(2, OrderCount("bigcommerce"), String.Join(vbLf, Notes))
+        AssertSynced(Notes, "bigcommerce")
     End Sub
 
     <Test>
     Public Sub AspDotNetStorefrontSyncDownloadsOrdersAndUploadsStockAndShipments()
         Dim Notes = Sync("AspDotNetStorefront", "aspdotnetstorefront/", StorePassword, "/AspDotNetStorefrontImportResult/Get/Order", "OrderNumber", "CustomerID", "OrderItems/Item", "OrderedProductSKU", "Quantity", "OrderedProductPrice", "Source|LastOrder|4000")
-        Assert.AreEqual(2, OrderCount("aspdotnetstorefront"), String.Join(vbLf, Notes))
+        AssertSynced(Notes, "aspdotnetstorefront")
         StringAssert.Contains("<Inventory>", Uploaded("aspdotnetstorefront"), String.Join(vbLf, Notes))
         Notes = ShipFirstOrder("aspdotnetstorefront")
         StringAssert.Contains("1Z999", Uploaded("aspdotnetstorefront"), String.Join(vbLf, Notes))
