@@ -40,7 +40,7 @@ Public Class ConnectorXmlTests
                 Exec(Cn, "DELETE FROM tbCustomer WHERE CustId = @p0; INSERT INTO tbCustomer (GUIDCustomer, CustId, CompanyName) VALUES (NEWID(), @p0, @p0)", Buyer)
             Next
             Exec(Cn, "DELETE FROM tbWarehouse WHERE WarehouseID = 'WEB'; INSERT INTO tbWarehouse (GUIDWarehouse, WarehouseID, Description, MaintainInventory, Active) VALUES (NEWID(), 'WEB', 'Web', 1, 1)")
-            For Each SKU In {"WIDGET-1", "GADGET-2"}
+            For Each SKU In {"WIDGET-1", "GADGET-2", "GADGET-2-BLUE"}
                 Exec(Cn, "DELETE FROM tbProduct WHERE ProductID = @p0; INSERT INTO tbProduct (GUIDProduct, ProductID, Description, MaintainInventoryType, Unit, Status, AvailOnWeb) VALUES (NEWID(), @p0, @p0, 0, 'EA', 1, 1)", SKU)
                 Exec(Cn, "INSERT INTO tbProductWarehouse (GUIDProduct, GUIDWarehouse) SELECT p.GUIDProduct, w.GUIDWarehouse FROM tbProduct p, tbWarehouse w WHERE p.ProductID = @p0 AND w.WarehouseID = 'WEB'", SKU)
             Next
@@ -180,10 +180,11 @@ Public Class ConnectorXmlTests
     End Sub
 
     <Test>
-    Public Sub OverstockSyncDownloadsOrdersAndUploadsAcknowledgmentsAndShipments()
+    Public Sub OverstockSyncDownloadsOrdersAndUploadsAcknowledgmentsStockAndShipments()
         Dim Notes = Sync("Overstock", "overstock/", StorePassword, "//o:Order", "o:Id", "o:ShipToAddress/o:Name", "o:InvoiceLines/o:InvoiceLine", "o:VendorSku", "o:Quantity", "o:UnitCost", Since, "Namespace|o|http://www.overstock.com/shoppingApi", "tbOrderDetail|LineID|o:InvoiceLineId", ByOrderedLines)
         AssertSynced(Notes, "overstock")
         StringAssert.Contains("<ProcessingOrders><InvoiceLineId>", Uploaded("overstock"), String.Join(vbLf, Notes))
+        StringAssert.Contains("<OptionSku>GADGET-2-BLUE</OptionSku>", Uploaded("overstock"), String.Join(vbLf, Notes))
         Notes = ShipFirstOrder("overstock")
         StringAssert.Contains("1Z999", Uploaded("overstock"), String.Join(vbLf, Notes))
     End Sub
