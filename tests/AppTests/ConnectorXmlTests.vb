@@ -25,7 +25,7 @@ Public Class ConnectorXmlTests
         App = Interop.NewApplication2(Interop.NewApplicationConfiguration3("Acctivate", "1.0", MakeInstallationFolder("ConnectorXmlTests", CompanyID)), ENAllocApplicationLicense.ALLOCATION)
         AddUser(App, CompanyID, Logon, Password)
         Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
-            AddWebDocument(Cn, "Volusion", "BigCommerce", "CoreCommerce", "Overstock", "Ebay", "Amazon", "Magento", "3dcart", "ChannelAdvisor", "AspDotNetStorefront", "Znode")
+            AddWebDocument(Cn, "Volusion", "BigCommerce", "CoreCommerce", "Overstock", "Ebay", "Amazon", "Magento", "AspDotNetStorefront")
             For Each Column In {"tbOrders|WebOrderNumber", "tbOrders|OrderDate", "tbOrders|CustomerID", "tbOrderDetail|VendorProductID", "tbOrderDetail|DisplayQtyOrdered", "tbOrderDetail|DisplayPrice", "tbOrderDetail|LineID", "tbOrders|WebOrderID"}
                 Exec(Cn, "INSERT INTO tbImpExpDocumentColumn (DocumentID, SubdocumentID, [Table], InternalName, ExternalName, FieldType, ValuesAreFromSql, ConstrainValuesToList) SELECT 'web', 'order', @p0, @p1, @p1, 'O', 0, 0 " &
                          "WHERE NOT EXISTS (SELECT * FROM tbImpExpDocumentColumn WHERE DocumentID = 'web' AND [Table] = @p0 AND InternalName = @p1)", Column.Split("|"c)(0), Column.Split("|"c)(1))
@@ -39,10 +39,9 @@ Public Class ConnectorXmlTests
             For Each Buyer In {"91", "92", "55", "56", "11", "12", "7", "8", "ann_lee", "bo_diaz", "Ann Lee", "Bo Diaz"}
                 Exec(Cn, "DELETE FROM tbCustomer WHERE CustId = @p0; INSERT INTO tbCustomer (GUIDCustomer, CustId, CompanyName) VALUES (NEWID(), @p0, @p0)", Buyer)
             Next
-            Exec(Cn, "DELETE FROM tbWarehouse WHERE WarehouseID = 'WEB'; INSERT INTO tbWarehouse (GUIDWarehouse, WarehouseID, Description, MaintainInventory, Active) VALUES (NEWID(), 'WEB', 'Web', 1, 1)")
+            ' The stores' products, on the web and kept without stock.
             For Each SKU In {"WIDGET-1", "GADGET-2", "GADGET-2-BLUE"}
                 Exec(Cn, "DELETE FROM tbProduct WHERE ProductID = @p0; INSERT INTO tbProduct (GUIDProduct, ProductID, Description, MaintainInventoryType, Unit, Status, AvailOnWeb) VALUES (NEWID(), @p0, @p0, 0, 'EA', 1, 1)", SKU)
-                Exec(Cn, "INSERT INTO tbProductWarehouse (GUIDProduct, GUIDWarehouse) SELECT p.GUIDProduct, w.GUIDWarehouse FROM tbProduct p, tbWarehouse w WHERE p.ProductID = @p0 AND w.WarehouseID = 'WEB'", SKU)
             Next
         End Using
     End Sub

@@ -1704,7 +1704,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
           If WarehouseRow Is Nothing Then Exit Sub
 
           SQL = "SELECT COUNT(*) FROM tbProductWarehouse WHERE GUIDProduct=" + DBQuote(GUIDProduct) + " AND GUIDWarehouse=" + DBQuote(GUIDWarehouse)
-          If IfNull(Session.Connections.ReturnValue(SQL, Nothing), 0D) = 0 Then Exit Sub
+          If Common.IfNull(Session.Connections.ReturnValue(SQL, Nothing), 0D) = 0 Then Exit Sub
 
           ' With the company option to schedule out-of-stock items, the full remaining quantity is
           ' scheduled without checking stock.
