@@ -18,6 +18,7 @@ Public Class ConnectorXmlTests
     Private App As Application
     Private ReadOnly Port As String = If(Environment.GetEnvironmentVariable("STORESERVER_PORT"), "8091")
     Private ReadOnly Uploads As String = If(Environment.GetEnvironmentVariable("STORESERVER_UPLOADS"), IO.Path.Combine(IO.Path.GetTempPath(), "storeserver-uploads"))
+    Private Started As Date
 
     <OneTimeSetUp>
     Public Sub MakeCompany()
@@ -58,6 +59,7 @@ Public Class ConnectorXmlTests
     Private Function Sync(FileType As String, UrlPath As String, Secret As String, OrderMatch As String, NumberSelect As String, CustomerSelect As String, LineMatch As String, ProductSelect As String, QuantitySelect As String, PriceSelect As String, ParamArray Options() As String) As List(Of String)
         Dim TemplateID = UrlPath.Split("/"c)(0).ToUpper()
         Dim GUIDTemplate = Guid.NewGuid()
+        Started = Date.Now
         Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
             Exec(Cn, "DELETE FROM tbOrderDetail WHERE GUIDOrder IN (SELECT GUIDOrder FROM tbOrders WHERE GUIDTemplate IN (SELECT GUIDTemplate FROM tbImport WHERE TemplateID = @p0))", TemplateID)
             Exec(Cn, "DELETE FROM tbOrders WHERE GUIDTemplate IN (SELECT GUIDTemplate FROM tbImport WHERE TemplateID = @p0)", TemplateID)
@@ -151,9 +153,9 @@ Public Class ConnectorXmlTests
         End Using
     End Function
 
-    ''' <summary>The uploads that the stand-in recorded for a store, as text.</summary>
+    ''' <summary>The uploads that the stand-in recorded for a store since the test's template was made, as text.</summary>
     Private Function Uploaded(Store As String) As String
-        Return String.Join(vbLf, IO.Directory.GetFiles(Uploads, Store & "-*.txt").Select(Function(F) IO.File.ReadAllText(F)))
+        Return String.Join(vbLf, IO.Directory.GetFiles(Uploads, Store & "-*.txt").Where(Function(F) IO.File.GetLastWriteTime(F) >= Started).Select(Function(F) IO.File.ReadAllText(F)))
     End Function
 
     <Test>
