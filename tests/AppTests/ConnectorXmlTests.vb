@@ -1,0 +1,260 @@
+Imports System.Data.SqlClient
+Imports ACCTivateApp.ACCTivate
+Imports ACCTivateApp.ACCTivate.DataExchange
+Imports ACCTivateApp.ACCTivateAppInterfaces
+
+' The web-store sync from the start for the store connectors that speak XML, XML-RPC and SOAP, each
+' against its store in the store stand-in (stubs/StoreServer, which .ci/run starts, on
+' STORESERVER_PORT, writing uploads to STORESERVER_UPLOADS). The template's URL points the
+' connector at the stand-in; its XPaths read the store's own download, as no store XSLT ships.
+<TestFixture>
+Public Class ConnectorXmlTests
+
+    Private Const CompanyID As String = "TEST"
+    Private Const Logon As String = "CXT"
+    Private Const Password As String = "pw3"
+    Private Const StorePassword As String = "secret"
+    Private Interop As ComInterop
+    Private App As Application
+    Private ReadOnly Port As String = If(Environment.GetEnvironmentVariable("STORESERVER_PORT"), "8091")
+    Private ReadOnly Uploads As String = If(Environment.GetEnvironmentVariable("STORESERVER_UPLOADS"), IO.Path.Combine(IO.Path.GetTempPath(), "storeserver-uploads"))
+    Private Started As Date
+
+    <OneTimeSetUp>
+    Public Sub MakeCompany()
+        Interop = New ComInterop
+        App = Interop.NewApplication2(Interop.NewApplicationConfiguration3("Acctivate", "1.0", MakeInstallationFolder("ConnectorXmlTests", CompanyID)), ENAllocApplicationLicense.ALLOCATION)
+        AddUser(App, CompanyID, Logon, Password)
+        Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
+            AddWebDocument(Cn, "Volusion", "BigCommerce", "CoreCommerce", "Overstock", "Ebay", "Amazon", "Magento", "AspDotNetStorefront")
+            For Each Column In {"tbOrders|WebOrderNumber", "tbOrders|OrderDate", "tbOrders|CustomerID", "tbOrderDetail|VendorProductID", "tbOrderDetail|DisplayQtyOrdered", "tbOrderDetail|DisplayPrice", "tbOrderDetail|LineID", "tbOrders|WebOrderID"}
+                Exec(Cn, "INSERT INTO tbImpExpDocumentColumn (DocumentID, SubdocumentID, [Table], InternalName, ExternalName, FieldType, ValuesAreFromSql, ConstrainValuesToList) SELECT 'web', 'order', @p0, @p1, @p1, 'O', 0, 0 " &
+                         "WHERE NOT EXISTS (SELECT * FROM tbImpExpDocumentColumn WHERE DocumentID = 'web' AND [Table] = @p0 AND InternalName = @p1)", Column.Split("|"c)(0), Column.Split("|"c)(1))
+            Next
+            ' The stores that download by date sync by time stamp.
+            For Each FileType In {"CoreCommerce", "Overstock", "Ebay", "Amazon"}
+                Exec(Cn, "DELETE FROM tbImportDocumentOptions WHERE FileType = @p0; INSERT INTO tbImportDocumentOptions (DocumentID, FileType, OptionGroup, [Option]) VALUES ('web', @p0, 'Source', 'LastOrderTimestamp')", FileType)
+            Next
+            Exec(Cn, "INSERT INTO tbNumbers (NumberType, Prefix, NextNumber, LowNumber, HighNumber, NoWrap) SELECT 'SalesOrder', 'W', 1, 1, 99999, 0 WHERE NOT EXISTS (SELECT * FROM tbNumbers WHERE NumberType = 'SalesOrder')")
+            ' The buyers of the stores' orders, by the IDs that the templates map.
+            For Each Buyer In {"91", "92", "55", "56", "11", "12", "7", "8", "ann_lee", "bo_diaz", "Ann Lee", "Bo Diaz"}
+                Exec(Cn, "DELETE FROM tbCustomer WHERE CustId = @p0; INSERT INTO tbCustomer (GUIDCustomer, CustId, CompanyName) VALUES (NEWID(), @p0, @p0)", Buyer)
+            Next
+            ' The stores' products, on the web and kept without stock.
+            For Each SKU In {"WIDGET-1", "GADGET-2", "GADGET-2-BLUE"}
+                Exec(Cn, "DELETE FROM tbProduct WHERE ProductID = @p0; INSERT INTO tbProduct (GUIDProduct, ProductID, Description, MaintainInventoryType, Unit, Status, AvailOnWeb) VALUES (NEWID(), @p0, @p0, 0, 'EA', 1, 1)", SKU)
+            Next
+        End Using
+    End Sub
+
+    <OneTimeTearDown>
+    Public Sub CloseApplication()
+        If App IsNot Nothing Then App.Close()
+    End Sub
+
+    ''' <summary>
+    ''' Makes the template of a store type (URL, account, the XPaths of its orders, the options),
+    ''' runs a sync from the start and returns its log. The template ID is the store's name.
+    ''' </summary>
+    Private Function Sync(FileType As String, UrlPath As String, Secret As String, OrderMatch As String, NumberSelect As String, CustomerSelect As String, LineMatch As String, ProductSelect As String, QuantitySelect As String, PriceSelect As String, ParamArray Options() As String) As List(Of String)
+        Dim TemplateID = UrlPath.Split("/"c)(0).ToUpper()
+        Dim GUIDTemplate = Guid.NewGuid()
+        Started = Date.Now
+        Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
+            Exec(Cn, "DELETE FROM tbOrderDetail WHERE GUIDOrder IN (SELECT GUIDOrder FROM tbOrders WHERE GUIDTemplate IN (SELECT GUIDTemplate FROM tbImport WHERE TemplateID = @p0))", TemplateID)
+            Exec(Cn, "DELETE FROM tbOrders WHERE GUIDTemplate IN (SELECT GUIDTemplate FROM tbImport WHERE TemplateID = @p0)", TemplateID)
+            For Each Table In {"tbImport", "tbImportSourceFile", "tbImportSourceFields", "tbImportTemplateOptions", "tbImportMap", "tbImportNamespace", "tbImportTable"}
+                Exec(Cn, "DELETE FROM " & Table & " WHERE TemplateID = @p0", TemplateID)
+            Next
+            Exec(Cn, "INSERT INTO tbImport (GUIDTemplate, TemplateID, TemplateName, Description, DocumentID, [Add], [Update], UpdateWithBlanks, Active) VALUES (@p0, @p1, @p1, @p1, 'web', 1, 1, 0, 1)", GUIDTemplate, TemplateID)
+            Exec(Cn, "INSERT INTO tbImportSourceFile (TemplateID, Source, FileType, FilePath, Username) VALUES (@p0, 0, @p1, @p2, 'api')", TemplateID, FileType, "http://127.0.0.1:" & Port & "/" & UrlPath)
+            ' Options, "Namespace|prefix|URI" for the XPaths of a store whose XML has a namespace, and
+            ' "tbOrders|column|select" or "tbOrderDetail|column|select" for one more column of the orders or their lines.
+            For Each OptionRow In {"Order|ImportOrders|True", "Inventory|ExportInventory|True", "Shipment|ExportShipments|True", "Order|ExportStatusChanges|True", "Namespace|a|http://www.acctivate.com/xmlschema/"}.Concat(Options)
+                Dim Parts = OptionRow.Split({"|"c}, 3)
+                If Parts(0).StartsWith("tbOrder") Then
+                    Exec(Cn, "INSERT INTO tbImportSourceFields (TemplateID, SubdocumentID, Source, Name, Match, [Select], Active) VALUES (@p0, 'order', 0, @p1, @p2, @p3, 1)", TemplateID, Parts(1), If(Parts(0) = "tbOrders", OrderMatch, OrderMatch & "/" & LineMatch), Parts(2))
+                    Exec(Cn, "INSERT INTO tbImportMap (TemplateID, SubdocumentID, Source, SourceField, Destination) VALUES (@p0, 'order', 0, @p1, @p2)", TemplateID, Parts(1), Parts(0) & "." & Parts(1))
+                ElseIf Parts(0) = "Namespace" Then
+                    Exec(Cn, "INSERT INTO tbImportNamespace (TemplateID, SubdocumentID, Source, Prefix, URI) VALUES (@p0, 'order', 0, @p1, @p2)", TemplateID, Parts(1), Parts(2))
+                Else
+                    Exec(Cn, "INSERT INTO tbImportTemplateOptions (TemplateID, OptionGroup, [Option], [Value]) VALUES (@p0, @p1, @p2, @p3)", TemplateID, Parts(0), Parts(1), Parts(2))
+                End If
+            Next
+            ' Table|Table XPath|Column|Field|Match|Select
+            For Each Entry In {"tbOrders|" & OrderMatch & "|WebOrderNumber|Number|" & OrderMatch & "|" & NumberSelect, "tbOrders||CustomerID|Customer|" & OrderMatch & "|" & CustomerSelect,
+                               "tbOrderDetail|" & LineMatch & "|VendorProductID|Product|" & OrderMatch & "/" & LineMatch & "|" & ProductSelect,
+                               "tbOrderDetail||DisplayQtyOrdered|Quantity|" & OrderMatch & "/" & LineMatch & "|" & QuantitySelect, "tbOrderDetail||DisplayPrice|Price|" & OrderMatch & "/" & LineMatch & "|" & PriceSelect}
+                Dim m = Entry.Split("|"c)
+                If m(1) <> "" Then Exec(Cn, "INSERT INTO tbImportTable (TemplateID, SubdocumentID, Source, TableName, XPath) VALUES (@p0, 'order', 0, @p1, @p2)", TemplateID, m(0), m(1))
+                Exec(Cn, "INSERT INTO tbImportSourceFields (TemplateID, SubdocumentID, Source, Name, Match, [Select], Active) VALUES (@p0, 'order', 0, @p1, @p2, @p3, 1)", TemplateID, m(3), m(4), m(5))
+                Exec(Cn, "INSERT INTO tbImportMap (TemplateID, SubdocumentID, Source, SourceField, Destination) VALUES (@p0, 'order', 0, @p1, @p2)", TemplateID, m(3), m(0) & "." & m(2))
+            Next
+        End Using
+        Using AppUser = App.OpenUser(CompanyID, Logon, Password, Environment.MachineName, True)
+            Using Session = AppUser.OpenSession()
+                Dim Template = DirectCast(Interop.NewShoppingCartTemplate2(Session, TemplateID), ShoppingCartTemplate)
+                Template.Password = Secret
+                Template.Update(Session)
+            End Using
+        End Using
+        Return RunSync(TemplateID)
+    End Function
+
+    ''' <summary>Runs a sync of a template from the start, as the host's sync window does, and returns its log.</summary>
+    Private Function RunSync(TemplateID As String) As List(Of String)
+        Using AppUser = App.OpenUser(CompanyID, Logon, Password, Environment.MachineName, True)
+            Dim Job = DirectCast(Interop.NewWebShoppingCartSync3(AppUser, TemplateID), WebShoppingCartSync)
+            Job.StartSync()
+            Dim Until = Now.AddMinutes(2)
+            Do While Job.Running AndAlso Now < Until
+                Threading.Thread.Sleep(100)
+            Loop
+            Assert.IsFalse(Job.Running)
+            Dim Notes As New List(Of String)
+            For i = 0 To Job.LogRowCount - 1
+                Dim Time As Date, Line As String = "", Note As String = "", Type As Integer, Ex As Exception = Nothing
+                Job.GetLogRow(i, Time, Line, Note, Type, Ex)
+                Notes.Add(Note & If(Ex Is Nothing, "", " " & Ex.ToString()))
+            Next
+            Return Notes
+        End Using
+    End Function
+
+    ''' <summary>
+    ''' Ships and completes the store's first order (one package, tracking number 1Z999) and syncs
+    ''' again, so the shipment and the status change go up; returns the log of that sync.
+    ''' </summary>
+    Private Function ShipFirstOrder(Store As String) As List(Of String)
+        Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
+            Dim GUIDShipment = Guid.NewGuid()
+            Exec(Cn, "INSERT INTO tbShipment (GUIDShipment, ShipmentNumber, ShipmentStatus, ShipmentDate, Carrier) VALUES (@p0, 1, 'S', GETDATE(), 'UPS')", GUIDShipment)
+            Exec(Cn, "INSERT INTO tbShipmentOrder (GUIDShipmentOrder, GUIDShipment, GUIDOrder) SELECT TOP 1 NEWID(), @p0, o.GUIDOrder FROM tbOrders o INNER JOIN tbImport i ON i.GUIDTemplate = o.GUIDTemplate WHERE i.TemplateID = @p1 ORDER BY o.WebOrderNumber", GUIDShipment, Store.ToUpper())
+            Exec(Cn, "INSERT INTO tbShipmentPack (GUIDShipmentPack, GUIDShipment, PackNumber, PackageID, CarrierPackageID, Voided) VALUES (NEWID(), @p0, 1, '1', '1Z999', 0)", GUIDShipment)
+            Exec(Cn, "UPDATE tbOrders SET Completed = 1, UpdatedDate = GETDATE() WHERE GUIDOrder IN (SELECT GUIDOrder FROM tbShipmentOrder WHERE GUIDShipment = @p0)", GUIDShipment)
+        End Using
+        Dim Notes = RunSync(Store.ToUpper())
+        CollectionAssert.Contains(Notes, "Complete", String.Join(vbLf, Notes))
+        Return Notes
+    End Function
+
+    ''' <summary>The sync ran to its end without errors and brought the store's two orders in.</summary>
+    Private Sub AssertSynced(Notes As List(Of String), Store As String)
+        CollectionAssert.Contains(Notes, "Complete", String.Join(vbLf, Notes))
+        Assert.AreEqual(2, OrderCount(Store), String.Join(vbLf, Notes))
+    End Sub
+
+    Private Function OrderCount(Store As String) As Integer
+        Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
+            Using Cmd As New SqlCommand("SELECT COUNT(*) FROM tbOrders o INNER JOIN tbImport i ON i.GUIDTemplate = o.GUIDTemplate WHERE i.TemplateID = @p0", Cn)
+                Cmd.Parameters.AddWithValue("@p0", Store.ToUpper())
+                Return CInt(Cmd.ExecuteScalar())
+            End Using
+        End Using
+    End Function
+
+    ''' <summary>The uploads that the stand-in recorded for a store since the test's template was made, as text.</summary>
+    Private Function Uploaded(Store As String) As String
+        Return String.Join(vbLf, IO.Directory.GetFiles(Uploads, Store & "-*.txt").Where(Function(F) IO.File.GetLastWriteTime(F) >= Started).Select(Function(F) IO.File.ReadAllText(F)))
+    End Function
+
+    <Test>
+    Public Sub VolusionSyncDownloadsOrdersAndUploadsStockAndShipments()
+        Dim Notes = Sync("Volusion", "volusion/", StorePassword, "/xmldata/Orders", "OrderID", "CustomerID", "OrderDetails", "ProductCode", "Quantity", "ProductPrice", "Source|LastOrder|5000")
+        AssertSynced(Notes, "volusion")
+        StringAssert.Contains("<StockStatus>", Uploaded("volusion"), String.Join(vbLf, Notes))
+        Notes = ShipFirstOrder("volusion")
+        StringAssert.Contains("1Z999", Uploaded("volusion"), String.Join(vbLf, Notes))
+    End Sub
+
+    Private Const Since As String = "Source|LastOrderTimestamp|2026-11-01 00:00:00Z"
+    ' Stores whose shipments name the order lines send the ordered quantities of the lines not packed.
+    Private Const ByOrderedLines As String = "Shipment|DefaultItemSource|2"
+
+    <Test>
+    Public Sub CoreCommerceSyncDownloadsOrdersAndUploadsStockAndShipments()
+        Dim Notes = Sync("CoreCommerce", "corecommerce/", StorePassword, "/Response/List/Order", "OrderNumber", "CustomerId", "Items/Item", "Sku", "Quantity", "Price", Since)
+        AssertSynced(Notes, "corecommerce")
+        StringAssert.Contains("<InventoryLevel>", Uploaded("corecommerce"), String.Join(vbLf, Notes))
+        Notes = ShipFirstOrder("corecommerce")
+        StringAssert.Contains("1Z999", Uploaded("corecommerce"), String.Join(vbLf, Notes))
+    End Sub
+
+    <Test>
+    Public Sub OverstockSyncDownloadsOrdersAndUploadsAcknowledgmentsStockAndShipments()
+        Dim Notes = Sync("Overstock", "overstock/", StorePassword, "//o:Order", "o:Id", "o:ShipToAddress/o:Name", "o:InvoiceLines/o:InvoiceLine", "o:VendorSku", "o:Quantity", "o:UnitCost", Since, "Namespace|o|http://www.overstock.com/shoppingApi", "tbOrderDetail|LineID|o:InvoiceLineId", ByOrderedLines)
+        AssertSynced(Notes, "overstock")
+        StringAssert.Contains("<ProcessingOrders><InvoiceLineId>", Uploaded("overstock"), String.Join(vbLf, Notes))
+        StringAssert.Contains("<OptionSku>GADGET-2-BLUE</OptionSku>", Uploaded("overstock"), String.Join(vbLf, Notes))
+        Notes = ShipFirstOrder("overstock")
+        StringAssert.Contains("1Z999", Uploaded("overstock"), String.Join(vbLf, Notes))
+    End Sub
+
+    <Test>
+    Public Sub EbaySyncDownloadsOrdersAndUploadsStockAndShipments()
+        Dim Notes = Sync("Ebay", "ebay/", StorePassword, "//e:Order", "e:OrderID", "e:BuyerUserID", "e:TransactionArray/e:Transaction", "e:Item/e:SKU", "e:QuantityPurchased", "e:TransactionPrice", Since, "Source|Token|" & StorePassword, "Namespace|e|urn:ebay:apis:eBLBaseComponents", "tbOrderDetail|LineID|e:OrderLineItemID", "tbOrders|WebOrderID|e:OrderID", ByOrderedLines)
+        AssertSynced(Notes, "ebay")
+        StringAssert.Contains("ReviseInventoryStatus", Uploaded("ebay"), String.Join(vbLf, Notes))
+        Notes = ShipFirstOrder("ebay")
+        StringAssert.Contains("1Z999", Uploaded("ebay"), String.Join(vbLf, Notes))
+    End Sub
+
+    <Test>
+    Public Sub AmazonSyncDownloadsOrdersAndUploadsStockAndShipments()
+        Dim Notes = Sync("Amazon", "amazon/", StorePassword, "//m:Order", "m:AmazonOrderId", "m:ShippingAddress/m:Name", "m:OrderItems/m:OrderItem", "m:SellerSKU", "m:QuantityOrdered", "m:ItemPrice/m:Amount", Since, "Namespace|m|https://mws.amazonservices.com/Orders/2013-09-01", "tbOrderDetail|LineID|m:OrderItemId", ByOrderedLines)
+        AssertSynced(Notes, "amazon")
+        StringAssert.Contains("SubmitFeed", Uploaded("amazon"), String.Join(vbLf, Notes))
+        Notes = ShipFirstOrder("amazon")
+        StringAssert.Contains("1Z999", Uploaded("amazon"), String.Join(vbLf, Notes))
+    End Sub
+
+    <Test>
+    Public Sub MagentoSyncDownloadsOrdersAndUploadsStockShipmentsAndStatus()
+        Dim Notes = Sync("Magento", "magento/", StorePassword, "//value[increment_id]", "increment_id", "customer_id", "items//value[sku]", "sku", "qty_ordered", "price")
+        AssertSynced(Notes, "magento")
+        StringAssert.Contains("inventory", Uploaded("magento"), String.Join(vbLf, Notes))
+        Notes = ShipFirstOrder("magento")
+        StringAssert.Contains("1Z999", Uploaded("magento"), String.Join(vbLf, Notes))
+        StringAssert.Contains("sales_order.addComment", Uploaded("magento"), String.Join(vbLf, Notes))
+    End Sub
+
+    <Test>
+    Public Sub BigCommerceXmlSyncDownloadsOrders()
+        Dim Notes = Sync("BigCommerce", "bigcommerce/xml.php", StorePassword, "//order", "id", "customer_id", "products/product", "sku", "quantity", "base_price", "Source|LastOrder|99")
+        AssertSynced(Notes, "bigcommerce")
+    End Sub
+
+    <Test>
+    Public Sub AspDotNetStorefrontSyncDownloadsOrdersAndUploadsStockAndShipments()
+        Dim Notes = Sync("AspDotNetStorefront", "aspdotnetstorefront/", StorePassword, "/AspDotNetStorefrontImportResult/Get/Order", "OrderNumber", "CustomerID", "OrderItems/Item", "OrderedProductSKU", "Quantity", "OrderedProductPrice", "Source|LastOrder|4000")
+        AssertSynced(Notes, "aspdotnetstorefront")
+        StringAssert.Contains("<Inventory>", Uploaded("aspdotnetstorefront"), String.Join(vbLf, Notes))
+        Notes = ShipFirstOrder("aspdotnetstorefront")
+        StringAssert.Contains("1Z999", Uploaded("aspdotnetstorefront"), String.Join(vbLf, Notes))
+    End Sub
+
+    ' A wrong account, where the store's refusal takes a path of its own: Overstock's authorization
+    ' gate (a new key that waits for the merchant), Magento's XML-RPC fault and the MWS client's
+    ' refused signature.
+    <Test>
+    Public Sub OverstockWithAnUnknownKeyIsNotAuthorized()
+        Dim Notes = Sync("Overstock", "overstock/", "wrong", "//o:Order", "o:Id", "o:ShipToAddress/o:Name", "o:InvoiceLines/o:InvoiceLine", "o:VendorSku", "o:Quantity", "o:UnitCost", Since, "Namespace|o|http://www.overstock.com/shoppingApi")
+        Assert.AreEqual(0, OrderCount("overstock"))
+        Assert.IsTrue(Notes.Any(Function(N) N.StartsWith("Not yet authorized by web store.")), String.Join(vbLf, Notes))
+    End Sub
+
+    <Test>
+    Public Sub MagentoRefusesAWrongPasswordWithAFault()
+        Dim Notes = Sync("Magento", "magento/", "wrong", "//value[increment_id]", "increment_id", "customer_id", "items//value[sku]", "sku", "qty_ordered", "price")
+        Assert.AreEqual(0, OrderCount("magento"))
+        Assert.IsTrue(Notes.Any(Function(N) N.StartsWith("XML-RPC webservice returned error")), String.Join(vbLf, Notes))
+    End Sub
+
+    <Test>
+    Public Sub AmazonRefusesAWrongSecretKey()
+        Dim Notes = Sync("Amazon", "amazon/", "wrong", "//m:Order", "m:AmazonOrderId", "m:ShippingAddress/m:Name", "m:OrderItems/m:OrderItem", "m:SellerSKU", "m:QuantityOrdered", "m:ItemPrice/m:Amount", Since, "Namespace|m|https://mws.amazonservices.com/Orders/2013-09-01")
+        Assert.AreEqual(0, OrderCount("amazon"))
+        Assert.IsTrue(Notes.Any(Function(N) N.StartsWith("The request signature we calculated does not match")), String.Join(vbLf, Notes))
+    End Sub
+
+End Class
