@@ -115,12 +115,15 @@ Module Program
         Select Case Verb
             Case "create"
                 Dim Obj As New XElement(ObjectName, Fn.Elements)
+                NextKey += 1
+                ' An object sent without its ID (the company numbers them, as customers with a document sequence) takes the next key.
+                If IdFields.ContainsKey(ObjectName) AndAlso String.IsNullOrEmpty(Obj.Element(IdFields(ObjectName))?.Value) Then Obj.SetElementValue(IdFields(ObjectName), NextKey)
                 If IdFields.ContainsKey(ObjectName) AndAlso Find(Company, ObjectName, Obj.Element(IdFields(ObjectName))?.Value) IsNot Nothing Then
                     Return Failure(Fn, ControlID, "PL01000127", String.Format("A {0} with {1} {2} already exists", ObjectName, IdFields(ObjectName), Obj.Element(IdFields(ObjectName)).Value))
                 End If
-                NextKey += 1
-                If Obj.Element("key") Is Nothing Then Obj.AddFirst(New XElement("key", NextKey))
-                If Obj.Element("recordno") Is Nothing Then Obj.Add(New XElement("recordno", Obj.Element("key").Value))
+                ' Transactions are keyed by record number, the other objects by their ID.
+                If Obj.Element("key") Is Nothing Then Obj.AddFirst(New XElement("key", If(IdFields.ContainsKey(ObjectName) AndAlso ObjectName <> "invoice" AndAlso ObjectName <> "bill", Obj.Element(IdFields(ObjectName))?.Value, CStr(NextKey))))
+                If Obj.Element("recordno") Is Nothing Then Obj.Add(New XElement("recordno", NextKey))
                 Obj.Add(New XElement("whencreated", Date.Now.ToString("MM/dd/yyyy HH:mm:ss")), New XElement("whenmodified", Date.Now.ToString("MM/dd/yyyy HH:mm:ss")))
                 Company.Add(Obj)
                 Return Result(Fn, ControlID, New XElement("key", Obj.Element("key").Value))

@@ -79,10 +79,13 @@ Public Class BatchRunner
         End Using
     End Sub
 
-    ' A pooled connection opened again starts without a transaction and with the default settings.
+    ' A pooled connection opened again starts without a transaction, its temporary tables and with the default settings.
     Public Sub Reset()
         m_S = m_Own
         If m_S.Tx IsNot Nothing Then m_S.Tx.Rollback() : m_S.Tx = Nothing
+        Using Cmd As New NpgsqlCommand("DISCARD TEMP", m_S.Pg)
+            Cmd.ExecuteNonQuery()
+        End Using
         m_NoCount = False : m_Browse = False : m_FmtOnly = False
     End Sub
 

@@ -3,6 +3,9 @@
 CREATE EXTENSION IF NOT EXISTS citext;
 -- 'a' + 'b' concatenates strings
 CREATE OPERATOR + (LEFTARG = text, RIGHTARG = text, FUNCTION = textcat);
+-- a number compared with a string compares with the string converted to a number
+CREATE FUNCTION int4_eq_varchar(a integer, b varchar) RETURNS boolean LANGUAGE sql IMMUTABLE AS 'SELECT a = b::integer';
+CREATE OPERATOR = (LEFTARG = integer, RIGHTARG = varchar, FUNCTION = int4_eq_varchar);
 CREATE FUNCTION getdate() RETURNS timestamp LANGUAGE sql AS 'SELECT localtimestamp';
 CREATE FUNCTION getutcdate() RETURNS timestamp LANGUAGE sql AS $$SELECT now() AT TIME ZONE 'UTC'$$;
 CREATE FUNCTION newid() RETURNS uuid LANGUAGE sql AS 'SELECT gen_random_uuid()';

@@ -3,8 +3,8 @@ Imports ACCTivateApp.ACCTivate
 Imports ACCTivateApp.ACCTivateAppInterfaces
 
 ' The Intacct sync through ComInterop.NewIntacct2, against the SQL Server stand-in and the Intacct gateway
-' stand-in (stubs/IntacctGateway, whose company.xml holds company DEMO, its login, one AR term and one
-' class); app.config points the gateway settings at it.
+' stand-in (stubs/IntacctGateway, whose company.xml holds company DEMO, its login and one of each object
+' that the sync reads); app.config points the gateway settings at it.
 <TestFixture>
 Public Class IntacctTests
 
@@ -28,6 +28,7 @@ Public Class IntacctTests
         App = Interop.NewApplication2(Interop.NewApplicationConfiguration3("Acctivate", "1.0", Folder), ENAllocApplicationLicense.ALLOCATION)
         Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
             Run(Cn, "DELETE FROM tbAccess WHERE ID=@ID; INSERT INTO tbAccess (ID, Name, Password, Active) VALUES (@ID, @ID, @Password, 1)", "@ID", Logon, "@Password", Password)
+            Run(Cn, "INSERT INTO tbNumbers (NumberType, Prefix, NextNumber, LowNumber, HighNumber, NoWrap) SELECT 'Journal', 'IJ', 1, 1, 99999, 0 WHERE NOT EXISTS (SELECT * FROM tbNumbers WHERE NumberType='Journal')")
         End Using
         User = App.OpenUser(CompanyID, Logon, Password, Environment.MachineName, True)
         Session = User.OpenSession()
@@ -35,6 +36,9 @@ Public Class IntacctTests
 
     <OneTimeTearDown>
     Public Sub CloseSession()
+        ' Copying the company info turns on just-in-time customer sync and Intacct's customer IDs; the other fixtures share the company.
+        Session?.Company.SetOption("Intacct", "JITSync", "0")
+        Session?.Company.SetOption("Intacct", "UseIntacctCustIDs", "0")
         If Session IsNot Nothing Then Session.Dispose()
         If User IsNot Nothing Then User.Dispose()
         If App IsNot Nothing Then App.Close()
@@ -104,6 +108,67 @@ Public Class IntacctTests
         End Using
         Assert.AreNotEqual("admin-secret", Session.Company.GetOptionStr("Intacct", "Password"))
         Assert.AreEqual("Eastern region", Interop.NewIntacct(Session).GetClassList().Single().description)
+    End Sub
+
+    <Test>
+    Public Sub FullSyncPullsTheAccountsVendorsAndPayments()
+        Dim Cn = Session.Connections.ConnectionADODotNet
+        NewIntacct("admin-secret").DoSync()
+        Assert.AreEqual("Inventory", Run(Cn, "SELECT Description FROM tbGLAccount WHERE Account='1200'"))
+        Assert.AreEqual("First Vendor", Run(Cn, "SELECT Name FROM tbVendor WHERE VendorID='VEND1'"))
+        Assert.AreEqual(25D, Run(Cn, "SELECT TotalAmount FROM tbCustomerPayment WHERE TxnID=80"))
+    End Sub
+
+    <Test>
+    Public Sub FirstCopyBringsTheItemsAndInvoices()
+        Dim Cn = Session.Connections.ConnectionADODotNet
+        Run(Cn, "DELETE FROM tbProductUnit WHERE Unit='Bag'") ' the copy adds the items' units
+        NewIntacct("admin-secret").DoCopy()
+        Assert.AreEqual("Bolt", Run(Cn, "SELECT Description FROM tbProduct WHERE ItemKey=7"))
+        Assert.AreEqual("BOLT", Run(Cn, "SELECT d.ProductID FROM tbInvoiceDetail d JOIN tbInvoice i ON i.GUIDInvoice=d.GUIDInvoice WHERE i.TxnID=70"))
+    End Sub
+
+    <Test>
+    Public Sub InventoryCostJournalGoesToIntacctAndItsKeyIsWrittenBack()
+        Dim Detail = Guid.NewGuid(), Stock = Guid.NewGuid(), Loss = Guid.NewGuid(), Reg = New Random().Next(100000, 999999), Cn = Session.Connections.ConnectionADODotNet
+        Run(Cn, "INSERT INTO tbGLAccount (GUIDAccount, Account, Description, Active) VALUES (@S, '1400', 'Stock', 1), (@L, '5100', 'Shrinkage', 1)", "@S", Stock, "@L", Loss)
+        Run(Cn, "INSERT INTO tbINVTransaction (RegNumber, TransactionNumber, DocumentType, GUIDGLInventoryAccount, GUIDGLOffsetAccount) VALUES (@R, 1, 'A', @S, @L)", "@R", Reg, "@S", Stock, "@L", Loss)
+        Run(Cn, "INSERT INTO tbINVTransactionDetail (GUIDINVTransactionDetail, RegNumber, TransactionNumber, TransactionDate, Amount, Description, PostedToINV) VALUES (@D, @R, 1, '2026-02-01', -15.46, 'Broken', 1)", "@D", Detail, "@R", Reg)
+        NewIntacct("admin-secret").SyncJournals()
+        Assert.IsNotNull(Run(Cn, "SELECT j.TxnID FROM tbJournal j JOIN tbINVTransactionDetail d ON d.GUIDJournal=j.GUIDJournal WHERE d.GUIDINVTransactionDetail=@D", "@D", Detail))
+    End Sub
+
+    <Test>
+    Public Sub DepartmentsLocationsAndProjectsComeBackIntoTheDatabase()
+        Dim Sync = CType(NewIntacct("admin-secret"), Intacct), Cn = Session.Connections.ConnectionADODotNet
+        Sync.SyncDepartments_Full()
+        Sync.SyncLocations_Full()
+        Sync.SyncProjects_Full()
+        Assert.AreEqual("Sales", Run(Cn, "SELECT Description FROM tbDimension WHERE DimensionType='Department' AND DimensionID='SALES'"))
+        Assert.AreEqual("Head office", Run(Cn, "SELECT Description FROM tbDimension WHERE DimensionType='Location' AND DimensionID='HQ'"))
+        Assert.AreEqual("Rollout", Run(Cn, "SELECT Description FROM tbDimension WHERE DimensionType='Project' AND DimensionID='ROLLOUT'"))
+    End Sub
+
+    <Test>
+    Public Sub CompanyInfoAndPreferencesAreCopied()
+        Dim Sync = NewIntacct("admin-secret")
+        Sync.CopyCompanyInfo()
+        CType(Sync, Intacct).CopyCompanyPrefs()
+        Assert.AreEqual("Demo Company", Run(Session.Connections.ConnectionADODotNet, "SELECT Name FROM tbSystem"))
+        Assert.IsTrue(Session.Company.GetOptionBool("Intacct", "JITSync"))
+        Assert.IsTrue(Session.Company.GetOptionBool("Intacct", "UseIntacctCustIDs"))
+    End Sub
+
+    <Test>
+    Public Sub CustomerSaveSyncsJustInTimeAndTakesTheIntacctID()
+        Dim Sync = NewIntacct("admin-secret")
+        Sync.CopyCompanyInfo()
+        CType(Sync, Intacct).CopyCompanyPrefs()
+        Dim Customer = CType(Interop.NewCustomer(Session), Documents.Customer)
+        Customer.Name = "Just In Time"
+        Customer.Update()
+        StringAssert.DoesNotStartWith(ChrW(1), Customer.CustId)
+        Assert.AreEqual(Customer.CustId, Run(Session.Connections.ConnectionADODotNet, "SELECT CustId FROM tbCustomer WHERE GUIDCustomer=@G", "@G", New Guid(Customer.GUIDCustomer)))
     End Sub
 
 End Class

@@ -154,10 +154,11 @@ CREATE VIEW POInvoice AS
     LEFT JOIN tbVendorType vt ON vt.GUIDVendorType = v.GUIDVendorType LEFT JOIN tbTermsCode t ON t.GUIDTerms = i.GUIDTerms
     LEFT JOIN tbGLAccount ap ON ap.GUIDAccount = i.GUIDAPAccount LEFT JOIN tbWarehouse w ON w.GUIDWarehouse = i.GUIDWarehouse;
 
+-- Product: a product's UPC is its UPC alternate ID, else its own.
 CREATE VIEW Product AS
-  SELECT p.*, pc.ProductClassID, v.VendorID AS PreferredVendorID,
+  SELECT (jsonb_populate_record(p, jsonb_build_object('upc', COALESCE((SELECT min(a.AltProductID) FROM tbProductAlt a WHERE a.GUIDProduct = p.GUIDProduct AND a.XrefType = 'UPC'), p.UPC)))).*,
+    pc.ProductClassID, v.VendorID AS PreferredVendorID,
     (SELECT min(a.AltProductID) FROM tbProductAlt a WHERE a.GUIDProduct = p.GUIDProduct AND a.XrefType = 'ALT') AS AlternateProductID,
-    (SELECT min(a.AltProductID) FROM tbProductAlt a WHERE a.GUIDProduct = p.GUIDProduct AND a.XrefType = 'UPC') AS UPC,
     (CASE p.MaintainInventoryType WHEN 0 THEN 'Non-inventoried' WHEN 1 THEN 'Inventoried' WHEN 2 THEN 'Drop Ship only' WHEN 3 THEN 'Special Order only'
       WHEN 100 THEN 'Labor' WHEN 101 THEN 'Other charge' WHEN 102 THEN 'Shipping' END)::citext AS ItemType
   FROM tbProduct p LEFT JOIN tbProductClass pc ON pc.GUIDProductClass = p.GUIDProductClass LEFT JOIN tbVendor v ON v.GUIDVendor = p.GUIDPreferredVendor;
@@ -331,3 +332,23 @@ $$;
 -- INVLotSerialTraceDetail: the saved lines of a track-and-trace with what fnTraceRecordInfo tells of them.
 CREATE VIEW INVLotSerialTraceDetail AS
   SELECT t.*, i.* FROM tbINVLotSerialTraceDetail t LEFT JOIN LATERAL fnTraceRecordInfo(t.RecordType, t.GUIDRecord) i ON true;
+
+-- InventoryJournalDetail: the posted inventory lines that the Intacct sync carries in its journals, with
+-- their session's type and the session's inventory and offset accounts as the debit and credit
+-- accounts they take now, and TxnID, their journal's key once it was sent.
+CREATE VIEW InventoryJournalDetail AS
+  SELECT d.GUIDINVTransactionDetail, d.GUIDJournal, d.TransactionDate, d.GUIDDebitAccount, d.GUIDCreditAccount, t.DocumentType AS SessionType,
+    NULL::uuid AS GUIDClass, t.GUIDGLInventoryAccount AS GUIDCurrentDebitAccount, t.GUIDGLOffsetAccount AS GUIDCurrentCreditAccount, j.TxnID
+  FROM tbINVTransactionDetail d JOIN tbINVTransaction t ON t.RegNumber = d.RegNumber AND t.TransactionNumber = d.TransactionNumber
+  LEFT JOIN tbJournal j ON j.GUIDJournal = d.GUIDJournal
+  WHERE d.PostedToINV = 1 AND COALESCE(d.DoNotSync, 0) = 0;
+
+-- JournalLine: the lines of a journal: each inventory line on it debits its debit account and
+-- credits its credit account with its amount; TransactionType is its session's type, GUIDEntity
+-- the customer of the invoice that a sales line belongs to.
+CREATE VIEW JournalLine AS
+  SELECT d.GUIDJournal, a.GUIDAccount, a.Amount, t.DocumentType AS TransactionType, d.Description AS Memo, i.GUIDCustomer AS GUIDEntity
+  FROM tbINVTransactionDetail d JOIN tbINVTransaction t ON t.RegNumber = d.RegNumber AND t.TransactionNumber = d.TransactionNumber
+  CROSS JOIN LATERAL (VALUES (d.GUIDDebitAccount, d.Amount), (d.GUIDCreditAccount, -d.Amount)) AS a (GUIDAccount, Amount)
+  LEFT JOIN tbInvoiceDetail id ON id.GUIDInvoiceDetail = d.GUIDInvoiceDetail LEFT JOIN tbInvoice i ON i.GUIDInvoice = id.GUIDInvoice
+  WHERE d.GUIDJournal IS NOT NULL;

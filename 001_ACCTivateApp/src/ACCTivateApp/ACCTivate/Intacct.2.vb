@@ -442,7 +442,7 @@ Partial Public Class Intacct
                                     ' the absolute value is sent. For example, -15.46 goes out as
                                     ' a credit of "15.46", and 0 as a debit of "0.00".
                                     Dim Amount As Decimal = DefaultIfNull(Of Decimal)( _
-                                        SymArithRound(LineRow.Field(Of Decimal)("Amount"), 2), 0)
+                                        SymArithRound(LineRow.Field(Of Decimal?)("Amount"), 2), 0)
                                     Dim POInvoiceDims As DataView
 
                                     .glentry(J) = New IntacctXML.Request.glentry

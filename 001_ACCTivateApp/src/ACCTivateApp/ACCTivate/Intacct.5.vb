@@ -180,7 +180,9 @@ Partial Public Class Intacct
 
     ''' <summary>
     ''' Sends a local customer to Intacct (just-in-time sync on save) and returns the customer ID it has
-    ''' there, or "" with ErrorMessage set when Intacct refuses it.
+    ''' there, written back to the customer, or "" with ErrorMessage set when Intacct refuses it. With
+    ''' the company option Intacct/UseIntacctCustIDs a new customer goes without its placeholder ID and
+    ''' Intacct numbers it.
     ''' </summary>
     Public Function SyncOneCustomerEntry(Operation As EventLogOperation, GUIDCustomer As Guid, IntacctKey As String, FromACCT As Boolean) As String
         m_ErrorMessage = ""
@@ -192,14 +194,20 @@ Partial Public Class Intacct
         If dt.Rows.Count = 0 Then Return ""
         Dim Row = dt.Rows(0)
         Dim req As IntacctRequest = GetIntacctRequest(True)
-        req.AppendCustomerQuery(If(Operation = EventLogOperation.eloInsert, "create_customer", "update_customer"), Row.Field(Of String)("CustId"),
+        Dim CustId = If(Operation = EventLogOperation.eloInsert AndAlso m_Session.Company.GetOptionBool("Intacct", "UseIntacctCustIDs"), "", Row.Field(Of String)("CustId"))
+        req.AppendCustomerQuery(If(Operation = EventLogOperation.eloInsert, "create_customer", "update_customer"), CustId,
             Row.Field(Of String)("CompanyName"), If(Row.Field(Of Boolean?)("Status") = False, "inactive", "active"))
         Dim result As Response.result = req.Submit(False)
         If result.status <> "success" Then
             m_ErrorMessage = IntacctException.GetIntacctErrorText(result.errormessage(0))
             Return ""
         End If
-        Return If(TypeOf result.Item Is String AndAlso CStr(result.Item) <> "", CStr(result.Item), Row.Field(Of String)("CustId"))
+        CustId = If(TypeOf result.Item Is String AndAlso CStr(result.Item) <> "", CStr(result.Item), Row.Field(Of String)("CustId"))
+        cmd = New SqlCommand("UPDATE tbCustomer SET CustId=@CustId WHERE GUIDCustomer=@GUIDCustomer", m_cn, Transaction)
+        cmd.Parameters.Add("@CustId", SqlDbType.VarChar, 41).Value = CustId
+        cmd.Parameters.Add("@GUIDCustomer", SqlDbType.UniqueIdentifier).Value = GUIDCustomer
+        cmd.ExecuteNonQuery()
+        Return CustId
     End Function
 
 End Class
