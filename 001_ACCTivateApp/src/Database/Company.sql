@@ -175,11 +175,11 @@ CREATE VIEW PicklistOrder AS
 -- the lines of open orders, Available, what is on hand and not reserved, and QuantityOnOrder, what
 -- open POs of the warehouse have still to bring.
 CREATE VIEW ProductWarehouseSummary AS
-  SELECT pw.*, s.QtyOnHand, r.QtyReserved, r.QtyBackordered, s.QtyOnHand - r.QtyReserved AS Available,
+  SELECT pw.*, s.QtyOnHand, s.AvgCost, r.QtyReserved, r.QtyBackordered, s.QtyOnHand - r.QtyReserved AS Available,
     p.ProductID, p.Description, w.WarehouseID AS Warehouse, po.QuantityOnOrder
   FROM tbProductWarehouse pw
   LEFT JOIN tbProduct p ON p.GUIDProduct = pw.GUIDProduct LEFT JOIN tbWarehouse w ON w.GUIDWarehouse = pw.GUIDWarehouse
-  CROSS JOIN LATERAL (SELECT COALESCE(SUM(d.Quantity), 0) AS QtyOnHand FROM tbINVTransactionDetail d
+  CROSS JOIN LATERAL (SELECT COALESCE(SUM(d.Quantity), 0) AS QtyOnHand, SUM(d.Quantity * d.UnitCost) / NULLIF(SUM(d.Quantity), 0) AS AvgCost FROM tbINVTransactionDetail d
     WHERE d.GUIDProduct = pw.GUIDProduct AND d.GUIDWarehouse = pw.GUIDWarehouse AND d.PostedToINV = 1) s
   CROSS JOIN LATERAL (SELECT COALESCE(SUM(od.QtyScheduled), 0) AS QtyReserved, COALESCE(SUM(od.QtyBackordered), 0) AS QtyBackordered
     FROM tbOrderDetail od INNER JOIN tbOrders o ON o.GUIDOrder = od.GUIDOrder WHERE od.GUIDProduct = pw.GUIDProduct
@@ -289,6 +289,14 @@ CREATE VIEW OrderPendingAssemblies AS
     AND p.AssemblyType IN ('A', 'C', 'V') AND od.QtyBackordered - COALESCE((SELECT SUM(d.AssemblyQuantity) FROM tbINVTransaction t
       INNER JOIN tbINVTransactionDetail d ON d.RegNumber = t.RegNumber AND d.TransactionNumber = t.TransactionNumber
       WHERE t.GUIDOrderDetail = od.GUIDOrderDetail), 0) > 0;
+
+-- ProductAvailabilityByTemplate: for each import template, every product with the quantity its
+-- inventory transactions bring in (in stocking and in sales units alike).
+CREATE VIEW ProductAvailabilityByTemplate AS
+  SELECT i.TemplateID, p.GUIDProduct, p.ProductID, COALESCE(q.Available, 0) AS Available, COALESCE(q.Available, 0) AS AvailableInSalesUnits,
+    NULL::timestamp AS LastTransactionDate, NULL::timestamp AS LastModifiedDate
+  FROM tbImport i CROSS JOIN tbProduct p
+  LEFT JOIN (SELECT GUIDProduct, SUM(Quantity) AS Available FROM tbINVTransactionDetail GROUP BY GUIDProduct) q ON q.GUIDProduct = p.GUIDProduct;
 
 -- The administrator the host example logs on as (host/App.config), with an empty password.
 INSERT INTO tbAccess (ID, Name, Password, Active) VALUES ('ADM', 'Administrator', '', 1);
