@@ -1,0 +1,110 @@
+Imports System.Windows.Forms
+Imports Application = ACCTivateApp.ACCTivate.Application
+Imports ACCTivateApp.ACCTivate
+Imports ACCTivateApp.ACCTivateAppInterfaces
+Imports ACCTivateApp.ACCTivate.Documents
+
+' The screens as the host shows them: each control is made, handed the user or session the way
+' the host does, shown in a window on the virtual display (.ci/run sets DISPLAY), and driven
+' through its own public members against the SQL Server stand-in, with data made by the test.
+<TestFixture>
+Public Class ScreenTests2
+
+    Private Const CompanyID As String = "TEST"
+    Private Const Logon As String = "TST"
+    Private Const Password As String = "pw1"
+    Private Interop As ComInterop
+    Private App As Application
+    Private User As User
+    Private Session As Session
+
+    <OneTimeSetUp>
+    Public Sub OpenSession()
+        Interop = New ComInterop
+        App = Interop.NewApplication2(Interop.NewApplicationConfiguration3("Acctivate", "1.0", MakeInstallationFolder("ScreenTests2", CompanyID)), ENAllocApplicationLicense.ALLOCATION)
+        AddUser(App, CompanyID, Logon, Password)
+        User = CType(App.OpenUser(CompanyID, Logon, Password, Environment.MachineName, True), User)
+        Session = CType(User.OpenSession(), Session)
+    End Sub
+
+    <OneTimeTearDown>
+    Public Sub CloseApplication()
+        If Session IsNot Nothing Then Session.Dispose()
+        If User IsNot Nothing Then User.Dispose()
+        If App IsNot Nothing Then App.Close()
+    End Sub
+
+    Private Sub Execute(ByVal Sql As String, ParamArray NamesAndValues() As Object)
+        Using Cmd As New Data.SqlClient.SqlCommand(Sql, Session.Connections.ConnectionADODotNet)
+            For i = 0 To NamesAndValues.Length - 1 Step 2
+                Cmd.Parameters.AddWithValue(CStr(NamesAndValues(i)), NamesAndValues(i + 1))
+            Next
+            Cmd.ExecuteNonQuery()
+        End Using
+    End Sub
+
+    ' The host's window: the control fills it and is shown, so its Load runs.
+    Private Function Show(Of T As Control)(ByVal Screen As T) As T
+        Dim Window As New Form With {.Width = 1024, .Height = 700}
+        Screen.Dock = DockStyle.Fill
+        Window.Controls.Add(Screen)
+        Window.Show()
+        System.Windows.Forms.Application.DoEvents()
+        Return Screen
+    End Function
+
+    Private Function Child(Of T As Control)(ByVal Screen As Control, ByVal Name As String) As T
+        Return CType(Screen.Controls.Find(Name, True).Single(), T)
+    End Function
+
+    <Test>
+    Public Sub XpathScratchpadSelectsFromTheSampleXml()
+        Dim Pad = Show(New XpathScratchpad)
+        Child(Of TextBox)(Pad, "ValuesXmlText").Text = "<Orders><Order ID=""1""/><Order ID=""2""/></Orders>"
+        Child(Of TextBox)(Pad, "ValuesMatchText").Text = "Order"
+        Child(Of TextBox)(Pad, "ValuesSelectText").Text = "@ID"
+        Dim Result = Child(Of DataGridView)(Pad, "ValuesResultGridView")
+        Assert.AreEqual({"1", "2"}, Result.Rows.Cast(Of DataGridViewRow).Where(Function(R) Not R.IsNewRow).Select(Function(R) CStr(R.Cells(0).Value)).ToArray())
+    End Sub
+
+    <Test>
+    Public Sub ConfigAvalaraShowsAndSavesTheAccount()
+        Session.Company.SetOption("Avalara", "AccountNumber", "1100")
+        Dim Config As New ConfigAvalara
+        Config.User = User
+        Show(Config)
+        Dim Account = Child(Of TextBox)(Config, "AccountNumberText")
+        Assert.AreEqual("1100", Account.Text)
+        Config.EditButton = True
+        Account.Text = " 2200 "
+        Config.SaveButton = True
+        Assert.AreEqual("2200", App.OpenCompanyConnectionInformation(CompanyID).GetOption("Avalara", "AccountNumber"))
+    End Sub
+
+    <Test>
+    Public Sub ConfigAddressPanelShowsAndSavesTheCountryMethods()
+        Session.Company.SetOption("CustomerInfo", "AddressValidation", "US," & vbCrLf & "CA," & vbCrLf)
+        Dim Panel As New ConfigAddressPanel
+        Panel.User = User
+        Show(Panel)
+        Panel.GetConfigInfo()
+        Dim Table = CType(Child(Of DevExpress.XtraGrid.GridControl)(Panel, "CountryGrid").DataSource, DataTable)
+        Assert.AreEqual(2, Table.Rows.Count)
+        Table.Rows(1).Delete()
+        Panel.SaveConfigInfo()
+        Assert.AreEqual("US," & vbCrLf, App.OpenCompanyConnectionInformation(CompanyID).GetOption("CustomerInfo", "AddressValidation"))
+    End Sub
+
+    <Test>
+    Public Sub ButtonBarShowsAButtonPerWorkflowStatus()
+        Dim Status = "ST" & Guid.NewGuid().ToString("N").Substring(0, 6)
+        Execute("INSERT INTO tbWorkFlowStatus (WorkFlowStatus, SortOrder) SELECT 'A', 1 WHERE NOT EXISTS (SELECT * FROM tbWorkFlowStatus WHERE WorkFlowStatus = 'A');" &
+                "INSERT INTO tbOrderWorkFlowStatus (GUIDOrderWorkFlowStatus, Description, WorkFlowStatus) VALUES (NEWID(), @D, 'A')", "@D", Status)
+        Dim Bars = CType(Interop.NewOrderManagementBars(Session), OrderManagementBars)
+        Dim Bar = Show(New ButtonBarControl)
+        Bar.DataSource = Bars.LoadSystemBar(New Guid(OrderManagementBars.GUIDDOCUMENTMGMTBAR_WORKFLOW_STATUSES))
+        Assert.AreEqual(Bar.DataSource.Count, Bar.ButtonCount)
+        Assert.That(Enumerable.Range(0, Bar.ButtonCount).Select(Function(I) CType(Bar.Buttons(I), ButtonBarItemControl).Caption), Has.Member(Status))
+    End Sub
+
+End Class
