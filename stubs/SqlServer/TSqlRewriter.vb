@@ -2,7 +2,7 @@
 ' [names] and "names" -> plain (folded) names, dbo. dropped, N'' -> '', @variables -> $n parameters,
 ' @@IDENTITY/@@ROWCOUNT/@@SERVERNAME..., ISNULL -> COALESCE, LIKE -> ILIKE, table hints dropped,
 ' TOP n -> LIMIT n, CONVERT -> CAST/to_char, T-SQL type names in CAST, DATEADD(day,...) -> DATEADD('day',...),
-' alias = expr -> expr AS alias. Functions such as GETDATE, NEWID, LEN, DATEADD, DATEDIFF and the
+' alias = expr -> expr AS alias, an int beside a date column in CASE -> a datetime. Functions such as GETDATE, NEWID, LEN, DATEADD, DATEDIFF and the
 ' string + operator are PostgreSQL functions and operators (Compat.sql), so they need no rewriting.
 Imports System.Collections.Concurrent
 Imports System.Text
@@ -309,6 +309,22 @@ Public Class TSqlRewriter
                 R.m_Replace(First) = If(Outer, "LEFT JOIN LATERAL ", "CROSS JOIN LATERAL ")
                 If Outer Then R.Append(Node.SecondTableReference.LastTokenIndex, " ON true")
             End If
+        End Sub
+
+        ' CASE ... THEN SomeDate ELSE 0 END: SQL Server turns the int into a datetime (days from 1900-01-01)
+        Public Overrides Sub Visit(Node As SimpleCaseExpression)
+            DateCase(Node.WhenClauses.Select(Function(W) W.ThenExpression).Concat({Node.ElseExpression}))
+        End Sub
+
+        Public Overrides Sub Visit(Node As SearchedCaseExpression)
+            DateCase(Node.WhenClauses.Select(Function(W) W.ThenExpression).Concat({Node.ElseExpression}))
+        End Sub
+
+        Private Sub DateCase(Results As IEnumerable(Of ScalarExpression))
+            If Not Results.Any(Function(E) TypeOf E Is ColumnReferenceExpression AndAlso DirectCast(E, ColumnReferenceExpression).MultiPartIdentifier.Identifiers.Last().Value.EndsWith("Date", StringComparison.OrdinalIgnoreCase)) Then Return
+            For Each Literal In Results.OfType(Of IntegerLiteral)()
+                R.m_Replace(Literal.FirstTokenIndex) = "(TIMESTAMP '1900-01-01' + INTERVAL '" & Literal.Value & " days')"
+            Next
         End Sub
 
         ' alias = expr, and 'alias' as a string

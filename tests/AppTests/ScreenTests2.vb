@@ -23,6 +23,13 @@ Public Class ScreenTests2
         Interop = New ComInterop
         App = Interop.NewApplication2(Interop.NewApplicationConfiguration3("Acctivate", "1.0", MakeInstallationFolder("ScreenTests2", CompanyID)), ENAllocApplicationLicense.ALLOCATION)
         AddUser(App, CompanyID, Logon, Password)
+        ' The administrator's grant that the void screen asks for.
+        Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
+            Using Cmd As New Data.SqlClient.SqlCommand("INSERT INTO tbAccessPermission (GUIDAccess, PermissionGroup, Permission, [Option]) SELECT GUIDAccess, 'Inventory', 'VoidTransaction', 'Y' FROM tbAccess WHERE ID = @ID", Cn)
+                Cmd.Parameters.AddWithValue("@ID", Logon)
+                Cmd.ExecuteNonQuery()
+            End Using
+        End Using
         User = CType(App.OpenUser(CompanyID, Logon, Password, Environment.MachineName, True), User)
         Session = CType(User.OpenSession(), Session)
     End Sub
@@ -52,6 +59,19 @@ Public Class ScreenTests2
         System.Windows.Forms.Application.DoEvents()
         Return Screen
     End Function
+
+    ' Answers the message boxes that Action shows, as the user would, with Result.
+    Private Sub Answering(ByVal Result As DialogResult, ByVal Action As Action)
+        Using Timer As New Timer With {.Interval = 300}
+            AddHandler Timer.Tick, Sub()
+                                       For Each Box In System.Windows.Forms.Application.OpenForms.Cast(Of Form)().Where(Function(F) F.Modal).ToList()
+                                           Box.DialogResult = Result
+                                       Next
+                                   End Sub
+            Timer.Start()
+            Action()
+        End Using
+    End Sub
 
     Private Function Child(Of T As Control)(ByVal Screen As Control, ByVal Name As String) As T
         Return CType(Screen.Controls.Find(Name, True).Single(), T)
@@ -105,6 +125,25 @@ Public Class ScreenTests2
         Bar.DataSource = Bars.LoadSystemBar(New Guid(OrderManagementBars.GUIDDOCUMENTMGMTBAR_WORKFLOW_STATUSES))
         Assert.AreEqual(Bar.DataSource.Count, Bar.ButtonCount)
         Assert.That(Enumerable.Range(0, Bar.ButtonCount).Select(Function(I) CType(Bar.Buttons(I), ButtonBarItemControl).Caption), Has.Member(Status))
+    End Sub
+
+    <Test>
+    Public Sub InvVoidShowsAPostedSessionAndVoidsIt()
+        Dim RegNumber As Integer = CInt(Session.Connections.ReturnValue("SELECT COALESCE(MAX(RegNumber), 0) + 1 AS N FROM tbINVRegister", "N"))
+        Execute("INSERT INTO tbINVRegister (GUIDINVRegister, RegNumber, RegDate, TransactionDate, Source, OpenedBy, PostedToINV) VALUES (NEWID(), @R, @D, @D, 'A', @U, 1);" &
+                "INSERT INTO tbINVTransaction (GUIDINVTransaction, RegNumber, TransactionNumber, DocumentType, PostedToINV) VALUES (NEWID(), @R, 1, 'A', 1);" &
+                "INSERT INTO tbINVTransactionDetail (GUIDINVTransactionDetail, RegNumber, TransactionNumber, TransactionType, ProductID, Quantity, Unit, TransactionDate, PostedToINV) VALUES (NEWID(), @R, 1, 'A', 'VOID1', 3, 'ea', @D, 1)",
+                "@R", RegNumber, "@D", Today, "@U", Logon)
+        Dim Void As New InvVoid
+        Void.User = User
+        AddHandler Void.Exception, Sub(Ex) Console.WriteLine(Ex.ToString())
+        Show(Void)
+        Child(Of TextBox)(Void, "txtSession").Text = CStr(RegNumber)
+        Void.FindForm().ValidateChildren()
+        Dim Lines = CType(Child(Of DevExpress.XtraGrid.GridControl)(Void, "TransactionGrid").DataSource, DataTable)
+        Assert.AreEqual("VOID1", Lines.Rows(0)("ProductID"))
+        Answering(DialogResult.Yes, Sub() CType(Child(Of ToolStrip)(Void, "ToolStrip1").Items("btnVoid"), ToolStripButton).PerformClick())
+        Assert.IsInstanceOf(Of Date)(Session.Connections.ReturnValue("SELECT VoidedDate FROM tbINVRegister WHERE RegNumber = " & RegNumber, "VoidedDate"))
     End Sub
 
 End Class

@@ -40,5 +40,14 @@ CREATE VIEW ProductAltUnit AS
   UNION ALL SELECT p.GUIDProduct, pu.BaseUnit, pu.Unit, pu.Factor
   FROM tbProduct p INNER JOIN tbProductUnit pu ON pu.BaseUnit = p.Unit AND pu.Unit <> p.Unit;
 
+-- INVTransactionDetail: the inventory transaction lines with their lot/serial number and the
+-- name of their transaction type.
+CREATE VIEW INVTransactionDetail AS
+  SELECT itd.*, ls.Number AS LotNumber,
+    CASE itd.TransactionType WHEN 'A' THEN 'Adjustment' WHEN 'P' THEN 'Assembly' WHEN 'C' THEN 'Assembly Component'
+      WHEN 'V' THEN 'Balance Adjustment' WHEN 'N' THEN 'Count' WHEN 'I' THEN 'Issue' WHEN 'L' THEN 'Landed Cost'
+      WHEN 'R' THEN 'Receipt' WHEN 'X' THEN 'Transfer' END AS TransactionTypeDescription
+  FROM tbINVTransactionDetail itd LEFT JOIN tbINVLotSerial ls ON ls.GUIDINVLotSerial = itd.GUIDINVLotSerial;
+
 -- The administrator the host example logs on as (host/App.config), with an empty password.
 INSERT INTO tbAccess (ID, Name, Password, Active) VALUES ('ADM', 'Administrator', '', 1);
