@@ -146,4 +146,28 @@ Public Class ScreenTests2
         Assert.IsInstanceOf(Of Date)(Session.Connections.ReturnValue("SELECT VoidedDate FROM tbINVRegister WHERE RegNumber = " & RegNumber, "VoidedDate"))
     End Sub
 
+    <Test>
+    Public Sub TrackAndTraceTracesALotAndSavesTheTrace()
+        Dim Product = Guid.NewGuid(), Lot = Guid.NewGuid(), ProductID = "TT" & Product.ToString("N").Substring(0, 8)
+        Execute("INSERT INTO tbProduct (GUIDProduct, ProductID, Description, Unit) VALUES (@P, @ID, 'Traced item', 'ea');" &
+                "INSERT INTO tbNumbers (NumberType, Prefix, NextNumber, LowNumber, HighNumber, NoWrap) SELECT 'Trace', 'T', 1, 1, 999999, 1 WHERE NOT EXISTS (SELECT * FROM tbNumbers WHERE NumberType = 'Trace');" &
+                "INSERT INTO tbINVLotSerial (GUIDINVLotSerial, GUIDProduct, Number) VALUES (@L, @P, 'LOT-7');" &
+                "INSERT INTO tbINVTransactionDetail (GUIDINVTransactionDetail, RegNumber, TransactionNumber, TransactionType, GUIDProduct, GUIDINVLotSerial, Quantity, TransactionDate, PostedToINV) VALUES (NEWID(), 1, 1, 'R', @P, @L, 5, @D, 1)",
+                "@P", Product, "@L", Lot, "@ID", ProductID, "@D", Today)
+        Dim Trace As New TrackAndTrace
+        Trace.User = User
+        Show(Trace)
+        Trace.LoadTrace("")
+        Trace.Locked = False
+        Child(Of TextBox)(Trace, "ProductID").Text = ProductID
+        Child(Of TextBox)(Trace, "LotNumber").Text = "LOT-7"
+        Child(Of ComboBox)(Trace, "TrackTraceCombo").Text = "Track and Trace"
+        Child(Of ToolStrip)(Trace, "ToolStrip").Items("btnRefresh").PerformClick()
+        Dim Lines = CType(Child(Of DataGridView)(Trace, "TraceGridView").DataSource, DataTable)
+        Assert.AreEqual(1, Lines.Rows.Count)
+        Assert.AreEqual(5D, CDec(Lines.Rows(0)("Qty")))
+        Assert.IsTrue(Trace.SaveTrace())
+        Assert.AreEqual(1, Session.Connections.ReturnDataTable("SELECT d.GUIDRecord FROM tbINVLotSerialTraceDetail d INNER JOIN tbINVLotSerialTrace t ON t.GUIDINVLotSerialTrace = d.GUIDINVLotSerialTrace WHERE t.GUIDINVLotSerial = '" & Lot.ToString() & "'", "d").Rows.Count)
+    End Sub
+
 End Class

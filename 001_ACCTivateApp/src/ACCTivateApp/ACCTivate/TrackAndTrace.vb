@@ -104,7 +104,7 @@ Partial Public Class TrackAndTrace
     Private m_User As User
 
     Private m_Locked As Boolean
-    Private m_Doc As InventoryLotSerialTrace
+    Private m_Doc As New InventoryLotSerialTrace
     Private m_IgnoreHeaderEvents As Boolean
 #End Region
 
