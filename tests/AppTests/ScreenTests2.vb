@@ -50,6 +50,37 @@ Public Class ScreenTests2
         End Using
     End Sub
 
+    ' An order saved as the order screen saves it: a customer, and a line of each product given
+    ' (stocked in a warehouse that allows picklists) with its quantity.
+    Private Function NewOrder(ByVal ParamArray ProductsAndQuantities() As Object) As SalesOrder
+        Dim Suffix = Guid.NewGuid().ToString("N").Substring(0, 8), Warehouse = Guid.NewGuid(), Branch = Guid.NewGuid()
+        Execute("INSERT INTO tbNumbers (NumberType, Prefix, NextNumber, LowNumber, HighNumber, NoWrap) SELECT T, P, 1, 1, 99999, 0 FROM (SELECT 'SalesOrder' AS T, 'O' AS P UNION ALL SELECT 'Picklist', 'P') n WHERE NOT EXISTS (SELECT * FROM tbNumbers WHERE NumberType = n.T);" &
+                "INSERT INTO tbWarehouse (GUIDWarehouse, WarehouseID, Description, MaintainInventory, AllowPicklists, Active) VALUES (@W, @WID, 'Screen tests', 1, 1, 1);" &
+                "INSERT INTO tbBranch (GUIDBranch, BranchID, Name) VALUES (@B, @WID, 'Screen tests')", "@W", Warehouse, "@WID", "W" & Suffix, "@B", Branch)
+        Session.Company.RefreshInPlace()
+        Dim Customer = CType(Interop.NewCustomer(Session), Customer)
+        Customer.CustId = "C" & Suffix
+        Customer.Update()
+        Dim Order = CType(Interop.NewSalesOrder(Session), SalesOrder)
+        Order.CustomerID = Customer.CustId
+        Order.GUIDBranch = Branch.ToString("B").ToUpper()
+        For i = 0 To ProductsAndQuantities.Length - 1 Step 2
+            Dim Product = Guid.NewGuid()
+            Execute("INSERT INTO tbProduct (GUIDProduct, ProductID, Description, MaintainInventoryType, Unit, ListPrice, Status) VALUES (@P, @ID, 'Screen item', 1, 'EA', 2.5, 1);" &
+                    "INSERT INTO tbProductWarehouse (GUIDProduct, GUIDWarehouse, Deleted) VALUES (@P, @W, 0);" &
+                    "INSERT INTO tbINVTransactionDetail (GUIDINVTransactionDetail, TransactionType, GUIDProduct, ProductID, GUIDWarehouse, Quantity, PostedToINV) VALUES (NEWID(), 'R', @P, @ID, @W, 100, 1)",
+                    "@P", Product, "@ID", ProductsAndQuantities(i), "@W", Warehouse)
+            Dim Line = Order.CreateSalesOrderDetail()
+            Line.ProductID = CStr(ProductsAndQuantities(i))
+            Line.QtyOrdered = CDec(ProductsAndQuantities(i + 1))
+        Next
+        Order.Reprice()
+        Order.Schedule()
+        Order.Recompute()
+        Order.Update()
+        Return Order
+    End Function
+
     ' The host's window: the control fills it and is shown, so its Load runs.
     Private Function Show(Of T As Control)(ByVal Screen As T) As T
         Dim Window As New Form With {.Width = 1024, .Height = 700}
@@ -168,6 +199,39 @@ Public Class ScreenTests2
         Assert.AreEqual(5D, CDec(Lines.Rows(0)("Qty")))
         Assert.IsTrue(Trace.SaveTrace())
         Assert.AreEqual(1, Session.Connections.ReturnDataTable("SELECT d.GUIDRecord FROM tbINVLotSerialTraceDetail d INNER JOIN tbINVLotSerialTrace t ON t.GUIDINVLotSerialTrace = d.GUIDINVLotSerialTrace WHERE t.GUIDINVLotSerial = '" & Lot.ToString() & "'", "d").Rows.Count)
+    End Sub
+
+    <Test>
+    Public Sub OrderDetailGridMovesALineUp()
+        Dim First = "OA" & Guid.NewGuid().ToString("N").Substring(0, 8), Second = "OB" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim Order = NewOrder(First, 1D, Second, 2D)
+        Dim Grid As New OrderDetailGridComInterop
+        Grid.User = User
+        Show(Grid)
+        Grid.SalesOrder = Order
+        Grid.SalesOrderDetail = Order.SalesOrderDetails.Cast(Of SalesOrderDetail)().Single(Function(D) D.ProductID = Second)
+        Assert.IsTrue(Grid.IsLastDetail)
+        Grid.MoveUp()
+        Assert.IsTrue(Grid.IsFirstDetail)
+        Order.Update()
+        Dim Loaded = CType(Interop.NewSalesOrder3(Session, Order.GUIDOrder), SalesOrder)
+        Assert.AreEqual({Second, First}, Loaded.SalesOrderDetails.Cast(Of SalesOrderDetail)().OrderBy(Function(D) D.LineNumber).Select(Function(D) D.ProductID).ToArray())
+    End Sub
+
+    <Test>
+    Public Sub PicklistShowsItsLineAndSavesThePickedQuantity()
+        Dim ProductID = "PK" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim Order = NewOrder(ProductID, 4D)
+        Dim Made = Picklist.CreateAndUpdatePicklists(Session, {Guid.Parse(Order.GUIDOrder)}, "", False)
+        Dim Picklists As New PicklistsComInterop
+        Show(Picklists)
+        Assert.IsTrue(Picklists.ShowForPicklist(Session, Made(0).GUIDPicklist.ToString()))
+        Assert.AreEqual(1, Picklists.GetPicklistCount())
+        Dim Line = CType(Picklists.PicklistDetail, PicklistDetail)
+        Assert.AreEqual(ProductID, Child(Of Label)(Picklists, "ProductIDLabel").Text)
+        Line.QtyPicked = 3D
+        Picklists.UpdateDatabase()
+        Assert.AreEqual(3D, CType(Interop.NewPicklist(Session, Made(0).GUIDPicklist.ToString()), Picklist).Details(0).QtyPicked)
     End Sub
 
 End Class

@@ -94,7 +94,7 @@ Partial Public Class OrderDetailGridControl
     Dim m_RowErr As String
 
 #Region "Messages"
-    Private m_LockReasons As Dictionary(Of String, String)
+    Private m_LockReasons As New Dictionary(Of String, String)
 
     ''' <summary>
     ''' These events take their handler signatures from the named delegate types. A handler added by
