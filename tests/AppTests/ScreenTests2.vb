@@ -204,7 +204,7 @@ Public Class ScreenTests2
     <Test>
     Public Sub OrderDetailGridMovesALineUp()
         Dim First = "OA" & Guid.NewGuid().ToString("N").Substring(0, 8), Second = "OB" & Guid.NewGuid().ToString("N").Substring(0, 8)
-        Dim Order = NewOrder(First, 1D, Second, 2D)
+        Dim Order = CType(Interop.NewSalesOrder3(Session, NewOrder(First, 1D, Second, 2D).GUIDOrder), SalesOrder)
         Dim Grid As New OrderDetailGridComInterop
         Grid.User = User
         Show(Grid)

@@ -49,5 +49,22 @@ CREATE VIEW INVTransactionDetail AS
       WHEN 'R' THEN 'Receipt' WHEN 'X' THEN 'Transfer' END AS TransactionTypeDescription
   FROM tbINVTransactionDetail itd LEFT JOIN tbINVLotSerial ls ON ls.GUIDINVLotSerial = itd.GUIDINVLotSerial;
 
+-- Picklist: the pick lists with the name of their status and their warehouse's ID.
+CREATE VIEW Picklist AS
+  SELECT pl.*, (CASE pl.PicklistStatus WHEN 'O' THEN 'Ready to Pick' WHEN 'B' THEN 'In Progress' WHEN 'H' THEN 'On Hold'
+      WHEN 'C' THEN 'Picked' WHEN 'P' THEN 'Partially Invoiced' WHEN 'I' THEN 'Invoiced' WHEN 'X' THEN 'Cancelled' ELSE '' END)::citext AS StatusDescription,
+    w.WarehouseID AS Warehouse
+  FROM tbPicklist pl LEFT JOIN tbWarehouse w ON w.GUIDWarehouse = pl.GUIDWarehouse;
+
+-- LotSerialInventory: each lot/serial number's stock at each location of a warehouse (posted
+-- inventory transactions), all of it Available to pick.
+CREATE VIEW LotSerialInventory AS
+  SELECT ls.GUIDINVLotSerial, ls.GUIDProduct, d.GUIDWarehouse, d.GUIDWHLocation, COALESCE(wl.Description, ls.Location) AS Location,
+    ls.Number AS LotNumber, ls.ExpirationDate, ls.Reference, ls.Specification, SUM(d.Quantity) AS OnHand, SUM(d.Quantity) AS Available
+  FROM tbINVLotSerial ls INNER JOIN tbINVTransactionDetail d ON d.GUIDINVLotSerial = ls.GUIDINVLotSerial AND d.PostedToINV = 1
+  LEFT JOIN tbWHLocation wl ON wl.GUIDWHLocation = d.GUIDWHLocation
+  GROUP BY ls.GUIDINVLotSerial, ls.GUIDProduct, d.GUIDWarehouse, d.GUIDWHLocation, wl.Description, ls.Location, ls.Number, ls.ExpirationDate, ls.Reference, ls.Specification
+  HAVING SUM(d.Quantity) > 0;
+
 -- The administrator the host example logs on as (host/App.config), with an empty password.
 INSERT INTO tbAccess (ID, Name, Password, Active) VALUES ('ADM', 'Administrator', '', 1);

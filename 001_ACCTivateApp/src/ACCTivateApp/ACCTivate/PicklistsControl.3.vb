@@ -466,7 +466,7 @@ Partial Public Class PicklistsControl
                 OldSplitterDistance = OrderInfoSplitter.Width - 180
             End If
             OrderInfoSplitter.Panel2Collapsed = HideOrderPanel
-            OrderInfoSplitter.SplitterDistance = OldSplitterDistance
+            If OrderInfoSplitter.SplitterDistance <> OldSplitterDistance Then OrderInfoSplitter.SplitterDistance = OldSplitterDistance
 
             'Orderno column is visible if more than order AND NOT form filtering on one order
             DetailOrderColumn.Visible = ShowOrderColumn AndAlso m_GUIDOrder Is Nothing
