@@ -41,6 +41,13 @@ Public Class ScreenTests2
         If App IsNot Nothing Then App.Close()
     End Sub
 
+    <TearDown>
+    Public Sub CloseWindows()
+        For Each Window In System.Windows.Forms.Application.OpenForms.Cast(Of Form)().ToList()
+            Window.Dispose()
+        Next
+    End Sub
+
     Private Sub Execute(ByVal Sql As String, ParamArray NamesAndValues() As Object)
         Using Cmd As New Data.SqlClient.SqlCommand(Sql, Session.Connections.ConnectionADODotNet)
             For i = 0 To NamesAndValues.Length - 1 Step 2
@@ -79,6 +86,29 @@ Public Class ScreenTests2
         Order.Recompute()
         Order.Update()
         Return Order
+    End Function
+
+    ' A warehouse with locations A1, A2 and B1 (Settings' location list) and a saved layout (what
+    ' the host stores from the layout editor): a two-way aisle with A1 and A2 beside it; B1 is not
+    ' placed yet.
+    Private Function WarehouseWithLayout() As Guid
+        Dim Warehouse = Guid.NewGuid()
+        Execute("INSERT INTO tbWarehouse (GUIDWarehouse, WarehouseID, Description, Active) VALUES (@W, @ID, 'Layout', 1);" &
+                "INSERT INTO tbWHLocation (GUIDWHLocation, GUIDWarehouse, Description, Sequence, Active) VALUES (NEWID(), @W, 'A1', 1, 1), (NEWID(), @W, 'A2', 2, 1), (NEWID(), @W, 'B1', 3, 1)",
+                "@W", Warehouse, "@ID", "L" & Warehouse.ToString("N").Substring(0, 8))
+        Session.Company.RefreshInPlace()
+        Dim Layout As New WarehouseLayout
+        Layout.Company = Session.Company
+        Layout.GUIDWarehouse = Warehouse
+        Dim Aisle As New ArrowCanvasItem(Layout) With {.BeginPoint = New Drawing.PointF(0, 0), .EndPoint = New Drawing.PointF(100, 0), .TwoWay = True}
+        Layout.Add(Aisle)
+        For Each Record In Layout.WHLocationRecords.Where(Function(R) R.Description.StartsWith("A"))
+            Layout.Add(New WHLocationCanvasItem(Layout, New Drawing.PointF(Record.Sequence * 40, 5), Layout.Font, Record))
+        Next
+        Layout.FindPathPoints()
+        Execute("UPDATE tbWarehouse SET Layout = @X WHERE GUIDWarehouse = @W", "@X", Layout.ToXml(), "@W", Warehouse)
+        Session.Company.RefreshInPlace()
+        Return Warehouse
     End Function
 
     ' The host's window: the control fills it and is shown, so its Load runs.
@@ -232,6 +262,57 @@ Public Class ScreenTests2
         Line.QtyPicked = 3D
         Picklists.UpdateDatabase()
         Assert.AreEqual(3D, CType(Interop.NewPicklist(Session, Made(0).GUIDPicklist.ToString()), Picklist).Details(0).QtyPicked)
+    End Sub
+
+    <Test>
+    Public Sub WarehouseLayoutPanelShowsTheWarehouseLocations()
+        Dim Editor As New WarehouseLayoutControl
+        Editor.Company = Session.Company
+        Show(Editor)
+        Editor.GUIDWarehouse = WarehouseWithLayout()
+        Dim Panel = Child(Of WarehouseLayoutPanel)(Editor, "WorkPanel")
+        Assert.AreEqual({"A1", "A2"}, Panel.WHLayout.Locations.Select(Function(L) L.Caption).ToArray())
+        Assert.AreEqual({"Packing", "Receiving", "B1"}, Child(Of ListView)(Editor, "LocationList").Items.Cast(Of ListViewItem)().Select(Function(I) I.Text).ToArray())
+        Panel.Refresh()
+    End Sub
+
+    <Test>
+    Public Sub WarehouseLayoutPanelShowsTheHeatOfPicking()
+        Dim Warehouse = WarehouseWithLayout()
+        Execute("INSERT INTO tbPicklist (GUIDPicklist, PicklistID, GUIDWarehouse, PicklistStatus, CreatedDate) VALUES (@P, 'HEAT', @W, 'C', @D);" &
+                "INSERT INTO tbPicklistDetail (GUIDPicklistDetail, GUIDPicklist, GUIDWHLocation) SELECT NEWID(), @P, GUIDWHLocation FROM tbWHLocation WHERE GUIDWarehouse = @W AND Description = 'A1'",
+                "@P", Guid.NewGuid(), "@W", Warehouse, "@D", Now)
+        Dim Panel = Show(New WarehouseLayoutPanel)
+        Panel.WHLayout.FromWarehouse(Session.Company, Warehouse)
+        Panel.ZoomAll()
+        Panel.ShowHeat = True
+        Dim Started = Now
+        While Panel.BackgroundImage Is Nothing AndAlso (Now - Started).TotalSeconds < 5
+            System.Windows.Forms.Application.DoEvents()
+            Threading.Thread.Sleep(50)
+        End While
+        Dim Heat = CType(Panel.BackgroundImage, Drawing.Bitmap)
+        Dim A1 = Panel.WHLayout.Transform.TransformPoint(Panel.WHLayout.Locations.First(Function(L) L.Caption = "A1").NearestPointOnPath.Point)
+        Assert.AreNotEqual(Heat.GetPixel(0, Heat.Height - 1), Heat.GetPixel(CInt(A1.X) \ 4, CInt(A1.Y) \ 4))
+    End Sub
+
+    <Test>
+    Public Sub ScaleEditorSetsTheLayoutScale()
+        Dim Editor As New WarehouseLayoutControl
+        Editor.Company = Session.Company
+        Show(Editor)
+        Editor.GUIDWarehouse = WarehouseWithLayout()
+        Using Timer As New Timer With {.Interval = 300}
+            AddHandler Timer.Tick, Sub()
+                                       For Each Window In System.Windows.Forms.Application.OpenForms.OfType(Of ScaleEditWindow)().ToList()
+                                           Window.Unit = "m"
+                                           Child(Of Button)(Window, "OKButton").PerformClick()
+                                       Next
+                                   End Sub
+            Timer.Start()
+            Editor.ShowEditScaleWindow()
+        End Using
+        Assert.AreEqual("m", Child(Of WarehouseLayoutPanel)(Editor, "WorkPanel").WHLayout.ScaleUnit)
     End Sub
 
 End Class
