@@ -2,7 +2,7 @@
 ' does the host's part and no more. It creates ComInterop by its ProgId, makes the configuration
 ' (acct.ini) from the settings in Host.exe.config, opens the Application with the licence
 ' allocation a desktop host asks for, logs a user on, and shows the screen named on its command
-' line in a window (with its User and Session set) or runs the job named there (a ComInterop
+' line in a window (with its User, Session and Company set) or runs the job named there (a ComInterop
 ' method that takes the session).
 ' usage: Host.exe <screen class or ProgId | ComInterop job> [LogonID] [Password]
 Imports System.Configuration
@@ -36,9 +36,9 @@ Public Module Host
         If Args.Length > 0 Then Screen = CreateProgIdObject(Args(0), False)
         If TypeOf Screen Is Control Then
             Dim Control As Control = Screen
-            For Each Name In {"User", "Session"}
+            For Each Name In {"User", "Session", "Company"}
                 Dim Prop = Control.GetType().GetProperty(Name)
-                If Prop IsNot Nothing AndAlso Prop.CanWrite Then Prop.SetValue(Control, If(Name = "User", User, Session))
+                If Prop IsNot Nothing AndAlso Prop.CanWrite Then Prop.SetValue(Control, If(Name = "User", User, If(Name = "Session", Session, Session.Company)))
             Next
             Dim Window As New Form With {.Text = Args(0) & " - " & LogonID, .Width = 1024, .Height = 700}
             Control.Dock = DockStyle.Fill
