@@ -228,15 +228,16 @@ Public Class WarehouseLayoutControl
     End Sub
 
     ''' <summary>
-    ''' OwnerDraw is set, so selection colours are applied by hand before drawing.
+    ''' OwnerDraw is set, so selection colours are applied by hand before drawing. A colour is set
+    ''' only when it changes: Mono's ListView repaints an item whenever its colour is set.
     ''' </summary>
     Private Sub LocationList_DrawItem(ByVal sender As Object, ByVal e As System.Windows.Forms.DrawListViewItemEventArgs) Handles LocationList.DrawItem
         If e.Item.Selected Then
-            e.Item.ForeColor = SystemColors.HighlightText
-            e.Item.BackColor = SystemColors.Highlight
+            If e.Item.ForeColor <> SystemColors.HighlightText Then e.Item.ForeColor = SystemColors.HighlightText
+            If e.Item.BackColor <> SystemColors.Highlight Then e.Item.BackColor = SystemColors.Highlight
         Else
-            e.Item.ForeColor = Me.LocationList.ForeColor
-            e.Item.BackColor = Me.LocationList.BackColor
+            If e.Item.ForeColor <> Me.LocationList.ForeColor Then e.Item.ForeColor = Me.LocationList.ForeColor
+            If e.Item.BackColor <> Me.LocationList.BackColor Then e.Item.BackColor = Me.LocationList.BackColor
         End If
 
         e.DrawBackground()
