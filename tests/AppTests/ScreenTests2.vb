@@ -111,6 +111,12 @@ Public Class ScreenTests2
         Return Warehouse
     End Function
 
+    ' A register number as the inventory screens take one.
+    Private Function NextRegNumber() As Integer
+        Execute("INSERT INTO tbNumbers (NumberType, Prefix, NextNumber, LowNumber, HighNumber, NoWrap) SELECT 'Inventory', '', 1, 1, 999999, 1 WHERE NOT EXISTS (SELECT * FROM tbNumbers WHERE NumberType = 'Inventory')")
+        Return CInt(App.OpenCompanyConnectionInformation(CompanyID).GetNextNumber("Inventory"))
+    End Function
+
     ' The host's window: the control fills it and is shown, so its Load runs.
     Private Function Show(Of T As Control)(ByVal Screen As T) As T
         Dim Window As New Form With {.Width = 1024, .Height = 700}
@@ -160,6 +166,7 @@ Public Class ScreenTests2
         Account.Text = " 2200 "
         Config.SaveButton = True
         Assert.AreEqual("2200", App.OpenCompanyConnectionInformation(CompanyID).GetOption("Avalara", "AccountNumber"))
+        Session.Company.SetOption("Avalara", "AccountNumber", "")
     End Sub
 
     <Test>
@@ -190,7 +197,7 @@ Public Class ScreenTests2
 
     <Test>
     Public Sub InvVoidShowsAPostedSessionAndVoidsIt()
-        Dim RegNumber As Integer = CInt(Session.Connections.ReturnValue("SELECT COALESCE(MAX(RegNumber), 0) + 1 AS N FROM tbINVRegister", "N"))
+        Dim RegNumber As Integer = NextRegNumber()
         Execute("INSERT INTO tbINVRegister (GUIDINVRegister, RegNumber, RegDate, TransactionDate, Source, OpenedBy, PostedToINV) VALUES (NEWID(), @R, @D, @D, 'A', @U, 1);" &
                 "INSERT INTO tbINVTransaction (GUIDINVTransaction, RegNumber, TransactionNumber, DocumentType, PostedToINV) VALUES (NEWID(), @R, 1, 'A', 1);" &
                 "INSERT INTO tbINVTransactionDetail (GUIDINVTransactionDetail, RegNumber, TransactionNumber, TransactionType, ProductID, Quantity, Unit, TransactionDate, PostedToINV) VALUES (NEWID(), @R, 1, 'A', 'VOID1', 3, 'ea', @D, 1)",
@@ -213,8 +220,8 @@ Public Class ScreenTests2
         Execute("INSERT INTO tbProduct (GUIDProduct, ProductID, Description, Unit) VALUES (@P, @ID, 'Traced item', 'ea');" &
                 "INSERT INTO tbNumbers (NumberType, Prefix, NextNumber, LowNumber, HighNumber, NoWrap) SELECT 'Trace', 'T', 1, 1, 999999, 1 WHERE NOT EXISTS (SELECT * FROM tbNumbers WHERE NumberType = 'Trace');" &
                 "INSERT INTO tbINVLotSerial (GUIDINVLotSerial, GUIDProduct, Number) VALUES (@L, @P, 'LOT-7');" &
-                "INSERT INTO tbINVTransactionDetail (GUIDINVTransactionDetail, RegNumber, TransactionNumber, TransactionType, GUIDProduct, GUIDINVLotSerial, Quantity, TransactionDate, PostedToINV) VALUES (NEWID(), 1, 1, 'R', @P, @L, 5, @D, 1)",
-                "@P", Product, "@L", Lot, "@ID", ProductID, "@D", Today)
+                "INSERT INTO tbINVTransactionDetail (GUIDINVTransactionDetail, RegNumber, TransactionNumber, TransactionType, GUIDProduct, GUIDINVLotSerial, Quantity, TransactionDate, PostedToINV) VALUES (NEWID(), @R, 1, 'R', @P, @L, 5, @D, 1)",
+                "@P", Product, "@L", Lot, "@ID", ProductID, "@D", Today, "@R", NextRegNumber())
         Dim Trace As New TrackAndTrace
         Trace.User = User
         Show(Trace)
