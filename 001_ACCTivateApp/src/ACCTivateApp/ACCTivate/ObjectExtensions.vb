@@ -2118,7 +2118,7 @@ Public Module ObjectExtensions
                             ' ADODB version.
                             PV = String.Format("{0:s}", P.Value).DBQuote
                         Case SqlDbType.UniqueIdentifier
-                            PV = ToGuid(P.Value).AsString.DBQuote
+                            PV = Common.ToGuid(P.Value).AsString.DBQuote
                         Case SqlDbType.Bit
                             PV = If(CBool(P.Value), "1", "0")
                         Case SqlDbType.Int, SqlDbType.BigInt, SqlDbType.SmallInt, SqlDbType.TinyInt, SqlDbType.Decimal, SqlDbType.Float, SqlDbType.Real 'Any number...
@@ -2654,6 +2654,13 @@ Public Module ObjectExtensions
     <Extension()>
     Public Function ToGuid(This As String) As Guid
         Return Common.ToGuid(This)
+    End Function
+
+    ''' <summary>
+    ''' Common.ToGuid for the callers in this namespace, who find this module's ToGuid before it.
+    ''' </summary>
+    Public Function ToGuid(g As Object) As Guid
+        Return Common.ToGuid(g)
     End Function
 
 

@@ -563,6 +563,20 @@ Namespace ACCTivateApp.ACCTivate.Documents
         Private Sub RecheckHoldStatus()
             If mg.ManualHold AndAlso mg.HoldReleasedBy <> "" AndAlso Not IsNothing(NothingIfNull(mg.HoldReleasedDate)) Then mg.ManualHold = False
         End Sub
+
+        ''' <summary>
+        ''' The order's hold: the customer's credit status with this order's unpaid amount (0 none,
+        ''' 1 over limit, 2 overdue, 3 credit hold; a manual hold counts as 3). 0 when nothing holds
+        ''' it; for a paid-up order the status itself (1 holds nothing, 2 and 3 are covered by the
+        ''' prepayment); else 4 plus the status (5 to 7, a credit hold).
+        ''' </summary>
+        Public ReadOnly Property HoldStatus As Integer
+            Get
+                Dim Status As Integer = If(ManualHold, 3, Math.Max(0, CInt(Customer.GetCustomerCreditStatus(Session, GUIDCustomer, TotalAmount - AmtPaid, GUIDOrder))))
+                If Status = 0 OrElse AmtPaid >= TotalAmount Then Return Status
+                Return 4 + Status
+            End Get
+        End Property
 #End Region
 
 #Region "IBusinessLogicObject"
@@ -606,19 +620,22 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
         ''' <summary>
         ''' A new order takes the next SalesOrder number here. Lot serial records come first and
-        ''' the header before its lines, except on delete, when the lines go first.
+        ''' the header before its lines, except on delete, when the lines go first. A document
+        ''' opened from a business activity has no header: only its lines are saved.
         ''' </summary>
         Public Sub GenerateUpdateStatements(ByVal Statements As ArrayList) Implements IBusinessLogicObject.GenerateUpdateStatements
             If Not mg.MarkedAsDeleted Then
-                If mg.OrderNumber = "" Then mg.OrderNumber = GetNextNumber(Session, "SalesOrder")
-                If Not ManualUpdatedDate Then mg.UpdatedDate = Now()
-                mg.UpdatedBy = Session.User.LogonID
                 m_INVLotSerials.GenerateUpdateStatements(Statements)
-                Statements.Add(mg.GenerateUpdateStatement(False))
+                If GUIDIssue = "" Then
+                    If mg.OrderNumber = "" Then mg.OrderNumber = GetNextNumber(Session, "SalesOrder")
+                    If Not ManualUpdatedDate Then mg.UpdatedDate = Now()
+                    mg.UpdatedBy = Session.User.LogonID
+                    Statements.Add(mg.GenerateUpdateStatement(False))
+                End If
             End If
             SalesOrderDetails.GenerateUpdateStatements(Statements)
             PaymentAuthorizationList.GenerateUpdateStatements(Statements)
-            If mg.MarkedAsDeleted Then Statements.Add(mg.GenerateUpdateStatement(False))
+            If mg.MarkedAsDeleted AndAlso GUIDIssue = "" Then Statements.Add(mg.GenerateUpdateStatement(False))
         End Sub
 
         ''' <summary>
