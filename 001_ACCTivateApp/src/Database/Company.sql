@@ -40,6 +40,32 @@ CREATE VIEW ProductAltUnit AS
   UNION ALL SELECT p.GUIDProduct, pu.BaseUnit, pu.Unit, pu.Factor, pu.FactorBasis, pu.Discrete
   FROM tbProduct p INNER JOIN tbProductUnit pu ON pu.BaseUnit = p.Unit AND pu.Unit <> p.Unit;
 
+-- INVTransactionDetail: the inventory transaction lines with their lot/serial number and the
+-- name of their transaction type.
+CREATE VIEW INVTransactionDetail AS
+  SELECT itd.*, ls.Number AS LotNumber,
+    CASE itd.TransactionType WHEN 'A' THEN 'Adjustment' WHEN 'P' THEN 'Assembly' WHEN 'C' THEN 'Assembly Component'
+      WHEN 'V' THEN 'Balance Adjustment' WHEN 'N' THEN 'Count' WHEN 'I' THEN 'Issue' WHEN 'L' THEN 'Landed Cost'
+      WHEN 'R' THEN 'Receipt' WHEN 'X' THEN 'Transfer' END AS TransactionTypeDescription
+  FROM tbINVTransactionDetail itd LEFT JOIN tbINVLotSerial ls ON ls.GUIDINVLotSerial = itd.GUIDINVLotSerial;
+
+-- Picklist: the pick lists with the name of their status and their warehouse's ID.
+CREATE VIEW Picklist AS
+  SELECT pl.*, (CASE pl.PicklistStatus WHEN 'O' THEN 'Ready to Pick' WHEN 'B' THEN 'In Progress' WHEN 'H' THEN 'On Hold'
+      WHEN 'C' THEN 'Picked' WHEN 'P' THEN 'Partially Invoiced' WHEN 'I' THEN 'Invoiced' WHEN 'X' THEN 'Cancelled' ELSE '' END)::citext AS StatusDescription,
+    w.WarehouseID AS Warehouse
+  FROM tbPicklist pl LEFT JOIN tbWarehouse w ON w.GUIDWarehouse = pl.GUIDWarehouse;
+
+-- LotSerialInventory: each lot/serial number's stock at each location of a warehouse (posted
+-- inventory transactions), all of it Available to pick.
+CREATE VIEW LotSerialInventory AS
+  SELECT ls.GUIDINVLotSerial, ls.GUIDProduct, d.GUIDWarehouse, d.GUIDWHLocation, COALESCE(wl.Description, ls.Location) AS Location,
+    ls.Number AS LotNumber, ls.ExpirationDate, ls.Reference, ls.Specification, SUM(d.Quantity) AS OnHand, SUM(d.Quantity) AS Available
+  FROM tbINVLotSerial ls INNER JOIN tbINVTransactionDetail d ON d.GUIDINVLotSerial = ls.GUIDINVLotSerial AND d.PostedToINV = 1
+  LEFT JOIN tbWHLocation wl ON wl.GUIDWHLocation = d.GUIDWHLocation
+  GROUP BY ls.GUIDINVLotSerial, ls.GUIDProduct, d.GUIDWarehouse, d.GUIDWHLocation, wl.Description, ls.Location, ls.Number, ls.ExpirationDate, ls.Reference, ls.Specification
+  HAVING SUM(d.Quantity) > 0;
+
 -- PODetail: the PO lines with their product's ID and unit, and the quantity still to receive:
 -- what was ordered less the posted receipts, not below 0.
 CREATE VIEW PODetail AS
