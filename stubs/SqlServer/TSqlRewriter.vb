@@ -300,6 +300,23 @@ Public Class TSqlRewriter
             End Select
         End Sub
 
+        ' COALESCE(uniqueidentifier column, ''): SQL Server gives the uniqueidentifier and converts the ''
+        ' only when it is reached; PostgreSQL converts it at once and fails, so a NULL of the column's type stands for it
+        Public Overrides Sub Visit(Node As CoalesceExpression)
+            If Not Node.Expressions.OfType(Of ColumnReferenceExpression).Any(Function(C) C.MultiPartIdentifier IsNot Nothing AndAlso SchemaFromIni.UuidColumns.Contains(C.MultiPartIdentifier.Identifiers.Last().Value)) Then Return
+            For Each S As StringLiteral In Node.Expressions.OfType(Of StringLiteral).Where(Function(L) L.Value = "")
+                R.m_Replace(S.FirstTokenIndex) = "NULL"
+            Next
+        End Sub
+
+        ' @variable IS [NOT] NULL: PostgreSQL cannot type a parameter that stands only there (a NULL
+        ' uniqueidentifier then fails), so the test is made on the variable's value as it stands
+        Public Overrides Sub Visit(Node As BooleanIsNullExpression)
+            Dim V As VariableReference = TryCast(Node.Expression, VariableReference)
+            If V Is Nothing OrElse R.m_Runner.IsTableVariable(V.Name) Then Return
+            R.m_Replace(V.FirstTokenIndex) = If(IsDBNull(R.m_Runner.Variable(V.Name)), "NULL", "0")
+        End Sub
+
         ' CROSS APPLY -> CROSS JOIN LATERAL, OUTER APPLY -> LEFT JOIN LATERAL ... ON true
         Public Overrides Sub Visit(Node As UnqualifiedJoin)
             If Node.UnqualifiedJoinType = UnqualifiedJoinType.CrossApply OrElse Node.UnqualifiedJoinType = UnqualifiedJoinType.OuterApply Then

@@ -22,6 +22,97 @@ Public Class EdiTests
     <OneTimeTearDown>
     Public Sub StopFtpServer()
         If FtpServer IsNot Nothing AndAlso Not FtpServer.HasExited Then FtpServer.Kill()
+        If User IsNot Nothing Then User.Close()
+        If App IsNot Nothing Then App.Close()
+    End Sub
+
+    ' The EDI jobs from the start: ComInterop, the application, a user, and EDIShared, which runs a
+    ' partner's mailboxes (ProcessMailBox) through the processor of each transaction and format.
+    Private App As Application
+    Private User As User
+    Private EDI As EDIShared
+    Private Customer, Warehouse, Product As Guid
+
+    Private Sub Run(SQL As String, ParamArray Values() As Object)
+        Using Cmd As New Data.SqlClient.SqlCommand(SQL)
+            For i = 0 To Values.Length - 1
+                Cmd.Parameters.AddWithValue("@p" & i, Values(i))
+            Next
+            EDI.Session.Connections.ExecuteADODotNetCommand(Cmd)
+        End Using
+    End Sub
+
+    Private Function Value(SQL As String, ParamArray Values() As Object) As Object
+        Using Cmd As New Data.SqlClient.SqlCommand(SQL)
+            For i = 0 To Values.Length - 1
+                Cmd.Parameters.AddWithValue("@p" & i, Values(i))
+            Next
+            Return EDI.Session.Connections.ReturnValue(Cmd, Nothing)
+        End Using
+    End Function
+
+    Private Sub Start()
+        If EDI IsNot Nothing Then Return
+        Dim Interop As New ComInterop
+        App = Interop.NewApplication2(Interop.NewApplicationConfiguration3("Acctivate", "1.0", MakeInstallationFolder("EdiTests", "TEST")), ACCTivateApp.ACCTivateAppInterfaces.ENAllocApplicationLicense.ALLOCATION)
+        AddUser(App, "TEST", "EDI", "pw")
+        User = App.OpenUser("TEST", "EDI", "pw", Environment.MachineName, True)
+        EDI = New EDIShared(User)
+        Customer = Guid.NewGuid() : Warehouse = Guid.NewGuid() : Product = Guid.NewGuid()
+        Run("INSERT INTO tbWarehouse (GUIDWarehouse, WarehouseID, Description, Active) VALUES (@p0, @p1, 'EDI', 1)", Warehouse, "W" & Warehouse.ToString("N").Substring(0, 6))
+        Run("INSERT INTO tbProduct (GUIDProduct, ProductID, Description, Status, Discontinued, CostMethod, InventoryControlType, MaintainInventoryType, Unit) VALUES (@p0, @p1, 'EDI product', 1, 0, 'A', 'N', 1, 'EA')", Product, "P" & Product.ToString("N").Substring(0, 8))
+        Run("INSERT INTO tbProductWarehouse (GUIDProductWarehouse, GUIDProduct, GUIDWarehouse) VALUES (NEWID(), @p0, @p1)", Product, Warehouse)
+        Run("INSERT INTO tbNumbers (NumberType, Prefix, NextNumber, LowNumber, HighNumber, NoWrap) SELECT 'SalesOrder', 'E', 1, 1, 999999, 0 WHERE NOT EXISTS (SELECT * FROM tbNumbers WHERE NumberType='SalesOrder')")
+    End Sub
+
+    ' A partner with its mailbox folders, its format and the transactions it trades, and a customer
+    ' that stands for it.
+    Private Function AddPartner(ByRef ID As String, NCR As Boolean, ParamArray Transactions() As String) As Guid
+        Start()
+        Dim Partner = Guid.NewGuid()
+        Customer = Guid.NewGuid()
+        ID &= Partner.ToString("N").Substring(0, 4).ToUpper()
+        Directory.CreateDirectory(Path.Combine(Folder, ID, "in"))
+        Directory.CreateDirectory(Path.Combine(Folder, ID, "out"))
+        Run("INSERT INTO tbEDIPartner (GUIDPartner, PartnerIDQualifier, PartnerID, PartnerName, PartnerType, OurIDQualifier, OurID, MailBoxInPath, MailBoxInFileMask, MailBoxInFileExt, MailBoxOutPath, MailBoxOutFileMask, MailBoxOutFileExt, FTPEnabled, Usage)" &
+            " VALUES (@p0, 'ZZ', @p1, @p1, 'C', 'ZZ', 'SELLER', @p2, '*', 'txt', @p3, '%PARTNERID%_%TRANSACTIONID%_%FILESTAMP%', 'txt', 0, 'T')", Partner, ID, Path.Combine(Folder, ID, "in"), Path.Combine(Folder, ID, "out"))
+        Run("INSERT INTO tbEDIPartnerOption (GUIDPartnerOption, GUIDPartner, OptionLabel, OptionValue) VALUES (NEWID(), @p0, 'NCR', @p1)", Partner, NCR.ToString())
+        For Each TransactionID In Transactions
+            Dim Transaction = Guid.NewGuid()
+            Run("INSERT INTO tbEDIPartnerTransaction (GUIDPartnerTransaction, GUIDPartner, TransactionID, UsageIndicator, Enabled, OurAppCode, PartnerAppCode) VALUES (@p0, @p1, @p2, 'T', 1, 'SELLER', @p3)", Transaction, Partner, TransactionID, ID)
+            Run("INSERT INTO tbEDIPartnerTransactionOption (GUIDPartnerTransactionOption, GUIDPartnerTransaction, OptionLabel, OptionValue) VALUES (NEWID(), @p0, 'EDIOrderWarehouse', @p1)", Transaction, Warehouse.ToString("B").ToUpper())
+        Next
+        Run("INSERT INTO tbCustomer (GUIDCustomer, CustId, Name, Address, City, State, Zip) VALUES (@p0, @p1, @p1, '1 Main St', 'Springfield', 'IL', '62701')", Customer, ID)
+        Run("INSERT INTO tbCustomerInfo (GUIDCustomer, GUIDPartner) VALUES (@p0, @p1)", Customer, Partner)
+        Run("INSERT INTO tbCustomerShip (GUIDLocation, LocationID, GUIDCustomer, LocationName, Address1, City, State, Zip, Status, [Default]) VALUES (NEWID(), 'S1', @p0, 'Store 1', '1 Elm St', 'Springfield', 'IL', '62701', 1, 1)", Customer)
+        EDI.Partners_RefreshList("PartnerID")
+        Return Partner
+    End Function
+
+    Private Function RunMailBox(PartnerID As String, TransactionID As String) As List(Of Summary)
+        Dim Summaries = EDI.ProcessMailBox(EDIShared.MailBoxList(User, TransactionID)(PartnerID & TransactionID))
+        For Each S In Summaries
+            Console.WriteLine(S.ToString(True) & S.NodeMessage)
+        Next
+        Return Summaries
+    End Function
+
+    <Test>
+    Public Sub X12OrderFileWithTwoOrdersBecomesTwoSalesOrdersAndA997()
+        Dim ID = "B850"
+        AddPartner(ID, True, "850", "997")
+        Dim Order = Function(PO As String, N As Integer) "ST*850*000" & N & "~BEG*00*SA*" & PO & "**20240101~PO1*1*2*EA*3.5**BP*" & "P" & Product.ToString("N").Substring(0, 8) & "****" & "P" & Product.ToString("N").Substring(0, 8) & "~N1*ST*Store " & N & "*92*S" & N & "~N3*" & N & " Elm St~N4*Springfield*IL*62701*US~SCH*2*EA****20240110~CTT*1~SE*9*000" & N & "~"
+        File.WriteAllText(Path.Combine(Folder, ID, "in", "orders.txt"),
+            "ISA*00*          *00*          *ZZ*" & ID.PadRight(15) & "*ZZ*SELLER         *240101*1200*U*00307*000000031*0*T*>~GS*PO*" & ID & "*SELLER*20240101*1200*31*X*003070~" &
+            Order("PO-A", 1) & Order("PO-B", 2) & "GE*2*31~IEA*1*000000031~")
+
+        RunMailBox(ID, "850")
+
+        Assert.AreEqual(2, CInt(Value("SELECT COUNT(*) FROM tbOrders WHERE GUIDCustomer=@p0 AND PO IN ('PO-A','PO-B')", Customer)))
+        Dim Ack = Directory.GetFiles(Path.Combine(Folder, ID, "out")).Single()
+        Dim Segments = ReadSegments(Ack).Select(Function(S) S(0) & "*" & S(1)).ToArray()
+        Assert.Contains("ST*997", Segments)
+        Assert.AreEqual(2, Segments.Count(Function(S) S = "AK2*850"))
     End Sub
 
     Private Function ReadSegments(FileName As String) As List(Of String())
@@ -68,6 +159,21 @@ Public Class EdiTests
         Dim InFile = Path.Combine(Folder, "broken850.x12")
         File.WriteAllText(InFile, "GS*PO*BUYER*SELLER*20240101*1200*7*X*004010~ST*850*0001~SE*2*0001~")
         Assert.Throws(Of X12FormatException)(Sub() ReadSegments(InFile))
+    End Sub
+
+    <Test>
+    Public Sub TabDelimitedOrderFileIsImported()
+        Dim ID = "T850"
+        AddPartner(ID, False, "850")
+        Dim ProductID = "P" & Product.ToString("N").Substring(0, 8)
+        File.WriteAllLines(Path.Combine(Folder, ID, "in", "orders.txt"), {
+            String.Join(vbTab, "H", "850", ID, "PO-T1", "20240101", "", "", "", "", "", "", "", "", "", "S1"),
+            String.Join(vbTab, "I", "1", ProductID, ProductID, "", "Widget", "3", "EA", "4.5", "5")})
+
+        RunMailBox(ID, "850")
+
+        Assert.AreEqual(3D, CDec(Value("SELECT d.QtyOrdered FROM tbOrders o INNER JOIN tbOrderDetail d ON d.GUIDOrder=o.GUIDOrder WHERE o.GUIDCustomer=@p0 AND o.PO='PO-T1'", Customer)))
+        Assert.IsTrue(File.Exists(Path.Combine(Folder, ID, "in", "History", "orders.txt")))
     End Sub
 
     Private Sub StartFtpServer()

@@ -40,5 +40,39 @@ CREATE VIEW ProductAltUnit AS
   UNION ALL SELECT p.GUIDProduct, pu.BaseUnit, pu.Unit, pu.Factor
   FROM tbProduct p INNER JOIN tbProductUnit pu ON pu.BaseUnit = p.Unit AND pu.Unit <> p.Unit;
 
+-- ProductAltID: each product's alternate ID and UPC (tbProductAlt, XrefType ALT and UPC), the
+-- primary one first.
+CREATE VIEW ProductAltID AS
+  SELECT p.GUIDProduct,
+    (SELECT a.AltProductID FROM tbProductAlt a WHERE a.GUIDProduct = p.GUIDProduct AND a.XrefType = 'ALT' ORDER BY a."primary" DESC LIMIT 1) AS AlternateProductID,
+    (SELECT a.AltProductID FROM tbProductAlt a WHERE a.GUIDProduct = p.GUIDProduct AND a.XrefType = 'UPC' ORDER BY a."primary" DESC LIMIT 1) AS UPC
+  FROM tbProduct p;
+
+-- PicklistOrder: each order on a pick list with the list's ID and status, the order's status, and
+-- NothingPicked (1 when none of the order's lines on that list has a quantity picked).
+CREATE VIEW PicklistOrder AS
+  SELECT po.*, pl.PicklistID, pl.PicklistStatus, o.OrderStatus,
+    CASE WHEN EXISTS (SELECT 1 FROM tbPicklistDetail d WHERE d.GUIDPicklist = po.GUIDPicklist AND d.GUIDOrder = po.GUIDOrder AND d.QtyPicked <> 0) THEN 0 ELSE 1 END AS NothingPicked
+  FROM tbPicklistOrder po INNER JOIN tbPicklist pl ON pl.GUIDPicklist = po.GUIDPicklist LEFT JOIN tbOrders o ON o.GUIDOrder = po.GUIDOrder;
+
+-- ProductWarehouseSummary: each product's quantities in each warehouse: on hand (inventory
+-- transaction details), scheduled and backordered on open order lines, and the rest available.
+CREATE VIEW ProductWarehouseSummary AS
+  SELECT pw.GUIDProductWarehouse, pw.GUIDProduct, pw.GUIDWarehouse, q.QtyOnHand, r.QtyReserved, r.QtyBackordered,
+    q.QtyOnHand - r.QtyReserved AS Available
+  FROM tbProductWarehouse pw
+  CROSS JOIN LATERAL (SELECT COALESCE(SUM(d.Quantity), 0) AS QtyOnHand FROM tbINVTransactionDetail d
+    WHERE d.GUIDProduct = pw.GUIDProduct AND d.GUIDWarehouse = pw.GUIDWarehouse) q
+  CROSS JOIN LATERAL (SELECT COALESCE(SUM(od.QtyScheduled), 0) AS QtyReserved, COALESCE(SUM(od.QtyBackordered), 0) AS QtyBackordered
+    FROM tbOrderDetail od WHERE od.GUIDProduct = pw.GUIDProduct AND od.GUIDWarehouse = pw.GUIDWarehouse AND COALESCE(od.Completed, 0) = 0) r
+  WHERE pw.Deleted = 0;
+
+-- CustomerFullName: each customer's ID with its parents' IDs before it ("Parent:Child").
+CREATE VIEW CustomerFullName AS
+  WITH RECURSIVE Chain (GUIDCustomer, GUIDParent, FullName) AS (
+    SELECT c.GUIDCustomer, c.GUIDParent, c.CustId::text FROM tbCustomer c
+    UNION ALL SELECT ch.GUIDCustomer, p.GUIDParent, p.CustId || ':' || ch.FullName FROM Chain ch INNER JOIN tbCustomer p ON p.GUIDCustomer = ch.GUIDParent)
+  SELECT GUIDCustomer, FullName::citext AS FullName FROM Chain WHERE GUIDParent IS NULL;
+
 -- The administrator the host example logs on as (host/App.config), with an empty password.
 INSERT INTO tbAccess (ID, Name, Password, Active) VALUES ('ADM', 'Administrator', '', 1);

@@ -494,7 +494,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
     Friend jb As tbOrderDetailDataRow
     Private m_Parent As SalesOrderDetail
     Private _SubLineCount As Integer
-    Private Const PRODUCT_COLUMNS As String = "GUIDProduct, ProductID, Description, Unit, GUIDProductClass, SalesCategory, InventoryControlType, VariableLength, VariableWeight, Length, Weight, AssemblyType, MaintainInventoryType, ProductPriceCategory, NotForResale, CostMethod, Popup, Note, HasSubstitutions, Color, Size, SalesGUIDTaxCode, Taxable"
+    Private Const PRODUCT_COLUMNS As String = "GUIDProduct, ProductID, Description, Unit, GUIDProductClass, SalesCategory, InventoryControlType, VariableLength, VariableWeight, Length, Weight, AssemblyType, MaintainInventoryType, ProductPriceCategory, NotForResale, CostMethod, Popup, Note, HasSubstitutions, Color, Size, SalesGUIDTaxCode, Taxable, SalesUnit"
     Friend Enum RefreshAction
       UpdateComponents
       RevertComponents
@@ -1704,7 +1704,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
           If WarehouseRow Is Nothing Then Exit Sub
 
           SQL = "SELECT COUNT(*) FROM tbProductWarehouse WHERE GUIDProduct=" + DBQuote(GUIDProduct) + " AND GUIDWarehouse=" + DBQuote(GUIDWarehouse)
-          If IfNull(Session.Connections.ReturnValue(SQL, Nothing), 0D) = 0 Then Exit Sub
+          If Common.IfNull(Session.Connections.ReturnValue(SQL, Nothing), 0D) = 0 Then Exit Sub
 
           ' With the company option to schedule out-of-stock items, the full remaining quantity is
           ' scheduled without checking stock.
@@ -1742,7 +1742,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
                 ' added to the available quantity. When they do, only this line's own stored
                 ' backorder is added, in the next query.
                 SQL = "SELECT COALESCE(Available,0)" + If(BackorderedReserve, "", " + COALESCE(QtyBackordered,0)") + " FROM ProductWarehouseSummary WHERE GUIDProduct=" + DBQuote(GUIDProduct) + " AND GUIDWarehouse=" + DBQuote(GUIDWarehouse)
-                QtyAssembled = IfNull(Session.Connections.ReturnValue(SQL, Nothing), 0D)
+                QtyAssembled = Common.IfNull(Session.Connections.ReturnValue(SQL, Nothing), 0D)
 
                 ' Only a saved line has stored figures. Its stored scheduled quantity, plus its
                 ' backorder when backorders reserve stock, counts toward its own limit. The stored
@@ -1755,7 +1755,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
                               & " AND GUIDProduct=" + DBQuote(GUIDProduct) & " AND GUIDWarehouse = " & DBQuote(GUIDWarehouse) _
                               & " AND LineType IN ('P', 'S') AND COALESCE(o.Type,'O') IN ('S','O')" _
                               & " AND COALESCE(o.Orderstatus,'S') NOT IN ('C','X')"
-                  QtyAssembled += IfNull(Session.Connections.ReturnValue(SQL, Nothing), 0D)
+                  QtyAssembled += Common.IfNull(Session.Connections.ReturnValue(SQL, Nothing), 0D)
                 End If
               End If
             End If
@@ -1815,7 +1815,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
                 + " WHERE pd.GUIDOrderDetail = '" & GUIDOrderDetail & "' " _
                 + " AND d.PostedToINV = 1"
 
-            QtyTransactionsInSpecialOrder = IfNull(Session.Connections.ReturnValue(SQL, Nothing), 0D)
+            QtyTransactionsInSpecialOrder = Common.IfNull(Session.Connections.ReturnValue(SQL, Nothing), 0D)
           End If
 
           If QtyTransactionsInSpecialOrder > QtyScheduleThis Then

@@ -105,7 +105,7 @@ Public Class EDIShared
                 If IsDBNull(.Parameters("@ICN").Value) Then
                     Value = 1
                 Else
-                    Value = .Parameters("@ICN").Value.CInt2
+                    Value = CInt2(.Parameters("@ICN").Value)
                 End If
             End With
             If Value = 0 Then Value = 1
@@ -120,7 +120,7 @@ Public Class EDIShared
                                                                        New SqlParameter("@ID", ID)}, False)
                 Session.Connections.ExecuteADODotNetCommand(comm)
                 If Not IsDBNull(comm.Parameters("@SerialNumber").Value) Then
-                    Return comm.Parameters("@SerialNumber").Value.CInt2
+                    Return CInt2(comm.Parameters("@SerialNumber").Value)
                 End If
             End Using
             ' Did not update an existing serial number record, so create one.
