@@ -506,7 +506,8 @@ Public Class BatchRunner
             R.Append(At, " AS __v" & K)
         Next
         R.Append(At, " ")
-        R.Append(S.LastTokenIndex, ") __u WHERE " & TSqlRewriter.FoldedName(Table) & ".ctid = __u.__ctid")
+        ' before the statement's closing semicolon, where it has one
+        R.Append(If(R.IsToken(S.LastTokenIndex, TSqlTokenType.Semicolon), S.LastTokenIndex - 1, S.LastTokenIndex), ") __u WHERE " & TSqlRewriter.FoldedName(Table) & ".ctid = __u.__ctid")
     End Sub
 
     Private Shared Function NamedTables(F As TSqlFragment) As List(Of NamedTableReference)

@@ -43,3 +43,8 @@ SELECT CASE datepart_unit(part)
   ELSE b::date - a::date END::integer$$;
 CREATE FUNCTION datepart(part text, d timestamp) RETURNS integer LANGUAGE sql IMMUTABLE AS $$
 SELECT CASE datepart_unit(part) WHEN 'dow' THEN extract(dow FROM d)::integer + 1 ELSE date_part(datepart_unit(part), d)::integer END$$;
+-- a uniqueidentifier compared with a string: SQL Server converts the string to uniqueidentifier
+CREATE FUNCTION uuid_eq_citext(a uuid, b citext) RETURNS boolean LANGUAGE sql IMMUTABLE AS 'SELECT a = b::text::uuid';
+CREATE FUNCTION citext_eq_uuid(a citext, b uuid) RETURNS boolean LANGUAGE sql IMMUTABLE AS 'SELECT a::text::uuid = b';
+CREATE OPERATOR = (LEFTARG = uuid, RIGHTARG = citext, FUNCTION = uuid_eq_citext);
+CREATE OPERATOR = (LEFTARG = citext, RIGHTARG = uuid, FUNCTION = citext_eq_uuid);

@@ -68,6 +68,10 @@ Public Class EdiTests
     ' A partner with its mailbox folders, its format and the transactions it trades, and a customer
     ' that stands for it.
     Private Function AddPartner(ByRef ID As String, NCR As Boolean, ParamArray Transactions() As String) As Guid
+        Return AddPartner(ID, NCR, "C", Transactions)
+    End Function
+
+    Private Function AddPartner(ByRef ID As String, NCR As Boolean, Type As String, ParamArray Transactions() As String) As Guid
         Start()
         Dim Partner = Guid.NewGuid()
         Customer = Guid.NewGuid()
@@ -75,7 +79,7 @@ Public Class EdiTests
         Directory.CreateDirectory(Path.Combine(Folder, ID, "in"))
         Directory.CreateDirectory(Path.Combine(Folder, ID, "out"))
         Run("INSERT INTO tbEDIPartner (GUIDPartner, PartnerIDQualifier, PartnerID, PartnerName, PartnerType, OurIDQualifier, OurID, MailBoxInPath, MailBoxInFileMask, MailBoxInFileExt, MailBoxOutPath, MailBoxOutFileMask, MailBoxOutFileExt, FTPEnabled, Usage)" &
-            " VALUES (@p0, 'ZZ', @p1, @p1, 'C', 'ZZ', 'SELLER', @p2, '*', 'txt', @p3, '%PARTNERID%_%TRANSACTIONID%_%FILESTAMP%', 'txt', 0, 'T')", Partner, ID, Path.Combine(Folder, ID, "in"), Path.Combine(Folder, ID, "out"))
+            " VALUES (@p0, 'ZZ', @p1, @p1, @p4, 'ZZ', 'SELLER', @p2, '*', 'txt', @p3, '%PARTNERID%_%TRANSACTIONID%_%FILESTAMP%', 'txt', 0, 'T')", Partner, ID, Path.Combine(Folder, ID, "in"), Path.Combine(Folder, ID, "out"), Type)
         Run("INSERT INTO tbEDIPartnerOption (GUIDPartnerOption, GUIDPartner, OptionLabel, OptionValue) VALUES (NEWID(), @p0, 'NCR', @p1)", Partner, NCR.ToString())
         For Each TransactionID In Transactions
             Dim Transaction = Guid.NewGuid()
@@ -174,6 +178,34 @@ Public Class EdiTests
 
         Assert.AreEqual(3D, CDec(Value("SELECT d.QtyOrdered FROM tbOrders o INNER JOIN tbOrderDetail d ON d.GUIDOrder=o.GUIDOrder WHERE o.GUIDCustomer=@p0 AND o.PO='PO-T1'", Customer)))
         Assert.IsTrue(File.Exists(Path.Combine(Folder, ID, "in", "History", "orders.txt")))
+    End Sub
+
+    ' A scheduled order of the partner's customer, released to the warehouse, with one line of the
+    ' product from the warehouse.
+    Private Function AddOrder(PO As String) As Guid
+        Dim Order = Guid.NewGuid()
+        Dim Status = Guid.NewGuid()
+        Run("INSERT INTO tbOrderWorkFlowStatus (GUIDOrderWorkFlowStatus, WorkFlowStatus) VALUES (@p0, 'R')", Status)
+        Run("INSERT INTO tbOrders (GUIDOrder, OrderNumber, OrderStatus, GUIDCustomer, PO, OrderDate, RequestedShipDate, GUIDOrderWorkFlowStatus, ShipToAddress1, ShipToCity, ShipToState, ShipToZip)" &
+            " VALUES (@p0, @p1, 'S', @p2, @p3, GETDATE(), GETDATE(), @p4, '1 Elm St', 'Springfield', 'IL', '62701')", Order, PO, Customer, PO, Status)
+        Run("INSERT INTO tbOrderDetail (GUIDOrderDetail, GUIDOrder, LineNumber, ComponentLevel, LineType, GUIDProduct, ProductID, Description, GUIDWarehouse, QtyOrdered, QtyScheduled, Unit, DisplayUnitFactor, Price, Amount, Exported940)" &
+            " VALUES (NEWID(), @p0, 1, 0, 'P', @p1, @p2, 'EDI product', @p3, 2, 2, 'EA', 1, 3.5, 7, 0)", Order, Product, "P" & Product.ToString("N").Substring(0, 8), Warehouse)
+        Return Order
+    End Function
+
+    <Test>
+    Public Sub WarehouseOrderIsExportedAs940()
+        Dim ID = "W940"
+        Dim Partner = AddPartner(ID, False, "W", "940")
+        Run("UPDATE tbWarehouse SET GUIDPartner=@p0 WHERE GUIDWarehouse=@p1", Partner, Warehouse)
+        Dim Order = AddOrder("PO-W1")
+
+        RunMailBox(ID, "940")
+
+        Dim Lines = File.ReadAllLines(Directory.GetFiles(Path.Combine(Folder, ID, "out")).Single())
+        Assert.AreEqual({"H", "940", ID}, Lines(0).Split(CChar(vbTab)).Take(3).ToArray())
+        Assert.IsTrue(Lines.Any(Function(L) L.StartsWith("I" & vbTab) AndAlso L.Contains("P" & Product.ToString("N").Substring(0, 8))))
+        Assert.AreEqual(0, CInt(Value("SELECT COUNT(*) FROM tbOrderDetail WHERE GUIDOrder=@p0 AND Exported940=0", Order)))
     End Sub
 
     Private Sub StartFtpServer()
