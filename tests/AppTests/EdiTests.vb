@@ -31,7 +31,7 @@ Public Class EdiTests
     Private App As Application
     Private User As User
     Private EDI As EDIShared
-    Private Customer, Warehouse, Product As Guid
+    Private Customer, Location, Warehouse, Product As Guid
 
     Private Sub Run(SQL As String, ParamArray Values() As Object)
         Using Cmd As New Data.SqlClient.SqlCommand(SQL)
@@ -62,7 +62,12 @@ Public Class EdiTests
         Run("INSERT INTO tbWarehouse (GUIDWarehouse, WarehouseID, Description, Active) VALUES (@p0, @p1, 'EDI', 1)", Warehouse, "W" & Warehouse.ToString("N").Substring(0, 6))
         Run("INSERT INTO tbProduct (GUIDProduct, ProductID, Description, Status, Discontinued, CostMethod, InventoryControlType, MaintainInventoryType, Unit) VALUES (@p0, @p1, 'EDI product', 1, 0, 'A', 'N', 1, 'EA')", Product, "P" & Product.ToString("N").Substring(0, 8))
         Run("INSERT INTO tbProductWarehouse (GUIDProductWarehouse, GUIDProduct, GUIDWarehouse) VALUES (NEWID(), @p0, @p1)", Product, Warehouse)
-        Run("INSERT INTO tbNumbers (NumberType, Prefix, NextNumber, LowNumber, HighNumber, NoWrap) SELECT 'SalesOrder', 'E', 1, 1, 999999, 0 WHERE NOT EXISTS (SELECT * FROM tbNumbers WHERE NumberType='SalesOrder')")
+        For Each Status In {"R", "S"}
+            Run("INSERT INTO tbOrderWorkFlowStatus (GUIDOrderWorkFlowStatus, WorkFlowStatus) SELECT NEWID(), @p0 WHERE NOT EXISTS (SELECT * FROM tbOrderWorkFlowStatus WHERE WorkFlowStatus=@p0)", Status)
+        Next
+        For Each NumberType In {"SalesOrder", "Shipment"}
+            Run("INSERT INTO tbNumbers (NumberType, Prefix, NextNumber, LowNumber, HighNumber, NoWrap) SELECT @p0, 'E', 1, 1, 999999, 0 WHERE NOT EXISTS (SELECT * FROM tbNumbers WHERE NumberType=@p0)", NumberType)
+        Next
     End Sub
 
     ' A partner with its mailbox folders, its format and the transactions it trades, and a customer
@@ -75,6 +80,7 @@ Public Class EdiTests
         Start()
         Dim Partner = Guid.NewGuid()
         Customer = Guid.NewGuid()
+        Location = Guid.NewGuid()
         ID &= Partner.ToString("N").Substring(0, 4).ToUpper()
         Directory.CreateDirectory(Path.Combine(Folder, ID, "in"))
         Directory.CreateDirectory(Path.Combine(Folder, ID, "out"))
@@ -88,7 +94,7 @@ Public Class EdiTests
         Next
         Run("INSERT INTO tbCustomer (GUIDCustomer, CustId, Name, Address, City, State, Zip) VALUES (@p0, @p1, @p1, '1 Main St', 'Springfield', 'IL', '62701')", Customer, ID)
         Run("INSERT INTO tbCustomerInfo (GUIDCustomer, GUIDPartner) VALUES (@p0, @p1)", Customer, Partner)
-        Run("INSERT INTO tbCustomerShip (GUIDLocation, LocationID, GUIDCustomer, LocationName, Address1, City, State, Zip, Status, [Default]) VALUES (NEWID(), 'S1', @p0, 'Store 1', '1 Elm St', 'Springfield', 'IL', '62701', 1, 1)", Customer)
+        Run("INSERT INTO tbCustomerShip (GUIDLocation, LocationID, GUIDCustomer, LocationName, Address1, City, State, Zip, Status, [Default]) VALUES (@p1, 'S1', @p0, 'Store 1', '1 Elm St', 'Springfield', 'IL', '62701', 1, 1)", Customer, Location)
         EDI.Partners_RefreshList("PartnerID")
         Return Partner
     End Function
@@ -184,12 +190,11 @@ Public Class EdiTests
     ' product from the warehouse.
     Private Function AddOrder(PO As String) As Guid
         Dim Order = Guid.NewGuid()
-        Dim Status = Guid.NewGuid()
-        Run("INSERT INTO tbOrderWorkFlowStatus (GUIDOrderWorkFlowStatus, WorkFlowStatus) VALUES (@p0, 'R')", Status)
-        Run("INSERT INTO tbOrders (GUIDOrder, OrderNumber, OrderStatus, GUIDCustomer, PO, OrderDate, RequestedShipDate, GUIDOrderWorkFlowStatus, ShipToAddress1, ShipToCity, ShipToState, ShipToZip)" &
-            " VALUES (@p0, @p1, 'S', @p2, @p3, GETDATE(), GETDATE(), @p4, '1 Elm St', 'Springfield', 'IL', '62701')", Order, PO, Customer, PO, Status)
-        Run("INSERT INTO tbOrderDetail (GUIDOrderDetail, GUIDOrder, LineNumber, ComponentLevel, LineType, GUIDProduct, ProductID, Description, GUIDWarehouse, QtyOrdered, QtyScheduled, Unit, DisplayUnitFactor, Price, Amount, Exported940)" &
-            " VALUES (NEWID(), @p0, 1, 0, 'P', @p1, @p2, 'EDI product', @p3, 2, 2, 'EA', 1, 3.5, 7, 0)", Order, Product, "P" & Product.ToString("N").Substring(0, 8), Warehouse)
+        Dim Status = Value("SELECT TOP 1 GUIDOrderWorkFlowStatus FROM tbOrderWorkFlowStatus WHERE WorkFlowStatus='R'")
+        Run("INSERT INTO tbOrders (GUIDOrder, OrderNumber, OrderStatus, GUIDCustomer, PO, OrderDate, RequestedShipDate, GUIDOrderWorkFlowStatus, GUIDLocation, ShipToAddress1, ShipToCity, ShipToState, ShipToZip, Completed, ManualHold)" &
+            " VALUES (@p0, @p1, 'S', @p2, @p3, GETDATE(), GETDATE(), @p4, @p5, '1 Elm St', 'Springfield', 'IL', '62701', 0, 0)", Order, PO, Customer, PO, Status, Location)
+        Run("INSERT INTO tbOrderDetail (GUIDOrderDetail, GUIDOrder, LineNumber, ComponentLevel, LineType, GUIDProduct, ProductID, Description, GUIDWarehouse, QtyOrdered, QtyScheduled, QtyShipped, Unit, DisplayUnitFactor, Price, Amount, Exported940, Completed)" &
+            " VALUES (NEWID(), @p0, 1, 0, 'P', @p1, @p2, 'EDI product', @p3, 2, 2, 0, 'EA', 1, 3.5, 7, 0, 0)", Order, Product, "P" & Product.ToString("N").Substring(0, 8), Warehouse)
         Return Order
     End Function
 
@@ -206,6 +211,22 @@ Public Class EdiTests
         Assert.AreEqual({"H", "940", ID}, Lines(0).Split(CChar(vbTab)).Take(3).ToArray())
         Assert.IsTrue(Lines.Any(Function(L) L.StartsWith("I" & vbTab) AndAlso L.Contains("P" & Product.ToString("N").Substring(0, 8))))
         Assert.AreEqual(0, CInt(Value("SELECT COUNT(*) FROM tbOrderDetail WHERE GUIDOrder=@p0 AND Exported940=0", Order)))
+    End Sub
+
+    <Test>
+    Public Sub WarehouseShippingAdvice945IsReadBack()
+        Dim ID = "W945"
+        Dim Partner = AddPartner(ID, False, "W", "945")
+        Dim Order = AddOrder("PO-S" & ID)
+        Dim Shipment = New String() {"S", "945", ID, "", "WHS1", "20240105", "PO-S" & ID, "", "PO-S" & ID}.Concat(Enumerable.Repeat("", 27))
+        File.WriteAllLines(Path.Combine(Folder, ID, "in", "ship.txt"), {
+            String.Join(vbTab, Shipment),
+            String.Join(vbTab, "I", "", "P" & Product.ToString("N").Substring(0, 8), "", "2", "", "", "EA", "", "", "", "", "", "", "1.5")})
+
+        RunMailBox(ID, "945")
+
+        Assert.AreEqual(2D, CDec(Value("SELECT SUM(i.QtyShipped) FROM tbShipmentItem i INNER JOIN tbOrderDetail d ON d.GUIDOrderDetail=i.GUIDOrderDetail WHERE d.GUIDOrder=@p0", Order)))
+        Assert.IsTrue(File.Exists(Path.Combine(Folder, ID, "in", "History", "ship.txt")))
     End Sub
 
     Private Sub StartFtpServer()

@@ -2118,7 +2118,7 @@ Public Module ObjectExtensions
                             ' ADODB version.
                             PV = String.Format("{0:s}", P.Value).DBQuote
                         Case SqlDbType.UniqueIdentifier
-                            PV = ToGuid(P.Value).AsString.DBQuote
+                            PV = Common.ToGuid(P.Value).AsString.DBQuote
                         Case SqlDbType.Bit
                             PV = If(CBool(P.Value), "1", "0")
                         Case SqlDbType.Int, SqlDbType.BigInt, SqlDbType.SmallInt, SqlDbType.TinyInt, SqlDbType.Decimal, SqlDbType.Float, SqlDbType.Real 'Any number...
