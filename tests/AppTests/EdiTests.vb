@@ -72,10 +72,6 @@ Public Class EdiTests
 
     ' A partner with its mailbox folders, its format and the transactions it trades, and a customer
     ' that stands for it.
-    Private Function AddPartner(ByRef ID As String, NCR As Boolean, ParamArray Transactions() As String) As Guid
-        Return AddPartner(ID, NCR, "C", Transactions)
-    End Function
-
     Private Function AddPartner(ByRef ID As String, NCR As Boolean, Type As String, ParamArray Transactions() As String) As Guid
         Start()
         Dim Partner = Guid.NewGuid()
@@ -110,7 +106,7 @@ Public Class EdiTests
     <Test>
     Public Sub X12OrderFileWithTwoOrdersBecomesTwoSalesOrdersAndA997()
         Dim ID = "B850"
-        AddPartner(ID, True, "850", "997")
+        AddPartner(ID, True, "C", "850", "997")
         Dim Order = Function(PO As String, N As Integer) "ST*850*000" & N & "~BEG*00*SA*" & PO & "**20240101~PO1*1*2*EA*3.5**BP*" & "P" & Product.ToString("N").Substring(0, 8) & "****" & "P" & Product.ToString("N").Substring(0, 8) & "~N1*ST*Store " & N & "*92*S" & N & "~N3*" & N & " Elm St~N4*Springfield*IL*62701*US~SCH*2*EA****20240110~CTT*1~SE*9*000" & N & "~"
         File.WriteAllText(Path.Combine(Folder, ID, "in", "orders.txt"),
             "ISA*00*          *00*          *ZZ*" & ID.PadRight(15) & "*ZZ*SELLER         *240101*1200*U*00307*000000031*0*T*>~GS*PO*" & ID & "*SELLER*20240101*1200*31*X*003070~" &
@@ -174,7 +170,7 @@ Public Class EdiTests
     <Test>
     Public Sub TabDelimitedOrderFileIsImported()
         Dim ID = "T850"
-        AddPartner(ID, False, "850")
+        AddPartner(ID, False, "C", "850")
         Dim ProductID = "P" & Product.ToString("N").Substring(0, 8)
         File.WriteAllLines(Path.Combine(Folder, ID, "in", "orders.txt"), {
             String.Join(vbTab, "H", "850", ID, "PO-T1", "20240101", "", "", "", "", "", "", "", "", "", "S1"),
@@ -186,13 +182,13 @@ Public Class EdiTests
         Assert.IsTrue(File.Exists(Path.Combine(Folder, ID, "in", "History", "orders.txt")))
     End Sub
 
-    ' A scheduled order of the partner's customer, released to the warehouse, with one line of the
+    ' A scheduled EDI order of the partner's customer, released to the warehouse, with one line of the
     ' product from the warehouse.
     Private Function AddOrder(PO As String) As Guid
         Dim Order = Guid.NewGuid()
         Dim Status = Value("SELECT TOP 1 GUIDOrderWorkFlowStatus FROM tbOrderWorkFlowStatus WHERE WorkFlowStatus='R'")
-        Run("INSERT INTO tbOrders (GUIDOrder, OrderNumber, OrderStatus, GUIDCustomer, PO, OrderDate, RequestedShipDate, GUIDOrderWorkFlowStatus, GUIDLocation, ShipToAddress1, ShipToCity, ShipToState, ShipToZip, Completed, ManualHold)" &
-            " VALUES (@p0, @p1, 'S', @p2, @p3, GETDATE(), GETDATE(), @p4, @p5, '1 Elm St', 'Springfield', 'IL', '62701', 0, 0)", Order, PO, Customer, PO, Status, Location)
+        Run("INSERT INTO tbOrders (GUIDOrder, OrderNumber, OrderStatus, GUIDCustomer, PO, OrderDate, RequestedShipDate, GUIDOrderWorkFlowStatus, GUIDLocation, ShipToAddress1, ShipToCity, ShipToState, ShipToZip, Completed, ManualHold, OriginType)" &
+            " VALUES (@p0, @p1, 'S', @p2, @p3, GETDATE(), GETDATE(), @p4, @p5, '1 Elm St', 'Springfield', 'IL', '62701', 0, 0, 'E')", Order, PO, Customer, PO, Status, Location)
         Run("INSERT INTO tbOrderDetail (GUIDOrderDetail, GUIDOrder, LineNumber, ComponentLevel, LineType, GUIDProduct, ProductID, Description, GUIDWarehouse, QtyOrdered, QtyScheduled, QtyShipped, Unit, DisplayUnitFactor, Price, Amount, Exported940, Completed)" &
             " VALUES (NEWID(), @p0, 1, 0, 'P', @p1, @p2, 'EDI product', @p3, 2, 2, 0, 'EA', 1, 3.5, 7, 0, 0)", Order, Product, "P" & Product.ToString("N").Substring(0, 8), Warehouse)
         Return Order
@@ -227,6 +223,30 @@ Public Class EdiTests
 
         Assert.AreEqual(2D, CDec(Value("SELECT SUM(i.QtyShipped) FROM tbShipmentItem i INNER JOIN tbOrderDetail d ON d.GUIDOrderDetail=i.GUIDOrderDetail WHERE d.GUIDOrder=@p0", Order)))
         Assert.IsTrue(File.Exists(Path.Combine(Folder, ID, "in", "History", "ship.txt")))
+    End Sub
+
+    <Test>
+    Public Sub ShipNotice856AndInvoice810AreWrittenForAShippedAndInvoicedOrder()
+        Dim ID = "C856"
+        AddPartner(ID, True, "C", "856", "810")
+        Dim Order = AddOrder("PO-" & ID)
+        Run("UPDATE tbOrderDetail SET QtyShipped=2 WHERE GUIDOrder=@p0", Order)
+        Dim Shipment = Guid.NewGuid()
+        Run("INSERT INTO tbShipment (GUIDShipment, GUIDCustomer, ShipmentNumber, ShipmentStatus, ShipmentDate, Exported856, Routing) VALUES (@p0, @p1, @p2, 'S', GETDATE(), 0, 'GROUND')", Shipment, Customer, "SH-" & ID)
+        Run("INSERT INTO tbShipmentPack (GUIDShipmentPack, GUIDShipment, PackNumber, QtyShipped, Voided) VALUES (NEWID(), @p0, 1, 2, 0)", Shipment)
+        Run("INSERT INTO tbShipmentOrder (GUIDShipmentOrder, GUIDShipment, GUIDOrder) VALUES (NEWID(), @p0, @p1)", Shipment, Order)
+        Dim Invoice = Guid.NewGuid()
+        Run("INSERT INTO tbInvoice (GUIDInvoice, InvoiceNumber, GUIDOrder, GUIDCustomer, GUIDLocation, InvoiceDate, Type, TotalAmount, Exported) VALUES (@p0, @p1, @p2, @p3, @p4, GETDATE(), 'O', 7, 0)", Invoice, "IN-" & ID, Order, Customer, Location)
+        Run("INSERT INTO tbInvoiceDetail (GUIDInvoiceDetail, GUIDInvoice, LineNumber, LineType, ProductID, GUIDProduct, Description, QtyShipped, Unit, Price, Amount, LineTaxAmount)" &
+            " SELECT NEWID(), @p0, 1, 'P', ProductID, GUIDProduct, Description, 2, 'EA', 3.5, 7, 0 FROM tbOrderDetail WHERE GUIDOrder=@p1", Invoice, Order)
+
+        RunMailBox(ID, "856")
+        RunMailBox(ID, "810")
+
+        Dim Written = Directory.GetFiles(Path.Combine(Folder, ID, "out")).Select(Function(F) ReadSegments(F)).ToList()
+        Assert.AreEqual(2, Written.Count)
+        Assert.IsTrue(Written.Any(Function(F) F.Any(Function(S) S(0) = "BSN" AndAlso S(2) = "SH-" & ID)))
+        Assert.IsTrue(Written.Any(Function(F) F.Any(Function(S) S(0) = "BIG" AndAlso S.Contains("IN-" & ID))))
     End Sub
 
     Private Sub StartFtpServer()
