@@ -107,10 +107,11 @@ Public Class EdiTests
     Public Sub X12OrderFileWithTwoOrdersBecomesTwoSalesOrdersAndA997()
         Dim ID = "B850"
         AddPartner(ID, True, "C", "850", "997")
+        Dim ICN = New Random().Next(1, 999999999).ToString("000000000")
         Dim Order = Function(PO As String, N As Integer) "ST*850*000" & N & "~BEG*00*SA*" & PO & "**20240101~PO1*1*2*EA*3.5**BP*" & "P" & Product.ToString("N").Substring(0, 8) & "****" & "P" & Product.ToString("N").Substring(0, 8) & "~N1*ST*Store " & N & "*92*S" & N & "~N3*" & N & " Elm St~N4*Springfield*IL*62701*US~SCH*2*EA****20240110~CTT*1~SE*9*000" & N & "~"
         File.WriteAllText(Path.Combine(Folder, ID, "in", "orders.txt"),
-            "ISA*00*          *00*          *ZZ*" & ID.PadRight(15) & "*ZZ*SELLER         *240101*1200*U*00307*000000031*0*T*>~GS*PO*" & ID & "*SELLER*20240101*1200*31*X*003070~" &
-            Order("PO-A", 1) & Order("PO-B", 2) & "GE*2*31~IEA*1*000000031~")
+            "ISA*00*          *00*          *ZZ*" & ID.PadRight(15) & "*ZZ*SELLER         *240101*1200*U*00307*" & ICN & "*0*T*>~GS*PO*" & ID & "*SELLER*20240101*1200*" & ICN & "*X*003070~" &
+            Order("PO-A", 1) & Order("PO-B", 2) & "GE*2*" & ICN & "~IEA*1*" & ICN & "~")
 
         RunMailBox(ID, "850")
 
