@@ -250,6 +250,29 @@ Public Class EdiTests
         Assert.IsTrue(Written.Any(Function(F) F.Any(Function(S) S(0) = "BIG" AndAlso S.Contains("IN-" & ID))))
     End Sub
 
+    <Test>
+    Public Sub ConfigEDIShowsAPartnerAndSavesAChange()
+        Dim ID = "CFG"
+        Dim Partner = AddPartner(ID, False, "C", "850")
+        Using Window As New Windows.Forms.Form With {.Width = 1200, .Height = 900}, Config As New ConfigEDI With {.Dock = Windows.Forms.DockStyle.Fill}
+            Config.User = User
+            Window.Controls.Add(Config)
+            Window.Show()
+            Windows.Forms.Application.DoEvents()
+            Dim Partners = DirectCast(Config.Controls.Find("lstPartners", True).Single(), Windows.Forms.ListBox)
+            Partners.SelectedIndex = Enumerable.Range(0, Partners.Items.Count).First(Function(i) CType(Partners.Items(i), EDIPartner).PartnerID = ID)
+            Windows.Forms.Application.DoEvents()
+            Dim Name = Config.Controls.Find("txtPartnerName", True).Single()
+            Assert.AreEqual(ID, Name.Text)
+
+            Config.EditButton = True
+            Name.Text = "Renamed " & ID
+            Config.SaveButton = True
+            Windows.Forms.Application.DoEvents()
+        End Using
+        Assert.AreEqual("Renamed " & ID, Value("SELECT PartnerName FROM tbEDIPartner WHERE GUIDPartner=@p0", Partner))
+    End Sub
+
     Private Sub StartFtpServer()
         Dim Root = Path.Combine(Folder, "ftproot")
         Directory.CreateDirectory(Path.Combine(Root, "mailbox"))

@@ -2195,7 +2195,7 @@ Public Module ObjectExtensions
     <Extension(), CLSCompliant(False)>
     Public Function AsGUIDString(This As DataRow, FieldName As String) As String
         If IsDBNull(This(FieldName)) Then Return ""
-        Return ToGuid(This(FieldName)).AsString
+        Return Common.ToGuid(This(FieldName)).AsString
     End Function
 
     ''' <summary>
@@ -2391,7 +2391,7 @@ Public Module ObjectExtensions
                     Dim Key = CStr2(DTR(IndexOfKey))
                     ' Values that read as GUIDs are written in the uppercase braced form, for
                     ' example "Id={XXXXXXXX-XXXX-XXXX-XXXX-XXXXXXXXXXXX}".
-                    Dim Value = If(IsGUID(ToStringGuid(DTR(IndexOfValue))), ToGuid(DTR(IndexOfValue)).AsString(), CStr2(DTR(IndexOfValue)))
+                    Dim Value = If(IsGUID(ToStringGuid(DTR(IndexOfValue))), Common.ToGuid(DTR(IndexOfValue)).AsString(), CStr2(DTR(IndexOfValue)))
                     Ret(IndexOfRet) = Key & Delimiter & Value
                     IndexOfRet += 1
                 Catch ex As Exception
