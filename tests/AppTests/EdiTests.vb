@@ -113,8 +113,9 @@ Public Class EdiTests
             "ISA*00*          *00*          *ZZ*" & ID.PadRight(15) & "*ZZ*SELLER         *240101*1200*U*00307*" & ICN & "*0*T*>~GS*PO*" & ID & "*SELLER*20240101*1200*" & ICN & "*X*003070~" &
             Order("PO-A", 1) & Order("PO-B", 2) & "GE*2*" & ICN & "~IEA*1*" & ICN & "~")
 
-        RunMailBox(ID, "850")
+        Dim Summaries = RunMailBox(ID, "850")
 
+        Assert.IsFalse(Summaries.Any(Function(S) S.Failed))
         Assert.AreEqual(2, CInt(Value("SELECT COUNT(*) FROM tbOrders WHERE GUIDCustomer=@p0 AND PO IN ('PO-A','PO-B')", Customer)))
         Dim Ack = Directory.GetFiles(Path.Combine(Folder, ID, "out")).Single()
         Dim Segments = ReadSegments(Ack).Select(Function(S) S(0) & "*" & S(1)).ToArray()

@@ -150,9 +150,8 @@ Namespace ACCTivateApp.ACCTivate.EDI
                         ' untouched.
                         If IsValidNCRX12850File(FullName, m_Totals.Box.PartnerID) Then
                             RaiseFoundEvent()
-                            If ProcessFile(FullName) And m_Totals.WriteToDatabase Then
-                                EDIShared.EDIFile_MoveToHistory(FullName, "", "")
-                            End If
+                            ' ProcessFile moves a file it has written to History itself.
+                            ProcessFile(FullName)
                         End If
                         FileName = Dir()
                     Loop
