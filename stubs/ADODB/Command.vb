@@ -25,6 +25,12 @@ Namespace ADODB
         End Function
 
         Public Function Execute(Optional ByRef RecordsAffected As Object = Nothing, Optional ByRef Parameters As Object = Nothing, Optional ByVal Options As Integer = -1) As Recordset
+            ' an array of values passed here stands for the parameters' values, in order
+            If TypeOf Parameters Is Object() Then
+                For n As Integer = 0 To DirectCast(Parameters, Object()).Length - 1
+                    m_Parameters(n).Value = DirectCast(Parameters, Object())(n)
+                Next
+            End If
             If Options <> -1 AndAlso (Options And ExecuteOptionEnum.adExecuteNoRecords) <> 0 Then
                 Using Cmd As SqlCommand = CreateSqlCommand(ActiveConnection)
                     RecordsAffected = Cmd.ExecuteNonQuery()

@@ -249,6 +249,22 @@ Public Class EdiTests
         Assert.AreEqual(2, Written.Count)
         Assert.IsTrue(Written.Any(Function(F) F.Any(Function(S) S(0) = "BSN" AndAlso S(2) = "SH-" & ID)))
         Assert.IsTrue(Written.Any(Function(F) F.Any(Function(S) S(0) = "BIG" AndAlso S.Contains("IN-" & ID))))
+        Assert.IsTrue(CBool(Value("SELECT Exported856 FROM tbShipment WHERE GUIDShipment=@p0", Shipment)))
+    End Sub
+
+    <Test>
+    Public Sub OrderAcknowledgement855IsWrittenForAnEDIOrder()
+        Dim ID = "A855"
+        Dim Partner = AddPartner(ID, True, "C", "855")
+        Dim Order = AddOrder("PO-" & ID)
+        Run("INSERT INTO tbEDIOrdersEx (GUIDOrder, GUIDPartner, PONumber, PODate, Exported855) VALUES (@p0, @p1, @p2, '2024-01-01', 0)", Order, Partner, "PO-" & ID)
+        Run("INSERT INTO tbEDIOrderDetailEx (GUIDOrderDetail, LineNumber, QtyOrdered, Unit, Price, BuyerProductID, VendorProductID) SELECT GUIDOrderDetail, '1', '2', 'EA', '3.5', ProductID, ProductID FROM tbOrderDetail WHERE GUIDOrder=@p0", Order)
+
+        RunMailBox(ID, "855")
+
+        Dim Segments = ReadSegments(Directory.GetFiles(Path.Combine(Folder, ID, "out")).Single())
+        Assert.IsTrue(Segments.Any(Function(S) S(0) = "BAK" AndAlso S.Contains("PO-" & ID)))
+        Assert.IsTrue(CBool(Value("SELECT Exported855 FROM tbEDIOrdersEx WHERE GUIDOrder=@p0", Order)))
     End Sub
 
     <Test>
