@@ -33,11 +33,11 @@ CREATE FUNCTION fnCustomerFullName(GUIDCustomer uuid) RETURNS citext LANGUAGE sq
   FROM tbCustomer c WHERE c.GUIDCustomer = fnCustomerFullName.GUIDCustomer
 $$;
 
--- ProductAltUnit: each product's units with their factors to its stocking unit, the stocking
--- unit itself with factor 1.
+-- ProductAltUnit: each product's units with their factors (and factor basis and discreteness)
+-- to its stocking unit, the stocking unit itself with factor 1.
 CREATE VIEW ProductAltUnit AS
-  SELECT p.GUIDProduct, p.Unit AS StockingUnits, p.Unit, 1::numeric AS Factor FROM tbProduct p
-  UNION ALL SELECT p.GUIDProduct, pu.BaseUnit, pu.Unit, pu.Factor
+  SELECT p.GUIDProduct, p.Unit AS StockingUnits, p.Unit, 1::numeric AS Factor, NULL AS FactorBasis, NULL AS Discrete FROM tbProduct p
+  UNION ALL SELECT p.GUIDProduct, pu.BaseUnit, pu.Unit, pu.Factor, pu.FactorBasis, pu.Discrete
   FROM tbProduct p INNER JOIN tbProductUnit pu ON pu.BaseUnit = p.Unit AND pu.Unit <> p.Unit;
 
 -- ProductAltID: each product's alternate ID and UPC (tbProductAlt, XrefType ALT and UPC), the
@@ -48,31 +48,302 @@ CREATE VIEW ProductAltID AS
     (SELECT a.AltProductID FROM tbProductAlt a WHERE a.GUIDProduct = p.GUIDProduct AND a.XrefType = 'UPC' ORDER BY a."primary" DESC LIMIT 1) AS UPC
   FROM tbProduct p;
 
--- PicklistOrder: each order on a pick list with the list's ID and status, the order's status, and
--- NothingPicked (1 when none of the order's lines on that list has a quantity picked).
+-- PODetail: the PO lines with their product's ID and unit, and the quantity still to receive:
+-- what was ordered less the posted receipts, not below 0.
+CREATE VIEW PODetail AS
+  SELECT pod.*, p.ProductID, p.Unit, GREATEST(COALESCE(pod.QuantityOrdered, 0) - COALESCE((SELECT SUM(itd.Quantity) FROM tbINVTransactionDetail itd
+    WHERE itd.GUIDPODetail = pod.GUIDPODetail AND itd.PostedToINV = 1), 0), 0) AS QuantityOutstanding
+  FROM tbPODetail pod LEFT JOIN tbProduct p ON p.GUIDProduct = pod.GUIDProduct;
+
+-- fnCustomerHoldStatus(GUIDCustomer, Extra, GUIDOrderToIgnore): 3 credit hold, 2 an invoice past due,
+-- 1 over its credit limit with Extra and its open orders (but the one ignored), else 0; -1 for an
+-- unknown customer.
+CREATE FUNCTION fnCustomerHoldStatus(GUIDCustomer uuid, Extra numeric, GUIDOrderToIgnore uuid) RETURNS integer LANGUAGE sql STABLE AS $$
+  SELECT COALESCE((SELECT CASE WHEN COALESCE(c.CreditHold, 0) <> 0 THEN 3
+    WHEN EXISTS (SELECT 1 FROM tbInvoice i WHERE i.GUIDCustomer = c.GUIDCustomer AND i.DueDate < localtimestamp AND i.TotalAmount > COALESCE(i.AmtPaid, 0)) THEN 2
+    WHEN COALESCE(c.CreditLimit, 0) > 0 AND COALESCE(Extra, 0)
+      + COALESCE((SELECT SUM(i.TotalAmount - COALESCE(i.AmtPaid, 0)) FROM tbInvoice i WHERE i.GUIDCustomer = c.GUIDCustomer), 0)
+      + COALESCE((SELECT SUM(o.TotalAmount - COALESCE(o.AmtPaid, 0)) FROM tbOrders o WHERE o.GUIDCustomer = c.GUIDCustomer AND o.Type = 'O'
+          AND COALESCE(o.Completed, 0) = 0 AND o.GUIDOrder IS DISTINCT FROM GUIDOrderToIgnore), 0) > c.CreditLimit THEN 1
+    ELSE 0 END FROM tbCustomer c WHERE c.GUIDCustomer = fnCustomerHoldStatus.GUIDCustomer), -1)
+$$;
+
+-- The browser's lists and details read these views: each table with the IDs, names and amounts
+-- of the records it points to; Foreign amounts are in the document's currency (divided by its
+-- exchange rate).
+CREATE VIEW Customer AS
+  SELECT c.*, fnCustomerFullName(c.GUIDCustomer) AS FullName, cur.CurrencyCode,
+    (SELECT SUM(i.TotalAmount - COALESCE(i.AmtPaid, 0)) FROM tbInvoice i WHERE i.GUIDCustomer = c.GUIDCustomer) AS BalDue,
+    concat_ws(E'\n', c.Address, c.Address2, c.Address3, c.Address4, concat_ws(' ', c.City, c.State, c.Zip), c.Country)::citext AS FullAddress,
+    ci.WebAddress, ci.DateOpened, ci.LastCreditReview, ci.OwnershipStyle, ci.AnnualSales, ci.CreditRating, ci.CreditRatingSource, ci.ClosingAgeHistory,
+    ci.PriceCode, ci.TradeDiscountPct, ci.InvoiceText, ci.Login, ci.DefaultReference, ci.DefaultReference2, ci.AlternateCustomerID, ci.MarketingCode,
+    ci.IgnoreOverdueInvoices, ci.WebCustomerID, gl.Account AS ARAcntId, b.BranchID, b.Name AS BranchName, ct.CustomerType, sp.SalespersonID,
+    sp.Name AS SalespersonName, rc.CustId AS ReferredBy, tc.Name AS TaxCodeName, tc.Description AS TaxCodeDescription, tc.Taxable, t.TermsCode,
+    cur.CurrencyCode AS CurrencyName, tpl.TemplateID, sa.CustId AS SyncAsCustomerID,
+    (SELECT COUNT(*) FROM tbOrders o WHERE o.GUIDCustomer = c.GUIDCustomer AND o.Type = 'O')::integer AS OrderCount,
+    (SELECT MAX(o.OrderDate) FROM tbOrders o WHERE o.GUIDCustomer = c.GUIDCustomer AND o.Type = 'O') AS LastSalesOrderDate,
+    (SELECT MIN(i.InvoiceDate) FROM tbInvoice i WHERE i.GUIDCustomer = c.GUIDCustomer) AS FirstInvoiceDate,
+    (SELECT AVG(date_part('day', p.TxnDate - i.InvoiceDate))::numeric FROM tbInvoice i INNER JOIN tbCustomerPaymentInvoice cpi ON cpi.GUIDInvoice = i.GUIDInvoice
+      INNER JOIN tbCustomerPayment p ON p.GUIDCustomerPayment = cpi.GUIDCustomerPayment WHERE i.GUIDCustomer = c.GUIDCustomer) AS AvgCollectionDays
+  FROM tbCustomer c LEFT JOIN tbCurrency cur ON cur.GUIDCurrency = c.GUIDCurrency LEFT JOIN tbCustomerInfo ci ON ci.GUIDCustomer = c.GUIDCustomer
+    LEFT JOIN tbBranch b ON b.GUIDBranch = ci.GUIDBranch LEFT JOIN tbGLAccount gl ON gl.GUIDAccount = b.GUIDARAccount
+    LEFT JOIN tbCustomerTypeInfo ct ON ct.GUIDCustomerType = c.GUIDCustomerType LEFT JOIN tbSalespersonInfo sp ON sp.GUIDSalesperson = c.GUIDSalesperson
+    LEFT JOIN tbCustomer rc ON rc.GUIDCustomer = ci.GUIDReferredBy LEFT JOIN tbTaxCode tc ON tc.GUIDTaxCode = c.GUIDTaxCode
+    LEFT JOIN tbTermsCode t ON t.GUIDTerms = c.GUIDTerms LEFT JOIN tbImport tpl ON tpl.GUIDTemplate = ci.GUIDTemplate
+    LEFT JOIN tbCustomer sa ON sa.GUIDCustomer = c.SyncAsGUIDCustomer;
+
+CREATE VIEW Invoice AS
+  SELECT i.*, i.TotalAmount - COALESCE(i.AmtPaid, 0) AS Balance, right(repeat('0', 40) || i.InvoiceNumber, 40)::citext AS InvoiceNumberSort,
+    concat_ws(E'\n', i.BillToAddress1, i.BillToAddress2, i.BillToAddress3, i.BillToAddress4, concat_ws(' ', i.BillToCity, i.BillToState, i.BillToZip), i.BillToCountry)::citext AS BillToAddress,
+    concat_ws(E'\n', i.ShipToAddress1, i.ShipToAddress2, i.ShipToAddress3, i.ShipToAddress4, concat_ws(' ', i.ShipToCity, i.ShipToState, i.ShipToZip), i.ShipToCountry)::citext AS ShipToAddress,
+    COALESCE(i.SubTotal / NULLIF(i.ExchangeRate, 0), i.SubTotal) AS ForeignSubTotal,
+    COALESCE(i.DiscountAmount / NULLIF(i.ExchangeRate, 0), i.DiscountAmount) AS ForeignDiscountAmount,
+    COALESCE(i.SalesTax / NULLIF(i.ExchangeRate, 0), i.SalesTax) AS ForeignSalesTax,
+    COALESCE(i.ShippingCharge / NULLIF(i.ExchangeRate, 0), i.ShippingCharge) AS ForeignShippingCharge,
+    COALESCE(i.TotalAmount / NULLIF(i.ExchangeRate, 0), i.TotalAmount) AS ForeignTotalAmount,
+    COALESCE(i.DiscountAvailable / NULLIF(i.ExchangeRate, 0), i.DiscountAvailable) AS ForeignDiscountAvailable,
+    COALESCE(i.AmtPaid / NULLIF(i.ExchangeRate, 0), i.AmtPaid) AS ForeignAmtPaid,
+    COALESCE((i.TotalAmount - COALESCE(i.AmtPaid, 0)) / NULLIF(i.ExchangeRate, 0), i.TotalAmount - COALESCE(i.AmtPaid, 0)) AS ForeignBalance,
+    cur.CurrencyCode, cur.CurrencyCode AS CurrencyName, d.DimensionID AS Class
+  FROM tbInvoice i LEFT JOIN tbCustomer c ON c.GUIDCustomer = i.GUIDCustomer LEFT JOIN tbCurrency cur ON cur.GUIDCurrency = c.GUIDCurrency
+    LEFT JOIN tbDimension d ON d.GUIDDimension = i.GUIDClass;
+
+CREATE VIEW InvoiceDetail AS SELECT * FROM tbInvoiceDetail;
+
+CREATE VIEW Orders AS
+  SELECT o.*, c.CustId AS CustomerID, cur.CurrencyCode,
+    (CASE o.OrderStatus WHEN 'Q' THEN 'Quote' WHEN '?' THEN 'Rejected' WHEN 'B' THEN 'Booked' WHEN 'S' THEN 'Scheduled' WHEN 'K' THEN 'Backordered' WHEN 'C' THEN 'Completed' WHEN 'X' THEN 'Cancelled' ELSE '' END)::citext AS OrderStatusDescription,
+    concat_ws(E'\n', o.SoldToAddress1, o.SoldToAddress2, o.SoldToAddress3, o.SoldToAddress4, concat_ws(' ', o.SoldToCity, o.SoldToState, o.SoldToZip), o.SoldToCountry)::citext AS SoldToAddress,
+    concat_ws(E'\n', o.ShipToAddress1, o.ShipToAddress2, o.ShipToAddress3, o.ShipToAddress4, concat_ws(' ', o.ShipToCity, o.ShipToState, o.ShipToZip), o.ShipToCountry)::citext AS ShipToAddress,
+    COALESCE((SELECT SUM(i.ShippingCharge) FROM tbInvoice i WHERE i.GUIDOrder = o.GUIDOrder), 0) + COALESCE(o.PendingShippingCharges, 0) AS TotalShippingCharges,
+    ro.OrderNumber AS RelatedOrderNumber, b.BranchID, cs.LocationID, tcat.TaxCatID, t.TermsCode, w.Description AS WorkFlowStatus, r.Route, tpl.TemplateID,
+    (CASE WHEN o.WebOrderNumber IS NULL THEN 0 ELSE 1 END)::smallint AS WebOrder, sp.Name AS SalespersonName, d.DimensionID AS Class
+  FROM tbOrders o LEFT JOIN tbCustomer c ON c.GUIDCustomer = o.GUIDCustomer LEFT JOIN tbCurrency cur ON cur.GUIDCurrency = c.GUIDCurrency
+    LEFT JOIN tbOrders ro ON ro.GUIDOrder = o.GUIDRelatedOrder LEFT JOIN tbBranch b ON b.GUIDBranch = o.GUIDBranch LEFT JOIN tbCustomerShip cs ON cs.GUIDLocation = o.GUIDLocation
+    LEFT JOIN tbTaxCategory tcat ON tcat.GUIDTaxCategory = o.GUIDTaxCategory LEFT JOIN tbTermsCode t ON t.GUIDTerms = o.GUIDTerms
+    LEFT JOIN tbOrderWorkFlowStatus w ON w.GUIDOrderWorkFlowStatus = o.GUIDOrderWorkFlowStatus LEFT JOIN tbRoute r ON r.GUIDRoute = o.GUIDRoute
+    LEFT JOIN tbImport tpl ON tpl.GUIDTemplate = o.GUIDTemplate LEFT JOIN tbSalespersonInfo sp ON sp.GUIDSalesperson = o.GUIDSalesperson
+    LEFT JOIN tbDimension d ON d.GUIDDimension = o.GUIDClass;
+
+CREATE VIEW PO AS
+  SELECT p.*, v.VendorID, v.Name AS SupplierName, v.Address1 AS SupplierAddress1, v.Address2 AS SupplierAddress2, v.City AS SupplierCity, v.State AS SupplierState,
+    v.Zip AS SupplierZip, v.Country AS SupplierCountry, o.OrderNumber AS SalesOrderNumber, cur.CurrencyCode,
+    (CASE p.POStatus WHEN 'E' THEN 'Entered' WHEN 'Q' THEN 'Quote' WHEN 'A' THEN 'Pending Approval' WHEN 'I' THEN 'Issued' WHEN 'C' THEN 'Completed' WHEN 'X' THEN 'Cancelled' ELSE '' END)::citext AS POStatusDescription,
+    v.Address3 AS SupplierAddress3, v.Address4 AS SupplierAddress4, v.VendCustID, vt.Name AS VendorType, t.TermsCode AS Terms, ap.Account AS APAccountID, pa.Account AS PurchaseAccountID, w.WarehouseID AS Warehouse,
+    v.Address1 AS SupplierBillAddress1, v.Address2 AS SupplierBillAddress2, v.Address3 AS SupplierBillAddress3, v.Address4 AS SupplierBillAddress4,
+    v.City AS SupplierBillCity, v.State AS SupplierBillState, v.Zip AS SupplierBillZip, v.Country AS SupplierBillCountry,
+    concat_ws(E'\n', v.Address1, v.Address2, v.Address3, v.Address4, concat_ws(' ', v.City, v.State, v.Zip), v.Country)::citext AS SupplierAddress,
+    concat_ws(E'\n', v.Address1, v.Address2, v.Address3, v.Address4, concat_ws(' ', v.City, v.State, v.Zip), v.Country)::citext AS SupplierBillAddress,
+    concat_ws(E'\n', p.ShipToAddress1, p.ShipToAddress2, p.ShipToAddress3, p.ShipToAddress4, concat_ws(' ', p.ShipToCity, p.ShipToState, p.ShipToZip), p.ShipToCountry)::citext AS ShipToAddress,
+    COALESCE(p.TotalAmount / NULLIF(p.ExchangeRate, 0), p.TotalAmount) AS ForeignTotalAmount,
+    COALESCE(p.TotalAmountApproved / NULLIF(p.ExchangeRate, 0), p.TotalAmountApproved) AS ForeignTotalAmountApproved,
+    COALESCE(p.SubTotalAmountApproved / NULLIF(p.ExchangeRate, 0), p.SubTotalAmountApproved) AS ForeignSubTotalAmountApproved,
+    COALESCE(p.ApprovedInvoiceDiscountAmount / NULLIF(p.ExchangeRate, 0), p.ApprovedInvoiceDiscountAmount) AS ForeignApprovedInvoiceDiscountAmount,
+    COALESCE(p.TotalAmountInvoiced / NULLIF(p.ExchangeRate, 0), p.TotalAmountInvoiced) AS ForeignTotalAmountInvoiced,
+    COALESCE(p.TotalAmountReceived / NULLIF(p.ExchangeRate, 0), p.TotalAmountReceived) AS ForeignTotalAmountReceived,
+    COALESCE(p.TotalAmountOutstanding / NULLIF(p.ExchangeRate, 0), p.TotalAmountOutstanding) AS ForeignTotalAmountOutstanding,
+    COALESCE(p.TotalOtherAmount / NULLIF(p.ExchangeRate, 0), p.TotalOtherAmount) AS ForeignTotalOtherAmount,
+    COALESCE(p.SalesTax / NULLIF(p.ExchangeRate, 0), p.SalesTax) AS ForeignSalesTax,
+    COALESCE(p.SalesTaxAmountApproved / NULLIF(p.ExchangeRate, 0), p.SalesTaxAmountApproved) AS ForeignSalesTaxAmountApproved
+  FROM tbPO p LEFT JOIN tbVendor v ON v.GUIDVendor = p.GUIDVendor LEFT JOIN tbOrders o ON o.GUIDOrder = p.GUIDOrder LEFT JOIN tbCurrency cur ON cur.GUIDCurrency = v.GUIDCurrency
+    LEFT JOIN tbVendorType vt ON vt.GUIDVendorType = v.GUIDVendorType LEFT JOIN tbTermsCode t ON t.GUIDTerms = p.GUIDTerms
+    LEFT JOIN tbGLAccount ap ON ap.GUIDAccount = p.GUIDAPAccount LEFT JOIN tbGLAccount pa ON pa.GUIDAccount = p.GUIDPurchaseAccount LEFT JOIN tbWarehouse w ON w.GUIDWarehouse = p.GUIDWarehouse;
+
+CREATE VIEW POInvoice AS
+  SELECT i.*, v.VendorID, v.Name AS SupplierName, p.PONumber, cur.CurrencyCode, cur.CurrencyCode AS CurrencyName,
+    v.Address1 AS SupplierAddress1, v.Address2 AS SupplierAddress2, v.Address3 AS SupplierAddress3, v.Address4 AS SupplierAddress4,
+    v.City AS SupplierCity, v.State AS SupplierState, v.Zip AS SupplierZip, v.Country AS SupplierCountry,
+    concat_ws(E'\n', v.Address1, v.Address2, v.Address3, v.Address4, concat_ws(' ', v.City, v.State, v.Zip), v.Country)::citext AS SupplierAddress,
+    concat_ws(E'\n', i.ShipToAddress1, i.ShipToAddress2, i.ShipToAddress3, i.ShipToAddress4, concat_ws(' ', i.ShipToCity, i.ShipToState, i.ShipToZip), i.ShipToCountry)::citext AS ShipToAddress,
+    vt.Name AS VendorType, t.TermsCode AS Terms, ap.Account AS APAccountID, w.WarehouseID AS Warehouse,
+    COALESCE(i.Amount / NULLIF(i.ExchangeRate, 0), i.Amount) AS ForeignAmount,
+    COALESCE(i.DiscountAmount / NULLIF(i.ExchangeRate, 0), i.DiscountAmount) AS ForeignDiscountAmount
+  FROM tbPOInvoice i LEFT JOIN tbVendor v ON v.GUIDVendor = i.GUIDVendor LEFT JOIN tbPO p ON p.GUIDPO = i.GUIDPO LEFT JOIN tbCurrency cur ON cur.GUIDCurrency = v.GUIDCurrency
+    LEFT JOIN tbVendorType vt ON vt.GUIDVendorType = v.GUIDVendorType LEFT JOIN tbTermsCode t ON t.GUIDTerms = i.GUIDTerms
+    LEFT JOIN tbGLAccount ap ON ap.GUIDAccount = i.GUIDAPAccount LEFT JOIN tbWarehouse w ON w.GUIDWarehouse = i.GUIDWarehouse;
+
+CREATE VIEW Product AS
+  SELECT p.*, pc.ProductClassID, v.VendorID AS PreferredVendorID,
+    (SELECT min(a.AltProductID) FROM tbProductAlt a WHERE a.GUIDProduct = p.GUIDProduct AND a.XrefType = 'ALT') AS AlternateProductID,
+    (SELECT min(a.AltProductID) FROM tbProductAlt a WHERE a.GUIDProduct = p.GUIDProduct AND a.XrefType = 'UPC') AS UPC,
+    (CASE p.MaintainInventoryType WHEN 0 THEN 'Non-inventoried' WHEN 1 THEN 'Inventoried' WHEN 2 THEN 'Drop Ship only' WHEN 3 THEN 'Special Order only'
+      WHEN 100 THEN 'Labor' WHEN 101 THEN 'Other charge' WHEN 102 THEN 'Shipping' END)::citext AS ItemType
+  FROM tbProduct p LEFT JOIN tbProductClass pc ON pc.GUIDProductClass = p.GUIDProductClass LEFT JOIN tbVendor v ON v.GUIDVendor = p.GUIDPreferredVendor;
+
+-- PicklistOrder: each order on a pick list with the list's status, and NothingPicked (1 while no
+-- line of the order on that list has a quantity picked).
 CREATE VIEW PicklistOrder AS
-  SELECT po.*, pl.PicklistID, pl.PicklistStatus, o.OrderStatus,
-    CASE WHEN EXISTS (SELECT 1 FROM tbPicklistDetail d WHERE d.GUIDPicklist = po.GUIDPicklist AND d.GUIDOrder = po.GUIDOrder AND d.QtyPicked <> 0) THEN 0 ELSE 1 END AS NothingPicked
-  FROM tbPicklistOrder po INNER JOIN tbPicklist pl ON pl.GUIDPicklist = po.GUIDPicklist LEFT JOIN tbOrders o ON o.GUIDOrder = po.GUIDOrder;
+  SELECT plo.*, pl.PicklistID, pl.PicklistStatus, CASE WHEN EXISTS (SELECT * FROM tbPicklistDetail pld WHERE pld.GUIDPicklist = plo.GUIDPicklist
+    AND pld.GUIDOrder = plo.GUIDOrder AND COALESCE(pld.QtyPicked, 0) <> 0) THEN 0 ELSE 1 END AS NothingPicked
+  FROM tbPicklistOrder plo INNER JOIN tbPicklist pl ON pl.GUIDPicklist = plo.GUIDPicklist;
 
--- ProductWarehouseSummary: each product's quantities in each warehouse: on hand (inventory
--- transaction details), scheduled and backordered on open order lines, and the rest available.
+-- ProductWarehouseSummary: each product's warehouse row with its product and warehouse IDs and
+-- its stock: QtyOnHand from the posted inventory transactions, QtyReserved and QtyBackordered from
+-- the lines of open orders, Available, what is on hand and not reserved, and QuantityOnOrder, what
+-- open POs of the warehouse have still to bring.
 CREATE VIEW ProductWarehouseSummary AS
-  SELECT pw.GUIDProductWarehouse, pw.GUIDProduct, pw.GUIDWarehouse, q.QtyOnHand, r.QtyReserved, r.QtyBackordered,
-    q.QtyOnHand - r.QtyReserved AS Available
+  SELECT pw.*, s.QtyOnHand, s.AvgCost, r.QtyReserved, r.QtyBackordered, s.QtyOnHand - r.QtyReserved AS Available,
+    p.ProductID, p.Description, w.WarehouseID AS Warehouse, po.QuantityOnOrder
   FROM tbProductWarehouse pw
-  CROSS JOIN LATERAL (SELECT COALESCE(SUM(d.Quantity), 0) AS QtyOnHand FROM tbINVTransactionDetail d
-    WHERE d.GUIDProduct = pw.GUIDProduct AND d.GUIDWarehouse = pw.GUIDWarehouse) q
+  LEFT JOIN tbProduct p ON p.GUIDProduct = pw.GUIDProduct LEFT JOIN tbWarehouse w ON w.GUIDWarehouse = pw.GUIDWarehouse
+  CROSS JOIN LATERAL (SELECT COALESCE(SUM(d.Quantity), 0) AS QtyOnHand, SUM(d.Quantity * d.UnitCost) / NULLIF(SUM(d.Quantity), 0) AS AvgCost FROM tbINVTransactionDetail d
+    WHERE d.GUIDProduct = pw.GUIDProduct AND d.GUIDWarehouse = pw.GUIDWarehouse AND d.PostedToINV = 1) s
   CROSS JOIN LATERAL (SELECT COALESCE(SUM(od.QtyScheduled), 0) AS QtyReserved, COALESCE(SUM(od.QtyBackordered), 0) AS QtyBackordered
-    FROM tbOrderDetail od WHERE od.GUIDProduct = pw.GUIDProduct AND od.GUIDWarehouse = pw.GUIDWarehouse AND COALESCE(od.Completed, 0) = 0) r
-  WHERE pw.Deleted = 0;
+    FROM tbOrderDetail od INNER JOIN tbOrders o ON o.GUIDOrder = od.GUIDOrder WHERE od.GUIDProduct = pw.GUIDProduct
+    AND od.GUIDWarehouse = pw.GUIDWarehouse AND od.LineType IN ('P', 'S') AND COALESCE(o.Type, 'O') IN ('S', 'O')
+    AND COALESCE(o.OrderStatus, 'S') NOT IN ('C', 'X')) r
+  CROSS JOIN LATERAL (SELECT COALESCE(SUM(pod.QuantityOutstanding), 0) AS QuantityOnOrder FROM PODetail pod INNER JOIN tbPO h ON h.GUIDPO = pod.GUIDPO
+    WHERE pod.GUIDProduct = pw.GUIDProduct AND h.GUIDWarehouse = pw.GUIDWarehouse AND COALESCE(h.POStatus, 'I') NOT IN ('C', 'X')
+    AND COALESCE(pod.Complete, 0) = 0) po;
 
--- CustomerFullName: each customer's ID with its parents' IDs before it ("Parent:Child").
+-- OrderManagementSummary: each order with HoldStatus, '' when nothing holds it: a manual hold,
+-- else (until its credit is approved or its hold released) its customer's hold status; and
+-- CreditWarningIcon, 1 while that customer's hold status holds it.
+CREATE VIEW OrderManagementSummary AS
+  SELECT o.*, (CASE WHEN COALESCE(o.ManualHold, 0) <> 0 THEN 'Manual Hold'
+    WHEN o.CreditApprovalDate IS NOT NULL OR o.HoldReleasedDate IS NOT NULL THEN ''
+    ELSE CASE fnCustomerHoldStatus(o.GUIDCustomer, 0, NULL) WHEN 3 THEN 'Credit Hold' WHEN 2 THEN 'Overdue' WHEN 1 THEN 'Over Limit' ELSE '' END END)::citext AS HoldStatus,
+    (CASE WHEN o.CreditApprovalDate IS NULL AND o.HoldReleasedDate IS NULL AND fnCustomerHoldStatus(o.GUIDCustomer, 0, NULL) > 0 THEN 1 ELSE 0 END) AS CreditWarningIcon
+  FROM tbOrders o;
+
+-- UnpostedComponentSummary: what the unposted assemblies of unvoided sessions will take of each
+-- component in each warehouse.
+CREATE VIEW UnpostedComponentSummary AS
+  SELECT d.GUIDProduct, d.GUIDWarehouse, -SUM(d.Quantity) AS Quantity
+  FROM tbINVTransactionDetail d INNER JOIN tbINVRegister r ON r.RegNumber = d.RegNumber
+  WHERE d.TransactionType = 'C' AND COALESCE(d.PostedToINV, 0) = 0 AND r.VoidedBy IS NULL
+  GROUP BY d.GUIDProduct, d.GUIDWarehouse;
+
+-- Customer payments with their method and what is left to apply (ForeignUnappliedAmount, in the
+-- payment's currency); the customer's statement: its invoices and credit memos (DocumentTypeID
+-- 'I' and 'C') and its payments ('P', as credits), a credit with a balance below zero.
+CREATE VIEW CustomerPayment AS
+  SELECT p.*, m.Name AS PaymentMethod, COALESCE(p.TotalAmount / NULLIF(p.ExchangeRate, 0), p.TotalAmount) AS ForeignTotalAmount,
+    COALESCE(a.Unapplied / NULLIF(p.ExchangeRate, 0), a.Unapplied) AS ForeignUnappliedAmount
+  FROM tbCustomerPayment p LEFT JOIN tbPaymentMethod m ON m.GUIDPaymentMethod = p.GUIDPaymentMethod
+    LEFT JOIN LATERAL (SELECT p.TotalAmount - COALESCE(SUM(cpi.PaymentAmount), 0) AS Unapplied FROM tbCustomerPaymentInvoice cpi
+      WHERE cpi.GUIDCustomerPayment = p.GUIDCustomerPayment) a ON true;
+
+CREATE VIEW CustomerStatement AS
+  SELECT i.GUIDCustomer, i.GUIDInvoice AS GUIDTransaction, (CASE WHEN i.Type = 'C' THEN 'C' ELSE 'I' END)::citext AS DocumentTypeID,
+    (CASE WHEN i.Type = 'C' THEN 'Credit Memo' ELSE 'Invoice' END)::citext AS DocumentType, i.InvoiceDate AS TransactionDate, i.InvoiceNumber AS DocumentID,
+    i.DueDate, i.ForeignTotalAmount AS ForeignAmount, i.ForeignBalance, i.ForeignBalance AS ForeignBalanceWithVoided
+  FROM Invoice i
+  UNION ALL SELECT p.GUIDCustomer, p.GUIDCustomerPayment, 'P', 'Payment', p.TxnDate, p.RefNumber, NULL, -p.ForeignTotalAmount, -p.ForeignUnappliedAmount, -p.ForeignUnappliedAmount
+  FROM CustomerPayment p;
+
+-- Business activities (tbIssue) with their type, code, priority, resolution and status
+-- descriptions, the names of the users they are assigned to and closed by, and their last log
+-- entry; their related items (tbIssueXref) with the ID and name of the record each links to, or
+-- the item's own description (a web link's address).
+CREATE VIEW BusinessActivity AS
+  SELECT i.*, i.IssueID AS ActivityID, it.Description AS ActivityType, ic.Description AS CodeDescription, pc.Description AS Priority,
+    rc.Description AS Resolution, sc.Description AS Status, aa.Name AS AssignedToName, ca.Name AS ClosedByName,
+    l.DateTime AS LastActionDate, l.ChangedBy AS LastActionBy, l.Note AS LastAction, l.DataChanged AS LastActionType
+  FROM tbIssue i LEFT JOIN tbIssueType it ON it.GUIDIssueType = i.GUIDIssueType LEFT JOIN tbIssueCode ic ON ic.GUIDIssueCode = i.GUIDIssueCode
+    LEFT JOIN tbIssuePriorityCode pc ON pc.GUIDPriorityCode = i.GUIDPriorityCode LEFT JOIN tbIssueResolutionCode rc ON rc.GUIDResolutionCode = i.GUIDResolutionCode
+    LEFT JOIN tbIssueStatusCode sc ON sc.GUIDStatusCode = i.GUIDStatusCode LEFT JOIN tbAccess aa ON aa.ID = i.AssignedTo LEFT JOIN tbAccess ca ON ca.ID = i.ClosedBy
+    LEFT JOIN LATERAL (SELECT * FROM tbIssueLog x WHERE x.GUIDIssue = i.GUIDIssue ORDER BY x.DateTime DESC LIMIT 1) l ON true;
+
+CREATE VIEW BusinessActivityRelatedItems AS
+  SELECT x.*, r.RelatedItem, COALESCE(r.RelatedItemDescription, x.Description) AS RelatedItemDescription, COALESCE(r.RelatedItemDescription, x.Description) AS Name
+  FROM tbIssueXref x LEFT JOIN LATERAL (
+    SELECT CustId, fnCustomerFullName(GUIDCustomer) FROM tbCustomer WHERE x.XrefType = 'C' AND GUIDCustomer = x.GUIDLink
+    UNION ALL SELECT LocationID, LocationName FROM tbCustomerShip WHERE x.XrefType = 'CL' AND GUIDLocation = x.GUIDLink
+    UNION ALL SELECT OrderNumber, SoldToName FROM tbOrders WHERE x.XrefType = 'O' AND GUIDOrder = x.GUIDLink
+    UNION ALL SELECT ProductID, Description FROM tbProduct WHERE x.XrefType = 'P' AND GUIDProduct = x.GUIDLink
+    UNION ALL SELECT PONumber, NULL FROM tbPO WHERE x.XrefType = 'PO' AND GUIDPO = x.GUIDLink
+    UNION ALL SELECT VendorID, Name FROM tbVendor WHERE x.XrefType = 'V' AND GUIDVendor = x.GUIDLink
+    UNION ALL SELECT IssueID, Description FROM tbIssue WHERE x.XrefType = 'I' AND GUIDIssue = x.GUIDLink) r (RelatedItem, RelatedItemDescription) ON true;
+
+-- LotSerialLocation: where each lot/serial number is in stock: its warehouse and bin location,
+-- with the quantity there from the posted inventory transactions.
+CREATE VIEW LotSerialLocation AS
+  SELECT d.GUIDINVLotSerial, d.GUIDWarehouse, d.GUIDWHLocation, SUM(d.Quantity) AS Quantity
+  FROM tbINVTransactionDetail d WHERE d.PostedToINV = 1 AND d.GUIDINVLotSerial IS NOT NULL
+  GROUP BY d.GUIDINVLotSerial, d.GUIDWarehouse, d.GUIDWHLocation HAVING SUM(d.Quantity) > 0;
+
+-- LocationSummary: each product's stock at each bin location of a warehouse (posted inventory
+-- transactions), Available to pick.
+CREATE VIEW LocationSummary AS
+  SELECT d.GUIDProduct, d.GUIDWarehouse, d.GUIDWHLocation, SUM(d.Quantity) AS Available
+  FROM tbINVTransactionDetail d WHERE d.PostedToINV = 1 GROUP BY d.GUIDProduct, d.GUIDWarehouse, d.GUIDWHLocation;
+
+-- ShipmentPicklistDetail: the shipments made from each pick list line (the shipment's items of
+-- the line's order detail), ShipmentNumberSort ordering the numbers by length, then text.
+CREATE VIEW ShipmentPicklistDetail AS
+  SELECT DISTINCT s.*, pld.GUIDPicklist, pld.GUIDPicklistDetail, lpad(s.ShipmentNumber, 25, '0') AS ShipmentNumberSort
+  FROM tbShipment s INNER JOIN tbShipmentOrder so ON so.GUIDShipment = s.GUIDShipment
+  INNER JOIN tbShipmentItem si ON si.GUIDShipmentOrder = so.GUIDShipmentOrder
+  INNER JOIN tbPicklistDetail pld ON pld.GUIDOrderDetail = si.GUIDOrderDetail;
+
+-- CustomerFullName: each customer's ID as a path from its top parent, "Parent:Child".
 CREATE VIEW CustomerFullName AS
-  WITH RECURSIVE Chain (GUIDCustomer, GUIDParent, FullName) AS (
-    SELECT c.GUIDCustomer, c.GUIDParent, c.CustId::text FROM tbCustomer c
-    UNION ALL SELECT ch.GUIDCustomer, p.GUIDParent, p.CustId || ':' || ch.FullName FROM Chain ch INNER JOIN tbCustomer p ON p.GUIDCustomer = ch.GUIDParent)
-  SELECT GUIDCustomer, FullName::citext AS FullName FROM Chain WHERE GUIDParent IS NULL;
+  WITH RECURSIVE n (GUIDCustomer, FullName) AS (
+    SELECT GUIDCustomer, CustId::text FROM tbCustomer WHERE GUIDParent IS NULL
+    UNION ALL SELECT c.GUIDCustomer, n.FullName || ':' || c.CustId FROM tbCustomer c INNER JOIN n ON c.GUIDParent = n.GUIDCustomer)
+  SELECT GUIDCustomer, FullName::citext AS FullName FROM n;
+
+-- OrderPendingAssemblies: the lines of open orders whose assembled product (types A, C, V) is
+-- backordered, with the AssemblyQuantity still to build: the backorder less what assembly
+-- transactions made for the line already hold.
+CREATE VIEW OrderPendingAssemblies AS
+  SELECT o.GUIDOrder, o.OrderNumber, od.GUIDOrderDetail, od.LineNumber, od.ProductID, od.GUIDProduct, od.GUIDWarehouse,
+    od.QtyBackordered - COALESCE((SELECT SUM(d.AssemblyQuantity) FROM tbINVTransaction t INNER JOIN tbINVTransactionDetail d
+      ON d.RegNumber = t.RegNumber AND d.TransactionNumber = t.TransactionNumber WHERE t.GUIDOrderDetail = od.GUIDOrderDetail), 0) AS AssemblyQuantity
+  FROM tbOrders o INNER JOIN tbOrderDetail od ON od.GUIDOrder = o.GUIDOrder INNER JOIN tbProduct p ON p.GUIDProduct = od.GUIDProduct
+  WHERE COALESCE(o.Type, 'O') IN ('S', 'O') AND COALESCE(o.OrderStatus, '') NOT IN ('C', 'X') AND od.LineType = 'P'
+    AND p.AssemblyType IN ('A', 'C', 'V') AND od.QtyBackordered - COALESCE((SELECT SUM(d.AssemblyQuantity) FROM tbINVTransaction t
+      INNER JOIN tbINVTransactionDetail d ON d.RegNumber = t.RegNumber AND d.TransactionNumber = t.TransactionNumber
+      WHERE t.GUIDOrderDetail = od.GUIDOrderDetail), 0) > 0;
+
+-- ProductAvailabilityByTemplate: for each import template, every product with the quantity its
+-- inventory transactions bring in (in stocking and in sales units alike).
+CREATE VIEW ProductAvailabilityByTemplate AS
+  SELECT i.TemplateID, p.GUIDProduct, p.ProductID, COALESCE(q.Available, 0) AS Available, COALESCE(q.Available, 0) AS AvailableInSalesUnits,
+    NULL::timestamp AS LastTransactionDate, NULL::timestamp AS LastModifiedDate
+  FROM tbImport i CROSS JOIN tbProduct p
+  LEFT JOIN (SELECT GUIDProduct, SUM(Quantity) AS Available FROM tbINVTransactionDetail GROUP BY GUIDProduct) q ON q.GUIDProduct = p.GUIDProduct;
 
 -- The administrator the host example logs on as (host/App.config), with an empty password.
 INSERT INTO tbAccess (ID, Name, Password, Active) VALUES ('ADM', 'Administrator', '', 1);
+
+-- fnLotSerialTrackAndTrace(Level, GUIDINVLotSerial, GUIDProduct, GUIDWarehouse, StartDate, EndDate,
+-- Trace, Track): the posted inventory lines of a lot (or of every lot of a product) at Level, and
+-- through assemblies: with Track the lines of the lots assembled from it (Level + 1, on), with Trace
+-- those of the lots it was assembled from (Level - 1, on). A warehouse and dates narrow the lines.
+-- RecordType: AP assembled product, AC assembly component, else the line's TransactionType.
+CREATE FUNCTION fnLotSerialTrackAndTrace(integer, uuid, uuid, uuid, timestamp, timestamp, integer, integer)
+RETURNS TABLE (Level integer, RecordType citext, GUIDRecord uuid) LANGUAGE sql STABLE AS $$
+  WITH RECURSIVE lots(Level, GUIDProduct, GUIDINVLotSerial, Dir) AS (
+    SELECT $1, ls.GUIDProduct, ls.GUIDINVLotSerial, 0 FROM tbINVLotSerial ls
+    WHERE ($2 IS NULL OR ls.GUIDINVLotSerial = $2) AND ($3 IS NULL OR ls.GUIDProduct = $3)
+    UNION
+    SELECT l.Level + CASE WHEN x.TransactionType = 'P' THEN 1 ELSE -1 END, x.GUIDProduct, x.GUIDINVLotSerial, CASE WHEN x.TransactionType = 'P' THEN 1 ELSE -1 END
+    FROM lots l
+    JOIN tbINVTransactionDetail d ON d.GUIDProduct = l.GUIDProduct AND d.GUIDINVLotSerial = l.GUIDINVLotSerial AND d.PostedToINV = 1
+    JOIN tbINVTransactionDetail x ON x.RegNumber = d.RegNumber AND x.TransactionNumber = d.TransactionNumber AND x.PostedToINV = 1 AND x.GUIDINVLotSerial IS NOT NULL
+    WHERE (d.TransactionType = 'C' AND x.TransactionType = 'P' AND $8 <> 0 AND l.Dir >= 0)
+       OR (d.TransactionType = 'P' AND x.TransactionType = 'C' AND $7 <> 0 AND l.Dir <= 0))
+  SELECT l.Level, (CASE d.TransactionType WHEN 'P' THEN 'AP' WHEN 'C' THEN 'AC' ELSE d.TransactionType END)::citext, d.GUIDINVTransactionDetail
+  FROM lots l JOIN tbINVTransactionDetail d ON d.GUIDProduct = l.GUIDProduct AND d.GUIDINVLotSerial = l.GUIDINVLotSerial AND d.PostedToINV = 1
+  WHERE ($4 IS NULL OR d.GUIDWarehouse = $4) AND ($5 IS NULL OR d.TransactionDate >= $5) AND ($6 IS NULL OR d.TransactionDate < $6 + interval '1 day')
+$$;
+
+-- fnTraceRecordInfo(RecordType, GUIDRecord): the document, product, lot and place of a traced
+-- inventory line. DocType A (assembly) or R (receipt) with DocID "RegNumber-TransactionNumber",
+-- I for other inventory sessions.
+CREATE FUNCTION fnTraceRecordInfo(citext, uuid)
+RETURNS TABLE (LineType citext, DocType citext, DocID citext, DocDate timestamp, DocLineNumber integer, Qty numeric, GUIDWarehouse uuid, WarehouseID citext,
+  GUIDWHLocation uuid, Location citext, GUIDProduct uuid, ProductID citext, GUIDINVLotSerial uuid, LotNumber citext) LANGUAGE sql STABLE AS $$
+  SELECT (CASE $1 WHEN 'R' THEN 'Received' WHEN 'AP' THEN 'Assembled' WHEN 'AC' THEN 'Used in assembly' ELSE 'Inventory' END)::citext,
+    (CASE WHEN $1 IN ('AP', 'AC') THEN 'A' WHEN $1 = 'R' THEN 'R' ELSE 'I' END)::citext, (d.RegNumber || '-' || d.TransactionNumber)::citext,
+    d.TransactionDate, d.TransactionLine, d.Quantity, d.GUIDWarehouse, w.WarehouseID::citext, d.GUIDWHLocation, d.Location::citext, d.GUIDProduct, p.ProductID::citext, d.GUIDINVLotSerial, l.Number::citext
+  FROM tbINVTransactionDetail d LEFT JOIN tbWarehouse w ON w.GUIDWarehouse = d.GUIDWarehouse LEFT JOIN tbProduct p ON p.GUIDProduct = d.GUIDProduct
+  LEFT JOIN tbINVLotSerial l ON l.GUIDINVLotSerial = d.GUIDINVLotSerial
+  WHERE d.GUIDINVTransactionDetail = $2
+$$;
+
+-- INVLotSerialTraceDetail: the saved lines of a track-and-trace with what fnTraceRecordInfo tells of them.
+CREATE VIEW INVLotSerialTraceDetail AS
+  SELECT t.*, i.* FROM tbINVLotSerialTraceDetail t LEFT JOIN LATERAL fnTraceRecordInfo(t.RecordType, t.GUIDRecord) i ON true;

@@ -2949,7 +2949,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
       For Each d In Subcomponents
         Temp.Add(d)
       Next
-      Temp.Sort(Function(X As SalesOrderDetail, Y As SalesOrderDetail) CInt(IfNull(X.SubLineNumber, -1)).CompareTo(CInt(IfNull(Y.SubLineNumber, -1))))
+      Temp.Sort(Function(X As SalesOrderDetail, Y As SalesOrderDetail) CInt(Common.IfNull(X.SubLineNumber, -1)).CompareTo(CInt(Common.IfNull(Y.SubLineNumber, -1))))
       For Each Detail In Temp
         Detail.SubLineNumber = CurrentSubLineNumber
         CurrentSubLineNumber += 1

@@ -1,0 +1,377 @@
+Imports ACCTivateApp.ACCTivate
+Imports ACCTivateApp.ACCTivateAppInterfaces
+Imports ACCTivateApp.ACCTivate.Documents
+
+' Inventory jobs through ComInterop and the inventory documents, against the SQL Server stand-in
+' (stubs/SqlServer, which .ci/run starts). The setup is the start chain of StartTests; each test
+' stocks its own product in the test warehouse.
+<TestFixture>
+Public Class InventoryTests
+
+    Private Const CompanyID As String = "TEST"
+    Private Const Logon As String = "TST"
+    Private Const Password As String = "pw1"
+    Private Interop As ComInterop
+    Private App As Application
+    Private User As User
+    Private Session As Session
+    Private Warehouse As Guid = Guid.NewGuid()
+    Private ToWarehouse As Guid = Guid.NewGuid()
+
+    <OneTimeSetUp>
+    Public Sub OpenSession()
+        Dim Folder = MakeInstallationFolder("InventoryTests", CompanyID)
+        Interop = New ComInterop
+        App = Interop.NewApplication2(Interop.NewApplicationConfiguration3("Acctivate", "1.0", Folder), ENAllocApplicationLicense.ALLOCATION)
+        AddUser(App, CompanyID, Logon, Password)
+        Execute("INSERT INTO tbWarehouse (GUIDWarehouse, WarehouseID, Description, Active, MaintainInventory) VALUES (@G, @ID, 'Inventory Tests', 1, 1)", "@G", Warehouse, "@ID", "IT" & Warehouse.ToString("N").Substring(0, 6))
+        Execute("INSERT INTO tbWarehouse (GUIDWarehouse, WarehouseID, Description, Active, MaintainInventory) VALUES (@G, @ID, 'Inventory Tests 2', 1, 1)", "@G", ToWarehouse, "@ID", "IT" & ToWarehouse.ToString("N").Substring(0, 6))
+        For Each NumberType In {"Inventory", "Trace"}
+            Execute("INSERT INTO tbNumbers (NumberType, Prefix, NextNumber, LowNumber, HighNumber, NoWrap) SELECT @T, '', 1, 1, 999999, 1 WHERE NOT EXISTS (SELECT * FROM tbNumbers WHERE NumberType = @T)", "@T", NumberType)
+        Next
+        User = CType(App.OpenUser(CompanyID, Logon, Password, Environment.MachineName, True), User)
+        Session = CType(User.OpenSession(), Session)
+    End Sub
+
+    <OneTimeTearDown>
+    Public Sub CloseApplication()
+        If Session IsNot Nothing Then Session.Dispose()
+        If User IsNot Nothing Then User.Dispose()
+        If App IsNot Nothing Then App.Close()
+    End Sub
+
+    Private Sub Execute(ByVal Sql As String, ParamArray NamesAndValues() As Object)
+        Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
+            Using Cmd As New Data.SqlClient.SqlCommand(Sql, Cn)
+                For i = 0 To NamesAndValues.Length - 1 Step 2
+                    Cmd.Parameters.AddWithValue(CStr(NamesAndValues(i)), NamesAndValues(i + 1))
+                Next
+                Cmd.ExecuteNonQuery()
+            End Using
+        End Using
+    End Sub
+
+    ' A product stocked in the test warehouse, costed FIFO, with the control type given (S, L or #).
+    Private Function NewProduct(Optional ByVal ControlType As String = "S") As Guid
+        Dim GUIDProduct = Guid.NewGuid()
+        Execute("INSERT INTO tbProduct (GUIDProduct, ProductID, Description, Unit, CostMethod, InventoryControlType, MaintainInventoryType, Status) VALUES (@P, @ID, 'Inventory test item', 'ea', 'F', @T, 1, 1);" &
+                "INSERT INTO tbProductWarehouse (GUIDProduct, GUIDWarehouse, Location) VALUES (@P, @W, 'A1')",
+                "@P", GUIDProduct, "@ID", "IT" & GUIDProduct.ToString("N").Substring(0, 8), "@T", ControlType, "@W", Warehouse)
+        Return GUIDProduct
+    End Function
+
+    ' A product assembled (type A) in the test warehouse from Quantity of the component.
+    Private Function NewAssembledProduct(ByVal Component As Guid, ByVal Quantity As Decimal) As Guid
+        Dim Assembled = NewProduct()
+        Execute("UPDATE tbProduct SET AssemblyType = 'A' WHERE GUIDProduct = @P; INSERT INTO tbProductComponent (GUIDProduct, ComponentGUIDProduct, GUIDComponentWarehouse, ComponentType, Quantity, VariableQuantity, Sequence) VALUES (@P, @C, @W, 'P', @Q, 0, 1)",
+                "@P", Assembled, "@C", Component, "@W", Warehouse, "@Q", Quantity)
+        Return Assembled
+    End Function
+
+    Private Function OnHand(ByVal GUIDProduct As Guid, Optional ByVal InWarehouse As Guid? = Nothing) As Decimal
+        Return CDec(Session.Connections.ReturnValue("SELECT COALESCE(SUM(Quantity), 0) FROM tbINVTransactionDetail WHERE PostedToINV = 1 AND GUIDProduct = '" & GUIDProduct.ToString & "' AND GUIDWarehouse = '" & If(InWarehouse, Warehouse).ToString & "'", Nothing))
+    End Function
+
+    ' A session as the host's entry screens store it: a register of the Source given, one
+    ' transaction in the test warehouse, one line of the product with the column given set.
+    Private Function StoredSession(ByVal Source As String, ByVal GUIDProduct As Guid, ByVal Column As String, ByVal Value As Decimal) As Integer
+        Dim RegNumber = CInt(App.OpenCompanyConnectionInformation(CompanyID).GetNextNumber("Inventory"))
+        Execute("INSERT INTO tbINVRegister (GUIDINVRegister, RegNumber, RegDate, TransactionDate, Source, OpenedBy, TransactionPeriod, TransactionYear) VALUES (NEWID(), @R, @D, @D, @S, @U, 1, 2000);" &
+                "INSERT INTO tbINVTransaction (GUIDINVTransaction, RegNumber, TransactionNumber, GUIDWarehouse, DocumentType) VALUES (NEWID(), @R, 1, @W, @S);" &
+                "INSERT INTO tbINVTransactionDetail (RegNumber, TransactionNumber, TransactionType, GUIDProduct, Unit, TransactionLine, " & Column & ") VALUES (@R, 1, @S, @P, 'ea', 1, @V)",
+                "@R", RegNumber, "@D", Today, "@S", Source, "@U", Logon, "@W", Warehouse, "@P", GUIDProduct, "@V", Value)
+        Return RegNumber
+    End Function
+
+    ' A purchase order of Quantity of the product at Price for the test warehouse, its totals not
+    ' yet balanced; returns its GUID.
+    Private Function NewPurchaseOrder(ByVal PONumber As String, ByVal GUIDProduct As Guid, ByVal Quantity As Decimal, ByVal Price As Decimal, Optional ByVal GUIDTaxCode As Object = Nothing) As Guid
+        Dim GUIDPO = Guid.NewGuid(), Vendor = Guid.NewGuid()
+        Execute("INSERT INTO tbVendor (GUIDVendor, VendorID, Name, Active) VALUES (@V, @N, 'Test Supplier', 1);" &
+                "INSERT INTO tbPO (GUIDPO, PONumber, GUIDVendor, GUIDWarehouse, ExchangeRate, TaxIncluded) VALUES (@PO, @N, @V, @W, 1, 0);" &
+                "INSERT INTO tbPODetail (GUIDPO, GUIDProduct, LineNumber, LineType, QuantityOrdered, DisplayUnitFactor, PriceRequested, DisplayPrice, DisplayAmount, LineAmount, AmountApproved, GUIDTaxCode, Complete) VALUES (@PO, @P, 1, 'P', @Q, 1, @Price, @Price, @A, @A, @A, @T, 0)",
+                "@V", Vendor, "@N", PONumber, "@PO", GUIDPO, "@W", Warehouse, "@P", GUIDProduct, "@Q", Quantity, "@Price", Price, "@A", Quantity * Price, "@T", If(GUIDTaxCode, DBNull.Value))
+        Return GUIDPO
+    End Function
+
+    ' A posted receipt of Quantity at UnitCost; returns its register number.
+    Private Function Receive(ByVal GUIDProduct As Guid, ByVal Quantity As Decimal, ByVal UnitCost As Decimal, Optional ByVal LotNumber As String = "") As Integer
+        Dim Receipt As New InventoryReceiptSession(Session)
+        Dim Transaction = Receipt.CreateTransaction()
+        Transaction.GUIDWarehouse = Warehouse.ToString("B")
+        Dim Line = Transaction.CreateDetail()
+        Line.GUIDProduct = GUIDProduct.ToString("B")
+        If LotNumber <> "" Then Line.LotNumber = LotNumber
+        Line.Quantity = Quantity
+        Line.Amount = Quantity * UnitCost
+        Receipt.Update()
+        Inventory.PostInventoryTransaction(Session, Receipt.RegNumber, Nothing)
+        Return Receipt.RegNumber
+    End Function
+
+    <Test>
+    Public Sub ReceiptIsPostedAndThenVoided()
+        Dim Product = NewProduct()
+        Dim RegNumber = Receive(Product, 10D, 2.5D)
+        Assert.AreEqual(10D, OnHand(Product))
+        Assert.AreEqual("", Inventory.CanVoidInventorySession(Session, RegNumber))
+        Dim POInvoices As List(Of Guid) = Nothing
+        Inventory.VoidInventorySession(Session, RegNumber, POInvoices, Nothing)
+        Assert.AreEqual(0D, OnHand(Product))
+        StringAssert.Contains("already been voided", Inventory.CanVoidInventorySession(Session, RegNumber))
+    End Sub
+
+    <Test>
+    Public Sub UnpostedSessionIsNotVoidedNorAPostedOnePostedAgain()
+        Dim Product = NewProduct()
+        Receive(Product, 5D, 1D)
+        Dim RegNumber = StoredSession("I", Product, "Quantity", 1D)
+        StringAssert.Contains("has not been posted", Inventory.CanVoidInventorySession(Session, RegNumber))
+        Assert.Throws(Of ACCTivateWarningException)(Sub() Inventory.VoidInventorySession(Session, RegNumber, Nothing, Nothing))
+        Inventory.PostInventoryTransaction(Session, RegNumber, Nothing)
+        StringAssert.Contains("already been posted", Assert.Throws(Of ACCTivateException)(Sub() Inventory.PostInventoryTransaction(Session, RegNumber, Nothing)).Message)
+        Assert.AreEqual(4D, OnHand(Product))
+    End Sub
+
+    <Test>
+    Public Sub TransferMovesStockToTheOtherWarehouse()
+        Dim Product = NewProduct()
+        Execute("INSERT INTO tbProductWarehouse (GUIDProduct, GUIDWarehouse, Location) VALUES (@P, @W, 'B1')", "@P", Product, "@W", ToWarehouse)
+        Receive(Product, 10D, 3D)
+        Dim Transfer As New InventoryTransferSession(Session)
+        Dim Transaction = Transfer.CreateTransaction()
+        Transaction.GUIDWarehouse = Warehouse.ToString("B")
+        Transaction.GUIDToWarehouse = ToWarehouse.ToString("B")
+        Dim Line = Transaction.CreateDetail()
+        Line.GUIDProduct = Product.ToString("B")
+        Line.Quantity = 4D
+        Transfer.Update()
+        Inventory.PostInventoryTransaction(Session, Transfer.RegNumber, Nothing)
+        Assert.AreEqual(6D, OnHand(Product))
+        Assert.AreEqual(4D, OnHand(Product, ToWarehouse))
+    End Sub
+
+    <Test>
+    Public Sub BalanceAdjustmentSetsTheCountedQuantity()
+        Dim Product = NewProduct()
+        Receive(Product, 10D, 2D)
+        Dim Adjustment As New InventoryBalanceAdjSession(Session)
+        Dim Transaction = Adjustment.CreateTransaction()
+        Transaction.GUIDWarehouse = Warehouse.ToString("B")
+        Dim Line = Transaction.CreateDetail()
+        Line.GUIDProduct = Product.ToString("B")
+        Line.PhysicalCount = 7D
+        Line.ValueDiscrepancy = 14D
+        Adjustment.Update()
+        Inventory.PostInventoryTransaction(Session, Adjustment.RegNumber, Nothing)
+        Assert.AreEqual(7D, OnHand(Product))
+    End Sub
+
+    <Test>
+    Public Sub CountPostsTheDifferenceFromTheFrozenQuantity()
+        Dim Product = NewProduct()
+        Receive(Product, 10D, 2D)
+        Dim RegNumber = StoredSession("C", Product, "PhysicalCount", 8D)
+        Execute("UPDATE tbINVTransactionDetail SET FreezeCount = 10 WHERE RegNumber = @R", "@R", RegNumber)
+        Inventory.PostInventoryTransaction(Session, RegNumber, Nothing)
+        Assert.AreEqual(8D, OnHand(Product))
+    End Sub
+
+    <Test>
+    Public Sub AdjustmentTakesStockOutAtItsLayerCost()
+        Dim Product = NewProduct()
+        Receive(Product, 10D, 2D)
+        Dim RegNumber = StoredSession("A", Product, "Quantity", -3D)
+        Inventory.PostInventoryTransaction(Session, RegNumber, Nothing)
+        Assert.AreEqual(7D, OnHand(Product))
+        Assert.AreEqual(-6D, CDec(Session.Connections.ReturnValue("SELECT SUM(Amount) FROM tbINVTransactionDetail WHERE RegNumber = " & RegNumber, Nothing)))
+    End Sub
+
+    <Test>
+    Public Sub IssueTakesItsQuantityOut()
+        Dim Product = NewProduct()
+        Receive(Product, 10D, 2D)
+        Dim RegNumber = StoredSession("I", Product, "Quantity", 4D)
+        Inventory.PostInventoryTransaction(Session, RegNumber, Nothing)
+        Assert.AreEqual(6D, OnHand(Product))
+    End Sub
+
+    <Test>
+    Public Sub BackgroundPostPostsTheSession()
+        Dim Product = NewProduct()
+        Receive(Product, 10D, 2D)
+        Dim RegNumber = StoredSession("I", Product, "Quantity", 1D)
+        Dim Post = CType(Interop.NewBackgroundInventoryPost(User), BackgroundInventoryPost)
+        Post.StartPostInventoryTransaction(RegNumber, False)
+        Dim Until = Now.AddSeconds(30)
+        Do Until Post.Completed OrElse Now > Until
+            Threading.Thread.Sleep(100)
+        Loop
+        Assert.AreEqual(0, Post.Log.Errors.Count)
+        Assert.AreEqual(9D, OnHand(Product))
+    End Sub
+
+    <Test>
+    Public Sub LotNumberIsSavedAndFoundAgain()
+        Dim Product = NewProduct("L")
+        Dim Lots = CType(Interop.NewInventoryLotSerials1(Session), InventoryLotSerials)
+        Dim Lot = Lots.FindByNumber(Product.ToString("B"), "LOT-1", True, True)
+        Lot.Reference = "Mill 7"
+        Lot.ExpirationDate = #1/31/2030#
+        Lots.Update()
+        Dim Found = New InventoryLotSerials(Session).FindByNumber(Product.ToString("B"), "LOT-1", True, False)
+        Assert.AreEqual(Lot.GUIDINVLotSerial, Found.GUIDINVLotSerial)
+        Assert.AreEqual("Mill 7", Found.Reference)
+    End Sub
+
+    <Test>
+    Public Sub LotTraceIsRunAndSaved()
+        Dim Product = NewProduct("L")
+        Dim RegNumber = Receive(Product, 5D, 1D, "LOT-T")
+        Dim Trace As New InventoryLotSerialTrace With {.Session = Session, .GUIDProduct = Product}
+        Trace.GUIDINVLotSerial = Guid.Parse(New InventoryLotSerials(Session).FindByNumber(Product.ToString("B"), "LOT-T", True, False).GUIDINVLotSerial)
+        Trace.Run()
+        Trace.Update()
+        Dim Saved As New InventoryLotSerialTrace(Session, Tables.tbINVLotSerialTraceDataRow.OpenByGUIDINVLotSerialTrace(Session.Connections, Trace.GUIDINVLotSerialTrace.ToString("B")))
+        Assert.AreEqual(1, Saved.DetailTable.Rows.Count)
+        Assert.AreEqual("R", Saved.DetailTable.Rows(0)("DocType"))
+        Assert.AreEqual(RegNumber & "-1", Saved.DetailTable.Rows(0)("DocID"))
+    End Sub
+
+    <Test>
+    Public Sub ReceiptFromAPurchaseOrderReceivesItsLines()
+        Dim Product = NewProduct()
+        Dim PONumber = "PO" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        NewPurchaseOrder(PONumber, Product, 6D, 4D)
+        Dim Receipt As New InventoryReceiptSession(Session)
+        Receipt.CreateTransaction().PONumber = PONumber
+        Receipt.Update()
+        Inventory.PostInventoryTransaction(Session, Receipt.RegNumber, Nothing)
+        Assert.AreEqual(6D, OnHand(Product))
+        Dim Line = PO.GetPODetailsByPONumber(Session, PONumber).Tables("PODetail").Rows(0)
+        Assert.AreEqual(6D, CDec(Line("QuantityReceived")))
+        Assert.AreEqual(0D, CDec(Line("QuantityOutstanding")))
+    End Sub
+
+    <Test>
+    Public Sub PurchaseOrderTotalsAreCheckedAndCorrected()
+        Dim GUIDPO = NewPurchaseOrder("PO" & Guid.NewGuid().ToString("N").Substring(0, 8), NewProduct(), 2D, 25D)
+        Dim Header = Session.Connections.ReturnRS("SELECT * FROM tbPO WHERE GUIDPO = '" & GUIDPO.ToString & "'", ADODB.CursorTypeEnum.adOpenStatic, ADODB.CursorLocationEnum.adUseClient, ADODB.LockTypeEnum.adLockBatchOptimistic)
+        Dim Lines = PO.PODetailRS(Session, 0, 0, Warehouse.ToString("B"), GUIDPO.ToString("B"))
+        Dim Message As String = Nothing
+        Assert.IsFalse(Interop.NewPO().PO_CheckTotals(Session, Header, Lines, Message))
+        StringAssert.Contains("TotalAmount", Message)
+        Assert.AreEqual(50D, CDec(Header.Fields("TotalAmount").Value))
+        Assert.IsTrue(Interop.NewPO().PO_CheckTotals(Session, Header, Lines, Message))
+    End Sub
+
+    <Test>
+    Public Sub PurchaseOrderTaxIsRecomputedAtThePurchaseRate()
+        Dim Category = Guid.NewGuid(), TaxID = Guid.NewGuid(), TaxCode = Guid.NewGuid()
+        Execute("INSERT INTO tbTaxID (GUIDTaxID, TaxID, TaxRate, Active) VALUES (@I, 'VAT20', 20, 1); INSERT INTO tbTaxCatDefinition (GUIDTaxCategory, GUIDTaxID) VALUES (@C, @I);" &
+                "INSERT INTO tbTaxCode (GUIDTaxCode, Name, Active, Taxable, PurchaseGUIDTaxCategory) VALUES (@T, 'V20', 1, 1, @C)", "@I", TaxID, "@C", Category, "@T", TaxCode)
+        Dim GUIDPO = NewPurchaseOrder("PO" & Guid.NewGuid().ToString("N").Substring(0, 8), NewProduct(), 4D, 25D, TaxCode)
+        Session.Company.SetOption("System", "CountryEdition", "UK")
+        Try
+            Interop.NewPO().RecalcPODetailTax(Session, GUIDPO.ToString("B"))
+        Finally
+            Session.Company.SetOption("System", "CountryEdition", "")
+        End Try
+        Assert.AreEqual(20D, CDec(Session.Connections.ReturnValue("SELECT SalesTaxAmountApproved FROM tbPODetail WHERE GUIDPO = '" & GUIDPO.ToString & "'", Nothing)))
+    End Sub
+
+    <Test>
+    Public Sub AvaTaxConnectionTestChecksTheCredentials()
+        Tax.AvalaraTaxCalculator.TestConnection(Session, "1100000000", "KEY", "https://avatax.invalid", "TEST")
+        StringAssert.Contains("authenticated", Assert.Throws(Of ACCTivateException)(Sub() Tax.AvalaraTaxCalculator.TestConnection(Session, "1100000000", "", "https://avatax.invalid", "TEST")).Message)
+    End Sub
+
+    <Test>
+    Public Sub AvaTaxIsNotUsedWithoutItsLicence()
+        For Each OptionAndValue In {({"AccountNumber", "1100000000"}), ({"LicenseKey", "KEY"}), ({"URL", "https://avatax.invalid"})}
+            Session.Company.SetOption("Avalara", OptionAndValue(0), OptionAndValue(1))
+        Next
+        Try
+            Assert.IsFalse(App.IsAuthorized(LicenseOption.AvaTax))
+            Assert.AreEqual("", Tax.Operations.TaxCalculatorMethod(Session, "AvaTax"))
+            Assert.IsInstanceOf(Of Tax.DefaultTaxCalculator)(Tax.Operations.OpenTaxCalculator(Session, "AvaTax", False))
+        Finally
+            For Each OptionName In {"AccountNumber", "LicenseKey", "URL"}
+                Session.Company.SetOption("Avalara", OptionName, "")
+            Next
+        End Try
+    End Sub
+
+    <Test>
+    Public Sub ShipmentIsViewedWithItsOrdersAndPacks()
+        Dim GUIDShipment = Guid.NewGuid(), ShipmentOrder = Guid.NewGuid(), Pack = Guid.NewGuid()
+        Execute("INSERT INTO tbShipment (GUIDShipment, ShipmentNumber, ShipmentStatus, ShipmentDate) VALUES (@S, 'SH-1', 'O', @D);" &
+                "INSERT INTO tbShipmentOrder (GUIDShipmentOrder, GUIDShipment, GUIDOrder) VALUES (@O, @S, NEWID());" &
+                "INSERT INTO tbShipmentPack (GUIDShipmentPack, GUIDShipment, PackNumber, QtyShipped) VALUES (@P, @S, 1, 3);" &
+                "INSERT INTO tbShipmentItem (GUIDShipmentOrder, GUIDShipmentPack, LineNumber, QtyShipped) VALUES (@O, @P, 1, 3)",
+                "@S", GUIDShipment, "@O", ShipmentOrder, "@P", Pack, "@D", Today)
+        Dim Shipment = Documents.Shipment.Load(Session, GUIDShipment)
+        Assert.AreEqual("SH-1", Shipment.ShipmentNumber)
+        Assert.AreEqual(1, Shipment.Data.ShipmentOrderTable.Rows.Count)
+        Assert.AreEqual(1, Shipment.Data.ShipmentItemTable.Rows.Count)
+        Assert.IsNull(Documents.Shipment.Load(Session, Guid.NewGuid()))
+    End Sub
+
+    <Test>
+    Public Sub NoteIsAddedAndListed()
+        Dim Link = Guid.NewGuid()
+        Note.AddNote(Session, Link, "N", Now, Logon, Today, "", "Counted twice")
+        Dim Notes = Note.GetNotes(Session, Link, 0, 10, "Note, AddedBy").Tables("tbNotes")
+        Assert.AreEqual(1, Notes.Rows.Count)
+        Assert.AreEqual("Counted twice", Notes.Rows(0)("Note"))
+    End Sub
+
+    <Test>
+    Public Sub OrderManagementBarIsSavedAndLoadedBack()
+        Dim Bars = CType(Interop.NewOrderManagementBars(Session), OrderManagementBars)
+        Dim Bar = Bars.NewBar()
+        Bar.Description = "Bar " & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Bars.Update()
+        Dim Loaded = New OrderManagementBars(Session).Single(Function(B) B.Description = Bar.Description)
+        Assert.AreEqual(Bar.Count, Loaded.Count)
+        Assert.AreEqual(Bar.Definition, Loaded.Definition)
+    End Sub
+
+    <Test>
+    Public Sub AssemblyTurnsComponentsIntoTheProductAtTheirCost()
+        Dim Component = NewProduct(), Assembled = NewAssembledProduct(Component, 2D)
+        Receive(Component, 10D, 3D)
+        Dim Assembly As New InventoryAssemblySession(Session)
+        With Assembly.CreateTransaction()
+            .GUIDWarehouse = Warehouse.ToString("B")
+            .GUIDProduct = Assembled.ToString("B")
+            .AssemblyQuantity = 2D
+        End With
+        Assembly.Update()
+        Dim RegNumber = Assembly.RegNumber
+        Inventory.PostInventoryTransaction(Session, RegNumber, Nothing)
+        Assert.AreEqual(6D, OnHand(Component))
+        Assert.AreEqual(2D, OnHand(Assembled))
+        Assert.AreEqual(12D, CDec(Session.Connections.ReturnValue("SELECT Amount FROM tbINVTransactionDetail WHERE TransactionType = 'P' AND RegNumber = " & RegNumber, Nothing)))
+    End Sub
+
+    <Test>
+    Public Sub WorkOrderForABackorderBecomesAnAssemblySession()
+        Dim Component = NewProduct(), Assembled = NewAssembledProduct(Component, 2D), GUIDOrder = Guid.NewGuid()
+        Execute("INSERT INTO tbOrders (GUIDOrder, OrderNumber, Type, OrderStatus) VALUES (@O, @N, 'O', 'S');" &
+                "INSERT INTO tbOrderDetail (GUIDOrderDetail, GUIDOrder, LineNumber, LineType, GUIDProduct, GUIDWarehouse, QtyOrdered, QtyBackordered) VALUES (NEWID(), @O, 1, 'P', @P, @W, 3, 3)",
+                "@O", GUIDOrder, "@N", "WO" & GUIDOrder.ToString("N").Substring(0, 8), "@P", Assembled, "@W", Warehouse)
+        Dim WorkOrders = CType(Interop.NewWorkOrderDataSet(Session), WorkOrderDataSet)
+        WorkOrders.Resync(True)
+        Dim Row = CType(WorkOrders.Table, DataTable).Select("GUIDProduct = '" & Assembled.ToString & "'").Single()
+        Row("Qty") = 3D
+        Row("BuildChecked") = True
+        Dim Message As String = Nothing
+        Dim RegNumber = WorkOrders.CreateAssemblySession(Message, Nothing)
+        Assert.AreEqual("", Message)
+        Dim Assembly As New InventoryAssemblySession(Session, RegNumber)
+        Assert.AreEqual(-6D, CDec(Assembly.Transactions.Single().Details.Single().Quantity))
+        Assert.AreEqual(0D, CDec(CType(WorkOrders.Table, DataTable).Select("GUIDProduct = '" & Assembled.ToString & "'").Single()("Qty")))
+    End Sub
+
+End Class
