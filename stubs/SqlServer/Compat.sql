@@ -3,6 +3,9 @@
 CREATE EXTENSION IF NOT EXISTS citext;
 -- 'a' + 'b' concatenates strings
 CREATE OPERATOR + (LEFTARG = text, RIGHTARG = text, FUNCTION = textcat);
+-- a number compared with a string compares with the string converted to a number
+CREATE FUNCTION int4_eq_varchar(a integer, b varchar) RETURNS boolean LANGUAGE sql IMMUTABLE AS 'SELECT a = b::integer';
+CREATE OPERATOR = (LEFTARG = integer, RIGHTARG = varchar, FUNCTION = int4_eq_varchar);
 CREATE FUNCTION getdate() RETURNS timestamp LANGUAGE sql AS 'SELECT localtimestamp';
 CREATE FUNCTION getutcdate() RETURNS timestamp LANGUAGE sql AS $$SELECT now() AT TIME ZONE 'UTC'$$;
 CREATE FUNCTION newid() RETURNS uuid LANGUAGE sql AS 'SELECT gen_random_uuid()';
@@ -43,6 +46,10 @@ SELECT CASE datepart_unit(part)
   ELSE b::date - a::date END::integer$$;
 CREATE FUNCTION datepart(part text, d timestamp) RETURNS integer LANGUAGE sql IMMUTABLE AS $$
 SELECT CASE datepart_unit(part) WHEN 'dow' THEN extract(dow FROM d)::integer + 1 ELSE date_part(datepart_unit(part), d)::integer END$$;
+-- sys.objects: the catalog's user tables ('U') and views ('V') by name
+CREATE SCHEMA sys;
+CREATE VIEW sys.objects AS SELECT c.relname::text AS name, CASE c.relkind WHEN 'v' THEN 'V' ELSE 'U' END AS type
+  FROM pg_class c WHERE c.relnamespace = 'public'::regnamespace AND c.relkind IN ('r', 'v');
 -- a uniqueidentifier compared with a string: SQL Server converts the string to uniqueidentifier
 CREATE FUNCTION uuid_eq_citext(a uuid, b citext) RETURNS boolean LANGUAGE sql IMMUTABLE AS 'SELECT a = b::text::uuid';
 CREATE FUNCTION citext_eq_uuid(a citext, b uuid) RETURNS boolean LANGUAGE sql IMMUTABLE AS 'SELECT a::text::uuid = b';
