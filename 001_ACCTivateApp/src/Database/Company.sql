@@ -40,12 +40,12 @@ CREATE VIEW ProductAltUnit AS
   UNION ALL SELECT p.GUIDProduct, pu.BaseUnit, pu.Unit, pu.Factor, pu.FactorBasis, pu.Discrete
   FROM tbProduct p INNER JOIN tbProductUnit pu ON pu.BaseUnit = p.Unit AND pu.Unit <> p.Unit;
 
--- ProductAltID: each product's alternate ID and UPC (tbProductAlt, XrefType ALT and UPC), the
--- primary one first.
+-- ProductAltID: each product's alternate ID and UPC (tbProductAlt, XrefType ALT and UPC, the
+-- primary one first; the UPC else the product's own).
 CREATE VIEW ProductAltID AS
   SELECT p.GUIDProduct,
     (SELECT a.AltProductID FROM tbProductAlt a WHERE a.GUIDProduct = p.GUIDProduct AND a.XrefType = 'ALT' ORDER BY a."primary" DESC LIMIT 1) AS AlternateProductID,
-    (SELECT a.AltProductID FROM tbProductAlt a WHERE a.GUIDProduct = p.GUIDProduct AND a.XrefType = 'UPC' ORDER BY a."primary" DESC LIMIT 1) AS UPC
+    COALESCE((SELECT a.AltProductID FROM tbProductAlt a WHERE a.GUIDProduct = p.GUIDProduct AND a.XrefType = 'UPC' ORDER BY a."primary" DESC LIMIT 1), p.UPC) AS UPC
   FROM tbProduct p;
 
 -- PODetail: the PO lines with their product's ID and unit, and the quantity still to receive:

@@ -3,7 +3,7 @@ Namespace ACCTivateApp.ACCTivate
 ''' Finds products from an EDI line's qualifiers. The search order is a comma list such as
 ''' "CustomerProductID=@EDI_BP,ProductID=@EDI_VP": each entry whose qualifier (BP, VP, UP...) the
 ''' line carries is tried in turn, and the first that matches gives the result. p is the product with
-''' its alternate ID and UPC (ProductAltID).
+''' its alternate ID and UPC (the Product view).
 ''' </summary>
 <CLSCompliant(False)>
 Public Class ProductFinder
@@ -38,7 +38,7 @@ Public Class ProductFinder
             Dim CMD As New ADODB.Command
             With CMD
                 .CommandText = "SELECT " & m_SelectClause &
-                    " FROM (SELECT tp.*,pai.[AlternateProductID],pai.[UPC] FROM [dbo].[tbProduct] tp LEFT JOIN [dbo].[ProductAltID] pai ON pai.[GUIDProduct]=tp.[GUIDProduct]) p LEFT JOIN [dbo].[tbProductCustomer] pc ON pc.[GUIDProduct]=p.[GUIDProduct] AND pc.[GUIDCustomer]=?" &
+                    " FROM [dbo].[Product] p LEFT JOIN [dbo].[tbProductCustomer] pc ON pc.[GUIDProduct]=p.[GUIDProduct] AND pc.[GUIDCustomer]=?" &
                     " WHERE " & If(Column.Equals("CustomerProductID", StringComparison.OrdinalIgnoreCase), "pc", "p") & ".[" & Column.Replace("]", "]]") & "]=?"
                 .Parameters.Append(.CreateParameter("GUIDCustomer", ADODB.DataTypeEnum.adVarChar, ADODB.ParameterDirectionEnum.adParamInput, 38, If(CustomerPK = "", CObj(DBNull.Value), CustomerPK)))
                 .Parameters.Append(.CreateParameter("Value", ADODB.DataTypeEnum.adVarChar, ADODB.ParameterDirectionEnum.adParamInput, 255, CStr(Qualifiers(Qualifier)).Trim))
