@@ -50,3 +50,8 @@ SELECT CASE datepart_unit(part) WHEN 'dow' THEN extract(dow FROM d)::integer + 1
 CREATE SCHEMA sys;
 CREATE VIEW sys.objects AS SELECT c.relname::text AS name, CASE c.relkind WHEN 'v' THEN 'V' ELSE 'U' END AS type
   FROM pg_class c WHERE c.relnamespace = 'public'::regnamespace AND c.relkind IN ('r', 'v');
+-- a uniqueidentifier compared with a string: SQL Server converts the string to uniqueidentifier
+CREATE FUNCTION uuid_eq_citext(a uuid, b citext) RETURNS boolean LANGUAGE sql IMMUTABLE AS 'SELECT a = b::text::uuid';
+CREATE FUNCTION citext_eq_uuid(a citext, b uuid) RETURNS boolean LANGUAGE sql IMMUTABLE AS 'SELECT a::text::uuid = b';
+CREATE OPERATOR = (LEFTARG = uuid, RIGHTARG = citext, FUNCTION = uuid_eq_citext);
+CREATE OPERATOR = (LEFTARG = citext, RIGHTARG = uuid, FUNCTION = citext_eq_uuid);

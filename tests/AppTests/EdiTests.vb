@@ -22,6 +22,105 @@ Public Class EdiTests
     <OneTimeTearDown>
     Public Sub StopFtpServer()
         If FtpServer IsNot Nothing AndAlso Not FtpServer.HasExited Then FtpServer.Kill()
+        If User IsNot Nothing Then User.Close()
+        If App IsNot Nothing Then App.Close()
+    End Sub
+
+    ' The EDI jobs from the start: ComInterop, the application, a user, and EDIShared, which runs a
+    ' partner's mailboxes (ProcessMailBox) through the processor of each transaction and format.
+    Private App As Application
+    Private User As User
+    Private EDI As EDIShared
+    Private Customer, Location, Warehouse, Product As Guid
+
+    Private Sub Run(SQL As String, ParamArray Values() As Object)
+        Using Cmd As New Data.SqlClient.SqlCommand(SQL)
+            For i = 0 To Values.Length - 1
+                Cmd.Parameters.AddWithValue("@p" & i, Values(i))
+            Next
+            EDI.Session.Connections.ExecuteADODotNetCommand(Cmd)
+        End Using
+    End Sub
+
+    Private Function Value(SQL As String, ParamArray Values() As Object) As Object
+        Using Cmd As New Data.SqlClient.SqlCommand(SQL)
+            For i = 0 To Values.Length - 1
+                Cmd.Parameters.AddWithValue("@p" & i, Values(i))
+            Next
+            Return EDI.Session.Connections.ReturnValue(Cmd, Nothing)
+        End Using
+    End Function
+
+    Private Sub Start()
+        If EDI IsNot Nothing Then Return
+        Dim Interop As New ComInterop
+        App = Interop.NewApplication2(Interop.NewApplicationConfiguration3("Acctivate", "1.0", MakeInstallationFolder("EdiTests", "TEST")), ACCTivateApp.ACCTivateAppInterfaces.ENAllocApplicationLicense.ALLOCATION)
+        AddUser(App, "TEST", "EDI", "pw")
+        User = App.OpenUser("TEST", "EDI", "pw", Environment.MachineName, True)
+        EDI = New EDIShared(User)
+        Customer = Guid.NewGuid() : Warehouse = Guid.NewGuid() : Product = Guid.NewGuid()
+        Run("INSERT INTO tbWarehouse (GUIDWarehouse, WarehouseID, Description, Active) VALUES (@p0, @p1, 'EDI', 1)", Warehouse, "W" & Warehouse.ToString("N").Substring(0, 6))
+        Run("INSERT INTO tbProduct (GUIDProduct, ProductID, Description, Status, Discontinued, CostMethod, InventoryControlType, MaintainInventoryType, Unit) VALUES (@p0, @p1, 'EDI product', 1, 0, 'A', 'N', 1, 'EA')", Product, "P" & Product.ToString("N").Substring(0, 8))
+        Run("INSERT INTO tbProductWarehouse (GUIDProductWarehouse, GUIDProduct, GUIDWarehouse) VALUES (NEWID(), @p0, @p1)", Product, Warehouse)
+        For Each Status In {"R", "S"}
+            Run("INSERT INTO tbOrderWorkFlowStatus (GUIDOrderWorkFlowStatus, WorkFlowStatus) SELECT NEWID(), @p0 WHERE NOT EXISTS (SELECT * FROM tbOrderWorkFlowStatus WHERE WorkFlowStatus=@p0)", Status)
+        Next
+        For Each NumberType In {"SalesOrder", "Shipment"}
+            Run("INSERT INTO tbNumbers (NumberType, Prefix, NextNumber, LowNumber, HighNumber, NoWrap) SELECT @p0, 'E', 1, 1, 999999, 0 WHERE NOT EXISTS (SELECT * FROM tbNumbers WHERE NumberType=@p0)", NumberType)
+        Next
+    End Sub
+
+    ' A partner with its mailbox folders, its format and the transactions it trades, and a customer
+    ' that stands for it.
+    Private Function AddPartner(ByRef ID As String, NCR As Boolean, Type As String, ParamArray Transactions() As String) As Guid
+        Start()
+        Dim Partner = Guid.NewGuid()
+        Customer = Guid.NewGuid()
+        Location = Guid.NewGuid()
+        ID &= Partner.ToString("N").Substring(0, 4).ToUpper()
+        Directory.CreateDirectory(Path.Combine(Folder, ID, "in"))
+        Directory.CreateDirectory(Path.Combine(Folder, ID, "out"))
+        Run("INSERT INTO tbEDIPartner (GUIDPartner, PartnerIDQualifier, PartnerID, PartnerName, PartnerType, OurIDQualifier, OurID, MailBoxInPath, MailBoxInFileMask, MailBoxInFileExt, MailBoxOutPath, MailBoxOutFileMask, MailBoxOutFileExt, FTPEnabled, Usage)" &
+            " VALUES (@p0, 'ZZ', @p1, @p1, @p4, 'ZZ', 'SELLER', @p2, '*', 'txt', @p3, '%PARTNERID%_%TRANSACTIONID%_%FILESTAMP%', 'txt', 0, 'T')", Partner, ID, Path.Combine(Folder, ID, "in"), Path.Combine(Folder, ID, "out"), Type)
+        Run("INSERT INTO tbEDIPartnerOption (GUIDPartnerOption, GUIDPartner, OptionLabel, OptionValue) VALUES (NEWID(), @p0, 'NCR', @p1)", Partner, NCR.ToString())
+        For Each TransactionID In Transactions
+            Dim Transaction = Guid.NewGuid()
+            Run("INSERT INTO tbEDIPartnerTransaction (GUIDPartnerTransaction, GUIDPartner, TransactionID, UsageIndicator, Enabled, OurAppCode, PartnerAppCode) VALUES (@p0, @p1, @p2, 'T', 1, 'SELLER', @p3)", Transaction, Partner, TransactionID, ID)
+            Run("INSERT INTO tbEDIPartnerTransactionOption (GUIDPartnerTransactionOption, GUIDPartnerTransaction, OptionLabel, OptionValue) VALUES (NEWID(), @p0, 'EDIOrderWarehouse', @p1)", Transaction, Warehouse.ToString("B").ToUpper())
+        Next
+        Run("INSERT INTO tbCustomer (GUIDCustomer, CustId, Name, Address, City, State, Zip) VALUES (@p0, @p1, @p1, '1 Main St', 'Springfield', 'IL', '62701')", Customer, ID)
+        Run("INSERT INTO tbCustomerInfo (GUIDCustomer, GUIDPartner) VALUES (@p0, @p1)", Customer, Partner)
+        Run("INSERT INTO tbCustomerShip (GUIDLocation, LocationID, GUIDCustomer, LocationName, Address1, City, State, Zip, Status, [Default]) VALUES (@p1, 'S1', @p0, 'Store 1', '1 Elm St', 'Springfield', 'IL', '62701', 1, 1)", Customer, Location)
+        EDI.Partners_RefreshList("PartnerID")
+        Return Partner
+    End Function
+
+    Private Function RunMailBox(PartnerID As String, TransactionID As String) As List(Of Summary)
+        Dim Summaries = EDI.ProcessMailBox(EDIShared.MailBoxList(User, TransactionID)(PartnerID & TransactionID))
+        For Each S In Summaries
+            Console.WriteLine(S.ToString(True) & S.NodeMessage)
+        Next
+        Return Summaries
+    End Function
+
+    <Test>
+    Public Sub X12OrderFileWithTwoOrdersBecomesTwoSalesOrdersAndA997()
+        Dim ID = "B850"
+        AddPartner(ID, True, "C", "850", "997")
+        Dim ICN = New Random().Next(1, 999999999).ToString("000000000")
+        Dim Order = Function(PO As String, N As Integer) "ST*850*000" & N & "~BEG*00*SA*" & PO & "**20240101~PO1*1*2*EA*3.5**BP*" & "P" & Product.ToString("N").Substring(0, 8) & "****" & "P" & Product.ToString("N").Substring(0, 8) & "~N1*ST*Store " & N & "*92*S" & N & "~N3*" & N & " Elm St~N4*Springfield*IL*62701*US~SCH*2*EA****20240110~CTT*1~SE*9*000" & N & "~"
+        File.WriteAllText(Path.Combine(Folder, ID, "in", "orders.txt"),
+            "ISA*00*          *00*          *ZZ*" & ID.PadRight(15) & "*ZZ*SELLER         *240101*1200*U*00307*" & ICN & "*0*T*>~GS*PO*" & ID & "*SELLER*20240101*1200*" & ICN & "*X*003070~" &
+            Order("PO-A", 1) & Order("PO-B", 2) & "GE*2*" & ICN & "~IEA*1*" & ICN & "~")
+
+        Dim Summaries = RunMailBox(ID, "850")
+
+        Assert.IsFalse(Summaries.Any(Function(S) S.Failed))
+        Assert.AreEqual(2, CInt(Value("SELECT COUNT(*) FROM tbOrders WHERE GUIDCustomer=@p0 AND PO IN ('PO-A','PO-B')", Customer)))
+        Dim Ack = Directory.GetFiles(Path.Combine(Folder, ID, "out")).Single()
+        Dim Segments = ReadSegments(Ack).Select(Function(S) S(0) & "*" & S(1)).ToArray()
+        Assert.Contains("ST*997", Segments)
+        Assert.AreEqual(2, Segments.Count(Function(S) S = "AK2*850"))
     End Sub
 
     Private Function ReadSegments(FileName As String) As List(Of String())
@@ -68,6 +167,127 @@ Public Class EdiTests
         Dim InFile = Path.Combine(Folder, "broken850.x12")
         File.WriteAllText(InFile, "GS*PO*BUYER*SELLER*20240101*1200*7*X*004010~ST*850*0001~SE*2*0001~")
         Assert.Throws(Of X12FormatException)(Sub() ReadSegments(InFile))
+    End Sub
+
+    <Test>
+    Public Sub TabDelimitedOrderFileIsImported()
+        Dim ID = "T850"
+        AddPartner(ID, False, "C", "850")
+        Dim ProductID = "P" & Product.ToString("N").Substring(0, 8)
+        File.WriteAllLines(Path.Combine(Folder, ID, "in", "orders.txt"), {
+            String.Join(vbTab, "H", "850", ID, "PO-T1", "20240101", "", "", "", "", "", "", "", "", "", "S1"),
+            String.Join(vbTab, "I", "1", ProductID, ProductID, "", "Widget", "3", "EA", "4.5", "5")})
+
+        RunMailBox(ID, "850")
+
+        Assert.AreEqual(3D, CDec(Value("SELECT d.QtyOrdered FROM tbOrders o INNER JOIN tbOrderDetail d ON d.GUIDOrder=o.GUIDOrder WHERE o.GUIDCustomer=@p0 AND o.PO='PO-T1'", Customer)))
+        Assert.IsTrue(File.Exists(Path.Combine(Folder, ID, "in", "History", "orders.txt")))
+    End Sub
+
+    ' A scheduled EDI order of the partner's customer, released to the warehouse, with one line of the
+    ' product from the warehouse.
+    Private Function AddOrder(PO As String) As Guid
+        Dim Order = Guid.NewGuid()
+        Dim Status = Value("SELECT TOP 1 GUIDOrderWorkFlowStatus FROM tbOrderWorkFlowStatus WHERE WorkFlowStatus='R'")
+        Run("INSERT INTO tbOrders (GUIDOrder, OrderNumber, OrderStatus, GUIDCustomer, PO, OrderDate, RequestedShipDate, GUIDOrderWorkFlowStatus, GUIDLocation, ShipToAddress1, ShipToCity, ShipToState, ShipToZip, Completed, ManualHold, OriginType)" &
+            " VALUES (@p0, @p1, 'S', @p2, @p3, GETDATE(), GETDATE(), @p4, @p5, '1 Elm St', 'Springfield', 'IL', '62701', 0, 0, 'E')", Order, PO, Customer, PO, Status, Location)
+        Run("INSERT INTO tbOrderDetail (GUIDOrderDetail, GUIDOrder, LineNumber, ComponentLevel, LineType, GUIDProduct, ProductID, Description, GUIDWarehouse, QtyOrdered, QtyScheduled, QtyShipped, Unit, DisplayUnitFactor, Price, Amount, Exported940, Completed)" &
+            " VALUES (NEWID(), @p0, 1, 0, 'P', @p1, @p2, 'EDI product', @p3, 2, 2, 0, 'EA', 1, 3.5, 7, 0, 0)", Order, Product, "P" & Product.ToString("N").Substring(0, 8), Warehouse)
+        Return Order
+    End Function
+
+    <Test>
+    Public Sub WarehouseOrderIsExportedAs940()
+        Dim ID = "W940"
+        Dim Partner = AddPartner(ID, False, "W", "940")
+        Run("UPDATE tbWarehouse SET GUIDPartner=@p0 WHERE GUIDWarehouse=@p1", Partner, Warehouse)
+        Dim Order = AddOrder("PO-W1")
+
+        RunMailBox(ID, "940")
+
+        Dim Lines = File.ReadAllLines(Directory.GetFiles(Path.Combine(Folder, ID, "out")).Single())
+        Assert.AreEqual({"H", "940", ID}, Lines(0).Split(CChar(vbTab)).Take(3).ToArray())
+        Assert.IsTrue(Lines.Any(Function(L) L.StartsWith("I" & vbTab) AndAlso L.Contains("P" & Product.ToString("N").Substring(0, 8))))
+        Assert.AreEqual(0, CInt(Value("SELECT COUNT(*) FROM tbOrderDetail WHERE GUIDOrder=@p0 AND Exported940=0", Order)))
+    End Sub
+
+    <Test>
+    Public Sub WarehouseShippingAdvice945IsReadBack()
+        Dim ID = "W945"
+        Dim Partner = AddPartner(ID, False, "W", "945")
+        Dim Order = AddOrder("PO-S" & ID)
+        Dim Shipment = New String() {"S", "945", ID, "", "WHS1", "20240105", "PO-S" & ID, "", "PO-S" & ID}.Concat(Enumerable.Repeat("", 27))
+        File.WriteAllLines(Path.Combine(Folder, ID, "in", "ship.txt"), {
+            String.Join(vbTab, Shipment),
+            String.Join(vbTab, "I", "", "P" & Product.ToString("N").Substring(0, 8), "", "2", "", "", "EA", "", "", "", "", "", "", "1.5")})
+
+        RunMailBox(ID, "945")
+
+        Assert.AreEqual(2D, CDec(Value("SELECT SUM(i.QtyShipped) FROM tbShipmentItem i INNER JOIN tbOrderDetail d ON d.GUIDOrderDetail=i.GUIDOrderDetail WHERE d.GUIDOrder=@p0", Order)))
+        Assert.IsTrue(File.Exists(Path.Combine(Folder, ID, "in", "History", "ship.txt")))
+    End Sub
+
+    <Test>
+    Public Sub ShipNotice856AndInvoice810AreWrittenForAShippedAndInvoicedOrder()
+        Dim ID = "C856"
+        AddPartner(ID, True, "C", "856", "810")
+        Dim Order = AddOrder("PO-" & ID)
+        Run("UPDATE tbOrderDetail SET QtyShipped=2 WHERE GUIDOrder=@p0", Order)
+        Dim Shipment = Guid.NewGuid()
+        Run("INSERT INTO tbShipment (GUIDShipment, GUIDCustomer, ShipmentNumber, ShipmentStatus, ShipmentDate, Exported856, Routing) VALUES (@p0, @p1, @p2, 'S', GETDATE(), 0, 'GROUND')", Shipment, Customer, "SH-" & ID)
+        Run("INSERT INTO tbShipmentPack (GUIDShipmentPack, GUIDShipment, PackNumber, QtyShipped, Voided) VALUES (NEWID(), @p0, 1, 2, 0)", Shipment)
+        Run("INSERT INTO tbShipmentOrder (GUIDShipmentOrder, GUIDShipment, GUIDOrder) VALUES (NEWID(), @p0, @p1)", Shipment, Order)
+        Dim Invoice = Guid.NewGuid()
+        Run("INSERT INTO tbInvoice (GUIDInvoice, InvoiceNumber, GUIDOrder, GUIDCustomer, GUIDLocation, InvoiceDate, Type, TotalAmount, Exported) VALUES (@p0, @p1, @p2, @p3, @p4, GETDATE(), 'O', 7, 0)", Invoice, "IN-" & ID, Order, Customer, Location)
+        Run("INSERT INTO tbInvoiceDetail (GUIDInvoiceDetail, GUIDInvoice, LineNumber, LineType, ProductID, GUIDProduct, Description, QtyShipped, Unit, Price, Amount, LineTaxAmount)" &
+            " SELECT NEWID(), @p0, 1, 'P', ProductID, GUIDProduct, Description, 2, 'EA', 3.5, 7, 0 FROM tbOrderDetail WHERE GUIDOrder=@p1", Invoice, Order)
+
+        RunMailBox(ID, "856")
+        RunMailBox(ID, "810")
+
+        Dim Written = Directory.GetFiles(Path.Combine(Folder, ID, "out")).Select(Function(F) ReadSegments(F)).ToList()
+        Assert.AreEqual(2, Written.Count)
+        Assert.IsTrue(Written.Any(Function(F) F.Any(Function(S) S(0) = "BSN" AndAlso S(2) = "SH-" & ID)))
+        Assert.IsTrue(Written.Any(Function(F) F.Any(Function(S) S(0) = "BIG" AndAlso S.Contains("IN-" & ID))))
+        Assert.IsTrue(CBool(Value("SELECT Exported856 FROM tbShipment WHERE GUIDShipment=@p0", Shipment)))
+    End Sub
+
+    <Test>
+    Public Sub OrderAcknowledgement855IsWrittenForAnEDIOrder()
+        Dim ID = "A855"
+        Dim Partner = AddPartner(ID, True, "C", "855")
+        Dim Order = AddOrder("PO-" & ID)
+        Run("INSERT INTO tbEDIOrdersEx (GUIDOrder, GUIDPartner, PONumber, PODate, Exported855) VALUES (@p0, @p1, @p2, '2024-01-01', 0)", Order, Partner, "PO-" & ID)
+        Run("INSERT INTO tbEDIOrderDetailEx (GUIDOrderDetail, LineNumber, QtyOrdered, Unit, Price, BuyerProductID, VendorProductID) SELECT GUIDOrderDetail, '1', '2', 'EA', '3.5', ProductID, ProductID FROM tbOrderDetail WHERE GUIDOrder=@p0", Order)
+
+        RunMailBox(ID, "855")
+
+        Dim Segments = ReadSegments(Directory.GetFiles(Path.Combine(Folder, ID, "out")).Single())
+        Assert.IsTrue(Segments.Any(Function(S) S(0) = "BAK" AndAlso S.Contains("PO-" & ID)))
+        Assert.IsTrue(CBool(Value("SELECT Exported855 FROM tbEDIOrdersEx WHERE GUIDOrder=@p0", Order)))
+    End Sub
+
+    <Test>
+    Public Sub ConfigEDIShowsAPartnerAndSavesAChange()
+        Dim ID = "CFG"
+        Dim Partner = AddPartner(ID, False, "C", "850")
+        Using Window As New Windows.Forms.Form With {.Width = 1200, .Height = 900}, Config As New ConfigEDI With {.Dock = Windows.Forms.DockStyle.Fill}
+            Config.User = User
+            Window.Controls.Add(Config)
+            Window.Show()
+            Windows.Forms.Application.DoEvents()
+            Dim Partners = DirectCast(Config.Controls.Find("lstPartners", True).Single(), Windows.Forms.ListBox)
+            Partners.SelectedIndex = Enumerable.Range(0, Partners.Items.Count).First(Function(i) CType(Partners.Items(i), EDIPartner).PartnerID = ID)
+            Windows.Forms.Application.DoEvents()
+            Dim Name = Config.Controls.Find("txtPartnerName", True).Single()
+            Assert.AreEqual(ID, Name.Text)
+
+            Config.EditButton = True
+            Name.Text = "Renamed " & ID
+            Config.SaveButton = True
+            Windows.Forms.Application.DoEvents()
+        End Using
+        Assert.AreEqual("Renamed " & ID, Value("SELECT PartnerName FROM tbEDIPartner WHERE GUIDPartner=@p0", Partner))
     End Sub
 
     Private Sub StartFtpServer()
