@@ -2,10 +2,11 @@
 ' does the host's part and no more. It creates ComInterop by its ProgId, makes the configuration
 ' (acct.ini) from the settings in Host.exe.config, opens the Application with the licence
 ' allocation a desktop host asks for, logs a user on, and shows the screen named on its command
-' line in a window (with its User, Session and Company set) or runs the job named there (a ComInterop
-' method that takes the session).
-' usage: Host.exe <screen class or ProgId | ComInterop job> [LogonID] [Password] [Member[=value;value] ...]
-' The arguments after the password are the host's calls on the shown screen, in turn: a method
+' line in a window (with its User, Session and Company set) or runs the job named there: a ComInterop
+' method that takes the session, or a class of the program the host makes itself (such as the EDI
+' mailbox run, EDI.EDIShared, that the desktop program's EDI manager makes), given the user in turn.
+' usage: Host.exe <screen class or ProgId | class | ComInterop job> [LogonID] [Password] [Member[=value;value] ...]
+' The arguments after the password are the host's calls on the shown screen or made class, in turn: a method
 ' (parameters of the user's or session's type get the logged-on ones) or a property to set (to
 ' text, or to what the ComInterop factory named first makes of the values that follow).
 Imports System.Configuration
@@ -37,17 +38,21 @@ Public Module Host
 
         Dim Screen As Object = Nothing
         If Args.Length > 0 Then Screen = CreateProgIdObject(Args(0), False)
+        If Screen IsNot Nothing Then
+            For Each Name In {"User", "Session", "Company"}
+                Dim Prop = Screen.GetType().GetProperty(Name)
+                If Prop IsNot Nothing AndAlso Prop.CanWrite Then Prop.SetValue(Screen, If(Name = "User", User, If(Name = "Session", Session, Session.Company)))
+            Next
+        End If
         If TypeOf Screen Is Control Then
             Dim Control As Control = Screen
-            For Each Name In {"User", "Session", "Company"}
-                Dim Prop = Control.GetType().GetProperty(Name)
-                If Prop IsNot Nothing AndAlso Prop.CanWrite Then Prop.SetValue(Control, If(Name = "User", User, If(Name = "Session", Session, Session.Company)))
-            Next
             Dim Window As New Form With {.Text = Args(0) & " - " & LogonID, .Width = 1024, .Height = 700}
             Control.Dock = DockStyle.Fill
             Window.Controls.Add(Control)
             AddHandler Window.Shown, Sub() CallMembers(Control, Args.Skip(3), Interop, User, Session)
             Windows.Forms.Application.Run(Window)
+        ElseIf Screen IsNot Nothing Then
+            CallMembers(Screen, Args.Skip(3), Interop, User, Session)
         ElseIf Args.Length > 0 Then
             Console.WriteLine(Args(0) & ": " & Convert.ToString(CallByName(Interop, Args(0), CallType.Method, Session)))
         End If
