@@ -10,11 +10,11 @@ Imports ACCTivateApp.ACCTivateAppInterfaces
 <TestFixture>
 Public Class ConnectorTests
 
-    Private Const CompanyID As String = "TEST"
-    Private Const Logon As String = "CON"
-    Private Const Password As String = "pw3"
-    Private Interop As ComInterop
-    Private App As Application
+    Public Const CompanyID As String = "TEST"
+    Public Const Logon As String = "CON"
+    Public Const Password As String = "pw3"
+    Public Interop As ComInterop
+    Public App As Application
     Private ReadOnly Port As Integer = CInt(If(Environment.GetEnvironmentVariable("STORESERVER_PORT"), "8091"))
     Private ReadOnly Uploads As String = If(Environment.GetEnvironmentVariable("STORESERVER_UPLOADS"), IO.Path.Combine(IO.Path.GetTempPath(), "storeserver-uploads"))
 
@@ -52,9 +52,9 @@ Public Class ConnectorTests
     Private Shared ReadOnly Columns As String() = {"tbOrders.WebOrderNumber", "tbOrders.WebOrderID", "tbOrders.OrderDate", "tbOrders.CustomerID",
                                                   "tbOrderDetail.VendorProductID", "tbOrderDetail.DisplayQtyOrdered", "tbOrderDetail.DisplayPrice", "tbOrderDetail.LineID", "tbOrders.Reference2"}
 
-    Private Const WebShopOrders As String = "GUIDCustomer IN (SELECT GUIDCustomer FROM tbCustomer WHERE CustId = 'WEBSHOP')"
+    Public Const WebShopOrders As String = "GUIDCustomer IN (SELECT GUIDCustomer FROM tbCustomer WHERE CustId = 'WEBSHOP')"
 
-    Private Sub Exec(Sql As String, ParamArray Values() As Object)
+    Public Sub Exec(Sql As String, ParamArray Values() As Object)
         Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
             Using Cmd As New SqlCommand(Sql, Cn)
                 For i = 0 To Values.Length - 1
@@ -65,7 +65,7 @@ Public Class ConnectorTests
         End Using
     End Sub
 
-    Private Function Count(Sql As String) As Integer
+    Public Function Count(Sql As String) As Integer
         Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
             Using Cmd As New SqlCommand(Sql, Cn)
                 Return CInt(Cmd.ExecuteScalar())
@@ -80,7 +80,7 @@ Public Class ConnectorTests
     ''' line's SKU, quantity, price and ID, and optionally the order's Reference2. ByDate asks for
     ''' orders since a timestamp (the connector downloads by date range), else since order number 0.
     ''' </summary>
-    Private Sub MakeTemplate(FileType As String, Url As String, Username As String, StorePassword As String, ByDate As Boolean,
+    Public Sub MakeTemplate(FileType As String, Url As String, Username As String, StorePassword As String, ByDate As Boolean,
                              OrderPath As String, LinePath As String, ParamArray Selects() As String)
         Dim TemplateID = UCase(Left(FileType, 15))
         For Each Table In {"tbImport", "tbImportSourceFile", "tbImportSourceFields", "tbImportTemplateOptions", "tbImportMap", "tbImportTable", "tbImportNamespace"}
@@ -118,10 +118,10 @@ Public Class ConnectorTests
         End Using
     End Sub
 
-    ''' <summary>Runs a sync of the template from the start and returns its log notes.</summary>
-    Private Function Sync(TemplateID As String) As List(Of String)
+    ''' <summary>Runs a sync of the template from the start (of the orders in Range of Field, if given) and returns its log notes.</summary>
+    Public Function Sync(TemplateID As String, Optional Range As String = "", Optional Field As String = "") As List(Of String)
         Using AppUser = App.OpenUser(CompanyID, Logon, Password, Environment.MachineName, True)
-            Dim Job = DirectCast(Interop.NewWebShoppingCartSync3(AppUser, TemplateID), WebShoppingCartSync)
+            Dim Job = DirectCast(If(Range = "", Interop.NewWebShoppingCartSync3(AppUser, TemplateID), Interop.NewWebShoppingCartSync(AppUser, {TemplateID}, {Range}, {Field}, False)), WebShoppingCartSync)
             Job.StartSync()
             Dim Until = Now.AddMinutes(2)
             Do While Job.Running AndAlso Now < Until
