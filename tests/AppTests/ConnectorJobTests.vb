@@ -63,4 +63,31 @@ Public Class ConnectorJobTests
         Assert.AreEqual(3, Store.Count("SELECT COUNT(*) FROM tbImportCode WHERE TemplateID = 'SHIPSTATION' AND Code = 'CarrierService' AND WebBaseID IN ('ups', 'fedex')"))
     End Sub
 
+    ''' <summary>
+    ''' With ImportCustomers on, the buyers named by the orders (WooCommerce's customer_id) come down
+    ''' after them, one request each, and are written as customers through the template's customer part.
+    ''' </summary>
+    <Test>
+    Public Sub WooCommerceDownloadsTheCustomersOfItsOrders()
+        Store.MakeTemplate("WooCommerce", "woocommerce/", "api", "secret", True, "/root/item", "line_items/item",
+                           "number", "id", "date_created", "sku", "quantity", "price", "id")
+        Store.Exec("DELETE FROM tbCustomer WHERE CustId IN ('WOO-26', 'WOO-27'); DELETE FROM tbImpExpSubdocument WHERE DocumentID = 'web' AND SubdocumentID = 'customer'; " &
+                   "DELETE FROM tbImpExpDocumentTable WHERE DocumentID = 'web' AND SubdocumentID = 'customer'; DELETE FROM tbImpExpDocumentColumn WHERE DocumentID = 'web' AND (SubdocumentID = 'customer' OR InternalName = 'WebCustomerID')")
+        Store.Exec("INSERT INTO tbImpExpSubdocument (DocumentID, SubdocumentID, Description) VALUES ('web', 'customer', 'Customers')")
+        Store.Exec("INSERT INTO tbImpExpDocumentTable (DocumentID, SubdocumentID, [Table], TableDescription, TableNumber, ParentTableNumber, XPath, AllowInsert, AllowUpdate) VALUES ('web', 'customer', 'tbCustomer', 'Customer', 1, NULL, 'Customers/Customer', 1, 1)")
+        Store.Exec("INSERT INTO tbImportTemplateOptions (TemplateID, OptionGroup, [Option], [Value]) VALUES ('WOOCOMMERCE', 'Customer', 'ImportCustomers', 'True')")
+        Store.Exec("INSERT INTO tbImportNamespace (TemplateID, SubdocumentID, Source, Prefix, URI) VALUES ('WOOCOMMERCE', 'customer', 0, 'a', 'http://www.acctivate.com/xmlschema/')")
+        Store.Exec("INSERT INTO tbImportTable (TemplateID, SubdocumentID, Source, TableName, XPath) VALUES ('WOOCOMMERCE', 'customer', 0, 'tbCustomer', '/root/item')")
+        ' Subdocument|Table|Column|Match|Select
+        For Each Field In {"order|tbOrders|WebCustomerID|/root/item|customer_id", "customer|tbCustomer|WebCustomerID|/root/item|id", "customer|tbCustomer|CustId|/root/item|a:Split(concat('WOO-', id), ',')", "customer|tbCustomer|CompanyName|/root/item|a:Split(concat(first_name, ' ', last_name), ',')"}
+            Dim f = Field.Split("|"c)
+            Store.Exec("INSERT INTO tbImpExpDocumentColumn (DocumentID, SubdocumentID, [Table], InternalName, ExternalName, FieldType, ValuesAreFromSql, ConstrainValuesToList) VALUES ('web', @p0, @p1, @p2, @p2, 'O', 0, 0)", f(0), f(1), f(2))
+            Store.Exec("INSERT INTO tbImportSourceFields (TemplateID, SubdocumentID, Source, Name, Match, [Select], Active) VALUES ('WOOCOMMERCE', @p0, 0, @p1, @p2, @p3, 1)", f(0), f(1) & "." & f(2), f(3), f(4))
+            Store.Exec("INSERT INTO tbImportMap (TemplateID, SubdocumentID, Source, SourceField, Destination) VALUES ('WOOCOMMERCE', @p0, 0, @p1, @p1)", f(0), f(1) & "." & f(2))
+        Next
+        Dim Notes = Store.Sync("WOOCOMMERCE")
+        Assert.AreEqual(1, Store.Count("SELECT COUNT(*) FROM tbCustomer WHERE CustId = 'WOO-27' AND CompanyName = 'Bo Diaz'"), String.Join(vbLf, Notes))
+        Assert.AreEqual(2, Store.Count("SELECT COUNT(*) FROM tbCustomer WHERE CustId IN ('WOO-26', 'WOO-27')"), String.Join(vbLf, Notes))
+    End Sub
+
 End Class
