@@ -3,7 +3,9 @@
 ' store account's password stands for the user's token). GetOrders answers the orders held as XML
 ' files in ebay/orders/ (by CreateTime range or OrderIDArray, paged), GetItem the listings in
 ' items/; ReviseInventoryStatus and CompleteSale are recorded. A wrong token gets eBay's Failure
-' with error 931.
+' with error 931. GetSessionID and FetchToken, the application's own calls, carry no user token: a
+' session is signed in by a GET of ebay/signin?SessID=... (the user's sign-in page), and FetchToken
+' then hands out the user's token for it.
 Imports System.Net
 Imports System.Xml.Linq
 
@@ -16,9 +18,30 @@ Public Class EbayStore
         MyBase.New(Folder)
     End Sub
 
+    Private ReadOnly SignedIn As New Dictionary(Of String, Boolean)
+
     Public Overrides Sub Handle(Context As HttpListenerContext, RelativePath As String, Body As String)
+        If RelativePath = "signin" Then
+            SignedIn(Context.Request.QueryString("SessID")) = True
+            Reply(Context, 200, "text/plain", "Signed in.")
+            Return
+        End If
         Dim Request As XElement = XElement.Parse(Body)
         Dim CallName As String = Context.Request.Headers("X-EBAY-API-CALL-NAME")
+        If CallName = "GetSessionID" Then
+            Dim Session As String = Guid.NewGuid().ToString("N")
+            SignedIn(Session) = False
+            Answer(Context, CallName, New XElement(Api + "SessionID", Session))
+            Return
+        ElseIf CallName = "FetchToken" Then
+            Dim Done As Boolean
+            If SignedIn.TryGetValue(CStr(Request.Element(Api + "SessionID")), Done) AndAlso Done Then
+                Answer(Context, CallName, New XElement(Api + "eBayAuthToken", Password))
+            Else
+                Failure(Context, CallName, "21916017", "The end user has not completed Auth & Auth sign in flow.", "The end user has not completed Auth & Auth sign in flow.")
+            End If
+            Return
+        End If
         If CStr(Request.Element(Api + "RequesterCredentials")?.Element(Api + "eBayAuthToken")) <> Password Then
             Failure(Context, CallName, "931", "Auth token is invalid.", "Validation of the authentication token in API request failed.")
             Return

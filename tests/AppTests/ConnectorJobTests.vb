@@ -90,4 +90,29 @@ Public Class ConnectorJobTests
         Assert.AreEqual(2, Store.Count("SELECT COUNT(*) FROM tbCustomer WHERE CustId IN ('WOO-26', 'WOO-27')"), String.Join(vbLf, Notes))
     End Sub
 
+    ''' <summary>
+    ''' eBay without a token: the first sync opens a session and logs the sign-in URL with its ID, and
+    ''' downloads nothing; once the user has signed in (here a call to the stand-in's sign-in page),
+    ''' the next sync trades the session for a token, keeps it in the template and downloads.
+    ''' </summary>
+    <Test>
+    Public Sub EbayIsAuthorizedThroughTheUsersSignIn()
+        Dim XmlStore As New ConnectorXmlTests
+        XmlStore.MakeCompany()
+        Try
+            Dim Notes = XmlStore.Sync("Ebay", "ebay/", "secret", "//e:Order", "e:OrderID", "e:BuyerUserID", "e:TransactionArray/e:Transaction", "e:Item/e:SKU", "e:QuantityPurchased", "e:TransactionPrice", "Source|LastOrderTimestamp|2026-11-01 00:00:00Z", "Namespace|e|urn:ebay:apis:eBLBaseComponents")
+            Assert.AreEqual(0, XmlStore.OrderCount("ebay"))
+            Dim SignIn = Notes.FirstOrDefault(Function(N) N.Contains("SessID="))
+            Assert.IsNotNull(SignIn, String.Join(vbLf, Notes))
+            Using Client As New Net.WebClient
+                Client.DownloadString("http://127.0.0.1:" & If(Environment.GetEnvironmentVariable("STORESERVER_PORT"), "8091") & "/ebay/signin?SessID=" & SignIn.Substring(SignIn.IndexOf("SessID=") + 7))
+            End Using
+            Notes = XmlStore.RunSync("EBAY")
+            Assert.AreEqual(2, XmlStore.OrderCount("ebay"), String.Join(vbLf, Notes))
+            Assert.AreEqual(1, Store.Count("SELECT COUNT(*) FROM tbImportTemplateOptions WHERE TemplateID = 'EBAY' AND [Option] = 'Token' AND [Value] = 'secret'"))
+        Finally
+            XmlStore.CloseApplication()
+        End Try
+    End Sub
+
 End Class

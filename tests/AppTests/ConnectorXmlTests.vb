@@ -56,7 +56,7 @@ Public Class ConnectorXmlTests
     ''' Makes the template of a store type (URL, account, the XPaths of its orders, the options),
     ''' runs a sync from the start and returns its log. The template ID is the store's name.
     ''' </summary>
-    Private Function Sync(FileType As String, UrlPath As String, Secret As String, OrderMatch As String, NumberSelect As String, CustomerSelect As String, LineMatch As String, ProductSelect As String, QuantitySelect As String, PriceSelect As String, ParamArray Options() As String) As List(Of String)
+    Public Function Sync(FileType As String, UrlPath As String, Secret As String, OrderMatch As String, NumberSelect As String, CustomerSelect As String, LineMatch As String, ProductSelect As String, QuantitySelect As String, PriceSelect As String, ParamArray Options() As String) As List(Of String)
         Dim TemplateID = UrlPath.Split("/"c)(0).ToUpper()
         Dim GUIDTemplate = Guid.NewGuid()
         Started = Date.Now
@@ -102,7 +102,7 @@ Public Class ConnectorXmlTests
     End Function
 
     ''' <summary>Runs a sync of a template from the start, as the host's sync window does, and returns its log.</summary>
-    Private Function RunSync(TemplateID As String) As List(Of String)
+    Public Function RunSync(TemplateID As String) As List(Of String)
         Using AppUser = App.OpenUser(CompanyID, Logon, Password, Environment.MachineName, True)
             Dim Job = DirectCast(Interop.NewWebShoppingCartSync3(AppUser, TemplateID), WebShoppingCartSync)
             Job.StartSync()
@@ -144,7 +144,7 @@ Public Class ConnectorXmlTests
         Assert.AreEqual(2, OrderCount(Store), String.Join(vbLf, Notes))
     End Sub
 
-    Private Function OrderCount(Store As String) As Integer
+    Public Function OrderCount(Store As String) As Integer
         Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
             Using Cmd As New SqlCommand("SELECT COUNT(*) FROM tbOrders o INNER JOIN tbImport i ON i.GUIDTemplate = o.GUIDTemplate WHERE i.TemplateID = @p0", Cn)
                 Cmd.Parameters.AddWithValue("@p0", Store.ToUpper())

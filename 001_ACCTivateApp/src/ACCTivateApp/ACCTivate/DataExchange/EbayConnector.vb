@@ -387,6 +387,7 @@ Public Class EbayConnector
             m_State.Template.SetOption("Source", "SessionID", "")
             m_State.Template.SetOption("Source", "Token", Token)
             m_State.Template.Update(m_State.Session)
+            m_State.Template.AcceptChanges()
             Return True
         End If
         Return False
