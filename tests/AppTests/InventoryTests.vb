@@ -211,6 +211,31 @@ Public Class InventoryTests
         Assert.AreEqual(9D, OnHand(Product))
     End Sub
 
+    ' A recordset as the host's entry screens hold it: disconnected, with one new record not yet saved.
+    Private Function HostRecord(ByVal Source As String, ParamArray NamesAndValues() As Object) As ADODB.Recordset
+        Dim RS = Session.Connections.ReturnRS("SELECT * FROM " & Source & " WHERE 1 = 0", DisconnectedSet:=True)
+        RS.AddNew()
+        For i = 0 To NamesAndValues.Length - 1 Step 2
+            RS.Fields(CStr(NamesAndValues(i))).Value = NamesAndValues(i + 1)
+        Next
+        RS.Update()
+        Return RS
+    End Function
+
+    <Test>
+    Public Sub SessionFromTheHostsRecordsetsIsSavedAndPosted()
+        Dim Product = NewProduct("L")
+        Dim RegNumber = CInt(App.OpenCompanyConnectionInformation(CompanyID).GetNextNumber("Inventory"))
+        Dim Entered = Interop.NewInventorySession(Session,
+            HostRecord("tbINVRegister", "GUIDINVRegister", Guid.NewGuid.ToString("B"), "RegNumber", RegNumber, "RegDate", Today, "TransactionDate", Today, "Source", "R", "OpenedBy", Logon, "TransactionPeriod", 1, "TransactionYear", 2000),
+            HostRecord("tbINVTransaction", "GUIDINVTransaction", Guid.NewGuid.ToString("B"), "RegNumber", RegNumber, "TransactionNumber", 1, "GUIDWarehouse", Warehouse.ToString("B"), "DocumentType", "R"),
+            HostRecord("INVTransactionDetail", "GUIDINVTransactionDetail", Guid.NewGuid.ToString("B"), "RegNumber", RegNumber, "TransactionNumber", 1, "TransactionType", "R", "GUIDProduct", Product.ToString("B"), "Unit", "ea", "TransactionLine", 1, "Quantity", 5D, "Amount", 10D, "LotNumber", "LOT-H"), Nothing)
+        CType(Entered, InventorySession).Update()
+        Inventory.PostInventoryTransaction(Session, RegNumber, Nothing)
+        Assert.AreEqual(5D, OnHand(Product))
+        Assert.AreEqual(5D, CDec(Session.Connections.ReturnValue("SELECT SUM(Quantity) FROM INVTransactionDetail WHERE LotNumber = 'LOT-H' AND RegNumber = " & RegNumber, Nothing)))
+    End Sub
+
     <Test>
     Public Sub LotNumberIsSavedAndFoundAgain()
         Dim Product = NewProduct("L")

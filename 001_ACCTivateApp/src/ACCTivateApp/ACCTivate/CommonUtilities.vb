@@ -571,14 +571,24 @@ Namespace ACCTivateApp.ACCTivate
         End Sub
 
         ''' <summary>
-        ''' Adds the current record to Table as a new, unchanged row.
+        ''' Adds the current record to Table as a new row in the record's state: a record not yet
+        ''' saved stays added, a changed one is modified from its original values, any other is
+        ''' unchanged. So the host's unsaved records are written when the table is saved.
         ''' </summary>
         <CLSCompliant(False)>
         Public Shared Sub CopyRecordToDataTable(ByVal Map As FieldMap, ByVal Recordset As ADODB.Recordset, ByVal Table As DataTable, ByVal BookmarkToDataRow As Dictionary(Of Object, DataRow), ByVal DataRowToBookmark As Dictionary(Of DataRow, Object), ByVal RecordsetUtilities As ACCTivateAppInterfaces.IRecordsetUtilities)
             Dim Row As DataRow = Table.NewRow()
+            Dim Status As Integer = Recordset.Status
+            If (Status And ADODB.RecordStatusEnum.adRecModified) <> 0 Then
+                For Each Pair In Map.Fields
+                    Row(Pair.Value) = Recordset.Fields(Pair.Key).OriginalValue
+                Next
+                Table.Rows.Add(Row)
+                Row.AcceptChanges()
+            End If
             CopyRecordToDataRow(Map, Recordset, Row, False, RecordsetUtilities)
-            Table.Rows.Add(Row)
-            Row.AcceptChanges()
+            If Row.RowState = DataRowState.Detached Then Table.Rows.Add(Row)
+            If (Status And (ADODB.RecordStatusEnum.adRecNew Or ADODB.RecordStatusEnum.adRecModified)) = 0 Then Row.AcceptChanges()
             If BookmarkToDataRow IsNot Nothing Then BookmarkToDataRow(Recordset.Bookmark) = Row
             If DataRowToBookmark IsNot Nothing Then DataRowToBookmark(Row) = Recordset.Bookmark
         End Sub
