@@ -527,7 +527,7 @@ Public Class BatchRunner
         R.Append(If(R.IsToken(S.LastTokenIndex, TSqlTokenType.Semicolon), S.LastTokenIndex - 1, S.LastTokenIndex), ") __u WHERE " & TSqlRewriter.FoldedName(Table) & ".ctid = __u.__ctid")
     End Sub
 
-    Private Shared Function NamedTables(F As TSqlFragment) As List(Of NamedTableReference)
+    Friend Shared Function NamedTables(F As TSqlFragment) As List(Of NamedTableReference)
         Dim V As New NamedTableCollector
         F.Accept(V)
         Return V.Tables

@@ -23,6 +23,7 @@ Public Class TSqlRewriter
     Private ReadOnly m_Tokens As IList(Of TSqlParserToken)
     Private ReadOnly m_First As Integer, m_Last As Integer
     Private ReadOnly m_Runner As BatchRunner
+    Private ReadOnly m_Fragment As TSqlFragment
     Private ReadOnly m_Replace As New Dictionary(Of Integer, String)
     Private ReadOnly m_After As New Dictionary(Of Integer, List(Of Object))
     Private ReadOnly m_Moved As New HashSet(Of Integer)
@@ -33,6 +34,7 @@ Public Class TSqlRewriter
         m_Tokens = Fragment.ScriptTokenStream
         m_First = Fragment.FirstTokenIndex : m_Last = Fragment.LastTokenIndex
         m_Runner = Runner
+        m_Fragment = Fragment
         TokenPass()
         Fragment.Accept(New Visitor(Me))
     End Sub
@@ -308,11 +310,37 @@ Public Class TSqlRewriter
         ' COALESCE(uniqueidentifier column, ''): SQL Server gives the uniqueidentifier and converts the ''
         ' only when it is reached; PostgreSQL converts it at once and fails, so a NULL of the column's type stands for it
         Public Overrides Sub Visit(Node As CoalesceExpression)
+            IntCoalesce(Node)
             If Not Node.Expressions.OfType(Of ColumnReferenceExpression).Any(Function(C) C.MultiPartIdentifier IsNot Nothing AndAlso SchemaFromIni.UuidColumns.Contains(C.MultiPartIdentifier.Identifiers.Last().Value)) Then Return
             For Each S As StringLiteral In Node.Expressions.OfType(Of StringLiteral).Where(Function(L) L.Value = "")
                 R.m_Replace(S.FirstTokenIndex) = "NULL"
             Next
         End Sub
+
+        ' COALESCE(varchar column, int column): SQL Server gives the int, the higher type, and converts the
+        ' string; PostgreSQL matches no string with an int, so the string columns are cast to integer
+        Private Sub IntCoalesce(Node As CoalesceExpression)
+            Dim Types = Node.Expressions.Select(Function(E) ColumnType(TryCast(E, ColumnReferenceExpression))).ToList()
+            If Not Types.Contains("integer") Then Return
+            For I As Integer = 0 To Types.Count - 1
+                If Types(I) = "citext" Then
+                    R.Append(Node.Expressions(I).FirstTokenIndex - 1, "CAST(")
+                    R.Append(Node.Expressions(I).LastTokenIndex, " AS integer)")
+                End If
+            Next
+        End Sub
+
+        ' the type of a column of a table that the statement names (by the table's name or alias)
+        Private Function ColumnType(C As ColumnReferenceExpression) As String
+            If C Is Nothing OrElse C.MultiPartIdentifier Is Nothing Then Return Nothing
+            Dim Ids = C.MultiPartIdentifier.Identifiers, Type As String = Nothing
+            For Each T As NamedTableReference In BatchRunner.NamedTables(R.m_Fragment)
+                If Ids.Count = 1 OrElse Ids(Ids.Count - 2).Value.Equals(If(T.Alias, T.SchemaObject.BaseIdentifier).Value, StringComparison.OrdinalIgnoreCase) Then
+                    If SchemaFromIni.ColumnTypes.TryGetValue(T.SchemaObject.BaseIdentifier.Value & "." & Ids.Last().Value, Type) Then Return Type
+                End If
+            Next
+            Return Nothing
+        End Function
 
         ' CROSS APPLY -> CROSS JOIN LATERAL, OUTER APPLY -> LEFT JOIN LATERAL ... ON true
         Public Overrides Sub Visit(Node As UnqualifiedJoin)

@@ -65,6 +65,7 @@ Public Class EdiTests
         For Each Status In {"R", "S"}
             Run("INSERT INTO tbOrderWorkFlowStatus (GUIDOrderWorkFlowStatus, WorkFlowStatus) SELECT NEWID(), @p0 WHERE NOT EXISTS (SELECT * FROM tbOrderWorkFlowStatus WHERE WorkFlowStatus=@p0)", Status)
         Next
+        Run("INSERT INTO tbSystem (GUID, Name) SELECT NEWID(), 'EDI Company' WHERE NOT EXISTS (SELECT * FROM tbSystem)")
         For Each NumberType In {"SalesOrder", "Shipment"}
             Run("INSERT INTO tbNumbers (NumberType, Prefix, NextNumber, LowNumber, HighNumber, NoWrap) SELECT @p0, 'E', 1, 1, 999999, 0 WHERE NOT EXISTS (SELECT * FROM tbNumbers WHERE NumberType=@p0)", NumberType)
         Next
@@ -227,16 +228,22 @@ Public Class EdiTests
         Assert.IsTrue(File.Exists(Path.Combine(Folder, ID, "in", "History", "ship.txt")))
     End Sub
 
-    <Test>
-    Public Sub ShipNotice856AndInvoice810AreWrittenForAShippedAndInvoicedOrder()
-        Dim ID = "C856"
-        AddPartner(ID, True, "C", "856", "810")
-        Dim Order = AddOrder("PO-" & ID)
+    ' A shipment "SH-" & ID of the whole order, in one pack, shipped and not yet exported.
+    Private Function AddShipment(ID As String, Order As Guid) As Guid
         Run("UPDATE tbOrderDetail SET QtyShipped=2 WHERE GUIDOrder=@p0", Order)
         Dim Shipment = Guid.NewGuid()
         Run("INSERT INTO tbShipment (GUIDShipment, GUIDCustomer, ShipmentNumber, ShipmentStatus, ShipmentDate, Exported856, Routing) VALUES (@p0, @p1, @p2, 'S', GETDATE(), 0, 'GROUND')", Shipment, Customer, "SH-" & ID)
         Run("INSERT INTO tbShipmentPack (GUIDShipmentPack, GUIDShipment, PackNumber, QtyShipped, Voided) VALUES (NEWID(), @p0, 1, 2, 0)", Shipment)
         Run("INSERT INTO tbShipmentOrder (GUIDShipmentOrder, GUIDShipment, GUIDOrder) VALUES (NEWID(), @p0, @p1)", Shipment, Order)
+        Return Shipment
+    End Function
+
+    <Test>
+    Public Sub ShipNotice856AndInvoice810AreWrittenForAShippedAndInvoicedOrder()
+        Dim ID = "C856"
+        AddPartner(ID, True, "C", "856", "810")
+        Dim Order = AddOrder("PO-" & ID)
+        Dim Shipment = AddShipment(ID, Order)
         Dim Invoice = Guid.NewGuid()
         Run("INSERT INTO tbInvoice (GUIDInvoice, InvoiceNumber, GUIDOrder, GUIDCustomer, GUIDLocation, InvoiceDate, Type, TotalAmount, Exported) VALUES (@p0, @p1, @p2, @p3, @p4, GETDATE(), 'O', 7, 0)", Invoice, "IN-" & ID, Order, Customer, Location)
         Run("INSERT INTO tbInvoiceDetail (GUIDInvoiceDetail, GUIDInvoice, LineNumber, LineType, ProductID, GUIDProduct, Description, QtyShipped, Unit, Price, Amount, LineTaxAmount)" &
@@ -250,6 +257,43 @@ Public Class EdiTests
         Assert.IsTrue(Written.Any(Function(F) F.Any(Function(S) S(0) = "BSN" AndAlso S(2) = "SH-" & ID)))
         Assert.IsTrue(Written.Any(Function(F) F.Any(Function(S) S(0) = "BIG" AndAlso S.Contains("IN-" & ID))))
         Assert.IsTrue(CBool(Value("SELECT Exported856 FROM tbShipment WHERE GUIDShipment=@p0", Shipment)))
+    End Sub
+
+    <Test>
+    Public Sub TabDelimitedShipNotice856IsWrittenForAShippedOrder()
+        Dim ID = "T856"
+        AddPartner(ID, False, "C", "856")
+        Dim Shipment = AddShipment(ID, AddOrder("PO-" & ID))
+
+        RunMailBox(ID, "856")
+
+        Dim Lines = File.ReadAllLines(Directory.GetFiles(Path.Combine(Folder, ID, "out")).Single()).Select(Function(L) L.Split(CChar(vbTab))).ToList()
+        Assert.AreEqual({"S", "O", "I"}, Lines.Select(Function(L) L(0)).ToArray())
+        Assert.AreEqual("SH-" & ID, Lines(0)(2))
+        Assert.AreEqual("PO-" & ID, Lines(1)(2))
+        Assert.AreEqual("P" & Product.ToString("N").Substring(0, 8), Lines(2)(1))
+        Assert.IsTrue(CBool(Value("SELECT Exported856 FROM tbShipment WHERE GUIDShipment=@p0", Shipment)))
+    End Sub
+
+    <Test>
+    Public Sub ReceivingAdvice861IsWrittenForAnOpenIssueOfThePartnersCustomer()
+        Dim ID = "R861"
+        AddPartner(ID, True, "C", "861")
+        Dim IssueType = Guid.NewGuid(), Before = Guid.NewGuid(), Issue = Guid.NewGuid()
+        For Each O In {"IssueType", "IssueStatusCodeBefore"}
+            Run("INSERT INTO tbEDIPartnerTransactionOption (GUIDPartnerTransactionOption, GUIDPartnerTransaction, OptionLabel, OptionValue) SELECT NEWID(), t.GUIDPartnerTransaction, @p1, @p2 FROM tbEDIPartnerTransaction t INNER JOIN tbEDIPartner p ON p.GUIDPartner=t.GUIDPartner WHERE p.PartnerID=@p0",
+                ID, O, If(O = "IssueType", IssueType, Before).ToString("B").ToUpper())
+        Next
+        EDI.Partners_RefreshList("PartnerID")
+        Run("INSERT INTO tbIssue (GUIDIssue, IssueID, GUIDIssueType, GUIDStatusCode, DateOpened, StatusChangedDate, _BRA01, _PN) VALUES (@p0, @p1, @p2, @p3, GETDATE(), GETDATE(), @p1, 'PN-1')", Issue, "RA-" & ID, IssueType, Before)
+        Run("INSERT INTO tbIssueXref (GUIDIssue, GUIDLink, XrefType) VALUES (@p0, @p1, 'C')", Issue, Customer)
+
+        RunMailBox(ID, "861")
+
+        Dim Segments = ReadSegments(Directory.GetFiles(Path.Combine(Folder, ID, "out")).Single())
+        Assert.IsTrue(Segments.Any(Function(S) S(0) = "BRA" AndAlso S(1) = "RA-" & ID))
+        Assert.IsTrue(Segments.Any(Function(S) S(0) = "LIN" AndAlso S.Contains("PN-1")))
+        Assert.IsTrue(CBool(Value("SELECT _Exported861 FROM tbIssue WHERE GUIDIssue=@p0", Issue)))
     End Sub
 
     <Test>

@@ -45,7 +45,7 @@ Friend Class CustReceivingAdvice_NCR
         Dim WasSuccessful As Boolean = True
         ' The company name is cut to 60 characters. An empty name aborts before any file is
         ' opened.
-        Dim CompanyName As String = m_User.Application.RunSQLReturnScalar(m_Session.Connections.ConnectionADODB, "SELECT [Name] FROM [dbo].[tbSystem]").CStr2().VBLeft(60)
+        Dim CompanyName As String = CStr2(m_User.Application.RunSQLReturnScalar(m_Session.Connections.ConnectionADODB, "SELECT [Name] FROM [dbo].[tbSystem]")).VBLeft(60)
 
         If CompanyName.IsEmpty() Then
             Throw New Exception("Unable to locate company address information.  Please check your Acctivate setup.")
