@@ -1,4 +1,3 @@
-Imports System.Data.SqlClient
 Imports ACCTivateApp.ACCTivate
 Imports ACCTivateApp.ACCTivateAppInterfaces
 
@@ -26,12 +25,12 @@ Public Class IntacctTests
         Next
         Dim Folder = MakeInstallationFolder("IntacctTests", CompanyID)
         Interop = New ComInterop
-        App = Interop.NewApplication2(Interop.NewApplicationConfiguration3("Acctivate", "1.0", Folder), ENAllocApplicationLicense.ALLOCATION)
+        App = OpenApplication(Interop, Folder)
+        AddUser(App, CompanyID, Logon, Password)
         Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
-            Run(Cn, "DELETE FROM tbAccess WHERE ID=@ID; INSERT INTO tbAccess (ID, Name, Password, Active) VALUES (@ID, @ID, @Password, 1)", "@ID", Logon, "@Password", Password)
-            Run(Cn, "INSERT INTO tbNumbers (NumberType, Prefix, NextNumber, LowNumber, HighNumber, NoWrap) SELECT 'Journal', 'IJ', 1, 1, 99999, 0 WHERE NOT EXISTS (SELECT * FROM tbNumbers WHERE NumberType='Journal')")
+            Exec(Cn, "INSERT INTO tbNumbers (NumberType, Prefix, NextNumber, LowNumber, HighNumber, NoWrap) SELECT 'Journal', 'IJ', 1, 1, 99999, 0 WHERE NOT EXISTS (SELECT * FROM tbNumbers WHERE NumberType='Journal')")
         End Using
-        User = App.OpenUser(CompanyID, Logon, Password, Environment.MachineName, True)
+        User = OpenUser(App, CompanyID, Logon, Password)
         Session = User.OpenSession()
     End Sub
 
@@ -40,19 +39,8 @@ Public Class IntacctTests
         ' Copying the company info turns on just-in-time customer sync and Intacct's customer IDs; the other fixtures share the company.
         Session?.Company.SetOption("Intacct", "JITSync", "0")
         Session?.Company.SetOption("Intacct", "UseIntacctCustIDs", "0")
-        If Session IsNot Nothing Then Session.Dispose()
-        If User IsNot Nothing Then User.Dispose()
-        If App IsNot Nothing Then App.Close()
+        CloseAll(Session, User, App)
     End Sub
-
-    Private Shared Function Run(Cn As SqlConnection, Sql As String, ParamArray NamesAndValues() As Object) As Object
-        Using Cmd As New SqlCommand(Sql, Cn)
-            For I = 0 To NamesAndValues.Length - 1 Step 2
-                Cmd.Parameters.AddWithValue(CStr(NamesAndValues(I)), NamesAndValues(I + 1))
-            Next
-            Return Cmd.ExecuteScalar()
-        End Using
-    End Function
 
     Private Function NewIntacct(IntacctPassword As String) As IIntacct
         Return Interop.NewIntacct2("admin", IntacctPassword, "DEMO", "", Session)
@@ -61,22 +49,22 @@ Public Class IntacctTests
     <Test>
     Public Sub InvoiceGoesToIntacctAndItsKeyIsWrittenBack()
         Dim Invoice = Guid.NewGuid(), Account = Guid.NewGuid(), Cn = Session.Connections.ConnectionADODotNet
-        Run(Cn, "INSERT INTO tbGLAccount (GUIDAccount, Account, Description, Active) VALUES (@A, '4000', 'Sales', 1)", "@A", Account)
-        Run(Cn, "INSERT INTO tbInvoice (GUIDInvoice, InvoiceNumber, InvoiceDate, CustomerID, SalesTax, FromOther) VALUES (@I, @N, '2026-01-02', 'C1', 0, 0)", "@I", Invoice, "@N", "I" & Invoice.ToString("N").Substring(0, 8))
-        Run(Cn, "INSERT INTO tbInvoiceDetail (GUIDInvoiceDetail, GUIDInvoice, LineType, ProductID, Amount, GUIDSalesAccount) VALUES (NEWID(), @I, 'N', 'Widget', 12.5, @A)", "@I", Invoice, "@A", Account)
+        Exec(Cn, "INSERT INTO tbGLAccount (GUIDAccount, Account, Description, Active) VALUES (@p0, '4000', 'Sales', 1)", Account)
+        Exec(Cn, "INSERT INTO tbInvoice (GUIDInvoice, InvoiceNumber, InvoiceDate, CustomerID, SalesTax, FromOther) VALUES (@p0, @p1, '2026-01-02', 'C1', 0, 0)", Invoice, "I" & Invoice.ToString("N").Substring(0, 8))
+        Exec(Cn, "INSERT INTO tbInvoiceDetail (GUIDInvoiceDetail, GUIDInvoice, LineType, ProductID, Amount, GUIDSalesAccount) VALUES (NEWID(), @p0, 'N', 'Widget', 12.5, @p1)", Invoice, Account)
         NewIntacct("admin-secret").SyncOneInvoiceEntry("I", Invoice.ToString, "", True)
-        Assert.IsInstanceOf(Of Integer)(Run(Cn, "SELECT TxnID FROM tbInvoice WHERE GUIDInvoice=@I", "@I", Invoice))
+        Assert.IsInstanceOf(Of Integer)(Scalar(Cn, "SELECT TxnID FROM tbInvoice WHERE GUIDInvoice=@p0", Invoice))
     End Sub
 
     <Test>
     Public Sub BillGoesToIntacctAndItsKeyIsWrittenBack()
         Dim Bill = Guid.NewGuid(), Vendor = Guid.NewGuid(), Account = Guid.NewGuid(), Cn = Session.Connections.ConnectionADODotNet
-        Run(Cn, "INSERT INTO tbGLAccount (GUIDAccount, Account, Description, Active) VALUES (@A, '5000', 'Purchases', 1)", "@A", Account)
-        Run(Cn, "INSERT INTO tbVendor (GUIDVendor, VendorID, Name) VALUES (@V, 'V1', 'Vendor One')", "@V", Vendor)
-        Run(Cn, "INSERT INTO tbPOInvoice (GUIDPOInvoice, GUIDVendor, InvoiceNumber, InvoiceDate) VALUES (@B, @V, @N, '2026-01-03')", "@B", Bill, "@V", Vendor, "@N", "B" & Bill.ToString("N").Substring(0, 8))
-        Run(Cn, "INSERT INTO tbPOInvoiceDetail (GUIDPOInvoice, LineType, Description, LineAmount, ProductID, GUIDGLExpenseAccount) VALUES (@B, 'N', 'Paper', 40, 'Paper', @A)", "@B", Bill, "@A", Account)
+        Exec(Cn, "INSERT INTO tbGLAccount (GUIDAccount, Account, Description, Active) VALUES (@p0, '5000', 'Purchases', 1)", Account)
+        Exec(Cn, "INSERT INTO tbVendor (GUIDVendor, VendorID, Name) VALUES (@p0, 'V1', 'Vendor One')", Vendor)
+        Exec(Cn, "INSERT INTO tbPOInvoice (GUIDPOInvoice, GUIDVendor, InvoiceNumber, InvoiceDate) VALUES (@p0, @p1, @p2, '2026-01-03')", Bill, Vendor, "B" & Bill.ToString("N").Substring(0, 8))
+        Exec(Cn, "INSERT INTO tbPOInvoiceDetail (GUIDPOInvoice, LineType, Description, LineAmount, ProductID, GUIDGLExpenseAccount) VALUES (@p0, 'N', 'Paper', 40, 'Paper', @p1)", Bill, Account)
         NewIntacct("admin-secret").SyncOneBillEntry("I", Bill.ToString, "", True)
-        Assert.IsInstanceOf(Of Integer)(Run(Cn, "SELECT TxnID FROM tbPOInvoice WHERE GUIDPOInvoice=@B", "@B", Bill))
+        Assert.IsInstanceOf(Of Integer)(Scalar(Cn, "SELECT TxnID FROM tbPOInvoice WHERE GUIDPOInvoice=@p0", Bill))
     End Sub
 
     <Test>
@@ -85,8 +73,8 @@ Public Class IntacctTests
         Sync.SyncARTerms()
         CType(Sync, Intacct).SyncClasses_Full()
         Dim Cn = Session.Connections.ConnectionADODotNet
-        Assert.AreEqual(30, Run(Cn, "SELECT DueDays FROM tbTermsCode WHERE TermsCode='Net 30'"))
-        Assert.AreEqual("Eastern region", Run(Cn, "SELECT Description FROM tbDimension WHERE DimensionType='Class' AND DimensionID='EAST'"))
+        Assert.AreEqual(30, Scalar(Cn, "SELECT DueDays FROM tbTermsCode WHERE TermsCode='Net 30'"))
+        Assert.AreEqual("Eastern region", Scalar(Cn, "SELECT Description FROM tbDimension WHERE DimensionType='Class' AND DimensionID='EAST'"))
     End Sub
 
     <Test>
@@ -115,28 +103,28 @@ Public Class IntacctTests
     Public Sub FullSyncPullsTheAccountsVendorsAndPayments()
         Dim Cn = Session.Connections.ConnectionADODotNet
         NewIntacct("admin-secret").DoSync()
-        Assert.AreEqual("Inventory", Run(Cn, "SELECT Description FROM tbGLAccount WHERE Account='1200'"))
-        Assert.AreEqual("First Vendor", Run(Cn, "SELECT Name FROM tbVendor WHERE VendorID='VEND1'"))
-        Assert.AreEqual(25D, Run(Cn, "SELECT TotalAmount FROM tbCustomerPayment WHERE TxnID=80"))
+        Assert.AreEqual("Inventory", Scalar(Cn, "SELECT Description FROM tbGLAccount WHERE Account='1200'"))
+        Assert.AreEqual("First Vendor", Scalar(Cn, "SELECT Name FROM tbVendor WHERE VendorID='VEND1'"))
+        Assert.AreEqual(25D, Scalar(Cn, "SELECT TotalAmount FROM tbCustomerPayment WHERE TxnID=80"))
     End Sub
 
     <Test>
     Public Sub FirstCopyBringsTheItemsAndInvoices()
         Dim Cn = Session.Connections.ConnectionADODotNet
-        Run(Cn, "DELETE FROM tbProductUnit WHERE Unit='Bag'") ' the copy adds the items' units
+        Exec(Cn, "DELETE FROM tbProductUnit WHERE Unit='Bag'") ' the copy adds the items' units
         NewIntacct("admin-secret").DoCopy()
-        Assert.AreEqual("Bolt", Run(Cn, "SELECT Description FROM tbProduct WHERE ItemKey=7"))
-        Assert.AreEqual("BOLT", Run(Cn, "SELECT d.ProductID FROM tbInvoiceDetail d JOIN tbInvoice i ON i.GUIDInvoice=d.GUIDInvoice WHERE i.TxnID=70"))
+        Assert.AreEqual("Bolt", Scalar(Cn, "SELECT Description FROM tbProduct WHERE ItemKey=7"))
+        Assert.AreEqual("BOLT", Scalar(Cn, "SELECT d.ProductID FROM tbInvoiceDetail d JOIN tbInvoice i ON i.GUIDInvoice=d.GUIDInvoice WHERE i.TxnID=70"))
     End Sub
 
     <Test>
     Public Sub InventoryCostJournalGoesToIntacctAndItsKeyIsWrittenBack()
         Dim Detail = Guid.NewGuid(), Stock = Guid.NewGuid(), Loss = Guid.NewGuid(), Reg = New Random().Next(100000, 999999), Cn = Session.Connections.ConnectionADODotNet
-        Run(Cn, "INSERT INTO tbGLAccount (GUIDAccount, Account, Description, Active) VALUES (@S, '1400', 'Stock', 1), (@L, '5100', 'Shrinkage', 1)", "@S", Stock, "@L", Loss)
-        Run(Cn, "INSERT INTO tbINVTransaction (RegNumber, TransactionNumber, DocumentType, GUIDGLInventoryAccount, GUIDGLOffsetAccount) VALUES (@R, 1, 'A', @S, @L)", "@R", Reg, "@S", Stock, "@L", Loss)
-        Run(Cn, "INSERT INTO tbINVTransactionDetail (GUIDINVTransactionDetail, RegNumber, TransactionNumber, TransactionDate, Amount, Description, PostedToINV) VALUES (@D, @R, 1, '2026-02-01', -15.46, 'Broken', 1)", "@D", Detail, "@R", Reg)
+        Exec(Cn, "INSERT INTO tbGLAccount (GUIDAccount, Account, Description, Active) VALUES (@p0, '1400', 'Stock', 1), (@p1, '5100', 'Shrinkage', 1)", Stock, Loss)
+        Exec(Cn, "INSERT INTO tbINVTransaction (RegNumber, TransactionNumber, DocumentType, GUIDGLInventoryAccount, GUIDGLOffsetAccount) VALUES (@p0, 1, 'A', @p1, @p2)", Reg, Stock, Loss)
+        Exec(Cn, "INSERT INTO tbINVTransactionDetail (GUIDINVTransactionDetail, RegNumber, TransactionNumber, TransactionDate, Amount, Description, PostedToINV) VALUES (@p0, @p1, 1, '2026-02-01', -15.46, 'Broken', 1)", Detail, Reg)
         NewIntacct("admin-secret").SyncJournals()
-        Assert.IsNotNull(Run(Cn, "SELECT j.TxnID FROM tbJournal j JOIN tbINVTransactionDetail d ON d.GUIDJournal=j.GUIDJournal WHERE d.GUIDINVTransactionDetail=@D", "@D", Detail))
+        Assert.IsNotNull(Scalar(Cn, "SELECT j.TxnID FROM tbJournal j JOIN tbINVTransactionDetail d ON d.GUIDJournal=j.GUIDJournal WHERE d.GUIDINVTransactionDetail=@p0", Detail))
     End Sub
 
     <Test>
@@ -145,9 +133,9 @@ Public Class IntacctTests
         Sync.SyncDepartments_Full()
         Sync.SyncLocations_Full()
         Sync.SyncProjects_Full()
-        Assert.AreEqual("Sales", Run(Cn, "SELECT Description FROM tbDimension WHERE DimensionType='Department' AND DimensionID='SALES'"))
-        Assert.AreEqual("Head office", Run(Cn, "SELECT Description FROM tbDimension WHERE DimensionType='Location' AND DimensionID='HQ'"))
-        Assert.AreEqual("Rollout", Run(Cn, "SELECT Description FROM tbDimension WHERE DimensionType='Project' AND DimensionID='ROLLOUT'"))
+        Assert.AreEqual("Sales", Scalar(Cn, "SELECT Description FROM tbDimension WHERE DimensionType='Department' AND DimensionID='SALES'"))
+        Assert.AreEqual("Head office", Scalar(Cn, "SELECT Description FROM tbDimension WHERE DimensionType='Location' AND DimensionID='HQ'"))
+        Assert.AreEqual("Rollout", Scalar(Cn, "SELECT Description FROM tbDimension WHERE DimensionType='Project' AND DimensionID='ROLLOUT'"))
     End Sub
 
     <Test>
@@ -155,7 +143,7 @@ Public Class IntacctTests
         Dim Sync = NewIntacct("admin-secret")
         Sync.CopyCompanyInfo()
         CType(Sync, Intacct).CopyCompanyPrefs()
-        Assert.AreEqual("Demo Company", Run(Session.Connections.ConnectionADODotNet, "SELECT Name FROM tbSystem"))
+        Assert.AreEqual("Demo Company", Scalar(Session.Connections.ConnectionADODotNet, "SELECT Name FROM tbSystem"))
         Assert.IsTrue(Session.Company.GetOptionBool("Intacct", "JITSync"))
         Assert.IsTrue(Session.Company.GetOptionBool("Intacct", "UseIntacctCustIDs"))
     End Sub
@@ -169,7 +157,7 @@ Public Class IntacctTests
         Customer.Name = "Just In Time"
         Customer.Update()
         StringAssert.DoesNotStartWith(ChrW(1), Customer.CustId)
-        Assert.AreEqual(Customer.CustId, Run(Session.Connections.ConnectionADODotNet, "SELECT CustId FROM tbCustomer WHERE GUIDCustomer=@G", "@G", New Guid(Customer.GUIDCustomer)))
+        Assert.AreEqual(Customer.CustId, Scalar(Session.Connections.ConnectionADODotNet, "SELECT CustId FROM tbCustomer WHERE GUIDCustomer=@p0", New Guid(Customer.GUIDCustomer)))
     End Sub
 
 End Class

@@ -22,49 +22,36 @@ Public Class InventoryTests
     Public Sub OpenSession()
         Dim Folder = MakeInstallationFolder("InventoryTests", CompanyID)
         Interop = New ComInterop
-        App = Interop.NewApplication2(Interop.NewApplicationConfiguration3("Acctivate", "1.0", Folder), ENAllocApplicationLicense.ALLOCATION)
+        App = OpenApplication(Interop, Folder)
         AddUser(App, CompanyID, Logon, Password)
-        Execute("INSERT INTO tbWarehouse (GUIDWarehouse, WarehouseID, Description, Active, MaintainInventory) VALUES (@G, @ID, 'Inventory Tests', 1, 1)", "@G", Warehouse, "@ID", "IT" & Warehouse.ToString("N").Substring(0, 6))
-        Execute("INSERT INTO tbWarehouse (GUIDWarehouse, WarehouseID, Description, Active, MaintainInventory) VALUES (@G, @ID, 'Inventory Tests 2', 1, 1)", "@G", ToWarehouse, "@ID", "IT" & ToWarehouse.ToString("N").Substring(0, 6))
-        For Each NumberType In {"Inventory", "Trace"}
-            Execute("INSERT INTO tbNumbers (NumberType, Prefix, NextNumber, LowNumber, HighNumber, NoWrap) SELECT @T, '', 1, 1, 999999, 1 WHERE NOT EXISTS (SELECT * FROM tbNumbers WHERE NumberType = @T)", "@T", NumberType)
-        Next
-        User = CType(App.OpenUser(CompanyID, Logon, Password, Environment.MachineName, True), User)
+        Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
+            Exec(Cn, "INSERT INTO tbWarehouse (GUIDWarehouse, WarehouseID, Description, Active, MaintainInventory) VALUES (@p0, @p1, 'Inventory Tests', 1, 1)", Warehouse, "IT" & Warehouse.ToString("N").Substring(0, 6))
+            Exec(Cn, "INSERT INTO tbWarehouse (GUIDWarehouse, WarehouseID, Description, Active, MaintainInventory) VALUES (@p0, @p1, 'Inventory Tests 2', 1, 1)", ToWarehouse, "IT" & ToWarehouse.ToString("N").Substring(0, 6))
+            For Each NumberType In {"Inventory", "Trace"}
+                Exec(Cn, "INSERT INTO tbNumbers (NumberType, Prefix, NextNumber, LowNumber, HighNumber, NoWrap) SELECT @p0, '', 1, 1, 999999, 1 WHERE NOT EXISTS (SELECT * FROM tbNumbers WHERE NumberType = @p0)", NumberType)
+            Next
+        End Using
+        User = OpenUser(App, CompanyID, Logon, Password)
         Session = CType(User.OpenSession(), Session)
     End Sub
 
     <OneTimeTearDown>
     Public Sub CloseApplication()
-        If Session IsNot Nothing Then Session.Dispose()
-        If User IsNot Nothing Then User.Dispose()
-        If App IsNot Nothing Then App.Close()
-    End Sub
-
-    Private Sub Execute(ByVal Sql As String, ParamArray NamesAndValues() As Object)
-        Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
-            Using Cmd As New Data.SqlClient.SqlCommand(Sql, Cn)
-                For i = 0 To NamesAndValues.Length - 1 Step 2
-                    Cmd.Parameters.AddWithValue(CStr(NamesAndValues(i)), NamesAndValues(i + 1))
-                Next
-                Cmd.ExecuteNonQuery()
-            End Using
-        End Using
+        CloseAll(Session, User, App)
     End Sub
 
     ' A product stocked in the test warehouse, costed FIFO, with the control type given (S, L or #).
     Private Function NewProduct(Optional ByVal ControlType As String = "S") As Guid
         Dim GUIDProduct = Guid.NewGuid()
-        Execute("INSERT INTO tbProduct (GUIDProduct, ProductID, Description, Unit, CostMethod, InventoryControlType, MaintainInventoryType, Status) VALUES (@P, @ID, 'Inventory test item', 'ea', 'F', @T, 1, 1);" &
-                "INSERT INTO tbProductWarehouse (GUIDProduct, GUIDWarehouse, Location) VALUES (@P, @W, 'A1')",
-                "@P", GUIDProduct, "@ID", "IT" & GUIDProduct.ToString("N").Substring(0, 8), "@T", ControlType, "@W", Warehouse)
+        Exec(Session.Connections.ConnectionADODotNet, "INSERT INTO tbProduct (GUIDProduct, ProductID, Description, Unit, CostMethod, InventoryControlType, MaintainInventoryType, Status) VALUES (@p0, @p1, 'Inventory test item', 'ea', 'F', @p2, 1, 1);" &
+                "INSERT INTO tbProductWarehouse (GUIDProduct, GUIDWarehouse, Location) VALUES (@p0, @p3, 'A1')", GUIDProduct, "IT" & GUIDProduct.ToString("N").Substring(0, 8), ControlType, Warehouse)
         Return GUIDProduct
     End Function
 
     ' A product assembled (type A) in the test warehouse from Quantity of the component.
     Private Function NewAssembledProduct(ByVal Component As Guid, ByVal Quantity As Decimal) As Guid
         Dim Assembled = NewProduct()
-        Execute("UPDATE tbProduct SET AssemblyType = 'A' WHERE GUIDProduct = @P; INSERT INTO tbProductComponent (GUIDProduct, ComponentGUIDProduct, GUIDComponentWarehouse, ComponentType, Quantity, VariableQuantity, Sequence) VALUES (@P, @C, @W, 'P', @Q, 0, 1)",
-                "@P", Assembled, "@C", Component, "@W", Warehouse, "@Q", Quantity)
+        Exec(Session.Connections.ConnectionADODotNet, "UPDATE tbProduct SET AssemblyType = 'A' WHERE GUIDProduct = @p0; INSERT INTO tbProductComponent (GUIDProduct, ComponentGUIDProduct, GUIDComponentWarehouse, ComponentType, Quantity, VariableQuantity, Sequence) VALUES (@p0, @p1, @p2, 'P', @p3, 0, 1)", Assembled, Component, Warehouse, Quantity)
         Return Assembled
     End Function
 
@@ -76,10 +63,9 @@ Public Class InventoryTests
     ' transaction in the test warehouse, one line of the product with the column given set.
     Private Function StoredSession(ByVal Source As String, ByVal GUIDProduct As Guid, ByVal Column As String, ByVal Value As Decimal) As Integer
         Dim RegNumber = CInt(App.OpenCompanyConnectionInformation(CompanyID).GetNextNumber("Inventory"))
-        Execute("INSERT INTO tbINVRegister (GUIDINVRegister, RegNumber, RegDate, TransactionDate, Source, OpenedBy, TransactionPeriod, TransactionYear) VALUES (NEWID(), @R, @D, @D, @S, @U, 1, 2000);" &
-                "INSERT INTO tbINVTransaction (GUIDINVTransaction, RegNumber, TransactionNumber, GUIDWarehouse, DocumentType) VALUES (NEWID(), @R, 1, @W, @S);" &
-                "INSERT INTO tbINVTransactionDetail (RegNumber, TransactionNumber, TransactionType, GUIDProduct, Unit, TransactionLine, " & Column & ") VALUES (@R, 1, @S, @P, 'ea', 1, @V)",
-                "@R", RegNumber, "@D", Today, "@S", Source, "@U", Logon, "@W", Warehouse, "@P", GUIDProduct, "@V", Value)
+        Exec(Session.Connections.ConnectionADODotNet, "INSERT INTO tbINVRegister (GUIDINVRegister, RegNumber, RegDate, TransactionDate, Source, OpenedBy, TransactionPeriod, TransactionYear) VALUES (NEWID(), @p0, @p1, @p1, @p2, @p3, 1, 2000);" &
+                "INSERT INTO tbINVTransaction (GUIDINVTransaction, RegNumber, TransactionNumber, GUIDWarehouse, DocumentType) VALUES (NEWID(), @p0, 1, @p4, @p2);" &
+                "INSERT INTO tbINVTransactionDetail (RegNumber, TransactionNumber, TransactionType, GUIDProduct, Unit, TransactionLine, " & Column & ") VALUES (@p0, 1, @p2, @p5, 'ea', 1, @p6)", RegNumber, Today, Source, Logon, Warehouse, GUIDProduct, Value)
         Return RegNumber
     End Function
 
@@ -87,10 +73,9 @@ Public Class InventoryTests
     ' yet balanced; returns its GUID.
     Private Function NewPurchaseOrder(ByVal PONumber As String, ByVal GUIDProduct As Guid, ByVal Quantity As Decimal, ByVal Price As Decimal, Optional ByVal GUIDTaxCode As Object = Nothing) As Guid
         Dim GUIDPO = Guid.NewGuid(), Vendor = Guid.NewGuid()
-        Execute("INSERT INTO tbVendor (GUIDVendor, VendorID, Name, Active) VALUES (@V, @N, 'Test Supplier', 1);" &
-                "INSERT INTO tbPO (GUIDPO, PONumber, GUIDVendor, GUIDWarehouse, ExchangeRate, TaxIncluded) VALUES (@PO, @N, @V, @W, 1, 0);" &
-                "INSERT INTO tbPODetail (GUIDPO, GUIDProduct, LineNumber, LineType, QuantityOrdered, DisplayUnitFactor, PriceRequested, DisplayPrice, DisplayAmount, LineAmount, AmountApproved, GUIDTaxCode, Complete) VALUES (@PO, @P, 1, 'P', @Q, 1, @Price, @Price, @A, @A, @A, @T, 0)",
-                "@V", Vendor, "@N", PONumber, "@PO", GUIDPO, "@W", Warehouse, "@P", GUIDProduct, "@Q", Quantity, "@Price", Price, "@A", Quantity * Price, "@T", If(GUIDTaxCode, DBNull.Value))
+        Exec(Session.Connections.ConnectionADODotNet, "INSERT INTO tbVendor (GUIDVendor, VendorID, Name, Active) VALUES (@p0, @p1, 'Test Supplier', 1);" &
+                "INSERT INTO tbPO (GUIDPO, PONumber, GUIDVendor, GUIDWarehouse, ExchangeRate, TaxIncluded) VALUES (@p2, @p1, @p0, @p3, 1, 0);" &
+                "INSERT INTO tbPODetail (GUIDPO, GUIDProduct, LineNumber, LineType, QuantityOrdered, DisplayUnitFactor, PriceRequested, DisplayPrice, DisplayAmount, LineAmount, AmountApproved, GUIDTaxCode, Complete) VALUES (@p2, @p4, 1, 'P', @p5, 1, @p6, @p6, @p7, @p7, @p7, @p8, 0)", Vendor, PONumber, GUIDPO, Warehouse, GUIDProduct, Quantity, Price, Quantity * Price, If(GUIDTaxCode, DBNull.Value))
         Return GUIDPO
     End Function
 
@@ -136,7 +121,7 @@ Public Class InventoryTests
     <Test>
     Public Sub TransferMovesStockToTheOtherWarehouse()
         Dim Product = NewProduct()
-        Execute("INSERT INTO tbProductWarehouse (GUIDProduct, GUIDWarehouse, Location) VALUES (@P, @W, 'B1')", "@P", Product, "@W", ToWarehouse)
+        Exec(Session.Connections.ConnectionADODotNet, "INSERT INTO tbProductWarehouse (GUIDProduct, GUIDWarehouse, Location) VALUES (@p0, @p1, 'B1')", Product, ToWarehouse)
         Receive(Product, 10D, 3D)
         Dim Transfer As New InventoryTransferSession(Session)
         Dim Transaction = Transfer.CreateTransaction()
@@ -172,7 +157,7 @@ Public Class InventoryTests
         Dim Product = NewProduct()
         Receive(Product, 10D, 2D)
         Dim RegNumber = StoredSession("C", Product, "PhysicalCount", 8D)
-        Execute("UPDATE tbINVTransactionDetail SET FreezeCount = 10 WHERE RegNumber = @R", "@R", RegNumber)
+        Exec(Session.Connections.ConnectionADODotNet, "UPDATE tbINVTransactionDetail SET FreezeCount = 10 WHERE RegNumber = @p0", RegNumber)
         Inventory.PostInventoryTransaction(Session, RegNumber, Nothing)
         Assert.AreEqual(8D, OnHand(Product))
     End Sub
@@ -293,8 +278,8 @@ Public Class InventoryTests
     <Test>
     Public Sub PurchaseOrderTaxIsRecomputedAtThePurchaseRate()
         Dim Category = Guid.NewGuid(), TaxID = Guid.NewGuid(), TaxCode = Guid.NewGuid()
-        Execute("INSERT INTO tbTaxID (GUIDTaxID, TaxID, TaxRate, Active) VALUES (@I, 'VAT20', 20, 1); INSERT INTO tbTaxCatDefinition (GUIDTaxCategory, GUIDTaxID) VALUES (@C, @I);" &
-                "INSERT INTO tbTaxCode (GUIDTaxCode, Name, Active, Taxable, PurchaseGUIDTaxCategory) VALUES (@T, 'V20', 1, 1, @C)", "@I", TaxID, "@C", Category, "@T", TaxCode)
+        Exec(Session.Connections.ConnectionADODotNet, "INSERT INTO tbTaxID (GUIDTaxID, TaxID, TaxRate, Active) VALUES (@p0, 'VAT20', 20, 1); INSERT INTO tbTaxCatDefinition (GUIDTaxCategory, GUIDTaxID) VALUES (@p1, @p0);" &
+                "INSERT INTO tbTaxCode (GUIDTaxCode, Name, Active, Taxable, PurchaseGUIDTaxCategory) VALUES (@p2, 'V20', 1, 1, @p1)", TaxID, Category, TaxCode)
         Dim GUIDPO = NewPurchaseOrder("PO" & Guid.NewGuid().ToString("N").Substring(0, 8), NewProduct(), 4D, 25D, TaxCode)
         Session.Company.SetOption("System", "CountryEdition", "UK")
         Try
@@ -330,11 +315,10 @@ Public Class InventoryTests
     <Test>
     Public Sub ShipmentIsViewedWithItsOrdersAndPacks()
         Dim GUIDShipment = Guid.NewGuid(), ShipmentOrder = Guid.NewGuid(), Pack = Guid.NewGuid()
-        Execute("INSERT INTO tbShipment (GUIDShipment, ShipmentNumber, ShipmentStatus, ShipmentDate) VALUES (@S, 'SH-1', 'O', @D);" &
-                "INSERT INTO tbShipmentOrder (GUIDShipmentOrder, GUIDShipment, GUIDOrder) VALUES (@O, @S, NEWID());" &
-                "INSERT INTO tbShipmentPack (GUIDShipmentPack, GUIDShipment, PackNumber, QtyShipped) VALUES (@P, @S, 1, 3);" &
-                "INSERT INTO tbShipmentItem (GUIDShipmentOrder, GUIDShipmentPack, LineNumber, QtyShipped) VALUES (@O, @P, 1, 3)",
-                "@S", GUIDShipment, "@O", ShipmentOrder, "@P", Pack, "@D", Today)
+        Exec(Session.Connections.ConnectionADODotNet, "INSERT INTO tbShipment (GUIDShipment, ShipmentNumber, ShipmentStatus, ShipmentDate) VALUES (@p0, 'SH-1', 'O', @p3);" &
+                "INSERT INTO tbShipmentOrder (GUIDShipmentOrder, GUIDShipment, GUIDOrder) VALUES (@p1, @p0, NEWID());" &
+                "INSERT INTO tbShipmentPack (GUIDShipmentPack, GUIDShipment, PackNumber, QtyShipped) VALUES (@p2, @p0, 1, 3);" &
+                "INSERT INTO tbShipmentItem (GUIDShipmentOrder, GUIDShipmentPack, LineNumber, QtyShipped) VALUES (@p1, @p2, 1, 3)", GUIDShipment, ShipmentOrder, Pack, Today)
         Dim Shipment = Documents.Shipment.Load(Session, GUIDShipment)
         Assert.AreEqual("SH-1", Shipment.ShipmentNumber)
         Assert.AreEqual(1, Shipment.Data.ShipmentOrderTable.Rows.Count)
@@ -383,9 +367,8 @@ Public Class InventoryTests
     <Test>
     Public Sub WorkOrderForABackorderBecomesAnAssemblySession()
         Dim Component = NewProduct(), Assembled = NewAssembledProduct(Component, 2D), GUIDOrder = Guid.NewGuid()
-        Execute("INSERT INTO tbOrders (GUIDOrder, OrderNumber, Type, OrderStatus) VALUES (@O, @N, 'O', 'S');" &
-                "INSERT INTO tbOrderDetail (GUIDOrderDetail, GUIDOrder, LineNumber, LineType, GUIDProduct, GUIDWarehouse, QtyOrdered, QtyBackordered) VALUES (NEWID(), @O, 1, 'P', @P, @W, 3, 3)",
-                "@O", GUIDOrder, "@N", "WO" & GUIDOrder.ToString("N").Substring(0, 8), "@P", Assembled, "@W", Warehouse)
+        Exec(Session.Connections.ConnectionADODotNet, "INSERT INTO tbOrders (GUIDOrder, OrderNumber, Type, OrderStatus) VALUES (@p0, @p1, 'O', 'S');" &
+                "INSERT INTO tbOrderDetail (GUIDOrderDetail, GUIDOrder, LineNumber, LineType, GUIDProduct, GUIDWarehouse, QtyOrdered, QtyBackordered) VALUES (NEWID(), @p0, 1, 'P', @p2, @p3, 3, 3)", GUIDOrder, "WO" & GUIDOrder.ToString("N").Substring(0, 8), Assembled, Warehouse)
         Dim WorkOrders = CType(Interop.NewWorkOrderDataSet(Session), WorkOrderDataSet)
         WorkOrders.Resync(True)
         Dim Row = CType(WorkOrders.Table, DataTable).Select("GUIDProduct = '" & Assembled.ToString & "'").Single()

@@ -1,4 +1,3 @@
-Imports System.Data.SqlClient
 Imports ACCTivateApp.ACCTivate
 Imports ACCTivateApp.ACCTivate.Documents
 Imports ACCTivateApp.ACCTivateAppInterfaces
@@ -25,9 +24,9 @@ Public Class OrderTests
     Public Sub OpenSession()
         Dim Folder = MakeInstallationFolder("OrderTests", CompanyID)
         Interop = New ComInterop
-        App = Interop.NewApplication2(Interop.NewApplicationConfiguration3("Acctivate", "1.0", Folder), ENAllocApplicationLicense.ALLOCATION)
+        App = OpenApplication(Interop, Folder)
         AddUser(App, CompanyID, Logon, Password)
-        User = CType(App.OpenUser(CompanyID, Logon, Password, Environment.MachineName, True), User)
+        User = OpenUser(App, CompanyID, Logon, Password)
         Session = CType(User.OpenSession(), Session)
         Dim Suffix = Guid.NewGuid().ToString("N").Substring(0, 8)
         CustID = "OT" & Suffix
@@ -55,18 +54,7 @@ Public Class OrderTests
 
     <OneTimeTearDown>
     Public Sub CloseApplication()
-        If Session IsNot Nothing Then Session.Dispose()
-        If User IsNot Nothing Then User.Dispose()
-        If App IsNot Nothing Then App.Close()
-    End Sub
-
-    Private Shared Sub Exec(ByVal Cn As SqlConnection, ByVal Sql As String, ByVal ParamArray Values() As Object)
-        Using Cmd As New SqlCommand(Sql, Cn)
-            For i = 0 To Values.Length - 1
-                Cmd.Parameters.AddWithValue("@p" & i, Values(i))
-            Next
-            Cmd.ExecuteNonQuery()
-        End Using
+        CloseAll(Session, User, App)
     End Sub
 
     Private Function NewOrder(ByVal Quantity As Decimal) As SalesOrder

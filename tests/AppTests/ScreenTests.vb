@@ -20,17 +20,15 @@ Public Class ScreenTests
     Public Sub OpenSession()
         Folder = MakeInstallationFolder("ScreenTests", CompanyID)
         Interop = New ComInterop
-        App = Interop.NewApplication2(Interop.NewApplicationConfiguration3("Acctivate", "1.0", Folder), ENAllocApplicationLicense.ALLOCATION)
+        App = OpenApplication(Interop, Folder)
         AddUser(App, CompanyID, Logon, Password)
-        User = CType(App.OpenUser(CompanyID, Logon, Password, Environment.MachineName, True), User)
+        User = OpenUser(App, CompanyID, Logon, Password)
         Session = CType(User.OpenSession(), Session)
     End Sub
 
     <OneTimeTearDown>
     Public Sub CloseApplication()
-        If Session IsNot Nothing Then Session.Dispose()
-        If User IsNot Nothing Then User.Dispose()
-        If App IsNot Nothing Then App.Close()
+        CloseAll(Session, User, App)
     End Sub
 
     <SetUp>

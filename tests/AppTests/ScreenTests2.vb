@@ -21,24 +21,19 @@ Public Class ScreenTests2
     <OneTimeSetUp>
     Public Sub OpenSession()
         Interop = New ComInterop
-        App = Interop.NewApplication2(Interop.NewApplicationConfiguration3("Acctivate", "1.0", MakeInstallationFolder("ScreenTests2", CompanyID)), ENAllocApplicationLicense.ALLOCATION)
+        App = OpenApplication(Interop, MakeInstallationFolder("ScreenTests2", CompanyID))
         AddUser(App, CompanyID, Logon, Password)
         ' The administrator's grant that the void screen asks for.
         Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
-            Using Cmd As New Data.SqlClient.SqlCommand("INSERT INTO tbAccessPermission (GUIDAccess, PermissionGroup, Permission, [Option]) SELECT GUIDAccess, 'Inventory', 'VoidTransaction', 'Y' FROM tbAccess WHERE ID = @ID", Cn)
-                Cmd.Parameters.AddWithValue("@ID", Logon)
-                Cmd.ExecuteNonQuery()
-            End Using
+            Exec(Cn, "INSERT INTO tbAccessPermission (GUIDAccess, PermissionGroup, Permission, [Option]) SELECT GUIDAccess, 'Inventory', 'VoidTransaction', 'Y' FROM tbAccess WHERE ID = @p0", Logon)
         End Using
-        User = CType(App.OpenUser(CompanyID, Logon, Password, Environment.MachineName, True), User)
+        User = OpenUser(App, CompanyID, Logon, Password)
         Session = CType(User.OpenSession(), Session)
     End Sub
 
     <OneTimeTearDown>
     Public Sub CloseApplication()
-        If Session IsNot Nothing Then Session.Dispose()
-        If User IsNot Nothing Then User.Dispose()
-        If App IsNot Nothing Then App.Close()
+        CloseAll(Session, User, App)
     End Sub
 
     <TearDown>
@@ -48,22 +43,13 @@ Public Class ScreenTests2
         Next
     End Sub
 
-    Private Sub Execute(ByVal Sql As String, ParamArray NamesAndValues() As Object)
-        Using Cmd As New Data.SqlClient.SqlCommand(Sql, Session.Connections.ConnectionADODotNet)
-            For i = 0 To NamesAndValues.Length - 1 Step 2
-                Cmd.Parameters.AddWithValue(CStr(NamesAndValues(i)), NamesAndValues(i + 1))
-            Next
-            Cmd.ExecuteNonQuery()
-        End Using
-    End Sub
-
     ' An order saved as the order screen saves it: a customer, and a line of each product given
     ' (stocked in a warehouse that allows picklists) with its quantity.
     Private Function NewOrder(ByVal ParamArray ProductsAndQuantities() As Object) As SalesOrder
         Dim Suffix = Guid.NewGuid().ToString("N").Substring(0, 8), Warehouse = Guid.NewGuid(), Branch = Guid.NewGuid()
-        Execute("INSERT INTO tbNumbers (NumberType, Prefix, NextNumber, LowNumber, HighNumber, NoWrap) SELECT T, P, 1, 1, 99999, 0 FROM (SELECT 'SalesOrder' AS T, 'O' AS P UNION ALL SELECT 'Picklist', 'P') n WHERE NOT EXISTS (SELECT * FROM tbNumbers WHERE NumberType = n.T);" &
-                "INSERT INTO tbWarehouse (GUIDWarehouse, WarehouseID, Description, MaintainInventory, AllowPicklists, Active) VALUES (@W, @WID, 'Screen tests', 1, 1, 1);" &
-                "INSERT INTO tbBranch (GUIDBranch, BranchID, Name) VALUES (@B, @WID, 'Screen tests')", "@W", Warehouse, "@WID", "W" & Suffix, "@B", Branch)
+        Exec(Session.Connections.ConnectionADODotNet, "INSERT INTO tbNumbers (NumberType, Prefix, NextNumber, LowNumber, HighNumber, NoWrap) SELECT T, P, 1, 1, 99999, 0 FROM (SELECT 'SalesOrder' AS T, 'O' AS P UNION ALL SELECT 'Picklist', 'P') n WHERE NOT EXISTS (SELECT * FROM tbNumbers WHERE NumberType = n.T);" &
+                "INSERT INTO tbWarehouse (GUIDWarehouse, WarehouseID, Description, MaintainInventory, AllowPicklists, Active) VALUES (@p0, @p1, 'Screen tests', 1, 1, 1);" &
+                "INSERT INTO tbBranch (GUIDBranch, BranchID, Name) VALUES (@p2, @p1, 'Screen tests')", Warehouse, "W" & Suffix, Branch)
         Session.Company.RefreshInPlace()
         Dim Customer = CType(Interop.NewCustomer(Session), Customer)
         Customer.CustId = "C" & Suffix
@@ -73,10 +59,9 @@ Public Class ScreenTests2
         Order.GUIDBranch = Branch.ToString("B").ToUpper()
         For i = 0 To ProductsAndQuantities.Length - 1 Step 2
             Dim Product = Guid.NewGuid()
-            Execute("INSERT INTO tbProduct (GUIDProduct, ProductID, Description, MaintainInventoryType, Unit, ListPrice, Status) VALUES (@P, @ID, 'Screen item', 1, 'EA', 2.5, 1);" &
-                    "INSERT INTO tbProductWarehouse (GUIDProduct, GUIDWarehouse, Deleted) VALUES (@P, @W, 0);" &
-                    "INSERT INTO tbINVTransactionDetail (GUIDINVTransactionDetail, TransactionType, GUIDProduct, ProductID, GUIDWarehouse, Quantity, PostedToINV) VALUES (NEWID(), 'R', @P, @ID, @W, 100, 1)",
-                    "@P", Product, "@ID", ProductsAndQuantities(i), "@W", Warehouse)
+            Exec(Session.Connections.ConnectionADODotNet, "INSERT INTO tbProduct (GUIDProduct, ProductID, Description, MaintainInventoryType, Unit, ListPrice, Status) VALUES (@p0, @p1, 'Screen item', 1, 'EA', 2.5, 1);" &
+                    "INSERT INTO tbProductWarehouse (GUIDProduct, GUIDWarehouse, Deleted) VALUES (@p0, @p2, 0);" &
+                    "INSERT INTO tbINVTransactionDetail (GUIDINVTransactionDetail, TransactionType, GUIDProduct, ProductID, GUIDWarehouse, Quantity, PostedToINV) VALUES (NEWID(), 'R', @p0, @p1, @p2, 100, 1)", Product, ProductsAndQuantities(i), Warehouse)
             Dim Line = Order.CreateSalesOrderDetail()
             Line.ProductID = CStr(ProductsAndQuantities(i))
             Line.QtyOrdered = CDec(ProductsAndQuantities(i + 1))
@@ -93,9 +78,8 @@ Public Class ScreenTests2
     ' placed yet.
     Private Function WarehouseWithLayout() As Guid
         Dim Warehouse = Guid.NewGuid()
-        Execute("INSERT INTO tbWarehouse (GUIDWarehouse, WarehouseID, Description, Active) VALUES (@W, @ID, 'Layout', 1);" &
-                "INSERT INTO tbWHLocation (GUIDWHLocation, GUIDWarehouse, Description, Sequence, Active) VALUES (NEWID(), @W, 'A1', 1, 1), (NEWID(), @W, 'A2', 2, 1), (NEWID(), @W, 'B1', 3, 1)",
-                "@W", Warehouse, "@ID", "L" & Warehouse.ToString("N").Substring(0, 8))
+        Exec(Session.Connections.ConnectionADODotNet, "INSERT INTO tbWarehouse (GUIDWarehouse, WarehouseID, Description, Active) VALUES (@p0, @p1, 'Layout', 1);" &
+                "INSERT INTO tbWHLocation (GUIDWHLocation, GUIDWarehouse, Description, Sequence, Active) VALUES (NEWID(), @p0, 'A1', 1, 1), (NEWID(), @p0, 'A2', 2, 1), (NEWID(), @p0, 'B1', 3, 1)", Warehouse, "L" & Warehouse.ToString("N").Substring(0, 8))
         Session.Company.RefreshInPlace()
         Dim Layout As New WarehouseLayout
         Layout.Company = Session.Company
@@ -106,14 +90,14 @@ Public Class ScreenTests2
             Layout.Add(New WHLocationCanvasItem(Layout, New Drawing.PointF(Record.Sequence * 40, 5), Layout.Font, Record))
         Next
         Layout.FindPathPoints()
-        Execute("UPDATE tbWarehouse SET Layout = @X WHERE GUIDWarehouse = @W", "@X", Layout.ToXml(), "@W", Warehouse)
+        Exec(Session.Connections.ConnectionADODotNet, "UPDATE tbWarehouse SET Layout = @p0 WHERE GUIDWarehouse = @p1", Layout.ToXml(), Warehouse)
         Session.Company.RefreshInPlace()
         Return Warehouse
     End Function
 
     ' A register number as the inventory screens take one.
     Private Function NextRegNumber() As Integer
-        Execute("INSERT INTO tbNumbers (NumberType, Prefix, NextNumber, LowNumber, HighNumber, NoWrap) SELECT 'Inventory', '', 1, 1, 999999, 1 WHERE NOT EXISTS (SELECT * FROM tbNumbers WHERE NumberType = 'Inventory')")
+        Exec(Session.Connections.ConnectionADODotNet, "INSERT INTO tbNumbers (NumberType, Prefix, NextNumber, LowNumber, HighNumber, NoWrap) SELECT 'Inventory', '', 1, 1, 999999, 1 WHERE NOT EXISTS (SELECT * FROM tbNumbers WHERE NumberType = 'Inventory')")
         Return CInt(App.OpenCompanyConnectionInformation(CompanyID).GetNextNumber("Inventory"))
     End Function
 
@@ -186,8 +170,8 @@ Public Class ScreenTests2
     <Test>
     Public Sub ButtonBarShowsAButtonPerWorkflowStatus()
         Dim Status = "ST" & Guid.NewGuid().ToString("N").Substring(0, 6)
-        Execute("INSERT INTO tbWorkFlowStatus (WorkFlowStatus, SortOrder) SELECT 'A', 1 WHERE NOT EXISTS (SELECT * FROM tbWorkFlowStatus WHERE WorkFlowStatus = 'A');" &
-                "INSERT INTO tbOrderWorkFlowStatus (GUIDOrderWorkFlowStatus, Description, WorkFlowStatus) VALUES (NEWID(), @D, 'A')", "@D", Status)
+        Exec(Session.Connections.ConnectionADODotNet, "INSERT INTO tbWorkFlowStatus (WorkFlowStatus, SortOrder) SELECT 'A', 1 WHERE NOT EXISTS (SELECT * FROM tbWorkFlowStatus WHERE WorkFlowStatus = 'A');" &
+                "INSERT INTO tbOrderWorkFlowStatus (GUIDOrderWorkFlowStatus, Description, WorkFlowStatus) VALUES (NEWID(), @p0, 'A')", Status)
         Dim Bars = CType(Interop.NewOrderManagementBars(Session), OrderManagementBars)
         Dim Bar = Show(New ButtonBarControl)
         Bar.DataSource = Bars.LoadSystemBar(New Guid(OrderManagementBars.GUIDDOCUMENTMGMTBAR_WORKFLOW_STATUSES))
@@ -198,10 +182,9 @@ Public Class ScreenTests2
     <Test>
     Public Sub InvVoidShowsAPostedSessionAndVoidsIt()
         Dim RegNumber As Integer = NextRegNumber()
-        Execute("INSERT INTO tbINVRegister (GUIDINVRegister, RegNumber, RegDate, TransactionDate, Source, OpenedBy, PostedToINV) VALUES (NEWID(), @R, @D, @D, 'A', @U, 1);" &
-                "INSERT INTO tbINVTransaction (GUIDINVTransaction, RegNumber, TransactionNumber, DocumentType, PostedToINV) VALUES (NEWID(), @R, 1, 'A', 1);" &
-                "INSERT INTO tbINVTransactionDetail (GUIDINVTransactionDetail, RegNumber, TransactionNumber, TransactionType, ProductID, Quantity, Unit, TransactionDate, PostedToINV) VALUES (NEWID(), @R, 1, 'A', 'VOID1', 3, 'ea', @D, 1)",
-                "@R", RegNumber, "@D", Today, "@U", Logon)
+        Exec(Session.Connections.ConnectionADODotNet, "INSERT INTO tbINVRegister (GUIDINVRegister, RegNumber, RegDate, TransactionDate, Source, OpenedBy, PostedToINV) VALUES (NEWID(), @p0, @p1, @p1, 'A', @p2, 1);" &
+                "INSERT INTO tbINVTransaction (GUIDINVTransaction, RegNumber, TransactionNumber, DocumentType, PostedToINV) VALUES (NEWID(), @p0, 1, 'A', 1);" &
+                "INSERT INTO tbINVTransactionDetail (GUIDINVTransactionDetail, RegNumber, TransactionNumber, TransactionType, ProductID, Quantity, Unit, TransactionDate, PostedToINV) VALUES (NEWID(), @p0, 1, 'A', 'VOID1', 3, 'ea', @p1, 1)", RegNumber, Today, Logon)
         Dim Void As New InvVoid
         Void.User = User
         AddHandler Void.Exception, Sub(Ex) Console.WriteLine(Ex.ToString())
@@ -217,11 +200,10 @@ Public Class ScreenTests2
     <Test>
     Public Sub TrackAndTraceTracesALotAndSavesTheTrace()
         Dim Product = Guid.NewGuid(), Lot = Guid.NewGuid(), ProductID = "TT" & Product.ToString("N").Substring(0, 8)
-        Execute("INSERT INTO tbProduct (GUIDProduct, ProductID, Description, Unit) VALUES (@P, @ID, 'Traced item', 'ea');" &
+        Exec(Session.Connections.ConnectionADODotNet, "INSERT INTO tbProduct (GUIDProduct, ProductID, Description, Unit) VALUES (@p0, @p2, 'Traced item', 'ea');" &
                 "INSERT INTO tbNumbers (NumberType, Prefix, NextNumber, LowNumber, HighNumber, NoWrap) SELECT 'Trace', 'T', 1, 1, 999999, 1 WHERE NOT EXISTS (SELECT * FROM tbNumbers WHERE NumberType = 'Trace');" &
-                "INSERT INTO tbINVLotSerial (GUIDINVLotSerial, GUIDProduct, Number) VALUES (@L, @P, 'LOT-7');" &
-                "INSERT INTO tbINVTransactionDetail (GUIDINVTransactionDetail, RegNumber, TransactionNumber, TransactionType, GUIDProduct, GUIDINVLotSerial, Quantity, TransactionDate, PostedToINV) VALUES (NEWID(), @R, 1, 'R', @P, @L, 5, @D, 1)",
-                "@P", Product, "@L", Lot, "@ID", ProductID, "@D", Today, "@R", NextRegNumber())
+                "INSERT INTO tbINVLotSerial (GUIDINVLotSerial, GUIDProduct, Number) VALUES (@p1, @p0, 'LOT-7');" &
+                "INSERT INTO tbINVTransactionDetail (GUIDINVTransactionDetail, RegNumber, TransactionNumber, TransactionType, GUIDProduct, GUIDINVLotSerial, Quantity, TransactionDate, PostedToINV) VALUES (NEWID(), @p4, 1, 'R', @p0, @p1, 5, @p3, 1)", Product, Lot, ProductID, Today, NextRegNumber())
         Dim Trace As New TrackAndTrace
         Trace.User = User
         Show(Trace)
@@ -286,9 +268,8 @@ Public Class ScreenTests2
     <Test>
     Public Sub WarehouseLayoutPanelShowsTheHeatOfPicking()
         Dim Warehouse = WarehouseWithLayout()
-        Execute("INSERT INTO tbPicklist (GUIDPicklist, PicklistID, GUIDWarehouse, PicklistStatus, CreatedDate) VALUES (@P, 'HEAT', @W, 'C', @D);" &
-                "INSERT INTO tbPicklistDetail (GUIDPicklistDetail, GUIDPicklist, GUIDWHLocation) SELECT NEWID(), @P, GUIDWHLocation FROM tbWHLocation WHERE GUIDWarehouse = @W AND Description = 'A1'",
-                "@P", Guid.NewGuid(), "@W", Warehouse, "@D", Now)
+        Exec(Session.Connections.ConnectionADODotNet, "INSERT INTO tbPicklist (GUIDPicklist, PicklistID, GUIDWarehouse, PicklistStatus, CreatedDate) VALUES (@p0, 'HEAT', @p1, 'C', @p2);" &
+                "INSERT INTO tbPicklistDetail (GUIDPicklistDetail, GUIDPicklist, GUIDWHLocation) SELECT NEWID(), @p0, GUIDWHLocation FROM tbWHLocation WHERE GUIDWarehouse = @p1 AND Description = 'A1'", Guid.NewGuid(), Warehouse, Now)
         Dim Panel = Show(New WarehouseLayoutPanel)
         Panel.WHLayout.FromWarehouse(Session.Company, Warehouse)
         Panel.ZoomAll()

@@ -29,7 +29,7 @@ Public Class StartTests
 
     <Test>
     Public Sub StartOpensASessionOnTheCompanyDatabase()
-        Using User = App.OpenUser(CompanyID, Logon, Password, Environment.MachineName, True)
+        Using User = OpenUser(App, CompanyID, Logon, Password)
             Using Session = User.OpenSession()
                 Assert.AreEqual(1, Session.Connections.ReturnDataTable("SELECT ID FROM tbAccess WHERE ID='" & Logon & "'", "tbAccess").Rows.Count)
             End Using
@@ -53,10 +53,7 @@ Public Class StartTests
     Public Sub NextNumbersAreSuccessive()
         Dim Info = App.OpenCompanyConnectionInformation(CompanyID)
         Using Cn = Info.OpenDBConnectionADODotNet()
-            Using Cmd As New Data.SqlClient.SqlCommand("DELETE FROM tbNumbers WHERE NumberType=@T; INSERT INTO tbNumbers (NumberType, Prefix, NextNumber, LowNumber, HighNumber, NoWrap) VALUES (@T, 'T', 7, 1, 999, 0)", Cn)
-                Cmd.Parameters.AddWithValue("@T", "StartTests")
-                Cmd.ExecuteNonQuery()
-            End Using
+            Exec(Cn, "DELETE FROM tbNumbers WHERE NumberType=@p0; INSERT INTO tbNumbers (NumberType, Prefix, NextNumber, LowNumber, HighNumber, NoWrap) VALUES (@p0, 'T', 7, 1, 999, 0)", "StartTests")
         End Using
         Assert.AreEqual("T007", Info.GetNextNumber("StartTests"))
         Assert.AreEqual("T008", Info.GetNextNumber("StartTests"))

@@ -1,4 +1,3 @@
-Imports System.Data.SqlClient
 Imports ACCTivateApp.ACCTivate
 Imports ACCTivateApp.ACCTivate.DataExchange
 Imports ACCTivateApp.ACCTivateAppInterfaces
@@ -24,7 +23,7 @@ Public Class SyncTests
     Public Sub MakeCompany()
         Folder = MakeInstallationFolder("SyncTests", CompanyID)
         Interop = New ComInterop
-        App = Interop.NewApplication2(Interop.NewApplicationConfiguration3("Acctivate", "1.0", Folder), ENAllocApplicationLicense.ALLOCATION)
+        App = OpenApplication(Interop, Folder)
         StoreFile = IO.Path.Combine(Folder, "store.xml")
         Dim GUIDTemplate = Guid.NewGuid()
         Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
@@ -38,7 +37,7 @@ Public Class SyncTests
             For Each Table In {"tbImpExpDocumentType", "tbImpExpSubdocument", "tbImpExpDocumentTable", "tbImpExpDocumentColumn", "tbImpExpFileType"}
                 Exec(Cn, "DELETE FROM " & Table & " WHERE DocumentID IN ('web', 'receipt')")
             Next
-            Exec(Cn, "DELETE FROM tbAccess WHERE ID = @p0; INSERT INTO tbAccess (ID, Name, Password, Active) VALUES (@p0, @p0, @p1, 1)", Logon, Password)
+            AddUser(App, CompanyID, Logon, Password)
             Exec(Cn, "DELETE FROM tbProduct WHERE ProductID = 'WIDGET'; INSERT INTO tbProduct (GUIDProduct, ProductID, Description, MaintainInventoryType, Unit, Status) VALUES (NEWID(), 'WIDGET', 'Widget', 1, 'EA', 1)")
             Exec(Cn, "DELETE FROM tbSystemOption WHERE OptionGroup = 'ShoppingCart' AND [Option] = 'SkipOrdersWithWarnings'; INSERT INTO tbSystemOption (OptionGroup, [Option], Value) VALUES ('ShoppingCart', 'SkipOrdersWithWarnings', 'True')")
             For Each Numbers In {"SalesOrder|W", "Inventory|"}
@@ -82,15 +81,13 @@ Public Class SyncTests
 
     Private Function Count(Sql As String) As Integer
         Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
-            Using Cmd As New SqlCommand(Sql, Cn)
-                Return CInt(Cmd.ExecuteScalar())
-            End Using
+            Return CInt(Scalar(Cn, Sql))
         End Using
     End Function
 
     Private Function Sync(ParamArray Orders() As String) As List(Of String)
         IO.File.WriteAllText(StoreFile, "<store><customer id='ALPHA' name='Alpha Inc'/><customer id='BETA' name='Beta LLC'/>" & String.Join("", Orders) & "</store>")
-        Using AppUser = App.OpenUser(CompanyID, Logon, Password, Environment.MachineName, True)
+        Using AppUser = OpenUser(App, CompanyID, Logon, Password)
             Dim Job = DirectCast(Interop.NewWebShoppingCartSync3(AppUser, TemplateID), WebShoppingCartSync)
             Job.StartSync()
             ' The sync runs on its own thread, as the host's progress window polls it.
@@ -138,7 +135,7 @@ Public Class SyncTests
     <Test>
     Public Sub InventoryReceiptFileImportsIntoASession()
         Dim Before = Count("SELECT COUNT(*) FROM tbINVTransactionDetail")
-        Using AppUser = App.OpenUser(CompanyID, Logon, Password, Environment.MachineName, True)
+        Using AppUser = OpenUser(App, CompanyID, Logon, Password)
             Using Session = AppUser.OpenSession()
                 Dim Mapping = Interop.NewImportMapping(Session)
                 DirectCast(Mapping, DataExchange.Import.ImportMapping).TemplateID = "RECEIPTS"
@@ -156,7 +153,7 @@ Public Class SyncTests
 
     <Test>
     Public Sub CodeConversionIsSavedAndApplied()
-        Using AppUser = App.OpenUser(CompanyID, Logon, Password, Environment.MachineName, True)
+        Using AppUser = OpenUser(App, CompanyID, Logon, Password)
             Using Session = AppUser.OpenSession()
                 Dim Template = DirectCast(Interop.NewShoppingCartTemplate2(Session, TemplateID), ShoppingCartTemplate)
                 Dim Row = Template.CodeConversionTable.NewRow()

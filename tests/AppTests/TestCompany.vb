@@ -1,4 +1,5 @@
 Imports ACCTivateApp.ACCTivate
+Imports ACCTivateApp.ACCTivateAppInterfaces
 
 ' The installation folder that the tests' start chain opens: acct.ini pointing at the SQL Server
 ' stand-in (stubs/SqlServer, which .ci/run starts) and the company template, and the test's user.
@@ -18,21 +19,45 @@ Public Module TestCompany
 
     Public Sub AddUser(ByVal App As Application, ByVal CompanyID As String, ByVal Logon As String, ByVal Password As String)
         Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
-            Using Cmd As New Data.SqlClient.SqlCommand("DELETE FROM tbAccess WHERE ID=@ID; INSERT INTO tbAccess (ID, Name, Password, Active) VALUES (@ID, @ID, @Password, 1)", Cn)
-                Cmd.Parameters.AddWithValue("@ID", Logon)
-                Cmd.Parameters.AddWithValue("@Password", Password)
-                Cmd.ExecuteNonQuery()
-            End Using
+            Exec(Cn, "DELETE FROM tbAccess WHERE ID=@p0; INSERT INTO tbAccess (ID, Name, Password, Active) VALUES (@p0, @p0, @p1, 1)", Logon, Password)
         End Using
     End Sub
+
+    ' The start chain of StartTests: the application on an installation folder, the test's user,
+    ' and their closing.
+    Public Function OpenApplication(ByVal Interop As ComInterop, ByVal Folder As String) As Application
+        Return Interop.NewApplication2(Interop.NewApplicationConfiguration3("Acctivate", "1.0", Folder), ENAllocApplicationLicense.ALLOCATION)
+    End Function
+
+    Public Function OpenUser(ByVal App As Application, ByVal CompanyID As String, ByVal Logon As String, ByVal Password As String) As User
+        Return CType(App.OpenUser(CompanyID, Logon, Password, Environment.MachineName, True), User)
+    End Function
+
+    Public Sub CloseAll(ByVal Session As Session, ByVal User As User, ByVal App As Application)
+        If Session IsNot Nothing Then Session.Dispose()
+        If User IsNot Nothing Then User.Dispose()
+        If App IsNot Nothing Then App.Close()
+    End Sub
+
+    ' Runs SQL with the values as parameters @p0, @p1...
     Public Sub Exec(ByVal Cn As Data.SqlClient.SqlConnection, ByVal Sql As String, ByVal ParamArray Values() As Object)
-        Using Cmd As New Data.SqlClient.SqlCommand(Sql, Cn)
-            For i = 0 To Values.Length - 1
-                Cmd.Parameters.AddWithValue("@p" & i, Values(i))
-            Next
+        Using Cmd = Command(Cn, Sql, Values)
             Cmd.ExecuteNonQuery()
         End Using
     End Sub
+
+    Public Function Scalar(ByVal Cn As Data.SqlClient.SqlConnection, ByVal Sql As String, ByVal ParamArray Values() As Object) As Object
+        Using Cmd = Command(Cn, Sql, Values)
+            Return Cmd.ExecuteScalar()
+        End Using
+    End Function
+
+    Private Function Command(ByVal Cn As Data.SqlClient.SqlConnection, ByVal Sql As String, ByVal Values() As Object) As Data.SqlClient.SqlCommand
+        Command = New Data.SqlClient.SqlCommand(Sql, Cn)
+        For i = 0 To Values.Length - 1
+            Command.Parameters.AddWithValue("@p" & i, Values(i))
+        Next
+    End Function
 
     ' The document definitions that a company database gets from its template database: the web
     ' document's order and customer parts with the store file types, and the receipt.

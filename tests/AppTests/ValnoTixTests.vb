@@ -1,5 +1,4 @@
 Imports System.Data
-Imports System.Data.SqlClient
 Imports ACCTivateApp.ACCTivate
 Imports ACCTivateApp.ACCTivate.DataPresentation
 Imports ACCTivateApp.ACCTivateAppInterfaces
@@ -22,13 +21,12 @@ Public Class ValnoTixTests
     <OneTimeSetUp>
     Public Sub OpenSession()
         Interop = New ComInterop
-        App = Interop.NewApplication2(Interop.NewApplicationConfiguration3("Acctivate", "1.0", MakeInstallationFolder("ValnoTixTests", CompanyID)), ENAllocApplicationLicense.ALLOCATION)
+        App = OpenApplication(Interop, MakeInstallationFolder("ValnoTixTests", CompanyID))
         AddUser(App, CompanyID, Logon, Password)
-        Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet(), Cmd As New SqlCommand("INSERT INTO tbAccessPermission (GUIDAccess, PermissionGroup, Permission, [Option]) SELECT GUIDAccess, 'Purchasing', 'PurchaseOrder', 'Y' FROM tbAccess WHERE ID=@ID; INSERT INTO tbAccessPermission (GUIDAccess, PermissionGroup, Permission, [Option]) SELECT GUIDAccess, 'OrderProcessing', 'ViewInvoice', 'Y' FROM tbAccess WHERE ID=@ID", Cn)
-            Cmd.Parameters.AddWithValue("@ID", Logon)
-            Cmd.ExecuteNonQuery()
+        Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
+            Exec(Cn, "INSERT INTO tbAccessPermission (GUIDAccess, PermissionGroup, Permission, [Option]) SELECT GUIDAccess, 'Purchasing', 'PurchaseOrder', 'Y' FROM tbAccess WHERE ID=@p0; INSERT INTO tbAccessPermission (GUIDAccess, PermissionGroup, Permission, [Option]) SELECT GUIDAccess, 'OrderProcessing', 'ViewInvoice', 'Y' FROM tbAccess WHERE ID=@p0", Logon)
         End Using
-        User = App.OpenUser(CompanyID, Logon, Password, Environment.MachineName, True)
+        User = OpenUser(App, CompanyID, Logon, Password)
         Session = User.OpenSession()
         ' Authorize.Net in test mode, pointed at the stand-in
         With Session.Company
@@ -41,30 +39,18 @@ Public Class ValnoTixTests
 
     <OneTimeTearDown>
     Public Sub CloseSession()
-        If Session IsNot Nothing Then Session.Dispose()
-        If User IsNot Nothing Then User.Dispose()
-        If App IsNot Nothing Then App.Close()
-    End Sub
-
-    ''' <summary>Runs SQL with parameters @P0, @P1... on the session's connection.</summary>
-    Private Sub Exec(Sql As String, ParamArray Values() As Object)
-        Using Cmd As New SqlCommand(Sql, Session.Connections.ConnectionADODotNet)
-            For I = 0 To Values.Length - 1
-                Cmd.Parameters.AddWithValue("@P" & I, Values(I))
-            Next
-            Cmd.ExecuteNonQuery()
-        End Using
+        CloseAll(Session, User, App)
     End Sub
 
     ''' <summary>A vendor with a purchase order, and a product it supplies.</summary>
     Private Function MakeVendor(ByRef GUIDPO As Guid, ByRef GUIDProduct As Guid) As Guid
         Dim GUIDVendor = Guid.NewGuid(), ID = "V" & GUIDVendor.ToString("N").Substring(0, 8)
         GUIDPO = Guid.NewGuid() : GUIDProduct = Guid.NewGuid()
-        Exec("INSERT INTO tbVendor (GUIDVendor, VendorID, Name, Active, Balance) VALUES (@P0, @P1, @P2, 1, 125.5)", GUIDVendor, ID, "Paper Mill " & ID)
-        Exec("INSERT INTO tbProduct (GUIDProduct, ProductID, Description, Unit, Status, Discontinued, ProductPriceCategory) VALUES (@P0, @P1, 'Copy paper', 'EA', 1, 0, '')", GUIDProduct, "P" & ID)
-        Exec("INSERT INTO tbProductSupplier (GUIDProduct, GUIDVendor, VendorProductID, Unit, VendorPrice) VALUES (@P0, @P1, 'CP-1', 'EA', 3.25)", GUIDProduct, GUIDVendor)
-        Exec("INSERT INTO tbPO (GUIDPO, PONumber, GUIDVendor, POStatus, DateEntered, TotalAmount) VALUES (@P0, @P1, @P2, 'I', '2026-03-01', 65)", GUIDPO, "PO" & ID, GUIDVendor)
-        Exec("INSERT INTO tbPODetail (GUIDPODetail, GUIDPO, GUIDProduct, Description, QuantityOrdered, DisplayUnit, DisplayUnitFactor, PriceRequested, DisplayPrice, DisplayAmount) VALUES (NEWID(), @P0, @P1, 'Copy paper', 20, 'EA', 1, 3.25, 3.25, 65)", GUIDPO, GUIDProduct)
+        Exec(Session.Connections.ConnectionADODotNet, "INSERT INTO tbVendor (GUIDVendor, VendorID, Name, Active, Balance) VALUES (@p0, @p1, @p2, 1, 125.5)", GUIDVendor, ID, "Paper Mill " & ID)
+        Exec(Session.Connections.ConnectionADODotNet, "INSERT INTO tbProduct (GUIDProduct, ProductID, Description, Unit, Status, Discontinued, ProductPriceCategory) VALUES (@p0, @p1, 'Copy paper', 'EA', 1, 0, '')", GUIDProduct, "P" & ID)
+        Exec(Session.Connections.ConnectionADODotNet, "INSERT INTO tbProductSupplier (GUIDProduct, GUIDVendor, VendorProductID, Unit, VendorPrice) VALUES (@p0, @p1, 'CP-1', 'EA', 3.25)", GUIDProduct, GUIDVendor)
+        Exec(Session.Connections.ConnectionADODotNet, "INSERT INTO tbPO (GUIDPO, PONumber, GUIDVendor, POStatus, DateEntered, TotalAmount) VALUES (@p0, @p1, @p2, 'I', '2026-03-01', 65)", GUIDPO, "PO" & ID, GUIDVendor)
+        Exec(Session.Connections.ConnectionADODotNet, "INSERT INTO tbPODetail (GUIDPODetail, GUIDPO, GUIDProduct, Description, QuantityOrdered, DisplayUnit, DisplayUnitFactor, PriceRequested, DisplayPrice, DisplayAmount) VALUES (NEWID(), @p0, @p1, 'Copy paper', 20, 'EA', 1, 3.25, 3.25, 65)", GUIDPO, GUIDProduct)
         Return GUIDVendor
     End Function
 
@@ -84,11 +70,11 @@ Public Class ValnoTixTests
         Dim GUIDVendor = MakeVendor(GUIDPO, GUIDProduct)
         Dim Q As New Queries(User)
         Dim GUIDBill = Guid.NewGuid(), GUIDReceipt = Guid.NewGuid(), RegNumber = New Random().Next(100000, Integer.MaxValue)
-        Exec("INSERT INTO tbPOInvoice (GUIDPOInvoice, GUIDVendor, GUIDPO, InvoiceNumber, Amount, Balance, ExchangeRate) VALUES (@P0, @P1, @P2, 'B1', 65, 65, 2)", GUIDBill, GUIDVendor, GUIDPO)
-        Exec("INSERT INTO tbPOInvoiceDetail (GUIDPOInvoice, Quantity, Price, LineAmount) VALUES (@P0, 20, 3.25, 65)", GUIDBill)
-        Exec("INSERT INTO tbINVRegister (RegNumber, Source, PostedToINV) VALUES (@P0, 'R', 1)", RegNumber)
-        Exec("INSERT INTO tbINVTransaction (GUIDINVTransaction, RegNumber, TransactionNumber, GUIDVendor) VALUES (@P0, @P1, 1, @P2)", GUIDReceipt, RegNumber, GUIDVendor)
-        Exec("INSERT INTO tbINVTransactionDetail (RegNumber, TransactionNumber, TransactionType, GUIDProduct, Quantity, UnitCost, Unit, TransactionDate) VALUES (@P0, 1, 'R', @P1, 20, 3.1, 'EA', '2026-03-05')", RegNumber, GUIDProduct)
+        Exec(Session.Connections.ConnectionADODotNet, "INSERT INTO tbPOInvoice (GUIDPOInvoice, GUIDVendor, GUIDPO, InvoiceNumber, Amount, Balance, ExchangeRate) VALUES (@p0, @p1, @p2, 'B1', 65, 65, 2)", GUIDBill, GUIDVendor, GUIDPO)
+        Exec(Session.Connections.ConnectionADODotNet, "INSERT INTO tbPOInvoiceDetail (GUIDPOInvoice, Quantity, Price, LineAmount) VALUES (@p0, 20, 3.25, 65)", GUIDBill)
+        Exec(Session.Connections.ConnectionADODotNet, "INSERT INTO tbINVRegister (RegNumber, Source, PostedToINV) VALUES (@p0, 'R', 1)", RegNumber)
+        Exec(Session.Connections.ConnectionADODotNet, "INSERT INTO tbINVTransaction (GUIDINVTransaction, RegNumber, TransactionNumber, GUIDVendor) VALUES (@p0, @p1, 1, @p2)", GUIDReceipt, RegNumber, GUIDVendor)
+        Exec(Session.Connections.ConnectionADODotNet, "INSERT INTO tbINVTransactionDetail (RegNumber, TransactionNumber, TransactionType, GUIDProduct, Quantity, UnitCost, Unit, TransactionDate) VALUES (@p0, 1, 'R', @p1, 20, 3.1, 'EA', '2026-03-05')", RegNumber, GUIDProduct)
 
         Dim Vendor = Q.GetVendorDetailAsync(GUIDVendor).Result
         Assert.AreEqual(125.5D, Vendor.Tables("Vendor").Rows(0)("Balance"))
@@ -108,18 +94,18 @@ Public Class ValnoTixTests
         Assert.AreEqual("Issued", PO.Tables("PO").Rows(0)("POStatusDescription"))
         Assert.AreEqual(65D, PO.Tables("PODetail").Rows(0)("DisplayAmount"))
 
-        Exec("INSERT INTO tbProductPrice (GUIDProduct, PriceCode, PriceType, Price, PriceUnit) VALUES (@P0, 'A', 'P', 4.75, 'EA')", GUIDProduct)
+        Exec(Session.Connections.ConnectionADODotNet, "INSERT INTO tbProductPrice (GUIDProduct, PriceCode, PriceType, Price, PriceUnit) VALUES (@p0, 'A', 'P', 4.75, 'EA')", GUIDProduct)
         Dim Product = Q.GetProductDetailAsync(GUIDProduct).Result
         Assert.AreEqual("Copy paper", Product.Tables("Product").Rows(0)("Description"))
         Assert.AreEqual(1, Product.Tables("Vendors").Rows.Count)
         Assert.AreEqual(4.75D, Q.GetProductPriceListAsync(GUIDProduct).Result.Single().PriceInfo.Price)
 
         Dim GUIDCustomer = Guid.NewGuid(), GUIDInvoice = Guid.NewGuid(), GUIDOrder = Guid.NewGuid()
-        Exec("INSERT INTO tbCustomer (GUIDCustomer, CustId, CompanyName, Status) VALUES (@P0, @P1, 'Print Shop', 1)", GUIDCustomer, "C" & GUIDCustomer.ToString("N").Substring(0, 8))
-        Exec("INSERT INTO tbInvoice (GUIDInvoice, GUIDCustomer, InvoiceNumber, InvoiceDate, Type, TotalAmount, AmtPaid, FromOther) VALUES (@P0, @P1, 'I1', '2026-03-02', 'O', 95, 20, 0)", GUIDInvoice, GUIDCustomer)
-        Exec("INSERT INTO tbInvoiceDetail (GUIDInvoiceDetail, GUIDInvoice, LineNumber, GUIDProduct, ProductID, QtyShipped, DisplayUnitFactor, DisplayUnit, DisplayPrice, Amount) VALUES (NEWID(), @P0, 1, @P1, 'Paper', 20, 1, 'EA', 4.75, 95)", GUIDInvoice, GUIDProduct)
-        Exec("INSERT INTO tbOrders (GUIDOrder, OrderNumber, Type, GUIDCustomer, SubTotal, TotalAmount, ExchangeRate) VALUES (@P0, 'O1', 'O', @P1, 95, 95, 2)", GUIDOrder, GUIDCustomer)
-        Exec("INSERT INTO tbOrderDetail (GUIDOrderDetail, GUIDOrder, LineNumber, ProductID, Price, Amount) VALUES (NEWID(), @P0, 1, 'Paper', 4.75, 95)", GUIDOrder)
+        Exec(Session.Connections.ConnectionADODotNet, "INSERT INTO tbCustomer (GUIDCustomer, CustId, CompanyName, Status) VALUES (@p0, @p1, 'Print Shop', 1)", GUIDCustomer, "C" & GUIDCustomer.ToString("N").Substring(0, 8))
+        Exec(Session.Connections.ConnectionADODotNet, "INSERT INTO tbInvoice (GUIDInvoice, GUIDCustomer, InvoiceNumber, InvoiceDate, Type, TotalAmount, AmtPaid, FromOther) VALUES (@p0, @p1, 'I1', '2026-03-02', 'O', 95, 20, 0)", GUIDInvoice, GUIDCustomer)
+        Exec(Session.Connections.ConnectionADODotNet, "INSERT INTO tbInvoiceDetail (GUIDInvoiceDetail, GUIDInvoice, LineNumber, GUIDProduct, ProductID, QtyShipped, DisplayUnitFactor, DisplayUnit, DisplayPrice, Amount) VALUES (NEWID(), @p0, 1, @p1, 'Paper', 20, 1, 'EA', 4.75, 95)", GUIDInvoice, GUIDProduct)
+        Exec(Session.Connections.ConnectionADODotNet, "INSERT INTO tbOrders (GUIDOrder, OrderNumber, Type, GUIDCustomer, SubTotal, TotalAmount, ExchangeRate) VALUES (@p0, 'O1', 'O', @p1, 95, 95, 2)", GUIDOrder, GUIDCustomer)
+        Exec(Session.Connections.ConnectionADODotNet, "INSERT INTO tbOrderDetail (GUIDOrderDetail, GUIDOrder, LineNumber, ProductID, Price, Amount) VALUES (NEWID(), @p0, 1, 'Paper', 4.75, 95)", GUIDOrder)
 
         Dim Customer = Q.GetCustomerDetailAsync(GUIDCustomer).Result
         Assert.AreEqual(75D, Customer.Tables("Customer").Rows(0)("BalDue"))
@@ -144,12 +130,12 @@ Public Class ValnoTixTests
     <Test>
     Public Sub ActivityListDetailAndTimeline()
         Dim GUIDIssue = Guid.NewGuid(), GUIDCustomer = Guid.NewGuid(), GUIDType = Guid.NewGuid(), ID = "A" & GUIDIssue.ToString("N").Substring(0, 8)
-        Exec("INSERT INTO tbCustomer (GUIDCustomer, CustId, CompanyName, Status) VALUES (@P0, @P1, 'Print Shop', 1)", GUIDCustomer, "C" & ID)
-        Exec("INSERT INTO tbIssueType (GUIDIssueType, IssueType, Description, Active) VALUES (@P0, 'SVC', 'Service call', 1)", GUIDType)
-        Exec("INSERT INTO tbIssue (GUIDIssue, IssueID, GUIDIssueType, Description, Completed, DateOpened, DateDue) VALUES (@P0, @P1, @P2, 'Jammed press', 0, '2026-03-01', '2026-03-02')", GUIDIssue, ID, GUIDType)
-        Exec("INSERT INTO tbIssueXref (GUIDIssue, GUIDLink, XrefType, PrimaryReference, TreePosition, ContactName) VALUES (@P0, @P1, 'C', 1, 1, 'Pat Printer')", GUIDIssue, GUIDCustomer)
-        Exec("INSERT INTO tbIssueLog (GUIDIssue, [DateTime], ChangedBy, DataChanged, ChangedTo) VALUES (@P0, '2026-03-03', 'VNT', 'Status', 'Open')", GUIDIssue)
-        Exec("INSERT INTO tbNotes (GUIDLink, NoteType, DocType, DateAdded, Note, Completed) VALUES (@P0, 'S', 'N', '2026-03-04', 'Called back', 0)", GUIDIssue)
+        Exec(Session.Connections.ConnectionADODotNet, "INSERT INTO tbCustomer (GUIDCustomer, CustId, CompanyName, Status) VALUES (@p0, @p1, 'Print Shop', 1)", GUIDCustomer, "C" & ID)
+        Exec(Session.Connections.ConnectionADODotNet, "INSERT INTO tbIssueType (GUIDIssueType, IssueType, Description, Active) VALUES (@p0, 'SVC', 'Service call', 1)", GUIDType)
+        Exec(Session.Connections.ConnectionADODotNet, "INSERT INTO tbIssue (GUIDIssue, IssueID, GUIDIssueType, Description, Completed, DateOpened, DateDue) VALUES (@p0, @p1, @p2, 'Jammed press', 0, '2026-03-01', '2026-03-02')", GUIDIssue, ID, GUIDType)
+        Exec(Session.Connections.ConnectionADODotNet, "INSERT INTO tbIssueXref (GUIDIssue, GUIDLink, XrefType, PrimaryReference, TreePosition, ContactName) VALUES (@p0, @p1, 'C', 1, 1, 'Pat Printer')", GUIDIssue, GUIDCustomer)
+        Exec(Session.Connections.ConnectionADODotNet, "INSERT INTO tbIssueLog (GUIDIssue, [DateTime], ChangedBy, DataChanged, ChangedTo) VALUES (@p0, '2026-03-03', 'VNT', 'Status', 'Open')", GUIDIssue)
+        Exec(Session.Connections.ConnectionADODotNet, "INSERT INTO tbNotes (GUIDLink, NoteType, DocType, DateAdded, Note, Completed) VALUES (@p0, 'S', 'N', '2026-03-04', 'Called back', 0)", GUIDIssue)
         Dim Q As New Queries(User)
 
         Dim Found = Q.GetActivityListAsync(0, 50, True, ID, Nothing, Threading.CancellationToken.None).Result.Single()
@@ -167,11 +153,11 @@ Public Class ValnoTixTests
     <Test>
     Public Sub CustomerAndInvoiceTimelinesShowThePayment()
         Dim GUIDCustomer = Guid.NewGuid(), GUIDInvoice = Guid.NewGuid(), GUIDPayment = Guid.NewGuid(), GUIDMethod = Guid.NewGuid()
-        Exec("INSERT INTO tbCustomer (GUIDCustomer, CustId, CompanyName, Status) VALUES (@P0, @P1, 'Print Shop', 1)", GUIDCustomer, "C" & GUIDCustomer.ToString("N").Substring(0, 8))
-        Exec("INSERT INTO tbInvoice (GUIDInvoice, GUIDCustomer, InvoiceNumber, InvoiceDate, Type, TotalAmount, AmtPaid) VALUES (@P0, @P1, 'I1', '2026-03-02', 'O', 95, 40)", GUIDInvoice, GUIDCustomer)
-        Exec("INSERT INTO tbPaymentMethod (GUIDPaymentMethod, Name) VALUES (@P0, 'Check')", GUIDMethod)
-        Exec("INSERT INTO tbCustomerPayment (GUIDCustomerPayment, GUIDCustomer, GUIDPaymentMethod, TotalAmount, TxnDate, RefNumber) VALUES (@P0, @P1, @P2, 50, '2026-03-09', '1001')", GUIDPayment, GUIDCustomer, GUIDMethod)
-        Exec("INSERT INTO tbCustomerPaymentInvoice (GUIDCustomerPayment, GUIDInvoice, PaymentAmount) VALUES (@P0, @P1, 40)", GUIDPayment, GUIDInvoice)
+        Exec(Session.Connections.ConnectionADODotNet, "INSERT INTO tbCustomer (GUIDCustomer, CustId, CompanyName, Status) VALUES (@p0, @p1, 'Print Shop', 1)", GUIDCustomer, "C" & GUIDCustomer.ToString("N").Substring(0, 8))
+        Exec(Session.Connections.ConnectionADODotNet, "INSERT INTO tbInvoice (GUIDInvoice, GUIDCustomer, InvoiceNumber, InvoiceDate, Type, TotalAmount, AmtPaid) VALUES (@p0, @p1, 'I1', '2026-03-02', 'O', 95, 40)", GUIDInvoice, GUIDCustomer)
+        Exec(Session.Connections.ConnectionADODotNet, "INSERT INTO tbPaymentMethod (GUIDPaymentMethod, Name) VALUES (@p0, 'Check')", GUIDMethod)
+        Exec(Session.Connections.ConnectionADODotNet, "INSERT INTO tbCustomerPayment (GUIDCustomerPayment, GUIDCustomer, GUIDPaymentMethod, TotalAmount, TxnDate, RefNumber) VALUES (@p0, @p1, @p2, 50, '2026-03-09', '1001')", GUIDPayment, GUIDCustomer, GUIDMethod)
+        Exec(Session.Connections.ConnectionADODotNet, "INSERT INTO tbCustomerPaymentInvoice (GUIDCustomerPayment, GUIDInvoice, PaymentAmount) VALUES (@p0, @p1, 40)", GUIDPayment, GUIDInvoice)
         Dim Q As New Queries(User)
 
         Dim Rows = Q.GetCustomerTimelineAsync(GUIDCustomer, Nothing, Nothing, 0, 50).Result.Cast(Of DataRowView)().ToList()
@@ -197,7 +183,7 @@ Public Class ValnoTixTests
     ''' <summary>An order of a new customer, and a card that expires in ExpirationYear.</summary>
     Private Function NewCard(CC As IProcessCreditCard, ExpirationYear As Integer, ByRef GUIDOrder As Guid) As ICreditCard
         GUIDOrder = Guid.NewGuid()
-        Exec("INSERT INTO tbOrders (GUIDOrder, OrderNumber, Type, SoldToName, TotalAmount) VALUES (@P0, @P1, 'O', 'Print Shop', 95)", GUIDOrder, "O" & GUIDOrder.ToString("N").Substring(0, 8))
+        Exec(Session.Connections.ConnectionADODotNet, "INSERT INTO tbOrders (GUIDOrder, OrderNumber, Type, SoldToName, TotalAmount) VALUES (@p0, @p1, 'O', 'Print Shop', 95)", GUIDOrder, "O" & GUIDOrder.ToString("N").Substring(0, 8))
         Dim Card = CC.NewCCInfo()
         Card.Number = "4111111111111111" : Card.ExpirationMonth = 12 : Card.ExpirationYear = ExpirationYear : Card.CVV = "123"
         Card.NameOnCard = "Pat Printer" : Card.Address = "1 Main St" : Card.PostalCode = "30301"

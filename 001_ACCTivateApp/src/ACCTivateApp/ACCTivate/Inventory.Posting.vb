@@ -27,17 +27,7 @@ Partial Public Class Inventory
     ''' posted with the warehouse's inventory and purchase accounts.
     ''' </summary>
     Private Shared Sub PostReceipts(ByVal Session As Session, ByVal RegNumber As Integer, ByVal Process As BackgroundProcessReporter)
-        If Not CheckLotSerials(Session, RegNumber) Then Return
-        CheckLocations(Session, RegNumber)
-        Dim Decimals As Integer = Session.Company.GetMaxDecimalsForCosts
-        Using Trans As Transaction = Session.Connections.BeginTransaction()
-            Dim rsReg As ADODB.Recordset = INVRegister_Get(Session, RegNumber)
-            Dim rsTrans As ADODB.Recordset = Nothing
-            Dim ErrorMessage As String = ""
-            If Not INVTransaction_Get(Session, rsTrans, RegNumber, ErrorMessage) Then Throw New ACCTivateException(ErrorMessage)
-            Do While Not rsTrans.EOF
-                Dim drWarehouse As DataRow = Session.Company.GetWarehouseRowFromGUIDWarehouse(rsTrans.Fields("GUIDWarehouse").Value)
-                If drWarehouse Is Nothing Then Throw New ACCTivateException("Warehouse is invalid--cannot post.")
+        PostTransactions(Session, RegNumber, "GUIDPurchaseAccount", Sub(rsReg As ADODB.Recordset, rsTrans As ADODB.Recordset, Decimals As Integer)
                 Dim rsDetail As ADODB.Recordset = OpenRegisterRecordset(Session, "SELECT * FROM tbINVTransactionDetail WHERE RegNumber = ? AND TransactionNumber = ? ORDER BY TransactionLine", RegNumber, CInt(rsTrans.Fields("TransactionNumber").Value))
                 Do While Not rsDetail.EOF
                     rsDetail.Fields("GUIDWarehouse").Value = rsTrans.Fields("GUIDWarehouse").Value
@@ -48,36 +38,18 @@ Partial Public Class Inventory
                     rsDetail.MoveNext()
                 Loop
                 rsDetail.Close()
-                rsTrans.Fields("PostedToINV").Value = True
-                rsTrans.Fields("PostedToGL").Value = Not Session.Company.GetOptionBool("Inventory", "UpdateCYMAGLInventory")
-                rsTrans.Fields("GUIDGLInventoryAccount").Value = Common.DBGUIDToString(drWarehouse("GUIDInventoryAccount"))
-                rsTrans.Fields("GUIDGLOffsetAccount").Value = Common.DBGUIDToString(drWarehouse("GUIDPurchaseAccount"))
-                rsTrans.Update()
-                rsTrans.MoveNext()
-            Loop
-            rsReg.Update()
-            Trans.Commit()
-        End Using
+            End Sub)
     End Sub
 
     ''' <summary>
     ''' Posts assemblies: each transaction's components (lines of type C, their quantity negative,
     ''' each in its own warehouse or else the transaction's) go out at their cost (CostTransaction),
     ''' and its assembled products (type P) come into the transaction's warehouse (CostReceipt) with
-    ''' that cost, shared by their quantities.
+    ''' that cost, shared by their quantities; the transaction is stamped posted with the warehouse's
+    ''' inventory account on both sides.
     ''' </summary>
     Private Shared Sub PostAssemblies(ByVal Session As Session, ByVal RegNumber As Integer, ByVal Process As BackgroundProcessReporter)
-        If Not CheckLotSerials(Session, RegNumber) Then Return
-        CheckLocations(Session, RegNumber)
-        Dim Decimals As Integer = Session.Company.GetMaxDecimalsForCosts
-        Using Trans As Transaction = Session.Connections.BeginTransaction()
-            Dim rsReg As ADODB.Recordset = INVRegister_Get(Session, RegNumber)
-            Dim rsTrans As ADODB.Recordset = Nothing
-            Dim ErrorMessage As String = ""
-            If Not INVTransaction_Get(Session, rsTrans, RegNumber, ErrorMessage) Then Throw New ACCTivateException(ErrorMessage)
-            Do While Not rsTrans.EOF
-                Dim drWarehouse As DataRow = Session.Company.GetWarehouseRowFromGUIDWarehouse(rsTrans.Fields("GUIDWarehouse").Value)
-                If drWarehouse Is Nothing Then Throw New ACCTivateException("Warehouse is invalid--cannot post.")
+        PostTransactions(Session, RegNumber, "GUIDInventoryAccount", Sub(rsReg As ADODB.Recordset, rsTrans As ADODB.Recordset, Decimals As Integer)
                 Dim ComponentCost As Decimal = 0D
                 For Each LineType As String In {"C", "P"}
                     Dim rsDetail As ADODB.Recordset = OpenRegisterRecordset(Session, "SELECT * FROM tbINVTransactionDetail WHERE RegNumber = ? AND TransactionNumber = ? AND TransactionType = '" & LineType & "' ORDER BY TransactionLine", RegNumber, CInt(rsTrans.Fields("TransactionNumber").Value))
@@ -106,10 +78,32 @@ Partial Public Class Inventory
                     Loop
                     rsDetail.Close()
                 Next
+            End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' What receipts and assemblies post alike: the lots and locations are checked, then in one
+    ''' transaction each of the register's transactions, in a valid warehouse, has its lines posted
+    ''' by PostLines (given the register, the transaction and the cost decimals) and is stamped posted
+    ''' with the warehouse's inventory account and, as its offset, the warehouse's account named.
+    ''' </summary>
+    Private Shared Sub PostTransactions(ByVal Session As Session, ByVal RegNumber As Integer, ByVal OffsetAccount As String, ByVal PostLines As Action(Of ADODB.Recordset, ADODB.Recordset, Integer))
+        If Not CheckLotSerials(Session, RegNumber) Then Return
+        CheckLocations(Session, RegNumber)
+        Dim Decimals As Integer = Session.Company.GetMaxDecimalsForCosts
+        Using Trans As Transaction = Session.Connections.BeginTransaction()
+            Dim rsReg As ADODB.Recordset = INVRegister_Get(Session, RegNumber)
+            Dim rsTrans As ADODB.Recordset = Nothing
+            Dim ErrorMessage As String = ""
+            If Not INVTransaction_Get(Session, rsTrans, RegNumber, ErrorMessage) Then Throw New ACCTivateException(ErrorMessage)
+            Do While Not rsTrans.EOF
+                Dim drWarehouse As DataRow = Session.Company.GetWarehouseRowFromGUIDWarehouse(rsTrans.Fields("GUIDWarehouse").Value)
+                If drWarehouse Is Nothing Then Throw New ACCTivateException("Warehouse is invalid--cannot post.")
+                PostLines(rsReg, rsTrans, Decimals)
                 rsTrans.Fields("PostedToINV").Value = True
                 rsTrans.Fields("PostedToGL").Value = Not Session.Company.GetOptionBool("Inventory", "UpdateCYMAGLInventory")
                 rsTrans.Fields("GUIDGLInventoryAccount").Value = Common.DBGUIDToString(drWarehouse("GUIDInventoryAccount"))
-                rsTrans.Fields("GUIDGLOffsetAccount").Value = Common.DBGUIDToString(drWarehouse("GUIDInventoryAccount"))
+                rsTrans.Fields("GUIDGLOffsetAccount").Value = Common.DBGUIDToString(drWarehouse(OffsetAccount))
                 rsTrans.Update()
                 rsTrans.MoveNext()
             Loop
