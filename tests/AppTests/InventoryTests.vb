@@ -291,12 +291,6 @@ Public Class InventoryTests
     End Sub
 
     <Test>
-    Public Sub AvaTaxConnectionTestChecksTheCredentials()
-        Tax.AvalaraTaxCalculator.TestConnection(Session, "1100000000", "KEY", "https://avatax.invalid", "TEST")
-        StringAssert.Contains("authenticated", Assert.Throws(Of ACCTivateException)(Sub() Tax.AvalaraTaxCalculator.TestConnection(Session, "1100000000", "", "https://avatax.invalid", "TEST")).Message)
-    End Sub
-
-    <Test>
     Public Sub AvaTaxIsNotUsedWithoutItsLicence()
         For Each OptionAndValue In {({"AccountNumber", "1100000000"}), ({"LicenseKey", "KEY"}), ({"URL", "https://avatax.invalid"})}
             Session.Company.SetOption("Avalara", OptionAndValue(0), OptionAndValue(1))

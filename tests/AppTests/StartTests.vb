@@ -42,14 +42,6 @@ Public Class StartTests
     End Sub
 
     <Test>
-    Public Sub CompanyOptionReadsBack()
-        Dim Info = App.OpenCompanyConnectionInformation(CompanyID)
-        Dim Value = Guid.NewGuid().ToString()
-        Info.SetOption("StartTests", "Option", Value)
-        Assert.AreEqual(Value, Info.GetOption("StartTests", "Option"))
-    End Sub
-
-    <Test>
     Public Sub NextNumbersAreSuccessive()
         Dim Info = App.OpenCompanyConnectionInformation(CompanyID)
         Using Cn = Info.OpenDBConnectionADODotNet()

@@ -52,7 +52,7 @@ Partial Public Class Inventory
         PostTransactions(Session, RegNumber, "GUIDInventoryAccount", Sub(rsReg As ADODB.Recordset, rsTrans As ADODB.Recordset, Decimals As Integer)
                 Dim ComponentCost As Decimal = 0D
                 For Each LineType As String In {"C", "P"}
-                    Dim rsDetail As ADODB.Recordset = OpenRegisterRecordset(Session, "SELECT * FROM tbINVTransactionDetail WHERE RegNumber = ? AND TransactionNumber = ? AND TransactionType = '" & LineType & "' ORDER BY TransactionLine", RegNumber, CInt(rsTrans.Fields("TransactionNumber").Value))
+                    Dim rsDetail As ADODB.Recordset = OpenRegisterRecordset(Session, "SELECT * FROM tbINVTransactionDetail WHERE RegNumber = ? AND TransactionNumber = ? AND TransactionType = ? ORDER BY TransactionLine", RegNumber, CInt(rsTrans.Fields("TransactionNumber").Value), LineType)
                     Dim Built As Decimal = 0D
                     If LineType = "P" AndAlso Not rsDetail.EOF Then
                         Do While Not rsDetail.EOF
@@ -153,11 +153,11 @@ Partial Public Class Inventory
         Return True
     End Function
 
-    Private Shared Function OpenRegisterRecordset(ByVal Session As Session, ByVal Sql As String, ParamArray Numbers() As Integer) As ADODB.Recordset
+    Private Shared Function OpenRegisterRecordset(ByVal Session As Session, ByVal Sql As String, ParamArray Values() As Object) As ADODB.Recordset
         Dim Cmd As New ADODB.Command
         Cmd.CommandText = Sql
-        For Each Number As Integer In Numbers
-            Cmd.Parameters.Append(Cmd.CreateParameter("", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, , Number))
+        For Each Value As Object In Values
+            Cmd.Parameters.Append(Cmd.CreateParameter("", If(TypeOf Value Is String, ADODB.DataTypeEnum.adVarChar, ADODB.DataTypeEnum.adInteger), ADODB.ParameterDirectionEnum.adParamInput, Len(Value), Value))
         Next
         Return Session.Connections.ReturnRS(Cmd, ADODB.CursorTypeEnum.adOpenStatic, ADODB.CursorLocationEnum.adUseClient, ADODB.LockTypeEnum.adLockOptimistic, ADODB.CommandTypeEnum.adCmdText)
     End Function

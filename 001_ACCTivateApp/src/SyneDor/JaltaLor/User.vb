@@ -274,7 +274,7 @@ Public Class User
     End Function
 
     ''' <summary>
-    ''' A session with the given rights, with the default connection timeout.
+    ''' A plain session with the default connection timeout; the rights given are not used.
     ''' </summary>
     Public Function OpenSession(ByVal Rights As AccessRights) As Session
         Return New Session(Me)
