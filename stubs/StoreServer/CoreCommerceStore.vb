@@ -50,12 +50,6 @@ Public Class CoreCommerceStore
         Return True
     End Function
 
-    Private Shared Function ReadDate(Value As String) As Date?
-        Dim Result As Date
-        If Date.TryParse(Value, Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.None, Result) Then Return Result
-        Return Nothing
-    End Function
-
     Private Shared Sub Answer(Context As HttpListenerContext, Element As XElement)
         Reply(Context, 200, "text/xml", "<?xml version=""1.0"" encoding=""utf-8""?>" & Element.ToString())
     End Sub

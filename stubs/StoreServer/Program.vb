@@ -1,6 +1,7 @@
 ' Store stand-in: a small web server on 127.0.0.1 that plays the web stores the connectors in
 ' DataExchange/ call. Each store answers under its own first path segment, which the template URL
-' names (http://127.0.0.1:<port>/shopify/admin/, .../bigcommerce/), from the orders it holds, loaded
+' names (http://127.0.0.1:<port>/shopify/admin/, .../bigcommerce/; 3dcart's the program's setting
+' ThreeDCartServiceURL, .../3dcart/cart.asmx), from the orders it holds, loaded
 ' from <data folder>/<store>/, and records every upload as a file. ShipStation and SparkPay, whose
 ' connectors address the host's root, answer on ports of their own: the port + 1 and + 2.
 ' Settings: the port is the first argument or STORESERVER_PORT (8091); the data folder the second
@@ -44,6 +45,7 @@ Module Program
         Stores.Add("volusion", New VolusionStore(Path.Combine(DataFolder, "volusion")))
         Stores.Add("woocommerce", New WooCommerceStore(Path.Combine(DataFolder, "woocommerce")))
         Stores.Add("aspdotnetstorefront", New AspDotNetStorefrontStore(Path.Combine(DataFolder, "aspdotnetstorefront")))
+        Stores.Add("3dcart", New ThreeDCartStore(Path.Combine(DataFolder, "3dcart")))
 
         Dim Listener As New HttpListener()
         Listener.Prefixes.Add("http://127.0.0.1:" & Port & "/")
@@ -127,8 +129,13 @@ Module Program
 
     ''' <summary>A query value parsed as a date, or Nothing when it is absent or unreadable.</summary>
     Public Function QueryDate(Context As HttpListenerContext, Name As String) As Date?
-        Dim Value As Date
-        If Date.TryParse(Context.Request.QueryString(Name), Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.None, Value) Then Return Value
+        Return ReadDate(Context.Request.QueryString(Name))
+    End Function
+
+    ''' <summary>A text parsed as a date, or Nothing when it is absent or unreadable.</summary>
+    Public Function ReadDate(Value As String) As Date?
+        Dim Result As Date
+        If Date.TryParse(Value, Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.None, Result) Then Return Result
         Return Nothing
     End Function
 

@@ -22,17 +22,20 @@ Public Class ConnectorXmlTests
 
     <OneTimeSetUp>
     Public Sub MakeCompany()
+        ' The 3dcart web service of app.config, on this run's port of the store stand-in.
+        Dim Settings = LoadSettings()
+        Settings("ThreeDCartServiceURL") = (New UriBuilder(CStr(Settings("ThreeDCartServiceURL"))) With {.Port = CInt(Port)}).ToString()
         Interop = New ComInterop
         App = Interop.NewApplication2(Interop.NewApplicationConfiguration3("Acctivate", "1.0", MakeInstallationFolder("ConnectorXmlTests", CompanyID)), ENAllocApplicationLicense.ALLOCATION)
         AddUser(App, CompanyID, Logon, Password)
         Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
-            AddWebDocument(Cn, "Volusion", "BigCommerce", "CoreCommerce", "Overstock", "Ebay", "Amazon", "Magento", "AspDotNetStorefront")
+            AddWebDocument(Cn, "Volusion", "BigCommerce", "CoreCommerce", "Overstock", "Ebay", "Amazon", "Magento", "AspDotNetStorefront", "3dcart")
             For Each Column In {"tbOrders|WebOrderNumber", "tbOrders|OrderDate", "tbOrders|CustomerID", "tbOrderDetail|VendorProductID", "tbOrderDetail|DisplayQtyOrdered", "tbOrderDetail|DisplayPrice", "tbOrderDetail|LineID", "tbOrders|WebOrderID"}
                 Exec(Cn, "INSERT INTO tbImpExpDocumentColumn (DocumentID, SubdocumentID, [Table], InternalName, ExternalName, FieldType, ValuesAreFromSql, ConstrainValuesToList) SELECT 'web', 'order', @p0, @p1, @p1, 'O', 0, 0 " &
                          "WHERE NOT EXISTS (SELECT * FROM tbImpExpDocumentColumn WHERE DocumentID = 'web' AND [Table] = @p0 AND InternalName = @p1)", Column.Split("|"c)(0), Column.Split("|"c)(1))
             Next
             ' The stores that download by date sync by time stamp.
-            For Each FileType In {"CoreCommerce", "Overstock", "Ebay", "Amazon"}
+            For Each FileType In {"CoreCommerce", "Overstock", "Ebay", "Amazon", "3dcart"}
                 Exec(Cn, "DELETE FROM tbImportDocumentOptions WHERE FileType = @p0; INSERT INTO tbImportDocumentOptions (DocumentID, FileType, OptionGroup, [Option]) VALUES ('web', @p0, 'Source', 'LastOrderTimestamp')", FileType)
             Next
             Exec(Cn, "INSERT INTO tbNumbers (NumberType, Prefix, NextNumber, LowNumber, HighNumber, NoWrap) SELECT 'SalesOrder', 'W', 1, 1, 99999, 0 WHERE NOT EXISTS (SELECT * FROM tbNumbers WHERE NumberType = 'SalesOrder')")
@@ -209,6 +212,15 @@ Public Class ConnectorXmlTests
     End Sub
 
     <Test>
+    Public Sub ThreeDCartSyncDownloadsOrdersAndUploadsStockAndShipments()
+        Dim Notes = Sync("3dcart", "3dcart/", StorePassword, "//Order", "InvoiceNumber", "CustomerID", "ShoppingCart/Item", "ProductID", "Quantity", "UnitPrice", Since)
+        AssertSynced(Notes, "3dcart")
+        StringAssert.Contains("<updateProductInventory", Uploaded("3dcart"), String.Join(vbLf, Notes))
+        Notes = ShipFirstOrder("3dcart")
+        StringAssert.Contains("<tracking>1Z999</tracking>", Uploaded("3dcart"), String.Join(vbLf, Notes))
+    End Sub
+
+    <Test>
     Public Sub MagentoSyncDownloadsOrdersAndUploadsStockShipmentsAndStatus()
         Dim Notes = Sync("Magento", "magento/", StorePassword, "//value[increment_id]", "increment_id", "customer_id", "items//value[sku]", "sku", "qty_ordered", "price")
         AssertSynced(Notes, "magento")
@@ -234,8 +246,8 @@ Public Class ConnectorXmlTests
     End Sub
 
     ' A wrong account, where the store's refusal takes a path of its own: Overstock's authorization
-    ' gate (a new key that waits for the merchant), Magento's XML-RPC fault and the MWS client's
-    ' refused signature.
+    ' gate (a new key that waits for the merchant), Magento's XML-RPC fault, the MWS client's
+    ' refused signature and the error that 3dcart answers in its result.
     <Test>
     Public Sub OverstockWithAnUnknownKeyIsNotAuthorized()
         Dim Notes = Sync("Overstock", "overstock/", "wrong", "//o:Order", "o:Id", "o:ShipToAddress/o:Name", "o:InvoiceLines/o:InvoiceLine", "o:VendorSku", "o:Quantity", "o:UnitCost", Since, "Namespace|o|http://www.overstock.com/shoppingApi")
@@ -255,6 +267,13 @@ Public Class ConnectorXmlTests
         Dim Notes = Sync("Amazon", "amazon/", "wrong", "//m:Order", "m:AmazonOrderId", "m:ShippingAddress/m:Name", "m:OrderItems/m:OrderItem", "m:SellerSKU", "m:QuantityOrdered", "m:ItemPrice/m:Amount", Since, "Namespace|m|https://mws.amazonservices.com/Orders/2013-09-01")
         Assert.AreEqual(0, OrderCount("amazon"))
         Assert.IsTrue(Notes.Any(Function(N) N.StartsWith("The request signature we calculated does not match")), String.Join(vbLf, Notes))
+    End Sub
+
+    <Test>
+    Public Sub ThreeDCartRefusesAWrongUserKey()
+        Dim Notes = Sync("3dcart", "3dcart/", "wrong", "//Order", "InvoiceNumber", "CustomerID", "ShoppingCart/Item", "ProductID", "Quantity", "UnitPrice", Since)
+        Assert.AreEqual(0, OrderCount("3dcart"))
+        Assert.IsTrue(Notes.Any(Function(N) N.StartsWith("3dcart returned error 1: Invalid user key.")), String.Join(vbLf, Notes))
     End Sub
 
 End Class

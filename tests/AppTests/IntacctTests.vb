@@ -17,12 +17,7 @@ Public Class IntacctTests
 
     <OneTimeSetUp>
     Public Sub OpenSession()
-        ' Mono's settings provider reads the runner's own .config, so the program gets the settings of app.config here,
-        ' read from the file itself (the run's configuration may already be loaded without them).
-        Dim Settings = CType(GetType(Intacct).Assembly.GetType("My.MySettings").GetProperty("Default").GetValue(Nothing), System.Configuration.SettingsBase)
-        For Each Setting As System.Configuration.SettingElement In CType(System.Configuration.ConfigurationManager.OpenExeConfiguration(GetType(IntacctTests).Assembly.Location).GetSection("applicationSettings/My.MySettings"), System.Configuration.ClientSettingsSection).Settings
-            Settings(Setting.Name) = Setting.Value.ValueXml.InnerText
-        Next
+        LoadSettings()
         Dim Folder = MakeInstallationFolder("IntacctTests", CompanyID)
         Interop = New ComInterop
         App = OpenApplication(Interop, Folder)

@@ -39,6 +39,16 @@ Public Module TestCompany
         If App IsNot Nothing Then App.Close()
     End Sub
 
+    ' The program's settings (My.MySettings) given the values of app.config: Mono's settings provider reads the
+    ' runner's own .config, so they are read from the file itself (the run's configuration may already be loaded without them).
+    Public Function LoadSettings() As Configuration.SettingsBase
+        Dim Settings = CType(GetType(Application).Assembly.GetType("My.MySettings").GetProperty("Default").GetValue(Nothing), Configuration.SettingsBase)
+        For Each Setting As Configuration.SettingElement In CType(Configuration.ConfigurationManager.OpenExeConfiguration(GetType(TestCompany).Assembly.Location).GetSection("applicationSettings/My.MySettings"), Configuration.ClientSettingsSection).Settings
+            Settings(Setting.Name) = Setting.Value.ValueXml.InnerText
+        Next
+        Return Settings
+    End Function
+
     ' Runs SQL with the values as parameters @p0, @p1...
     Public Sub Exec(ByVal Cn As Data.SqlClient.SqlConnection, ByVal Sql As String, ByVal ParamArray Values() As Object)
         Using Cmd = Command(Cn, Sql, Values)

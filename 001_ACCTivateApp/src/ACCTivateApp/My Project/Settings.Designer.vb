@@ -54,5 +54,14 @@ Namespace My
                 Return CType(Me("IntacctSenderPassword"),String)
             End Get
         End Property
+
+        ' The 3dcart web service's address, to which the 3dcart connector posts every request.
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("https://api.3dcart.com/cart.asmx")>  _
+        Public ReadOnly Property ThreeDCartServiceURL() As String
+            Get
+                Return CType(Me("ThreeDCartServiceURL"),String)
+            End Get
+        End Property
     End Class
 End Namespace

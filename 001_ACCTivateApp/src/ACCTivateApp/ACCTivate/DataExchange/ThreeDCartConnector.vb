@@ -201,7 +201,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
                            "</soap:Envelope>"
 
       ' Upload the request string to the server and download the response
-      Dim Response As String = m_XmlRpc.PostRequestReturnString("https://api.3dcart.com/cart.asmx",
+      Dim Response As String = m_XmlRpc.PostRequestReturnString(My.MySettings.Default.ThreeDCartServiceURL,
                                                                 Body,
                                                                 m_State.TempDirectory,
                                                                 OutBasename,
@@ -252,7 +252,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
                              "</soap:Envelope>"
 
         ' Upload the request string to the server and download the response
-        Dim Response As String = m_XmlRpc.PostRequestReturnString("https://api.3dcart.com/cart.asmx",
+        Dim Response As String = m_XmlRpc.PostRequestReturnString(My.MySettings.Default.ThreeDCartServiceURL,
                                                                   Body,
                                                                   m_State.TempDirectory,
                                                                   OutBasename & "-partial-" & FileNumber,
@@ -303,7 +303,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
                            "</soap:Envelope>"
 
       ' Upload the request string to the server and download the response
-      Dim Response As String = m_XmlRpc.PostRequestReturnString("https://api.3dcart.com/cart.asmx",
+      Dim Response As String = m_XmlRpc.PostRequestReturnString(My.MySettings.Default.ThreeDCartServiceURL,
                                                                 Body,
                                                                 m_State.TempDirectory,
                                                                 OutBasename,
@@ -348,7 +348,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
                              "</soap:Envelope>"
 
         ' Upload the request string to the server and download the response
-        Dim Response As String = m_XmlRpc.PostRequestReturnString("https://api.3dcart.com/cart.asmx",
+        Dim Response As String = m_XmlRpc.PostRequestReturnString(My.MySettings.Default.ThreeDCartServiceURL,
                                                                   Body,
                                                                   m_State.TempDirectory,
                                                                   "export_inventory_" & PartNumber,
@@ -395,7 +395,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
                              "</soap:Envelope>"
 
         ' Upload the request string to the server and download the response
-        Dim Response As String = m_XmlRpc.PostRequestReturnString("https://api.3dcart.com/cart.asmx",
+        Dim Response As String = m_XmlRpc.PostRequestReturnString(My.MySettings.Default.ThreeDCartServiceURL,
                                                                   Body,
                                                                   m_State.TempDirectory,
                                                                   "export_shipment_" & PartNumber,
