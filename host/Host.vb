@@ -54,7 +54,7 @@ Public Module Host
         ElseIf Screen IsNot Nothing Then
             CallMembers(Screen, Args.Skip(3), Interop, User, Session)
         ElseIf Args.Length > 0 Then
-            Console.WriteLine(Args(0) & ": " & Convert.ToString(CallByName(Interop, Args(0), CallType.Method, Session)))
+            Console.WriteLine(Args(0) & ": " & Text(CallByName(Interop, Args(0), CallType.Method, Session)))
         End If
         Session.Dispose()
         User.Close()
@@ -71,7 +71,7 @@ Public Module Host
                 Prop.SetValue(Screen, If(Interop.GetType().GetMethod(Values(0)) IsNot Nothing, CallMember(Interop, Values(0), Values.Skip(1).ToArray(), User, Session),
                     ComponentModel.TypeDescriptor.GetConverter(Prop.PropertyType).ConvertFromInvariantString(Values(0))))
             Else
-                Console.WriteLine(Name & ": " & Convert.ToString(CallMember(Screen, Name, Values, User, Session)))
+                Console.WriteLine(Name & ": " & Text(CallMember(Screen, Name, Values, User, Session)))
             End If
         Next
     End Sub
@@ -96,6 +96,16 @@ Public Module Host
         Return Method.Invoke(Target, Arguments)
     End Function
 
+    ' A result as text: a list an item a line, an item by its public fields and properties (an object
+    ' among them that has no text of its own likewise, one level down).
+    Private Function Text(ByVal Value As Object, Optional ByVal Level As Integer = 0) As String
+        If TypeOf Value Is Collections.IEnumerable AndAlso Not TypeOf Value Is String Then Return String.Concat(CType(Value, Collections.IEnumerable).Cast(Of Object)().Select(Function(Item) vbLf & "  " & Text(Item, Level + 1)))
+        If Value Is Nothing OrElse Level = 0 OrElse Level > 2 OrElse Value.GetType().GetMethod("ToString", Type.EmptyTypes).DeclaringType IsNot GetType(Object) Then Return Convert.ToString(Value).Trim()
+        Dim Members = Value.GetType().GetFields().Select(Function(F) F.Name & "=" & Text(F.GetValue(Value), Level + 1)).Concat(
+            Value.GetType().GetProperties().Where(Function(P) P.GetIndexParameters().Length = 0).Select(Function(P) P.Name & "=" & Text(P.GetValue(Value), Level + 1)))
+        Return If(Level > 1, "{", "") & String.Join(", ", Members) & If(Level > 1, "}", "")
+    End Function
+
     ''' <summary>
     ''' CreateObject by ProgId: there is no COM registry under Mono, so the class is looked up in the
     ''' loaded assemblies by its ProgId attribute, its full name or its name.
@@ -106,6 +116,7 @@ Public Module Host
         Catch ex As Exception
         End Try
         Reflection.Assembly.Load("ACCTivateApp")
+        Reflection.Assembly.Load("ValnoTix")
         For Each Asm In AppDomain.CurrentDomain.GetAssemblies()
             Dim Types As Type()
             Try

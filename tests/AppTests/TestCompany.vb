@@ -2,12 +2,16 @@ Imports ACCTivateApp.ACCTivate
 Imports ACCTivateApp.ACCTivateAppInterfaces
 
 ' The installation folder that the tests' start chain opens: acct.ini pointing at the SQL Server
-' stand-in (stubs/SqlServer, which .ci/run starts) and the company template, and the test's user.
+' stand-in (stubs/SqlServer, which .ci/run starts), the company template and the store transforms, and the test's user.
 Public Module TestCompany
     Public Function MakeInstallationFolder(ByVal Name As String, ByVal CompanyID As String) As String
         Dim Folder = IO.Path.Combine(IO.Path.GetTempPath(), Name & Guid.NewGuid().ToString("N"))
         IO.Directory.CreateDirectory(IO.Path.Combine(Folder, "Database"))
         IO.File.Copy(IO.Path.Combine(TestContext.CurrentContext.TestDirectory, "Database", "_AcctIntacct.ini"), IO.Path.Combine(Folder, "Database", "_AcctIntacct.ini"))
+        IO.Directory.CreateDirectory(IO.Path.Combine(Folder, "XmlTransforms"))
+        For Each Xslt In IO.Directory.GetFiles(IO.Path.Combine(TestContext.CurrentContext.TestDirectory, "XmlTransforms"))
+            IO.File.Copy(Xslt, IO.Path.Combine(Folder, "XmlTransforms", IO.Path.GetFileName(Xslt)))
+        Next
         IO.File.WriteAllLines(IO.Path.Combine(Folder, "acct.ini"), {
             "[Datasources]", "Acctivate=SQL Server",
             "[Datasource Acctivate]", "Server=127.0.0.1," & If(Environment.GetEnvironmentVariable("SQLSERVER_PORT"), "14330"),
