@@ -42,6 +42,20 @@ Public Class StartTests
     End Sub
 
     <Test>
+    Public Sub UpgradeHashesAPlainPasswordOnce()
+        Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
+            Exec(Cn, "UPDATE tbAccess SET Password=@p1 WHERE ID=@p0", Logon, Password)
+            Dim Verify = CType(Interop.NewDBVerify(Config), DBVerify)
+            Verify.HashUserPasswords(Cn)
+            Dim Hashed = Scalar(Cn, "SELECT Password FROM tbAccess WHERE ID=@p0", Logon)
+            Assert.AreNotEqual(Password, Hashed)
+            Verify.HashUserPasswords(Cn)
+            Assert.AreEqual(Hashed, Scalar(Cn, "SELECT Password FROM tbAccess WHERE ID=@p0", Logon))
+        End Using
+        OpenUser(App, CompanyID, Logon, Password).Dispose()
+    End Sub
+
+    <Test>
     Public Sub CompanyOptionReadsBack()
         Dim Info = App.OpenCompanyConnectionInformation(CompanyID)
         Dim Value = Guid.NewGuid().ToString()

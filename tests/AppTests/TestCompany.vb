@@ -23,7 +23,7 @@ Public Module TestCompany
 
     Public Sub AddUser(ByVal App As Application, ByVal CompanyID As String, ByVal Logon As String, ByVal Password As String)
         Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
-            Exec(Cn, "DELETE FROM tbAccess WHERE ID=@p0; INSERT INTO tbAccess (ID, Name, Password, Active) VALUES (@p0, @p0, @p1, 1)", Logon, Password)
+            Exec(Cn, "DELETE FROM tbAccess WHERE ID=@p0; INSERT INTO tbAccess (ID, Name, Password, Active) VALUES (@p0, @p0, @p1, 1)", Logon, Common.HashPassword(Password))
         End Using
     End Sub
 

@@ -332,8 +332,9 @@ CREATE VIEW ProductAvailabilityByTemplate AS
   FROM tbImport i CROSS JOIN tbProduct p
   LEFT JOIN (SELECT GUIDProduct, SUM(Quantity) AS Available FROM tbINVTransactionDetail GROUP BY GUIDProduct) q ON q.GUIDProduct = p.GUIDProduct;
 
--- The administrator the host example logs on as (host/App.config), with an empty password.
-INSERT INTO tbAccess (ID, Name, Password, Active) VALUES ('ADM', 'Administrator', '', 1);
+-- The administrator the host example logs on as (host/App.config), with an empty password, stored
+-- as its hash (Common.HashPassword: SHA-256 in base 64).
+INSERT INTO tbAccess (ID, Name, Password, Active) VALUES ('ADM', 'Administrator', '47DEQpj8HBSa+/TImW+5JCeuQeRkm5NMpJWZG3hSuFU=', 1);
 
 -- fnLotSerialTrackAndTrace(Level, GUIDINVLotSerial, GUIDProduct, GUIDWarehouse, StartDate, EndDate,
 -- Trace, Track): the posted inventory lines of a lot (or of every lot of a product) at Level, and

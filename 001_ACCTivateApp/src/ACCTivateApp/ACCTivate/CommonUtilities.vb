@@ -326,10 +326,27 @@ Namespace ACCTivateApp.ACCTivate
         End Function
 
         ''' <summary>
-        ''' A user's password is accepted when it is the one stored for the user.
+        ''' A user's password is accepted when its hash is the one stored for the user.
         ''' </summary>
         Public Shared Function VerifyPassword(ByVal Password As String, ByVal StoredPassword As String) As Boolean
-            Return String.Equals(If(Password, ""), If(StoredPassword, ""), StringComparison.Ordinal)
+            Return String.Equals(HashPassword(Password), If(StoredPassword, ""), StringComparison.Ordinal)
+        End Function
+
+        ''' <summary>
+        ''' The text stored in tbAccess.Password (varchar 50) for a password: the SHA-256 hash of its
+        ''' UTF-8 bytes in base 64, always 44 characters ending in one "=".
+        ''' </summary>
+        Public Shared Function HashPassword(ByVal Password As String) As String
+            Using Sha As Security.Cryptography.SHA256 = Security.Cryptography.SHA256.Create()
+                Return Convert.ToBase64String(Sha.ComputeHash(System.Text.Encoding.UTF8.GetBytes(If(Password, ""))))
+            End Using
+        End Function
+
+        ''' <summary>
+        ''' Whether a stored password is already in the form HashPassword gives.
+        ''' </summary>
+        Public Shared Function IsPasswordHash(ByVal StoredPassword As String) As Boolean
+            Return System.Text.RegularExpressions.Regex.IsMatch(If(StoredPassword, ""), "^[A-Za-z0-9+/]{43}=$")
         End Function
 
         ''' <summary>

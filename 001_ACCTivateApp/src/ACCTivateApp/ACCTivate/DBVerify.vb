@@ -508,10 +508,27 @@ Partial Public Class DBVerify
     End Sub
 
     ''' <summary>
-    ''' Passwords stay as they are stored: VerifyPassword compares them as plain text, so hashing
-    ''' them here would lock every user out.
+    ''' Replaces each plain password in tbAccess (a null one is the empty password, as ValidateUser
+    ''' reads it) by the hash that VerifyPassword checks. One already hashed is left as it is, so
+    ''' the upgrade can run again.
     ''' </summary>
-    Private Sub HashUserPasswords(ByVal dbConnect As SqlConnection)
+    Friend Sub HashUserPasswords(ByVal dbConnect As SqlConnection)
+        Dim Plain As New Dictionary(Of Guid, String)
+        Using cm As New SqlCommand("SELECT GUIDAccess, Password FROM tbAccess", dbConnect)
+            Using rd As SqlDataReader = cm.ExecuteReader()
+                While rd.Read()
+                    Dim Password As String = Common.DefaultIfNull(rd("Password"), "")
+                    If Not Common.IsPasswordHash(Password) Then Plain.Add(rd.GetGuid(0), Password)
+                End While
+            End Using
+        End Using
+        For Each Access In Plain
+            Using cm As New SqlCommand("UPDATE tbAccess SET Password = @Password WHERE GUIDAccess = @GUIDAccess", dbConnect)
+                cm.Parameters.AddWithValue("@Password", Common.HashPassword(Access.Value))
+                cm.Parameters.AddWithValue("@GUIDAccess", Access.Key)
+                cm.ExecuteNonQuery()
+            End Using
+        Next
     End Sub
 
     ''' <summary>

@@ -547,6 +547,8 @@ Partial Public Class DBVerify
                 End If
 
                 CopyTable(cnSQL, cnJet, "tbAccess", False)
+                ' The template's users log on with the passwords it holds, stored as their hashes.
+                HashUserPasswords(cnSQL)
                 CopyTable(cnSQL, cnJet, "tbAccessPermission", False)
                 ' Must run after tbAccess is filled, since it adds rows per access entry.
                 UpdateAccessPermissions(cnSQL)
