@@ -104,20 +104,30 @@ Public Class EdiTests
         Return Summaries
     End Function
 
-    <Test>
-    Public Sub X12OrderFileWithTwoOrdersBecomesTwoSalesOrdersAndA997()
-        Dim ID = "B850"
-        AddPartner(ID, True, "C", "850", "997")
+    ' An interchange from the partner with an 850 for each PO, each of two lines of the product for
+    ' a store.
+    Private Sub WriteX12Orders(ID As String, ParamArray POs() As String)
         Dim ICN = New Random().Next(1, 999999999).ToString("000000000")
-        Dim Order = Function(PO As String, N As Integer) "ST*850*000" & N & "~BEG*00*SA*" & PO & "**20240101~PO1*1*2*EA*3.5**BP*" & "P" & Product.ToString("N").Substring(0, 8) & "****" & "P" & Product.ToString("N").Substring(0, 8) & "~N1*ST*Store " & N & "*92*S" & N & "~N3*" & N & " Elm St~N4*Springfield*IL*62701*US~SCH*2*EA****20240110~CTT*1~SE*9*000" & N & "~"
+        Dim P = "P" & Product.ToString("N").Substring(0, 8)
+        Dim Line = Function(N As Integer) "PO1*" & N & "*2*EA*3.5**BP*" & P & "****" & P & "~N1*ST*Store " & N & "*92*S" & N & "~N3*" & N & " Elm St~N4*Springfield*IL*62701*US~SCH*2*EA****20240110~"
+        Dim Sets = POs.Select(Function(PO, I) "ST*850*000" & I + 1 & "~BEG*00*SA*" & PO & "**20240101~" & Line(1) & Line(2) & "CTT*2~SE*14*000" & I + 1 & "~")
         File.WriteAllText(Path.Combine(Folder, ID, "in", "orders.txt"),
             "ISA*00*          *00*          *ZZ*" & ID.PadRight(15) & "*ZZ*SELLER         *240101*1200*U*00307*" & ICN & "*0*T*>~GS*PO*" & ID & "*SELLER*20240101*1200*" & ICN & "*X*003070~" &
-            Order("PO-A", 1) & Order("PO-B", 2) & "GE*2*" & ICN & "~IEA*1*" & ICN & "~")
+            String.Concat(Sets) & "GE*" & POs.Length & "*" & ICN & "~IEA*1*" & ICN & "~")
+    End Sub
+
+    <Test>
+    Public Sub X12OrderFileWithTwoOrdersOfTwoLinesIsImportedWithA997()
+        Dim ID = "B850"
+        AddPartner(ID, True, "C", "850", "997")
+        WriteX12Orders(ID, "PO-A", "PO-B")
 
         Dim Summaries = RunMailBox(ID, "850")
 
         Assert.IsFalse(Summaries.Any(Function(S) S.Failed))
-        Assert.AreEqual(2, CInt(Value("SELECT COUNT(*) FROM tbOrders WHERE GUIDCustomer=@p0 AND PO IN ('PO-A','PO-B')", Customer)))
+        For Each PO In {"PO-A", "PO-B"}
+            Assert.AreEqual(2, CInt(Value("SELECT COUNT(*) FROM tbOrderDetail d INNER JOIN tbOrders o ON o.GUIDOrder=d.GUIDOrder WHERE o.GUIDCustomer=@p0 AND o.PO=@p1", Customer, PO)))
+        Next
         Dim Ack = Directory.GetFiles(Path.Combine(Folder, ID, "out")).Single()
         Dim Segments = ReadSegments(Ack).Select(Function(S) S(0) & "*" & S(1)).ToArray()
         Assert.Contains("ST*997", Segments)
@@ -297,18 +307,17 @@ Public Class EdiTests
     End Sub
 
     <Test>
-    Public Sub OrderAcknowledgement855IsWrittenForAnEDIOrder()
+    Public Sub OrderAcknowledgement855IsWrittenForAnX12ImportedOrder()
         Dim ID = "A855"
-        Dim Partner = AddPartner(ID, True, "C", "855")
-        Dim Order = AddOrder("PO-" & ID)
-        Run("INSERT INTO tbEDIOrdersEx (GUIDOrder, GUIDPartner, PONumber, PODate, Exported855) VALUES (@p0, @p1, @p2, '2024-01-01', 0)", Order, Partner, "PO-" & ID)
-        Run("INSERT INTO tbEDIOrderDetailEx (GUIDOrderDetail, LineNumber, QtyOrdered, Unit, Price, BuyerProductID, VendorProductID) SELECT GUIDOrderDetail, '1', '2', 'EA', '3.5', ProductID, ProductID FROM tbOrderDetail WHERE GUIDOrder=@p0", Order)
+        AddPartner(ID, True, "C", "850", "997", "855")
+        WriteX12Orders(ID, "PO-" & ID)
+        RunMailBox(ID, "850")
 
         RunMailBox(ID, "855")
 
-        Dim Segments = ReadSegments(Directory.GetFiles(Path.Combine(Folder, ID, "out")).Single())
+        Dim Segments = ReadSegments(Directory.GetFiles(Path.Combine(Folder, ID, "out"), "*_855_*").Single())
         Assert.IsTrue(Segments.Any(Function(S) S(0) = "BAK" AndAlso S.Contains("PO-" & ID)))
-        Assert.IsTrue(CBool(Value("SELECT Exported855 FROM tbEDIOrdersEx WHERE GUIDOrder=@p0", Order)))
+        Assert.AreEqual(2, CInt(Value("SELECT COUNT(*) FROM tbEDIOrdersEx WHERE PONumber=@p0 AND Exported855=1", "PO-" & ID)))
     End Sub
 
     <Test>

@@ -26,7 +26,7 @@ Namespace ACCTivateApp.ACCTivate.EDI
             Public Property ShipToLocationID As String
             Public Property LineItems As String
             Public Property LineRef As Integer
-            Private m_Detail As ArrayList
+            Private m_Detail As New ArrayList
             Public Property Detail() As ArrayList
                 Get
                     Return m_Detail
@@ -393,7 +393,7 @@ Namespace ACCTivateApp.ACCTivate.EDI
                         ' Details_Fill returns with Fields already on the segment after the item's
                         ' destinations. fNext stops a second read, so that segment is evaluated on
                         ' the next pass.
-                        o.Detail = Details_Fill(objX12, Fields, LineCount, o)
+                        o.Detail.AddRange(Details_Fill(objX12, Fields, LineCount, o))
                         fNext = True
                         'PO1 Line and Destinations are filled by their Fill functions
                     Case "CTT"  'Number of line items
