@@ -99,6 +99,21 @@ Public Class OrderTests
     End Sub
 
     <Test>
+    Public Sub OrderManagementBarsCountAScheduledUnprintedOrder()
+        Dim Order = NewOrder(2D)
+        Dim Bars = CType(Interop.NewOrderManagementBars(Session), OrderManagementBars)
+        Bars.QuickFilters.Add(New AdhocFilter With {.AsString = "[OrderNumber] = '" & Order.OrderNumber & "'"})
+        Dim Bar = Bars.LoadSystemBar(New Guid(OrderManagementBars.GUIDDOCUMENTMGMTBAR_SALES_ORDERS))
+        ' The summary columns of each button in turn, the count first.
+        Dim Sums = Session.Connections.ReturnDataTable(Bar.GetSummaryQuery(Bars.SummaryColumnExpressions), "Summary", False).Rows(0)
+        Dim Count = Function(Button As String) CInt(Sums(Bar.IndexOf(Bar.Single(Function(B) B.Description = Button)) * Bars.SummaryColumnList.Length))
+        Assert.AreEqual(1, Count("Scheduled"))
+        Assert.AreEqual(1, Count("Ready to Acknowledge"))
+        Assert.AreEqual(0, Count("Backordered"))
+        Assert.AreEqual(0, Count("Quotes"))
+    End Sub
+
+    <Test>
     Public Sub CustomerCreditStatusFollowsLimitAndHold()
         Dim Customer = CType(Interop.NewCustomer(Session), Customer)
         Customer.CustId = "OC" & Guid.NewGuid().ToString("N").Substring(0, 8)

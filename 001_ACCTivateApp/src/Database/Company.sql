@@ -223,15 +223,35 @@ CREATE VIEW ProductWarehouseSummary AS
     WHERE pod.GUIDProduct = pw.GUIDProduct AND h.GUIDWarehouse = pw.GUIDWarehouse AND COALESCE(h.POStatus, 'I') NOT IN ('C', 'X')
     AND COALESCE(pod.Complete, 0) = 0) po;
 
--- OrderManagementSummary: each order with HoldStatus, '' when nothing holds it: a manual hold,
--- else (until its credit is approved or its hold released) its customer's hold status; and
--- CreditWarningIcon, 1 while that customer's hold status holds it.
+-- OrderManagementSummary: each order in the form the order-management bars filter and sum it:
+-- Type and OrderStatus spelt out ('Order', 'Scheduled', ...), OriginType as Manual, EDI or Web,
+-- WorkFlowStatus the description ('' when none), the printed flags 0 when unset; ScheduledCount
+-- and BackorderedCount, its lines with a quantity scheduled or backordered, and Backordered, their
+-- backordered share of the line amounts; PaymentAuthorizationCount and AuthorizedAmount, its
+-- authorized card payments; HoldStatus, '' when nothing holds it: a manual hold, else (until its
+-- credit is approved or its hold released) its customer's hold status; and CreditWarningIcon, 1
+-- while that customer's hold status holds it.
 CREATE VIEW OrderManagementSummary AS
-  SELECT o.*, (CASE WHEN COALESCE(o.ManualHold, 0) <> 0 THEN 'Manual Hold'
+  SELECT o.GUIDOrder, o.OrderNumber, o.OrderDate, o.GUIDOrderWorkFlowStatus, o.CustomerID, ct.CustomerType, o.ContactEMailAddress, o.PO, o.Reference,
+    (CASE o.Type WHEN 'Q' THEN 'Quote' WHEN 'S' THEN 'Service Order' WHEN 'C' THEN 'Credit Memo' ELSE 'Order' END)::citext AS Type,
+    (CASE o.OrderStatus WHEN 'Q' THEN 'Quoted' WHEN 'B' THEN 'Booked' WHEN 'S' THEN 'Scheduled' WHEN 'C' THEN 'Completed' WHEN 'X' THEN 'Cancelled'
+      WHEN 'K' THEN 'Backordered' WHEN 'R' THEN 'Rejected' ELSE '' END)::citext AS OrderStatus,
+    (CASE o.OriginType WHEN 'E' THEN 'EDI' WHEN 'W' THEN 'Web' ELSE 'Manual' END)::citext AS OriginType, o.OriginID,
+    COALESCE(o.WorkFlowStatus, '')::citext AS WorkFlowStatus, o.RequestedShipDate, o.ShipmentPromisedDate, o.SubTotal, o.SchedSubTotal, o.CurrencyCode,
+    o.BranchID, o.SoldToName, o.LocationID, o.SoldToAddress, o.ShipToAddress, o.Class, o.SalespersonName, o.TermsCode, o.Route,
+    o.StatusChangedBy AS StatusBy, o.WorkFlowStatusChangedBy AS WorkflowBy, o.UpdatedBy, o.UpdatedDate,
+    COALESCE(o.Printed, 0)::smallint AS Printed, COALESCE(o.PickTicketPrinted, 0)::smallint AS PickTicketPrinted,
+    COALESCE(o.ShippingDocumentPrinted, 0)::smallint AS ShippingDocumentPrinted, l.ScheduledCount, l.BackorderedCount, l.Backordered,
+    a.PaymentAuthorizationCount, a.AuthorizedAmount,
+    (CASE WHEN COALESCE(o.ManualHold, 0) <> 0 THEN 'Manual Hold'
     WHEN o.CreditApprovalDate IS NOT NULL OR o.HoldReleasedDate IS NOT NULL THEN ''
     ELSE CASE fnCustomerHoldStatus(o.GUIDCustomer, 0, NULL) WHEN 3 THEN 'Credit Hold' WHEN 2 THEN 'Overdue' WHEN 1 THEN 'Over Limit' ELSE '' END END)::citext AS HoldStatus,
     (CASE WHEN o.CreditApprovalDate IS NULL AND o.HoldReleasedDate IS NULL AND fnCustomerHoldStatus(o.GUIDCustomer, 0, NULL) > 0 THEN 1 ELSE 0 END) AS CreditWarningIcon
-  FROM tbOrders o;
+  FROM Orders o LEFT JOIN tbCustomerTypeInfo ct ON ct.GUIDCustomerType = o.GUIDCustomerType
+  CROSS JOIN LATERAL (SELECT COUNT(CASE WHEN od.QtyScheduled > 0 THEN 1 END) AS ScheduledCount, COUNT(CASE WHEN od.QtyBackordered > 0 THEN 1 END) AS BackorderedCount,
+    COALESCE(SUM(od.Amount * od.QtyBackordered / NULLIF(od.QtyOrdered, 0)), 0) AS Backordered FROM tbOrderDetail od WHERE od.GUIDOrder = o.GUIDOrder) l
+  CROSS JOIN LATERAL (SELECT COUNT(*) AS PaymentAuthorizationCount, COALESCE(SUM(ca.CCAuthAmount), 0) AS AuthorizedAmount FROM tbCreditCardAuthorization ca
+    WHERE ca.GUIDOrder = o.GUIDOrder AND ca.Status = 1) a;
 
 -- UnpostedComponentSummary: what the unposted assemblies of unvoided sessions will take of each
 -- component in each warehouse.
