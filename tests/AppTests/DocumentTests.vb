@@ -49,6 +49,61 @@ Public Class DocumentTests
     End Sub
 
     <Test>
+    Public Sub ExpressionIsEvaluatedAndALeftoverTokenReported()
+        Dim Message As String = Nothing
+        Assert.AreEqual(14D, Interop.NewCommon().EvaluateExpression("2+3*4", Message))
+        Assert.AreEqual("", Message)
+        Interop.NewCommon().EvaluateExpression("1 2", Message)
+        Assert.AreEqual("Unexpected number at character 3", Message)
+    End Sub
+
+    ' The message goes to an SMTP listener of the test's own on this machine, which answers every
+    ' command and keeps the lines it is sent.
+    <Test>
+    Public Sub EmailWithTwoRecipientsAndAnAttachmentIsSentBySMTP()
+        Dim Listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        Listener.Start()
+        Dim Received As New List(Of String)
+        Dim Server = Threading.Tasks.Task.Run(
+            Sub()
+                Using Client = Listener.AcceptTcpClient(), Reader As New IO.StreamReader(Client.GetStream()), Writer As New IO.StreamWriter(Client.GetStream()) With {.AutoFlush = True, .NewLine = vbCrLf}
+                    Writer.WriteLine("220 ready")
+                    Dim Line = Reader.ReadLine()
+                    Do While Line IsNot Nothing AndAlso Line <> "QUIT"
+                        Received.Add(Line)
+                        If Line = "DATA" Then
+                            Writer.WriteLine("354 go on")
+                            Do
+                                Line = Reader.ReadLine()
+                                Received.Add(Line)
+                            Loop Until Line = "." OrElse Line Is Nothing
+                        End If
+                        Writer.WriteLine("250 ok")
+                        Line = Reader.ReadLine()
+                    Loop
+                    Writer.WriteLine("221 bye")
+                End Using
+            End Sub)
+        Dim Attached = IO.Path.GetTempFileName()
+        IO.File.WriteAllText(Attached, "attached text")
+        Dim Message = CType(Interop.NewEmailMessage(), EmailMessage)
+        Message.FromAddress = "sender@example.com"
+        Message.MessageSubject = "Your order"
+        Message.MessageText = "Attached."
+        Message.AddRecipient("buyer@example.com", "Buyer", MessageRecipientType.eRecipientTypeTo)
+        Message.AddRecipient("clerk@example.com", "Clerk", MessageRecipientType.eRecipientTypeCC)
+        Message.AddAttachment(Attached)
+        Dim Endpoint = CType(Listener.LocalEndpoint, Net.IPEndPoint)
+        Dim Smtp = Interop.NewSMTP(Endpoint.Address.ToString(), Endpoint.Port, "", "", False)
+        Smtp.Send(Message)
+        Smtp.Close()
+        Assert.IsTrue(Server.Wait(10000))
+        Listener.Stop()
+        Assert.AreEqual({"RCPT TO:<buyer@example.com>", "RCPT TO:<clerk@example.com>"}, Received.Where(Function(L) L.StartsWith("RCPT TO:")).ToArray())
+        Assert.IsTrue(Received.Any(Function(L) L.Contains(IO.Path.GetFileName(Attached))))
+    End Sub
+
+    <Test>
     Public Sub CustomerWithEmptyIDIsNotFound()
         Assert.Throws(Of ACCTivateException)(Sub() Customer.LoadByCustomerID(Session, ""))
     End Sub

@@ -610,6 +610,19 @@ Namespace ACCTivateApp.ACCTivate
         End Property
 
         ''' <summary>
+        ''' The host fills the message's recipients and attachments through these two.
+        ''' </summary>
+        Public Function AddRecipient(ByVal EmailAddress As String, ByVal Name As String, ByVal RecipientType As ACCTivateAppInterfaces.MessageRecipientType) As ACCTivateAppInterfaces.IMessageRecipient
+            AddRecipient = New MessageRecipient With {.EmailAddress = EmailAddress, .Name = Name, .RecipientType = RecipientType}
+            m_Recipients.Add(AddRecipient)
+        End Function
+
+        Public Function AddAttachment(ByVal FilePath As String) As ACCTivateAppInterfaces.IMessageAttachment
+            AddAttachment = New MessageAttachment With {.FilePath = FilePath}
+            m_Attachments.Add(AddAttachment)
+        End Function
+
+        ''' <summary>
         ''' Windows structured storage (ole32) and shell drag-and-drop structures. Under Mono
         ''' ole32 is missing, so these calls fail there; they run on Windows.
         ''' </summary>
@@ -688,6 +701,22 @@ Namespace ACCTivateApp.ACCTivate
                 <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.ByValTStr, SizeConst:=260)> Public cFileName As String
             End Structure
         End Class
+    End Class
+
+    ''' <summary> A recipient of an EmailMessage: its address, name and To, CC or BCC. </summary>
+    Public Class MessageRecipient
+        Implements ACCTivateAppInterfaces.IMessageRecipient
+
+        Public Property EmailAddress As String Implements ACCTivateAppInterfaces.IMessageRecipient.EmailAddress
+        Public Property Name As String Implements ACCTivateAppInterfaces.IMessageRecipient.Name
+        Public Property RecipientType As ACCTivateAppInterfaces.MessageRecipientType Implements ACCTivateAppInterfaces.IMessageRecipient.RecipientType
+    End Class
+
+    ''' <summary> A file attached to an EmailMessage, by its path. </summary>
+    Public Class MessageAttachment
+        Implements ACCTivateAppInterfaces.IMessageAttachment
+
+        Public Property FilePath As String Implements ACCTivateAppInterfaces.IMessageAttachment.FilePath
     End Class
 
     ''' <summary> The SMTP client the SMTP class sends through. </summary>

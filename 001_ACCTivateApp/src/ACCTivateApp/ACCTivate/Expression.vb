@@ -47,7 +47,7 @@ Namespace ACCTivateApp.ACCTivate
 
             ' A leftover token is reported by its type, e.g. "1 2" gives "Unexpected number at
             ' character 3".
-            If Evaluated.Token.Type <> TokenType.Input Then
+            If Evaluated.Token.Type <> TokenType.End_Of_String Then
                 Throw New ACCTivateException("Unexpected " & Replace(LCase(Evaluated.Token.Type.ToString), "_", " ") & " at character " & Evaluated.Token.Position)
             End If
 
