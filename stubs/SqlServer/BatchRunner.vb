@@ -1,5 +1,5 @@
 ' SQL Server stand-in: runs T-SQL batches on one PostgreSQL connection. ScriptDom parses the batch;
-' variables, IF/WHILE/BEGIN..END, EXEC, SET and transactions are carried out here, and every other
+' variables, IF/WHILE/BEGIN..END, TRY/CATCH, EXEC, SET and transactions are carried out here, and every other
 ' statement is rewritten token by token (TSqlRewriter) and run on PostgreSQL, its results sent as TDS.
 Imports System.Globalization
 Imports System.IO
@@ -158,12 +158,17 @@ Public Class BatchRunner
             If SavePoint AndAlso m_S.Tx IsNot Nothing Then m_S.Tx.Rollback("tds_batch")
             m_Out.PgError(ex)
             Done(0, 0, False)
-        Catch ex As Exception When TypeOf ex Is NpgsqlException OrElse TypeOf ex Is InvalidOperationException OrElse TypeOf ex Is FormatException OrElse TypeOf ex Is InvalidCastException
+        Catch ex As Exception When IsSqlError(ex)
             If SavePoint AndAlso m_S.Tx IsNot Nothing Then m_S.Tx.Rollback("tds_batch")
             m_Out.ErrorToken(50000, 1, 16, ex.Message)
             Done(0, 0, False)
         End Try
     End Sub
+
+    ' An error that the statement raised (not a fault of the stand-in).
+    Private Shared Function IsSqlError(ex As Exception) As Boolean
+        Return TypeOf ex Is NpgsqlException OrElse TypeOf ex Is InvalidOperationException OrElse TypeOf ex Is FormatException OrElse TypeOf ex Is InvalidCastException
+    End Function
 
     Private Sub Done(Command As Integer, Count As Long, HasCount As Boolean)
         m_Out.Done(CByte(If(m_InProc, &HFF, &HFD)), 1 Or If(HasCount AndAlso Not m_NoCount, &H10, 0), Command, Count)
@@ -190,6 +195,18 @@ Public Class BatchRunner
             While IsTrue(W.Predicate)
                 RunStatement(W.Statement)
             End While
+        ElseIf TypeOf S Is TryCatchStatement Then
+            ' an error in the TRY block runs the CATCH block; in a transaction the TRY block first rolls back to its savepoint, after which PostgreSQL goes on
+            Dim T As TryCatchStatement = DirectCast(S, TryCatchStatement)
+            Dim SavePoint As Boolean = m_S.Tx IsNot Nothing
+            If SavePoint Then m_S.Tx.Save("tds_try")
+            Try
+                RunStatements(T.TryStatements.Statements)
+                If SavePoint AndAlso m_S.Tx IsNot Nothing Then m_S.Tx.Release("tds_try")
+            Catch ex As Exception When IsSqlError(ex)
+                If SavePoint AndAlso m_S.Tx IsNot Nothing Then m_S.Tx.Rollback("tds_try")
+                RunStatements(T.CatchStatements.Statements)
+            End Try
         ElseIf TypeOf S Is DeclareTableVariableStatement Then
             ' a table variable is a temporary table for the rest of the batch
             Dim Body As DeclareTableVariableBody = DirectCast(S, DeclareTableVariableStatement).Body

@@ -98,6 +98,9 @@ Public Class TSqlRewriter
                         Continue For
                     End If
                     m_Replace(I) = FoldedName(If(T.Text(0) = "["c, Inner.Replace("]]", "]"), Inner.Replace("""""", """")))
+                    ' the brackets parted the name from a word beside it: [Reference]FROM
+                    If I > m_First AndAlso Regex.IsMatch(m_Tokens(I - 1).Text, "\w$") Then m_Replace(I) = " " & m_Replace(I)
+                    If I < m_Last AndAlso Regex.IsMatch(m_Tokens(I + 1).Text, "^\w") Then m_Replace(I) &= " "
                 Case TSqlTokenType.Identifier
                     Dim Upper As String = T.Text.ToUpperInvariant()
                     Dim N As Integer = NextToken(I)
@@ -409,15 +412,17 @@ Public Class TSqlRewriter
             Return B.BinaryQueryExpressionType = BinaryQueryExpressionType.Union AndAlso Flatten(B.FirstQueryExpression, Specs) AndAlso Flatten(B.SecondQueryExpression, Specs)
         End Function
 
-        ' alias = expr, and 'alias' as a string
-        Public Overrides Sub Visit(Node As SelectScalarExpression)
+        ' alias = expr, and 'alias' as a string; after the expression's own rewriting, so that what
+        ' closes it at its last token (COUNT's cast) comes before the alias; a space follows it: [x]=(...)FROM
+        Public Overrides Sub ExplicitVisit(Node As SelectScalarExpression)
+            MyBase.ExplicitVisit(Node)
             If Node.ColumnName Is Nothing Then Return
             ' NULL AS GUIDx is a uuid, as the schema's GUID columns are (a bare NULL in a derived table is text, which a UNION with them refuses)
             If TypeOf Node.Expression Is NullLiteral AndAlso Node.ColumnName.Value.StartsWith("GUID", StringComparison.OrdinalIgnoreCase) Then R.Append(Node.Expression.LastTokenIndex, "::uuid")
             Dim AliasText As String = FoldedName(Node.ColumnName.Value)
             If Node.ColumnName.FirstTokenIndex < Node.Expression.FirstTokenIndex Then
                 R.Drop(Node.ColumnName.FirstTokenIndex, Node.Expression.FirstTokenIndex - 1)
-                R.Append(Node.Expression.LastTokenIndex, " AS " & AliasText)
+                R.Append(Node.Expression.LastTokenIndex, " AS " & AliasText & " ")
             Else
                 R.Drop(Node.ColumnName.FirstTokenIndex, Node.ColumnName.LastTokenIndex)
                 R.m_Replace(Node.ColumnName.FirstTokenIndex) = AliasText

@@ -264,13 +264,17 @@ Public Class EdiTests
         Dim ID = "T856"
         AddPartner(ID, False, "C", "856")
         Dim Shipment = AddShipment(ID, AddOrder("PO-" & ID))
+        ' the order's line packed in the shipment's pack: the order line counts its packs
+        Run("INSERT INTO tbShipmentItem (GUIDShipmentItem, GUIDShipmentOrder, GUIDOrderDetail, GUIDShipmentPack, LineNumber, QtyShipped) SELECT NEWID(), so.GUIDShipmentOrder, d.GUIDOrderDetail, sp.GUIDShipmentPack, 1, 2" &
+            " FROM tbShipmentOrder so INNER JOIN tbOrderDetail d ON d.GUIDOrder=so.GUIDOrder INNER JOIN tbShipmentPack sp ON sp.GUIDShipment=so.GUIDShipment WHERE so.GUIDShipment=@p0", Shipment)
 
         RunMailBox(ID, "856")
 
         Dim Lines = File.ReadAllLines(Directory.GetFiles(Path.Combine(Folder, ID, "out")).Single()).Select(Function(L) L.Split(CChar(vbTab))).ToList()
-        Assert.AreEqual({"S", "O", "I"}, Lines.Select(Function(L) L(0)).ToArray())
+        Assert.AreEqual({"S", "O", "I", "P"}, Lines.Select(Function(L) L(0)).ToArray())
         Assert.AreEqual("SH-" & ID, Lines(0)(2))
         Assert.AreEqual("PO-" & ID, Lines(1)(2))
+        Assert.AreEqual("1", Lines(1)(12))
         Assert.AreEqual("P" & Product.ToString("N").Substring(0, 8), Lines(2)(1))
         Assert.IsTrue(CBool(Value("SELECT Exported856 FROM tbShipment WHERE GUIDShipment=@p0", Shipment)))
     End Sub

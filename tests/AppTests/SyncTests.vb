@@ -3,9 +3,9 @@ Imports ACCTivateApp.ACCTivate.DataExchange
 Imports ACCTivateApp.ACCTivateAppInterfaces
 
 ' The web-store sync with a File template (the store is an XML file made here), the inventory
-' receipt import and a code conversion, through ComInterop against the SQL Server stand-in
-' (stubs/SqlServer, which .ci/run starts). The test writes the "web" document definition and the
-' template rows that a company database gets from its template database.
+' receipt import, the alternate-ID import from a CSV file and a code conversion, through ComInterop
+' against the SQL Server stand-in (stubs/SqlServer, which .ci/run starts). The test writes the "web"
+' document definition and the template rows that a company database gets from its template database.
 <TestFixture>
 Public Class SyncTests
 
@@ -27,7 +27,7 @@ Public Class SyncTests
         StoreFile = IO.Path.Combine(Folder, "store.xml")
         Dim GUIDTemplate = Guid.NewGuid()
         Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
-            Exec(Cn, "DELETE FROM tbImport WHERE TemplateID = 'RECEIPTS'")
+            Exec(Cn, "DELETE FROM tbImport WHERE TemplateID IN ('RECEIPTS', 'ALTIDS'); DELETE FROM tbImportMap WHERE TemplateID = 'ALTIDS'")
             For Each Table In {"tbImport", "tbImportSourceFile", "tbImportSourceFields", "tbImportTemplateOptions", "tbImportMap", "tbImportNamespace", "tbImportTable", "tbImportCodeConversion"}
                 Exec(Cn, "DELETE FROM " & Table & " WHERE TemplateID = @p0", TemplateID)
             Next
@@ -38,7 +38,8 @@ Public Class SyncTests
                 Exec(Cn, "DELETE FROM " & Table & " WHERE DocumentID IN ('web', 'receipt')")
             Next
             AddUser(App, CompanyID, Logon, Password)
-            Exec(Cn, "DELETE FROM tbProduct WHERE ProductID = 'WIDGET'; INSERT INTO tbProduct (GUIDProduct, ProductID, Description, MaintainInventoryType, Unit, Status) VALUES (NEWID(), 'WIDGET', 'Widget', 1, 'EA', 1)")
+            Exec(Cn, "DELETE FROM tbProductAlt WHERE AltProductID IN ('W-ALT', 'G-ALT'); DELETE FROM tbProduct WHERE ProductID IN ('WIDGET', 'GADGET')")
+            Exec(Cn, "INSERT INTO tbProduct (GUIDProduct, ProductID, Description, MaintainInventoryType, Unit, Status) VALUES (NEWID(), 'WIDGET', 'Widget', 1, 'EA', 1), (NEWID(), 'GADGET', 'Gadget', 1, 'EA', 1)")
             Exec(Cn, "DELETE FROM tbSystemOption WHERE OptionGroup = 'ShoppingCart' AND [Option] = 'SkipOrdersWithWarnings'; INSERT INTO tbSystemOption (OptionGroup, [Option], Value) VALUES ('ShoppingCart', 'SkipOrdersWithWarnings', 'True')")
             For Each Numbers In {"SalesOrder|W", "Inventory|"}
                 Exec(Cn, "INSERT INTO tbNumbers (NumberType, Prefix, NextNumber, LowNumber, HighNumber, NoWrap) SELECT @p0, @p1, 1, 1, 99999, 0 WHERE NOT EXISTS (SELECT * FROM tbNumbers WHERE NumberType = @p0)", Numbers.Split("|"c)(0), Numbers.Split("|"c)(1))
@@ -46,6 +47,17 @@ Public Class SyncTests
             Exec(Cn, "DELETE FROM tbWarehouse WHERE WarehouseID = 'MAIN'; INSERT INTO tbWarehouse (GUIDWarehouse, WarehouseID, Description, MaintainInventory, Active) VALUES (NEWID(), 'MAIN', 'Main', 1, 1)")
 
             AddWebDocument(Cn)
+
+            ' The alternate-ID import's document (the test's own rows) and a template that maps the file's columns.
+            For Each Table In {"tbImpExpDocumentType", "tbImpExpDocumentTable", "tbImpExpDocumentColumn"}
+                Exec(Cn, "DELETE FROM " & Table & " WHERE DocumentID = 'productalt'")
+            Next
+            Exec(Cn, "INSERT INTO tbImpExpDocumentType (DocumentID, Description, AllowInsert, AllowUpdateIgnoringBlanks, AllowUpdateIncludingBlanks) VALUES ('productalt', 'Alternate IDs', 1, 1, 0)")
+            Exec(Cn, "INSERT INTO tbImpExpDocumentTable (DocumentID, SubdocumentID, [Table], TableDescription, TableNumber, AllowInsert, AllowUpdate) VALUES ('productalt', '', 'tbProductAlt', 'Alternate ID', 1, 1, 1)")
+            Exec(Cn, "INSERT INTO tbImpExpDocumentColumn (DocumentID, SubdocumentID, [Table], InternalName, ExternalName, FieldType, [Values], ValuesAreFromSql, ConstrainValuesToList) VALUES " &
+                     "('productalt', '', 'tbProductAlt', 'GUIDProduct', 'Product', 'K', 'SELECT GUIDProduct AS [Key], ProductID AS [Value] FROM tbProduct', 1, 1), ('productalt', '', 'tbProductAlt', 'AltProductID', 'Alternate ID', 'K', NULL, 0, 0)")
+            Exec(Cn, "INSERT INTO tbImport (GUIDTemplate, TemplateID, TemplateName, Description, DocumentID, [Add], [Update], UpdateWithBlanks, Active) VALUES (NEWID(), 'ALTIDS', 'ALTIDS', 'ALTIDS', 'productalt', 1, 1, 0, 1)")
+            Exec(Cn, "INSERT INTO tbImportMap (TemplateID, SubdocumentID, Source, SourceField, Destination) VALUES ('ALTIDS', '', 0, 'Product', 'tbProductAlt|GUIDProduct'), ('ALTIDS', '', 0, 'Alternate', 'tbProductAlt|AltProductID')")
 
             ' The File template: the store file, its XPaths and the map from its fields to the columns.
             Exec(Cn, "INSERT INTO tbImport (GUIDTemplate, TemplateID, TemplateName, Description, DocumentID, [Add], [Update], UpdateWithBlanks, Active) VALUES (@p0, @p1, @p1, @p1, 'web', 1, 1, 0, 1)", GUIDTemplate, TemplateID)
@@ -149,6 +161,43 @@ Public Class SyncTests
             End Using
         End Using
         Assert.AreEqual(Before + 1, Count("SELECT COUNT(*) FROM tbINVTransactionDetail"))
+    End Sub
+
+    ' The product column is keyed by GUID: its lookup (a TRY ... CATCH batch) compares the product ID
+    ' with the key, fails, and matches it with the product ID in the CATCH block.
+    <Test>
+    Public Sub AlternateIDsImportFromACsvFileAndTheUnknownProductIsReported()
+        Dim CsvFile = IO.Path.Combine(Folder, "altids.csv")
+        IO.File.WriteAllLines(CsvFile, {"Product,Alternate", "WIDGET,W-ALT", """GADGET"",G-ALT", "NOSUCH,N-ALT"})
+        Using AppUser = OpenUser(App, CompanyID, Logon, Password)
+            Using Session = AppUser.OpenSession()
+                ' the host reads the file as its source-file settings say, each row by the names in the first line
+                Dim Source = Interop.NewImportSourceFile()
+                Source.SetFilenameAndAutoDetect(CsvFile, "")
+                Dim Rows As New ArrayList
+                Using Parser As New FileIO.TextFieldParser(Source.FilePath) With {.Delimiters = {Source.Delimiter}, .HasFieldsEnclosedInQuotes = Source.TextQualifier <> ""}
+                    Dim Names = Parser.ReadFields()
+                    Do Until Parser.EndOfData
+                        Dim Fields = Parser.ReadFields()
+                        Rows.Add(New Hashtable(Enumerable.Range(0, Names.Length).ToDictionary(Function(i) Names(i), Function(i) Fields(i))))
+                    Loop
+                End Using
+                Dim Mapping = Interop.NewImportMapping(Session)
+                DirectCast(Mapping, DataExchange.Import.ImportMapping).TemplateID = "ALTIDS"
+                Dim Document = Interop.NewImportDocument(Session, Mapping)
+                Dim Errors As New ArrayList, OutRows As New ArrayList, Converted As New ArrayList
+                Document.ConvertRows(Errors, Document.ShapeRows(Rows), OutRows, Converted)
+                Assert.IsNull(Errors(0)) : Assert.IsNull(Errors(1))
+                Dim Unknown = DirectCast(DirectCast(Errors(2), ArrayList)(0), Hashtable)
+                Assert.AreEqual({"Product", "NOSUCH"}, {Unknown("Field"), Unknown("Value")})
+                ' the rows that converted are imported
+                Dim AltIDs = DirectCast(Interop.NewImportProductAlt(Document, True), DataExchange.Import.Import)
+                Dim ImportErrors As New ArrayList
+                AltIDs.ImportRows(ImportErrors, Rows.GetRange(0, 2), Converted.GetRange(0, 2), OutRows.GetRange(0, 2))
+                Assert.AreEqual({Nothing, Nothing}, ImportErrors.ToArray())
+            End Using
+        End Using
+        Assert.AreEqual(2, Count("SELECT COUNT(*) FROM tbProductAlt a INNER JOIN tbProduct p ON p.GUIDProduct = a.GUIDProduct WHERE p.ProductID + '/' + a.AltProductID IN ('WIDGET/W-ALT', 'GADGET/G-ALT')"))
     End Sub
 
     <Test>
