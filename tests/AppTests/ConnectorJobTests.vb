@@ -21,13 +21,13 @@ Public Class ConnectorJobTests
     End Sub
 
     Private Sub MakeShipStationTemplate()
-        Store.MakeTemplate("ShipStation", ":1/", "api", "secret", True, "/root/orders/item", "items/item",
+        Store.MakeTemplate("ShipStation", ":1/", "api", "secret", "/root/orders/item", "items/item",
                            "orderNumber", "orderId", "createDate", "sku", "quantity", "unitPrice", "orderItemId")
     End Sub
 
     <Test>
     Public Sub ShipStationDownloadsAnOrderByID()
-        Store.MakeTemplate("ShipStation", ":1/", "api", "secret", True, "/root", "items/item",
+        Store.MakeTemplate("ShipStation", ":1/", "api", "secret", "/root", "items/item",
                            "orderNumber", "orderId", "createDate", "sku", "quantity", "unitPrice", "orderItemId")
         Dim Notes = Store.Sync("SHIPSTATION", "94113593", "OrderID")
         Assert.AreEqual(1, Store.Count("SELECT COUNT(*) FROM tbOrders WHERE " & ConnectorTests.WebShopOrders & " AND WebOrderID = '94113593'"), String.Join(vbLf, Notes))
@@ -36,7 +36,7 @@ Public Class ConnectorJobTests
 
     <Test>
     Public Sub BigCommerceDownloadsOrdersByNumberRange()
-        Store.MakeTemplate("BigcommerceV2", "bigcommerce/", "api", "secret", False, "/orders/order", "products/product",
+        Store.MakeTemplate("BigcommerceV2", "bigcommerce/", "api", "secret", "/orders/order", "products/product",
                            "id", "id", "date_created", "sku", "quantity", "base_price", "id", "shipping_addresses/address/id")
         Dim Notes = Store.Sync("BIGCOMMERCEV2", "101-200", "OrderNumber")
         Assert.AreEqual(1, Store.Count("SELECT COUNT(*) FROM tbOrders WHERE " & ConnectorTests.WebShopOrders & " AND WebOrderNumber = '101'"), String.Join(vbLf, Notes))
@@ -69,19 +69,15 @@ Public Class ConnectorJobTests
     ''' </summary>
     <Test>
     Public Sub WooCommerceDownloadsTheCustomersOfItsOrders()
-        Store.MakeTemplate("WooCommerce", "woocommerce/", "api", "secret", True, "/root/item", "line_items/item",
+        Store.MakeTemplate("WooCommerce", "woocommerce/", "api", "secret", "/root/item", "line_items/item",
                            "number", "id", "date_created", "sku", "quantity", "price", "id")
-        Store.Exec("DELETE FROM tbCustomer WHERE CustId IN ('WOO-26', 'WOO-27'); DELETE FROM tbImpExpSubdocument WHERE DocumentID = 'web' AND SubdocumentID = 'customer'; " &
-                   "DELETE FROM tbImpExpDocumentTable WHERE DocumentID = 'web' AND SubdocumentID = 'customer'; DELETE FROM tbImpExpDocumentColumn WHERE DocumentID = 'web' AND (SubdocumentID = 'customer' OR InternalName = 'WebCustomerID')")
-        Store.Exec("INSERT INTO tbImpExpSubdocument (DocumentID, SubdocumentID, Description) VALUES ('web', 'customer', 'Customers')")
-        Store.Exec("INSERT INTO tbImpExpDocumentTable (DocumentID, SubdocumentID, [Table], TableDescription, TableNumber, ParentTableNumber, XPath, AllowInsert, AllowUpdate) VALUES ('web', 'customer', 'tbCustomer', 'Customer', 1, NULL, 'Customers/Customer', 1, 1)")
+        Store.Exec("DELETE FROM tbCustomer WHERE CustId IN ('WOO-26', 'WOO-27')")
         Store.Exec("INSERT INTO tbImportTemplateOptions (TemplateID, OptionGroup, [Option], [Value]) VALUES ('WOOCOMMERCE', 'Customer', 'ImportCustomers', 'True')")
         Store.Exec("INSERT INTO tbImportNamespace (TemplateID, SubdocumentID, Source, Prefix, URI) VALUES ('WOOCOMMERCE', 'customer', 0, 'a', 'http://www.acctivate.com/xmlschema/')")
         Store.Exec("INSERT INTO tbImportTable (TemplateID, SubdocumentID, Source, TableName, XPath) VALUES ('WOOCOMMERCE', 'customer', 0, 'tbCustomer', '/root/item')")
         ' Subdocument|Table|Column|Match|Select
         For Each Field In {"order|tbOrders|WebCustomerID|/root/item|customer_id", "customer|tbCustomer|WebCustomerID|/root/item|id", "customer|tbCustomer|CustId|/root/item|a:Split(concat('WOO-', id), ',')", "customer|tbCustomer|CompanyName|/root/item|a:Split(concat(first_name, ' ', last_name), ',')"}
             Dim f = Field.Split("|"c)
-            Store.Exec("INSERT INTO tbImpExpDocumentColumn (DocumentID, SubdocumentID, [Table], InternalName, ExternalName, FieldType, ValuesAreFromSql, ConstrainValuesToList) VALUES ('web', @p0, @p1, @p2, @p2, 'O', 0, 0)", f(0), f(1), f(2))
             Store.Exec("INSERT INTO tbImportSourceFields (TemplateID, SubdocumentID, Source, Name, Match, [Select], Active) VALUES ('WOOCOMMERCE', @p0, 0, @p1, @p2, @p3, 1)", f(0), f(1) & "." & f(2), f(3), f(4))
             Store.Exec("INSERT INTO tbImportMap (TemplateID, SubdocumentID, Source, SourceField, Destination) VALUES ('WOOCOMMERCE', @p0, 0, @p1, @p1)", f(0), f(1) & "." & f(2))
         Next

@@ -6,7 +6,7 @@ Imports ACCTivateApp.ACCTivateAppInterfaces
 ' The REST store connectors, each synced from the start through ComInterop against its stand-in in
 ' stubs/StoreServer (which .ci/run starts; it writes each upload it takes to STORESERVER_UPLOADS).
 ' A web store template per connector points at the stand-in through its URL and maps the store's
-' own order XML to the order columns; the web document definition is written as in SyncTests.
+' own order XML to the order columns of the company's web document.
 <TestFixture>
 Public Class ConnectorTests
 
@@ -31,16 +31,6 @@ Public Class ConnectorTests
                  "INSERT INTO tbProductWarehouse (GUIDProduct, GUIDWarehouse) SELECT p.GUIDProduct, w.GUIDWarehouse FROM tbProduct p, tbWarehouse w WHERE p.ProductID = @p0 AND w.WarehouseID = 'WEB'", Product)
         Next
         Exec("INSERT INTO tbNumbers (NumberType, Prefix, NextNumber, LowNumber, HighNumber, NoWrap) SELECT 'SalesOrder', 'W', 1, 1, 99999, 0 WHERE NOT EXISTS (SELECT * FROM tbNumbers WHERE NumberType = 'SalesOrder')")
-        For Each Table In {"tbImpExpDocumentType", "tbImpExpSubdocument", "tbImpExpDocumentTable", "tbImpExpDocumentColumn", "tbImpExpFileType", "tbImportDocumentOptions"}
-            Exec("DELETE FROM " & Table & " WHERE DocumentID = 'web'")
-        Next
-        Exec("INSERT INTO tbImpExpDocumentType (DocumentID, Description, AllowInsert, AllowUpdateIgnoringBlanks, AllowUpdateIncludingBlanks) VALUES ('web', 'Web store', 1, 1, 0)")
-        Exec("INSERT INTO tbImpExpSubdocument (DocumentID, SubdocumentID, Description) VALUES ('web', 'order', 'Orders')")
-        Exec("INSERT INTO tbImpExpDocumentTable (DocumentID, SubdocumentID, [Table], TableDescription, TableNumber, ParentTableNumber, XPath, AllowInsert, AllowUpdate) VALUES " &
-             "('web', 'order', 'tbOrders', 'Order', 1, NULL, 'Orders/Order', 1, 1), ('web', 'order', 'tbOrderDetail', 'Order line', 2, 1, 'Orders/Order/OrderLines/OrderLine', 1, 1)")
-        For Each Column In Columns
-            Exec("INSERT INTO tbImpExpDocumentColumn (DocumentID, SubdocumentID, [Table], InternalName, ExternalName, FieldType, ValuesAreFromSql, ConstrainValuesToList) VALUES ('web', 'order', @p0, @p1, @p1, 'O', 0, 0)", Column.Split("."c)(0), Column.Split("."c)(1))
-        Next
     End Sub
 
     <OneTimeTearDown>
@@ -77,24 +67,22 @@ Public Class ConnectorTests
     ''' Makes the template FileType (its ID) at the stand-in's Url (a path on the store server, or
     ''' ":1/..." for the port + 1) with the store account. Orders are the nodes at OrderPath and
     ''' lines at LinePath below them; Selects are the XPaths of the order number, ID and date and the
-    ''' line's SKU, quantity, price and ID, and optionally the order's Reference2. ByDate asks for
-    ''' orders since a timestamp (the connector downloads by date range), else since order number 0.
+    ''' line's SKU, quantity, price and ID, and optionally the order's Reference2. Orders are asked
+    ''' for since a timestamp or since order number 0, as the store type syncs.
     ''' </summary>
-    Public Sub MakeTemplate(FileType As String, Url As String, Username As String, StorePassword As String, ByDate As Boolean,
+    Public Sub MakeTemplate(FileType As String, Url As String, Username As String, StorePassword As String,
                              OrderPath As String, LinePath As String, ParamArray Selects() As String)
         Dim TemplateID = UCase(Left(FileType, 15))
         For Each Table In {"tbImport", "tbImportSourceFile", "tbImportSourceFields", "tbImportTemplateOptions", "tbImportMap", "tbImportTable", "tbImportNamespace"}
             Exec("DELETE FROM " & Table & " WHERE TemplateID = @p0", TemplateID)
         Next
         Exec("DELETE FROM tbOrderDetail WHERE GUIDOrder IN (SELECT GUIDOrder FROM tbOrders WHERE " & WebShopOrders & "); DELETE FROM tbOrders WHERE " & WebShopOrders)
-        Exec("INSERT INTO tbImpExpFileType (DocumentID, FileType, Description, SupportsOrderIds, SupportsOrderNumberRanges) VALUES ('web', @p0, @p0, 0, 0)", FileType)
-        If ByDate Then Exec("INSERT INTO tbImportDocumentOptions (DocumentID, FileType, OptionGroup, [Option], DataType) VALUES ('web', @p0, 'Source', 'LastOrderTimestamp', 'String')", FileType)
         Dim PortOffset = If(Url.StartsWith(":"), CInt(Url.Substring(1, 1)), 0)
         Exec("INSERT INTO tbImport (GUIDTemplate, TemplateID, TemplateName, Description, DocumentID, [Add], [Update], UpdateWithBlanks, Active) VALUES (NEWID(), @p0, @p0, @p0, 'web', 1, 1, 0, 1)", TemplateID)
         Exec("INSERT INTO tbImportSourceFile (TemplateID, Source, FileType, FilePath, Username) VALUES (@p0, 0, @p1, @p2, @p3)", TemplateID, FileType,
              "http://127.0.0.1:" & (Port + PortOffset) & "/" & If(PortOffset > 0, Url.Substring(3), Url), Username)
         For Each OptionRow In {"Order|ImportOrders|True", "Shipment|ExportItems|True", "Inventory|ExportInventory|True", "Shipment|ExportShipments|True", "Order|ExportStatusChanges|True",
-                               If(ByDate, "Source|LastOrderTimestamp|2026-01-01 00:00:00Z", "Source|LastOrder|0")}
+                               "Source|LastOrderTimestamp|2026-01-01 00:00:00Z", "Source|LastOrder|0"}
             Dim Parts = OptionRow.Split("|"c)
             Exec("INSERT INTO tbImportTemplateOptions (TemplateID, OptionGroup, [Option], [Value]) VALUES (@p0, @p1, @p2, @p3)", TemplateID, Parts(0), Parts(1), Parts(2))
         Next
@@ -165,7 +153,7 @@ Public Class ConnectorTests
 
     <Test>
     Public Sub ShopifySyncDownloadsOrdersAndUploads()
-        MakeTemplate("Shopify", "shopify/admin/", "", "secret", True, "/orders/order", "line-items/line-item",
+        MakeTemplate("Shopify", "shopify/admin/", "", "secret", "/orders/order", "line-items/line-item",
                      "order-number", "id", "created-at", "sku", "quantity", "price", "id")
         Dim Sent = SyncTwice("SHOPIFY", "shopify")
         Assert.IsTrue(Sent.Any(Function(S) S.Contains("inventory_levels")))
@@ -174,7 +162,7 @@ Public Class ConnectorTests
 
     <Test>
     Public Sub WooCommerceSyncDownloadsOrdersAndUploads()
-        MakeTemplate("WooCommerce", "woocommerce/", "api", "secret", True, "/root/item", "line_items/item",
+        MakeTemplate("WooCommerce", "woocommerce/", "api", "secret", "/root/item", "line_items/item",
                      "number", "id", "date_created", "sku", "quantity", "price", "id")
         Dim Sent = SyncTwice("WOOCOMMERCE", "woocommerce")
         Assert.IsTrue(Sent.Any(Function(S) S.Contains("products/batch")))
@@ -183,7 +171,7 @@ Public Class ConnectorTests
 
     <Test>
     Public Sub SparkPaySyncDownloadsOrdersAndUploads()
-        MakeTemplate("SparkPay", ":2/", "", "secret", True, "/root/orders/item", "items/item",
+        MakeTemplate("SparkPay", ":2/", "", "secret", "/root/orders/item", "items/item",
                      "id", "id", "ordered_at", "item_number", "quantity", "price", "id")
         Dim Sent = SyncTwice("SPARKPAY", "sparkpay")
         Assert.IsTrue(Sent.Any(Function(S) S.Contains("inventory/set")))
@@ -191,7 +179,7 @@ Public Class ConnectorTests
 
     <Test>
     Public Sub BigCommerceSyncDownloadsOrdersAndUploads()
-        MakeTemplate("BigcommerceV2", "bigcommerce/", "api", "secret", False, "/orders/order", "products/product",
+        MakeTemplate("BigcommerceV2", "bigcommerce/", "api", "secret", "/orders/order", "products/product",
                      "id", "id", "date_created", "sku", "quantity", "base_price", "id", "shipping_addresses/address/id")
         Dim Sent = SyncTwice("BIGCOMMERCEV2", "bigcommerce")
         Assert.IsTrue(Sent.Any(Function(S) S.StartsWith("PUT /bigcommerce/api/v2/products/")))
@@ -203,7 +191,7 @@ Public Class ConnectorTests
     ''' </summary>
     <Test>
     Public Sub ShipStationSyncDownloadsOrders()
-        MakeTemplate("ShipStation", ":1/", "api", "secret", True, "/root/orders/item", "items/item",
+        MakeTemplate("ShipStation", ":1/", "api", "secret", "/root/orders/item", "items/item",
                      "orderNumber", "orderId", "createDate", "sku", "quantity", "unitPrice", "orderItemId")
         Dim Notes = Sync("SHIPSTATION")
         Assert.AreEqual(2, Count("SELECT COUNT(*) FROM tbOrders WHERE " & WebShopOrders), String.Join(vbLf, Notes))
@@ -211,7 +199,7 @@ Public Class ConnectorTests
 
     <Test>
     Public Sub MagentoV2SyncDownloadsOrdersAndUploads()
-        MakeTemplate("MagentoV2", "magento2/", "", "secret", False, "/root/items/item", "items/item",
+        MakeTemplate("MagentoV2", "magento2/", "", "secret", "/root/items/item", "items/item",
                      "increment_id", "entity_id", "created_at", "sku", "qty_ordered", "price", "item_id")
         Dim Sent = SyncTwice("MAGENTOV2", "magento2")
         Assert.IsTrue(Sent.Any(Function(S) S.Contains("/stockItems/")))
@@ -221,7 +209,7 @@ Public Class ConnectorTests
     ''' <summary>BigCommerce by OAuth (X-Auth-Client and X-Auth-Token) sends stock through the v3 catalogue.</summary>
     <Test>
     Public Sub BigCommerceOAuthSyncUploadsStockThroughV3()
-        MakeTemplate("BigcommerceV2", "bigcommerce/", "client", "secret", False, "/orders/order", "products/product",
+        MakeTemplate("BigcommerceV2", "bigcommerce/", "client", "secret", "/orders/order", "products/product",
                      "id", "id", "date_created", "sku", "quantity", "base_price", "id", "shipping_addresses/address/id")
         Exec("INSERT INTO tbImportTemplateOptions (TemplateID, OptionGroup, [Option], [Value]) VALUES ('BIGCOMMERCEV2', 'Source', 'UseOAuth', 'True')")
         Dim Sent = SyncTwice("BIGCOMMERCEV2", "bigcommerce")

@@ -26,15 +26,6 @@ Public Class ConnectorXmlTests
         App = Interop.NewApplication2(Interop.NewApplicationConfiguration3("Acctivate", "1.0", MakeInstallationFolder("ConnectorXmlTests", CompanyID)), ENAllocApplicationLicense.ALLOCATION)
         AddUser(App, CompanyID, Logon, Password)
         Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
-            AddWebDocument(Cn, "Volusion", "BigCommerce", "CoreCommerce", "Overstock", "Ebay", "Amazon", "Magento", "AspDotNetStorefront")
-            For Each Column In {"tbOrders|WebOrderNumber", "tbOrders|OrderDate", "tbOrders|CustomerID", "tbOrderDetail|VendorProductID", "tbOrderDetail|DisplayQtyOrdered", "tbOrderDetail|DisplayPrice", "tbOrderDetail|LineID", "tbOrders|WebOrderID"}
-                Exec(Cn, "INSERT INTO tbImpExpDocumentColumn (DocumentID, SubdocumentID, [Table], InternalName, ExternalName, FieldType, ValuesAreFromSql, ConstrainValuesToList) SELECT 'web', 'order', @p0, @p1, @p1, 'O', 0, 0 " &
-                         "WHERE NOT EXISTS (SELECT * FROM tbImpExpDocumentColumn WHERE DocumentID = 'web' AND [Table] = @p0 AND InternalName = @p1)", Column.Split("|"c)(0), Column.Split("|"c)(1))
-            Next
-            ' The stores that download by date sync by time stamp.
-            For Each FileType In {"CoreCommerce", "Overstock", "Ebay", "Amazon"}
-                Exec(Cn, "DELETE FROM tbImportDocumentOptions WHERE FileType = @p0; INSERT INTO tbImportDocumentOptions (DocumentID, FileType, OptionGroup, [Option]) VALUES ('web', @p0, 'Source', 'LastOrderTimestamp')", FileType)
-            Next
             Exec(Cn, "INSERT INTO tbNumbers (NumberType, Prefix, NextNumber, LowNumber, HighNumber, NoWrap) SELECT 'SalesOrder', 'W', 1, 1, 99999, 0 WHERE NOT EXISTS (SELECT * FROM tbNumbers WHERE NumberType = 'SalesOrder')")
             ' The buyers of the stores' orders, by the IDs that the templates map.
             For Each Buyer In {"91", "92", "55", "56", "11", "12", "7", "8", "ann_lee", "bo_diaz", "Ann Lee", "Bo Diaz"}

@@ -3,9 +3,9 @@ Imports ACCTivateApp.ACCTivate.DataExchange
 Imports ACCTivateApp.ACCTivateAppInterfaces
 
 ' The web-store sync with a File template (the store is an XML file made here), the inventory
-' receipt import and a code conversion, through ComInterop against the SQL Server stand-in
-' (stubs/SqlServer, which .ci/run starts). The test writes the "web" document definition and the
-' template rows that a company database gets from its template database.
+' receipt and product class imports from a file, a code conversion and a new template, through
+' ComInterop against the SQL Server stand-in (stubs/SqlServer, which .ci/run starts), on the
+' document definitions that the company database holds.
 <TestFixture>
 Public Class SyncTests
 
@@ -18,6 +18,7 @@ Public Class SyncTests
     Private App As Application
     Private Folder As String
     Private StoreFile As String
+    Private LogDirectory As String
 
     <OneTimeSetUp>
     Public Sub MakeCompany()
@@ -27,16 +28,13 @@ Public Class SyncTests
         StoreFile = IO.Path.Combine(Folder, "store.xml")
         Dim GUIDTemplate = Guid.NewGuid()
         Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
-            Exec(Cn, "DELETE FROM tbImport WHERE TemplateID = 'RECEIPTS'")
+            Exec(Cn, "DELETE FROM tbImport WHERE TemplateID IN ('RECEIPTS', 'CLASSES'); DELETE FROM tbImportMap WHERE TemplateID IN ('RECEIPTS', 'CLASSES')")
             For Each Table In {"tbImport", "tbImportSourceFile", "tbImportSourceFields", "tbImportTemplateOptions", "tbImportMap", "tbImportNamespace", "tbImportTable", "tbImportCodeConversion"}
                 Exec(Cn, "DELETE FROM " & Table & " WHERE TemplateID = @p0", TemplateID)
             Next
             Exec(Cn, "DELETE FROM tbOrderDetail WHERE GUIDOrder IN (SELECT GUIDOrder FROM tbOrders WHERE WebOrderNumber IN ('1001', '1002', '1003'))")
             Exec(Cn, "DELETE FROM tbOrders WHERE WebOrderNumber IN ('1001', '1002', '1003')")
             Exec(Cn, "DELETE FROM tbCustomer WHERE CustId IN ('ALPHA', 'BETA')")
-            For Each Table In {"tbImpExpDocumentType", "tbImpExpSubdocument", "tbImpExpDocumentTable", "tbImpExpDocumentColumn", "tbImpExpFileType"}
-                Exec(Cn, "DELETE FROM " & Table & " WHERE DocumentID IN ('web', 'receipt')")
-            Next
             AddUser(App, CompanyID, Logon, Password)
             Exec(Cn, "DELETE FROM tbProduct WHERE ProductID = 'WIDGET'; INSERT INTO tbProduct (GUIDProduct, ProductID, Description, MaintainInventoryType, Unit, Status) VALUES (NEWID(), 'WIDGET', 'Widget', 1, 'EA', 1)")
             Exec(Cn, "DELETE FROM tbSystemOption WHERE OptionGroup = 'ShoppingCart' AND [Option] = 'SkipOrdersWithWarnings'; INSERT INTO tbSystemOption (OptionGroup, [Option], Value) VALUES ('ShoppingCart', 'SkipOrdersWithWarnings', 'True')")
@@ -45,11 +43,17 @@ Public Class SyncTests
             Next
             Exec(Cn, "DELETE FROM tbWarehouse WHERE WarehouseID = 'MAIN'; INSERT INTO tbWarehouse (GUIDWarehouse, WarehouseID, Description, MaintainInventory, Active) VALUES (NEWID(), 'MAIN', 'Main', 1, 1)")
 
-            AddWebDocument(Cn)
-
             ' The File template: the store file, its XPaths and the map from its fields to the columns.
             Exec(Cn, "INSERT INTO tbImport (GUIDTemplate, TemplateID, TemplateName, Description, DocumentID, [Add], [Update], UpdateWithBlanks, Active) VALUES (@p0, @p1, @p1, @p1, 'web', 1, 1, 0, 1)", GUIDTemplate, TemplateID)
-            Exec(Cn, "INSERT INTO tbImport (GUIDTemplate, TemplateID, TemplateName, Description, DocumentID, [Add], [Update], UpdateWithBlanks, Active) VALUES (NEWID(), 'RECEIPTS', 'RECEIPTS', 'RECEIPTS', 'receipt', 1, 0, 0, 1)")
+            ' The file imports: each file's fields and the columns they go to.
+            For Each Entry In {"RECEIPTS|receipt|Warehouse|tbINVTransaction|Warehouse", "RECEIPTS|receipt|Item|tbINVTransactionDetail|ProductID",
+                               "RECEIPTS|receipt|Qty|tbINVTransactionDetail|Quantity", "RECEIPTS|receipt|Cost|tbINVTransactionDetail|UnitCost",
+                               "CLASSES|productclass|Class|tbProductClass|ProductClassID", "CLASSES|productclass|Name|tbProductClass|Description",
+                               "CLASSES|productclass|Sales|tbProductClass|GUIDSalesAccount"}
+                Dim m = Entry.Split("|"c)
+                Exec(Cn, "INSERT INTO tbImport (GUIDTemplate, TemplateID, TemplateName, Description, DocumentID, [Add], [Update], UpdateWithBlanks, Active) SELECT NEWID(), @p0, @p0, @p0, @p1, 1, 0, 0, 1 WHERE NOT EXISTS (SELECT * FROM tbImport WHERE TemplateID = @p0)", m(0), m(1))
+                Exec(Cn, "INSERT INTO tbImportMap (TemplateID, SubdocumentID, Source, SourceField, Destination) VALUES (@p0, '', 0, @p1, @p2)", m(0), m(2), m(3) & "|" & m(4))
+            Next
             Exec(Cn, "INSERT INTO tbImportSourceFile (TemplateID, Source, FileType, FilePath) VALUES (@p0, 0, 'File', @p1)", TemplateID, StoreFile)
             For Each OptionRow In {"Order|ImportOrders|True", "Customer|ImportCustomers|True", "Source|LastOrder|0"}
                 Dim Parts = OptionRow.Split("|"c)
@@ -67,7 +71,6 @@ Public Class SyncTests
                              "customer|tbCustomer||WebCustomerID|WebID|/store/customer|@id"}
                 Dim m = Entry.Split("|"c)
                 If m(2) <> "" Then Exec(Cn, "INSERT INTO tbImportTable (TemplateID, SubdocumentID, Source, TableName, XPath) VALUES (@p0, @p1, 0, @p2, @p3)", TemplateID, m(0), m(1), m(2))
-                Exec(Cn, "INSERT INTO tbImpExpDocumentColumn (DocumentID, SubdocumentID, [Table], InternalName, ExternalName, FieldType, ValuesAreFromSql, ConstrainValuesToList) VALUES ('web', @p0, @p1, @p2, @p2, 'O', 0, 0)", m(0), m(1), m(3))
                 Exec(Cn, "INSERT INTO tbImportSourceFields (TemplateID, SubdocumentID, Source, Name, Match, [Select], Active) VALUES (@p0, @p1, 0, @p2, @p3, @p4, 1)", TemplateID, m(0), m(4), m(5), m(6))
                 Exec(Cn, "INSERT INTO tbImportMap (TemplateID, SubdocumentID, Source, SourceField, Destination) VALUES (@p0, @p1, 0, @p2, @p3)", TemplateID, m(0), m(4), m(1) & "." & m(3))
             Next
@@ -90,6 +93,7 @@ Public Class SyncTests
         Using AppUser = OpenUser(App, CompanyID, Logon, Password)
             Dim Job = DirectCast(Interop.NewWebShoppingCartSync3(AppUser, TemplateID), WebShoppingCartSync)
             Job.StartSync()
+            LogDirectory = Job.LogDirectory
             ' The sync runs on its own thread, as the host's progress window polls it.
             Dim Until = Now.AddMinutes(2)
             Do While Job.Running AndAlso Now < Until
@@ -132,23 +136,80 @@ Public Class SyncTests
         Assert.IsTrue(Notes.Any(Function(Note) Note.Contains("1003") OrElse Note.Contains("NOBODY")), String.Join(vbLf, Notes))
     End Sub
 
+    <Test, Order(4)>
+    Public Sub VerboseSyncWritesTheTemplateSummary()
+        Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
+            Exec(Cn, "INSERT INTO tbImportTemplateOptions (TemplateID, OptionGroup, [Option], [Value]) VALUES (@p0, 'Development', 'VerboseLogging', 'True')", TemplateID)
+        End Using
+        Try
+            Dim Notes = Sync(StoreOrder("1001", "ALPHA"))
+            Assert.AreEqual("Complete", Notes.Last(), String.Join(vbLf, Notes))
+            Dim Summary = IO.File.ReadAllText(LogDirectory & "\" & TemplateID & "\Mapping.txt")
+            StringAssert.Contains("VerboseLogging", Summary)
+            StringAssert.Contains("tbOrders.WebOrderNumber", Summary)
+        Finally
+            Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
+                Exec(Cn, "DELETE FROM tbImportTemplateOptions WHERE TemplateID = @p0 AND OptionGroup = 'Development'", TemplateID)
+            End Using
+        End Try
+    End Sub
+
     <Test>
     Public Sub InventoryReceiptFileImportsIntoASession()
         Dim Before = Count("SELECT COUNT(*) FROM tbINVTransactionDetail")
+        Dim File = IO.Path.Combine(Folder, "receipts.csv")
+        IO.File.WriteAllLines(File, {"Warehouse,Item,Qty,Cost", "MAIN,WIDGET,5,2"})
         Using AppUser = OpenUser(App, CompanyID, Logon, Password)
             Using Session = AppUser.OpenSession()
-                Dim Mapping = Interop.NewImportMapping(Session)
-                DirectCast(Mapping, DataExchange.Import.ImportMapping).TemplateID = "RECEIPTS"
-                Dim Receipts = DirectCast(Interop.NewImportInventoryReceipts(Interop.NewImportDocument(Session, Mapping), True, Date.Today), ACCTivateApp.ACCTivate.DataExchange.Import.Import)
-                Dim Row As New Hashtable From {{"tbINVTransaction|Warehouse", "MAIN"}, {"tbINVTransactionDetail|ProductID", "WIDGET"},
-                                               {"tbINVTransactionDetail|Quantity", "5"}, {"tbINVTransactionDetail|UnitCost", "2"}}
-                Dim Errors As New ArrayList
-                Receipts.ImportRows(Errors, New ArrayList From {Row}, New ArrayList From {Row}, New ArrayList From {Row})
+                Dim Errors = ImportFile(Interop, Session, "RECEIPTS", File, Function(Document) Interop.NewImportInventoryReceipts(Document, True, Date.Today))
                 Assert.IsNull(Errors(0))
-                Receipts.FinishImport()
             End Using
         End Using
         Assert.AreEqual(Before + 1, Count("SELECT COUNT(*) FROM tbINVTransactionDetail"))
+    End Sub
+
+    ''' <summary>Classes come in with their sales account; a row whose account is unknown is reported and left out.</summary>
+    <Test>
+    Public Sub ProductClassFileImportsAndReportsABadRow()
+        Dim File = IO.Path.Combine(Folder, "classes.csv")
+        IO.File.WriteAllLines(File, {"Class,Name,Sales", "SYNC1,Class one,4900", "SYNC2,Class two,4900", "SYNC3,Class three,4999"})
+        Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
+            Exec(Cn, "DELETE FROM tbProductClass WHERE ProductClassID LIKE 'SYNC%'; DELETE FROM tbGLAccount WHERE Account = '4900'; INSERT INTO tbGLAccount (GUIDAccount, Account, Description, Active) VALUES (NEWID(), '4900', 'Sales', 1)")
+        End Using
+        Dim Errors As ArrayList
+        Using AppUser = OpenUser(App, CompanyID, Logon, Password)
+            Using Session = AppUser.OpenSession()
+                Errors = ImportFile(Interop, Session, "CLASSES", File, Function(Document) Interop.NewImportProductClass(Document, True))
+            End Using
+        End Using
+        Assert.IsNull(Errors(0))
+        Assert.IsNull(Errors(1))
+        Assert.AreEqual("SalesAccount is not a valid choice", DirectCast(DirectCast(Errors(2), ArrayList)(0), Hashtable)("Error"))
+        Assert.AreEqual(2, Count("SELECT COUNT(*) FROM tbProductClass c INNER JOIN tbGLAccount a ON a.GUIDAccount = c.GUIDSalesAccount WHERE c.ProductClassID LIKE 'SYNC%' AND a.Account = '4900'"))
+        Assert.AreEqual(2, Count("SELECT COUNT(*) FROM tbProductClass WHERE ProductClassID LIKE 'SYNC%'"))
+    End Sub
+
+    ''' <summary>A new template given a store type takes the type's defaults: the options and the a: namespace of both parts.</summary>
+    <Test>
+    Public Sub NewTemplateTakesItsStoreType()
+        Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
+            For Each Table In {"tbImport", "tbImportSourceFile", "tbImportTemplateOptions", "tbImportNamespace"}
+                Exec(Cn, "DELETE FROM " & Table & " WHERE TemplateID = 'NEWSHOP'")
+            Next
+        End Using
+        Using AppUser = OpenUser(App, CompanyID, Logon, Password)
+            Using Session = AppUser.OpenSession()
+                Dim Template = Interop.NewShoppingCartTemplate(Session, "NEWSHOP", "web")
+                Template.SetSource(Session, "shopify")
+                Template.Update(Session)
+                Template = Interop.NewShoppingCartTemplate2(Session, "NEWSHOP")
+                Assert.AreEqual("Shopify", Template.FileType)
+                Assert.IsTrue(Template.SyncByTimestamp)
+                Assert.AreEqual("True", Template.GetOption("Order", "ImportOrders"))
+                Assert.AreNotEqual("", Template.LastOrderTimestamp)
+            End Using
+        End Using
+        Assert.AreEqual(2, Count("SELECT COUNT(*) FROM tbImportNamespace WHERE TemplateID = 'NEWSHOP' AND Prefix = 'a' AND URI = '" & NS & "'"))
     End Sub
 
     <Test>
@@ -160,8 +221,8 @@ Public Class SyncTests
                 Row("GUIDImportCodeConversion") = Guid.NewGuid()
                 Row("TemplateID") = TemplateID
                 Row("Code") = "carrier"
-                Row("JaltalorBaseID") = ""
-                Row("JaltalorID") = "UPS"
+                Row("AcctivateBaseID") = ""
+                Row("AcctivateID") = "UPS"
                 Row("WebBaseID") = ""
                 Row("WebID") = "ups_ground"
                 Template.CodeConversionTable.Rows.Add(Row)

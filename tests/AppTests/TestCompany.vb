@@ -59,19 +59,30 @@ Public Module TestCompany
         Next
     End Function
 
-    ' The document definitions that a company database gets from its template database: the web
-    ' document's order and customer parts with the store file types, and the receipt.
-    Public Sub AddWebDocument(ByVal Cn As Data.SqlClient.SqlConnection, ByVal ParamArray FileTypes() As String)
-        For Each Table In {"tbImpExpDocumentType", "tbImpExpSubdocument", "tbImpExpDocumentTable", "tbImpExpFileType"}
-            Exec(Cn, "DELETE FROM " & Table & " WHERE DocumentID IN ('web', 'receipt')")
+    ' The host's part of a file import: the rows of the file, read as its source-file settings say
+    ' (the first line names the fields), shaped by the template's map and converted by its document,
+    ' then imported one by one by the import that Make gives (a row that did not convert is not
+    ' imported). Returns each row's errors, Nothing for a row without.
+    Public Function ImportFile(ByVal Interop As ComInterop, ByVal Session As Session, ByVal TemplateID As String, ByVal FilePath As String, ByVal Make As Func(Of IImportDocument, IImport)) As ArrayList
+        Dim Source = Interop.NewImportSourceFile(), Rows As New ArrayList
+        Source.SetFilenameAndAutoDetect(FilePath, "")
+        Using Parser As New FileIO.TextFieldParser(Source.FilePath) With {.Delimiters = {Source.Delimiter}, .HasFieldsEnclosedInQuotes = Source.TextQualifier <> ""}
+            Dim Names = Parser.ReadFields()
+            Do Until Parser.EndOfData
+                Dim Fields = Parser.ReadFields()
+                Rows.Add(New Hashtable(Enumerable.Range(0, Names.Length).ToDictionary(Function(i) Names(i), Function(i) Fields(i))))
+            Loop
+        End Using
+        Dim Mapping = Interop.NewImportMapping(Session)
+        DirectCast(Mapping, DataExchange.Import.ImportMapping).TemplateID = TemplateID
+        Dim Document = Interop.NewImportDocument(Session, Mapping)
+        Dim Shaped = Document.ShapeRows(Rows), Found As New ArrayList, Converted As New ArrayList, Errors As New ArrayList
+        Document.ConvertRows(Errors, Shaped, Found, Converted)
+        Dim Import = DirectCast(Make(Document), DataExchange.Import.Import)
+        For i = 0 To Shaped.Count - 1
+            If Errors(i) Is Nothing Then Import.ImportRow(Errors(i), Shaped(i), Converted(i), Found(i))
         Next
-        Exec(Cn, "INSERT INTO tbImpExpDocumentType (DocumentID, Description, AllowInsert, AllowUpdateIgnoringBlanks, AllowUpdateIncludingBlanks) VALUES ('web', 'Web store', 1, 1, 0), ('receipt', 'Inventory receipt', 1, 0, 0)")
-        Exec(Cn, "INSERT INTO tbImpExpSubdocument (DocumentID, SubdocumentID, Description) VALUES ('web', 'order', 'Orders'), ('web', 'customer', 'Customers')")
-        Exec(Cn, "INSERT INTO tbImpExpDocumentTable (DocumentID, SubdocumentID, [Table], TableDescription, TableNumber, ParentTableNumber, XPath, AllowInsert, AllowUpdate) VALUES " &
-                 "('web', 'order', 'tbOrders', 'Order', 1, NULL, 'Orders/Order', 1, 1), ('web', 'order', 'tbOrderDetail', 'Order line', 2, 1, 'Orders/Order/OrderLines/OrderLine', 1, 1), " &
-                 "('web', 'customer', 'tbCustomer', 'Customer', 1, NULL, 'Customers/Customer', 1, 1), ('receipt', '', 'tbINVTransaction', 'Receipt', 1, NULL, NULL, 1, 0)")
-        For Each FileType In {"File"}.Concat(FileTypes)
-            Exec(Cn, "INSERT INTO tbImpExpFileType (DocumentID, FileType, Description, SupportsOrderIds, SupportsOrderNumberRanges) VALUES ('web', @p0, @p0, 0, 0)", FileType)
-        Next
-    End Sub
+        Import.FinishImport()
+        Return Errors
+    End Function
 End Module

@@ -400,3 +400,140 @@ CREATE VIEW JournalLine AS
   CROSS JOIN LATERAL (VALUES (d.GUIDDebitAccount, d.Amount), (d.GUIDCreditAccount, -d.Amount)) AS a (GUIDAccount, Amount)
   LEFT JOIN tbInvoiceDetail id ON id.GUIDInvoiceDetail = d.GUIDInvoiceDetail LEFT JOIN tbInvoice i ON i.GUIDInvoice = id.GUIDInvoice
   WHERE d.GUIDJournal IS NOT NULL;
+
+-- The import and export documents, as the imports (DataExchange/Import) and the web store sync
+-- read them. web: a store's orders and customers, each part's tables with the XPath of their
+-- element in the converted XML (Envelope/Orders/Order...), and a column for each text field of
+-- XmlSchema.Order, .OrderLine and .Customer, which the converted XML carries by the same name.
+-- The imports offered by ComInterop: a table for each record kind that they count, and a column
+-- for each "Table|Column" value that they read; K marks a column that finds the record, and a
+-- column given as an ID is looked up (Values) and must be in the list.
+INSERT INTO tbImpExpDocumentType (DocumentID, Description, AllowInsert, AllowUpdateIgnoringBlanks, AllowUpdateIncludingBlanks) VALUES
+  ('web', 'Web store', 1, 1, 0), ('receipt', 'Inventory receipts', 1, 0, 0), ('transfer', 'Inventory transfers', 1, 0, 0),
+  ('balanceadj', 'Inventory balance adjustments', 1, 0, 0), ('product', 'Products', 1, 1, 0), ('productalt', 'Alternate product IDs', 1, 1, 0),
+  ('productclass', 'Product classes', 1, 1, 0), ('producttype', 'Product types', 1, 1, 0);
+INSERT INTO tbImpExpSubdocument (DocumentID, SubdocumentID, Description) VALUES ('web', 'order', 'Orders'), ('web', 'customer', 'Customers');
+INSERT INTO tbImpExpDocumentTable (DocumentID, SubdocumentID, "table", TableDescription, TableNumber, ParentTableNumber, XPath, AllowInsert, AllowUpdate) VALUES
+  ('web', 'order', 'tbOrders', 'Order', 1, NULL, 'Orders/Order', 1, 1), ('web', 'order', 'tbOrderDetail', 'Order line', 2, 1, 'Orders/Order/OrderLines/OrderLine', 1, 1),
+  ('web', 'customer', 'tbCustomer', 'Customer', 1, NULL, 'Customers/Customer', 1, 1),
+  ('product', '', 'tbProduct', 'Product', 1, NULL, NULL, 1, 1), ('productalt', '', 'tbProductAlt', 'Alternate ID', 1, NULL, NULL, 1, 1),
+  ('productclass', '', 'tbProductClass', 'Product class', 1, NULL, NULL, 1, 1), ('producttype', '', 'tbProductType', 'Product type', 1, NULL, NULL, 1, 1);
+INSERT INTO tbImpExpDocumentTable (DocumentID, SubdocumentID, "table", TableDescription, TableNumber, AllowInsert, AllowUpdate)
+  SELECT d, '', t, n, x, 1, 0 FROM unnest(ARRAY['receipt', 'transfer', 'balanceadj']) d,
+    unnest(ARRAY['tbINVRegister', 'tbINVTransaction', 'tbINVTransactionDetail'], ARRAY['Session', 'Transaction', 'Line'], ARRAY[1, 2, 3]) AS c (t, n, x);
+INSERT INTO tbImpExpDocumentColumn (DocumentID, SubdocumentID, "table", InternalName, ExternalName)
+  SELECT 'web', 'order', 'tbOrders', c, c FROM unnest(ARRAY['TemplateID', 'WebOrderNumber', 'WebOrderID', 'OrderNumber', 'OrderDate', 'Type', 'Deleted',
+    'ClassID', 'CustomerID', 'WebCustomerID', 'AlternateCustomerID', 'CompanyEMail', 'CustomerSelfServiceLogin', 'CustomerAccountNumber', 'SyncAsCustomerID',
+    'OrderStatus', 'MarketingCode', 'PONumber', 'Reference', 'Reference2', 'BranchID', 'JobNumber', 'TermsCode', 'ContractID', 'EnteredBy', 'SalespersonID',
+    'RequestedShipDate', 'ShipmentPromisedDate', 'DontShipAfterDate', 'DontShipBeforeDate', 'SenderIDQualifier', 'SenderID', 'ShipToLocation', 'StoreLocation',
+    'LocationID', 'ShipToDescription', 'ShipToAttention', 'ShipToAddress1', 'ShipToAddress2', 'ShipToAddress3', 'ShipToAddress4', 'ShipToCity', 'ShipToState',
+    'ShipToZip', 'ShipToCountry', 'SoldToLocationID', 'SoldToName', 'SoldToAddress1', 'SoldToAddress2', 'SoldToAddress3', 'SoldToAddress4', 'SoldToCity',
+    'SoldToState', 'SoldToZip', 'SoldToCountry', 'ContactFirstName', 'ContactLastName', 'ContactName', 'ContactEMailAddress', 'ContactPhoneNumber', 'ContactFax',
+    'Comment', 'ShippingInstructions', 'SpecialInstructions', 'DiscountAmount', 'InvoiceDiscountPercent', 'PendingShippingCharges', 'Currency', 'ExchangeRate',
+    'TaxCode', 'Taxable', 'TaxCategoryID', 'ShipVia', 'Carrier', 'CarrierService', 'FOB', 'MethodOfPayment', 'CheckOrCreditCardNumber', 'CreditCardExpirationDate',
+    'CreditCardExpirationMonth', 'CreditCardExpirationYear', 'CreditCardName', 'CreditCardAddress', 'CreditCardPostalCode', 'AmtPaid', 'SalesTax', 'TotalAmount',
+    'BuyerName', 'TaxIncluded', 'OrderWorkFlowStatus', 'WarningMessage', 'SkipMessage']) c
+  UNION ALL SELECT 'web', 'order', 'tbOrderDetail', c, c FROM unnest(ARRAY['LineID', 'ParentLineID', 'LineType', 'BuyerProductID', 'VendorProductID', 'Warehouse',
+    'DisplayQtyOrdered', 'DisplayQtyScheduled', 'DisplayQtyBackordered', 'DisplayUnit', 'ExtendedDisplayPrice', 'DisplayPrice', 'ExtendedBasePrice', 'BasePrice',
+    'PriceCode', 'PriceUnit', 'PriceUnitFactor', 'PriceUnitFactorType', 'LineDiscountPercent', 'StoreLocation', 'ShipToLocation', 'Weight', 'Length', 'TaxCode',
+    'Taxable', 'Description', 'SpecialInstructions', 'Reference', 'ProductClassID']) c
+  UNION ALL SELECT 'web', 'customer', 'tbCustomer', c, c FROM unnest(ARRAY['TemplateID', 'WebCustomerID', 'SyncAsCustomerID', 'CustId', 'CompanyName', 'Name',
+    'Address', 'Address2', 'Address3', 'Address4', 'City', 'State', 'Zip', 'Country', 'Phone', 'PhoneDesc', 'Fax', 'FaxDesc', 'Mobile', 'MobileDesc', 'Pager',
+    'PagerDesc', 'Email', 'EmailDesc', 'AltPhone', 'AltPhoneDesc', 'StateSalesTaxId', 'CreditLimit', 'CreditHold', 'Status', 'Salutation', 'FirstName',
+    'MiddleName', 'LastName', 'Suffix', 'Comment', 'PopupNotes', 'SalespersonId', 'TaxCode', 'CustomerType', 'TermsCode', 'CCNumber', 'CCExpDate', 'CCExpMonth',
+    'CCExpYear', 'CCName', 'CCAddress', 'CCPostalCode', 'PreferredPaymentMethod', 'AccountNumber', 'TaxIncluded', 'Currency', 'WebAddress', 'DateOpened',
+    'LastCreditReview', 'OwnershipStyle', 'AnnualSales', 'CreditRating', 'CreditRatingSource', 'ClosingAgeHistory', 'PriceCode', 'TradeDiscountPct',
+    'InvoiceText', 'Login', 'Password', 'DefaultReference', 'DefaultReference2', 'AlternateCustomerID', 'MarketingCode', 'TradingPartner', 'BranchId',
+    'ReferredBy', 'ReferredByType', 'DefaultShipToLocationID', 'DefaultSoldToLocationID']) c
+  -- Document|Table|Column: the inventory imports (ImportInventory)
+  UNION ALL SELECT split_part(c, '|', 1), '', split_part(c, '|', 2), split_part(c, '|', 3), split_part(c, '|', 3) FROM unnest(ARRAY[
+    'receipt|tbINVRegister|RegNumber', 'receipt|tbINVRegister|TransactionDate', 'receipt|tbINVTransaction|TransactionNumber', 'receipt|tbINVTransaction|PONumber',
+    'receipt|tbINVTransaction|VendorID', 'receipt|tbINVTransaction|Warehouse', 'receipt|tbINVTransaction|TaxIncluded', 'receipt|tbINVTransaction|ExchangeRate',
+    'receipt|tbINVTransactionDetail|POLineNumber', 'receipt|tbINVTransactionDetail|UnitCost', 'receipt|tbINVTransactionDetail|Quantity',
+    'receipt|tbINVTransactionDetail|Amount', 'transfer|tbINVRegister|RegNumber', 'transfer|tbINVRegister|TransactionDate',
+    'transfer|tbINVTransaction|TransactionNumber', 'transfer|tbINVTransaction|Warehouse', 'transfer|tbINVTransaction|ToWarehouse',
+    'transfer|tbINVTransactionDetail|Quantity', 'transfer|tbINVTransactionDetail|ToLocation', 'balanceadj|tbINVRegister|RegNumber',
+    'balanceadj|tbINVRegister|TransactionDate', 'balanceadj|tbINVTransaction|TransactionNumber', 'balanceadj|tbINVTransaction|Warehouse',
+    'balanceadj|tbINVTransactionDetail|UnitCost', 'balanceadj|tbINVTransactionDetail|PhysicalCount', 'balanceadj|tbINVTransactionDetail|ValueDiscrepancy']) c
+  UNION ALL SELECT d, '', t, c, c FROM unnest(ARRAY['receipt', 'transfer', 'balanceadj']) d, unnest(ARRAY['tbINVTransaction', 'tbINVTransaction',
+    'tbINVTransaction', 'tbINVTransaction', 'tbINVTransactionDetail', 'tbINVTransactionDetail', 'tbINVTransactionDetail', 'tbINVTransactionDetail',
+    'tbINVTransactionDetail', 'tbINVTransactionDetail', 'tbINVTransactionDetail', 'tbINVTransactionDetail'], ARRAY['DocumentDate', 'Description', 'Reference',
+    'Document', 'ProductID', 'Description', 'Unit', 'LotNumber', 'ExpirationDate', 'Reference', 'Specification', 'Location']) AS x (t, c);
+-- the product, alternate ID, class and type imports (ImportProduct, ImportTableRow)
+INSERT INTO tbImpExpDocumentColumn (DocumentID, SubdocumentID, "table", InternalName, ExternalName, FieldType, "values", ValuesAreFromSql, ConstrainValuesToList) VALUES
+  ('product', '', 'tbProduct', 'ProductID', 'ProductID', 'K', NULL, 0, 0), ('product', '', 'tbProduct', 'Description', 'Description', 'O', NULL, 0, 0),
+  ('product', '', 'tbProduct', 'Unit', 'Unit', 'O', NULL, 0, 0), ('product', '', 'tbProduct', 'ProductType', 'ProductType', 'O', NULL, 0, 0),
+  ('product', '', 'tbProduct', 'GUIDProductClass', 'ProductClass', 'O', 'SELECT GUIDProductClass AS [Key], ProductClassID AS [Value] FROM tbProductClass', 1, 1),
+  ('productalt', '', 'tbProductAlt', 'GUIDProduct', 'Product', 'K', 'SELECT GUIDProduct AS [Key], ProductID AS [Value] FROM tbProduct', 1, 1),
+  ('productalt', '', 'tbProductAlt', 'AltProductID', 'AltProductID', 'K', NULL, 0, 0), ('productalt', '', 'tbProductAlt', 'XrefType', 'XrefType', 'O', NULL, 0, 0),
+  ('productalt', '', 'tbProductAlt', 'Primary', 'Primary', 'O', NULL, 0, 0),
+  ('productclass', '', 'tbProductClass', 'ProductClassID', 'ProductClassID', 'K', NULL, 0, 0),
+  ('productclass', '', 'tbProductClass', 'Description', 'Description', 'O', NULL, 0, 0), ('productclass', '', 'tbProductClass', 'Active', 'Active', 'O', NULL, 0, 0),
+  ('productclass', '', 'tbProductClass', 'GUIDClass', 'Class', 'O', 'SELECT GUIDDimension AS [Key], DimensionID AS [Value] FROM tbDimension', 1, 1),
+  ('producttype', '', 'tbProductType', 'ProductType', 'ProductType', 'K', NULL, 0, 0), ('producttype', '', 'tbProductType', 'Description', 'Description', 'O', NULL, 0, 0),
+  ('producttype', '', 'tbProductType', 'Active', 'Active', 'O', NULL, 0, 0);
+INSERT INTO tbImpExpDocumentColumn (DocumentID, SubdocumentID, "table", InternalName, ExternalName, FieldType, "values", ValuesAreFromSql, ConstrainValuesToList)
+  SELECT 'productclass', '', 'tbProductClass', 'GUID' || a || 'Account', a || 'Account', 'O', 'SELECT GUIDAccount AS [Key], Account AS [Value] FROM tbGLAccount', 1, 1
+  FROM unnest(ARRAY['Sales', 'Returns', 'TradeDiscount', 'CGS', 'CGSAdj']) a;
+
+-- A file type for the File store and each store of ConnectorState's factory: it takes order IDs
+-- when its connector downloads an order by ID, number ranges when it downloads a number range.
+-- A store whose connector downloads by date range and not by number range syncs by time stamp
+-- (its Source/LastOrderTimestamp option); a new template imports orders, from order number 0.
+-- Each store's new template gets the a: namespace of the converted XML in both parts.
+INSERT INTO tbImpExpFileType (DocumentID, FileType, Description, SupportsOrderIds, SupportsOrderNumberRanges)
+  SELECT 'web', f, f, (f IN ('Shopify', 'ShipStation'))::int, (f IN ('BigcommerceV2', 'Native'))::int FROM unnest(ARRAY['File', 'Amazon', 'AspDotNetStorefront',
+    'BigCommerce', 'BigcommerceV2', 'ChannelAdvisor', 'CoreCommerce', 'Magento', 'MagentoV2', 'Volusion', 'Native', 'Znode', 'Shopify', '3dcart', 'Ebay',
+    'Overstock', 'SparkPay', 'WooCommerce', 'ShipStation']) f;
+INSERT INTO tbImportDocumentOptions (DocumentID, FileType, OptionGroup, "option", DefaultValue)
+  SELECT 'web', f, 'Source', 'LastOrderTimestamp', NULL FROM unnest(ARRAY['Amazon', 'ChannelAdvisor', 'CoreCommerce', 'Znode', 'Shopify', '3dcart', 'Ebay',
+    'Overstock', 'SparkPay', 'WooCommerce', 'ShipStation']) f
+  UNION ALL VALUES ('web', NULL, 'Order', 'ImportOrders', 'True'), ('web', NULL, 'Source', 'LastOrder', '0');
+INSERT INTO tbImportDefaultNamespace (DocumentID, FileType, SubdocumentID, Prefix, URI)
+  SELECT f.DocumentID, f.FileType, s.SubdocumentID, 'a', 'http://www.acctivate.com/xmlschema/' FROM tbImpExpFileType f JOIN tbImpExpSubdocument s ON s.DocumentID = f.DocumentID;
+
+-- Import*: a template's rows as the verbose sync log lists them (Utilities.GenerateTemplateSummary);
+-- Override is 1 for a row that the defaults of the template's document and store type do not
+-- hold as it is (added or changed), else 0.
+CREATE VIEW ImportTemplateOptions AS
+  SELECT o.*, (CASE WHEN EXISTS (SELECT 1 FROM tbImport i JOIN tbImportSourceFile s ON s.TemplateID = i.TemplateID AND s.Source = 0
+      JOIN tbImportDocumentOptions d ON d.DocumentID = i.DocumentID AND (d.FileType = s.FileType OR COALESCE(d.FileType, '') = '')
+      LEFT JOIN tbImportDefaultOptions f ON f.DocumentID = d.DocumentID AND f.FileType = s.FileType AND f.OptionGroup = d.OptionGroup AND f."option" = d."option"
+      WHERE i.TemplateID = o.TemplateID AND d.OptionGroup = o.OptionGroup AND d."option" = o."option" AND COALESCE(f.DefaultValue, d.DefaultValue) IS NOT DISTINCT FROM o.Value)
+    THEN 0 ELSE 1 END) AS Override
+  FROM tbImportTemplateOptions o;
+
+CREATE VIEW ImportNamespace AS
+  SELECT n.*, (CASE WHEN EXISTS (SELECT 1 FROM tbImport i JOIN tbImportSourceFile s ON s.TemplateID = i.TemplateID AND s.Source = n.Source
+      JOIN tbImportDefaultNamespace d ON d.DocumentID = i.DocumentID AND d.FileType = s.FileType
+      WHERE i.TemplateID = n.TemplateID AND d.SubdocumentID = n.SubdocumentID AND d.Prefix = n.Prefix AND d.URI IS NOT DISTINCT FROM n.URI) THEN 0 ELSE 1 END) AS Override
+  FROM tbImportNamespace n;
+
+CREATE VIEW ImportTable AS
+  SELECT t.*, (CASE WHEN EXISTS (SELECT 1 FROM tbImport i JOIN tbImportSourceFile s ON s.TemplateID = i.TemplateID AND s.Source = t.Source
+      JOIN tbImportDefaultTable d ON d.DocumentID = i.DocumentID AND d.FileType = s.FileType
+      WHERE i.TemplateID = t.TemplateID AND d.SubdocumentID = t.SubdocumentID AND d.TableName = t.TableName AND COALESCE(d.XPath, '') = COALESCE(t.XPath, ''))
+    THEN 0 ELSE 1 END) AS Override
+  FROM tbImportTable t;
+
+CREATE VIEW ImportSourceFile AS SELECT * FROM tbImportSourceFile;
+
+CREATE VIEW ImportSourceFields AS
+  SELECT f.*, (CASE WHEN EXISTS (SELECT 1 FROM tbImport i JOIN tbImportSourceFile s ON s.TemplateID = i.TemplateID AND s.Source = f.Source
+      JOIN tbImportDefaultSourceFields d ON d.DocumentID = i.DocumentID AND d.FileType = s.FileType
+      WHERE i.TemplateID = f.TemplateID AND d.SubdocumentID = f.SubdocumentID AND d.Name = f.Name AND d.Match IS NOT DISTINCT FROM f.Match
+        AND d."select" IS NOT DISTINCT FROM f."select" AND d.Active IS NOT DISTINCT FROM f.Active) THEN 0 ELSE 1 END) AS Override
+  FROM tbImportSourceFields f;
+
+CREATE VIEW ImportMap AS
+  SELECT m.*, (CASE WHEN EXISTS (SELECT 1 FROM tbImport i JOIN tbImportSourceFile s ON s.TemplateID = i.TemplateID AND s.Source = m.Source
+      JOIN tbImportDefaultMap d ON d.DocumentID = i.DocumentID AND d.FileType = s.FileType
+      WHERE i.TemplateID = m.TemplateID AND d.SubdocumentID = m.SubdocumentID AND d.SourceField = m.SourceField AND d.Destination = m.Destination) THEN 0 ELSE 1 END) AS Override
+  FROM tbImportMap m;
+
+CREATE VIEW ImportConversion AS
+  SELECT c.*, (CASE WHEN EXISTS (SELECT 1 FROM tbImport i JOIN tbImportSourceFile s ON s.TemplateID = i.TemplateID AND s.Source = 0
+      JOIN tbImportDefaultConversion d ON d.DocumentID = i.DocumentID AND d.FileType = s.FileType
+      WHERE i.TemplateID = c.TemplateID AND d.SubdocumentID = c.SubdocumentID AND d.Destination = c.Destination AND d.FromValue = c.FromValue
+        AND d.ToValue IS NOT DISTINCT FROM c.ToValue) THEN 0 ELSE 1 END) AS Override
+  FROM tbImportConversion c;

@@ -37,14 +37,14 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
       m_Conversions = New DataTable()
       m_Conversions.Columns.Add("TemplateID", GetType(String))
       m_Conversions.Columns.Add("Code", GetType(String))
-      m_Conversions.Columns.Add("JaltalorBaseID", GetType(String))
-      m_Conversions.Columns.Add("JaltalorID", GetType(String))
+      m_Conversions.Columns.Add("AcctivateBaseID", GetType(String))
+      m_Conversions.Columns.Add("AcctivateID", GetType(String))
       m_Conversions.Columns.Add("WebBaseID", GetType(String))
       m_Conversions.Columns.Add("WebID", GetType(String))
 
       ' Create the base DataViews to search for row pieces:
-      m_ToAcctivateView = New DataView(m_Conversions, "", "TemplateID, Code, JaltalorBaseID, WebID", DataViewRowState.CurrentRows)
-      m_ToOtherView = New DataView(m_Conversions, "", "TemplateID, Code, JaltalorBaseID, JaltalorID", DataViewRowState.CurrentRows)
+      m_ToAcctivateView = New DataView(m_Conversions, "", "TemplateID, Code, AcctivateBaseID, WebID", DataViewRowState.CurrentRows)
+      m_ToOtherView = New DataView(m_Conversions, "", "TemplateID, Code, AcctivateBaseID, AcctivateID", DataViewRowState.CurrentRows)
 
       m_MemoizedConvertCarrier = Function(Args) m_User.Company.ConvertCarrier(Args.Item1, Args.Item2)
       m_MemoizedConvertCarrierService = Function(Args) m_User.Company.ConvertCarrierService(Args.Item1, Args.Item2, Args.Item3)
@@ -92,8 +92,8 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
 
           ' Nulls become "" so an empty AcctivateBaseID or value can still match these rows. Callers
           ' then get a string rather than DBNull.
-          If (IsDBNull(toRow("JaltalorID"))) Then toRow("JaltalorID") = ""
-          If (IsDBNull(toRow("JaltalorBaseID"))) Then toRow("JaltalorBaseID") = ""
+          If (IsDBNull(toRow("AcctivateID"))) Then toRow("AcctivateID") = ""
+          If (IsDBNull(toRow("AcctivateBaseID"))) Then toRow("AcctivateBaseID") = ""
           If (IsDBNull(toRow("WebID"))) Then toRow("WebID") = ""
           If (IsDBNull(toRow("WebBaseID"))) Then toRow("WebBaseID") = ""
 
@@ -173,7 +173,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
           ' Only the first matching row is used.
           Dim Rows As DataRow() = m_ToAcctivateView.FindDataRows(New Object() {TemplateID, Code, AcctivateBaseID, Value})
           If (Not Rows Is Nothing AndAlso Rows.Length > 0) Then
-            Return Rows(0)("JaltalorID")
+            Return Rows(0)("AcctivateID")
           End If
         End If
       End If
@@ -193,7 +193,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
           Dim TemplateID As String = m_TemplateIDs(GUIDTemplate.Value)
           Dim Rows As DataRow() = m_ToAcctivateView.FindDataRows(New Object() {TemplateID, Code, AcctivateBaseID, Value})
           If (Not Rows Is Nothing AndAlso Rows.Length > 0) Then
-            Return Rows(0)("JaltalorID")
+            Return Rows(0)("AcctivateID")
           End If
         End If
       End If

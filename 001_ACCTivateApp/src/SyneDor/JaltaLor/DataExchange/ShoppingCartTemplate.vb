@@ -42,7 +42,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
         ''' of the document.
         ''' </summary>
         Public Sub New(ByVal Session As Session, ByVal TemplateID As String)
-            Me.New(Session, "", "", Session.Connections.ReturnDataTable("SELECT * FROM tbImport WHERE TemplateID = '" + PrepLIKEString(TemplateID) + "'", "tbImport", False), Session.Connections.ReturnDataTable("SELECT * FROM tbImportSourceFile WHERE TemplateID = '" + PrepLIKEString(TemplateID) + "'", "tbImportSourceFile", False), Session.Connections.ReturnDataTable("SELECT * FROM tbImportSourceFields WHERE TemplateID = '" + PrepLIKEString(TemplateID) + "'", "tbImportSourceFields", False), Session.Connections.ReturnDataTable("SELECT * FROM tbImportTemplateOptions WHERE TemplateID = '" + PrepLIKEString(TemplateID) + "'", "tbImportTemplateOptions", False), Session.Connections.ReturnDataTable("SELECT * FROM tbImportMap WHERE TemplateID = '" + PrepLIKEString(TemplateID) + "'", "tbImportMap", False), Session.Connections.ReturnDataTable("SELECT * FROM tbImportConversion WHERE TemplateID = '" + PrepLIKEString(TemplateID) + "'", "tbImportConversion", False), Session.Connections.ReturnDataTable("SELECT * FROM tbImportNamespace WHERE TemplateID = '" + PrepLIKEString(TemplateID) + "'", "tbImportNamespace", False), Session.Connections.ReturnDataTable("SELECT * FROM tbImportTable WHERE TemplateID = '" + PrepLIKEString(TemplateID) + "'", "tbImportTable", False), Session.Connections.ReturnDataTable("SELECT * FROM tbImportCodeConversion WHERE TemplateID = '" + PrepLIKEString(TemplateID) + "' ORDER BY JaltalorID, WebID", "tbImportCodeConversion", False), Session.Connections.ReturnDataTable("SELECT * FROM tbImportSku WHERE TemplateID = '" + PrepLIKEString(TemplateID) + "'", "tbImportSku", False), Session.Connections.ReturnDataTable("SELECT ft.* FROM tbImport i INNER JOIN tbImportSourceFile isf ON isf.TemplateID = i.TemplateID AND isf.Source = '0' INNER JOIN tbImpExpFileType ft ON ft.DocumentID = i.DocumentID AND ft.FileType = isf.FileType WHERE i.TemplateID = '" + PrepLIKEString(TemplateID) + "'", "tbImpExpFileType", False))
+            Me.New(Session, "", "", Session.Connections.ReturnDataTable("SELECT * FROM tbImport WHERE TemplateID = '" + PrepLIKEString(TemplateID) + "'", "tbImport", False), Session.Connections.ReturnDataTable("SELECT * FROM tbImportSourceFile WHERE TemplateID = '" + PrepLIKEString(TemplateID) + "'", "tbImportSourceFile", False), Session.Connections.ReturnDataTable("SELECT * FROM tbImportSourceFields WHERE TemplateID = '" + PrepLIKEString(TemplateID) + "'", "tbImportSourceFields", False), Session.Connections.ReturnDataTable("SELECT * FROM tbImportTemplateOptions WHERE TemplateID = '" + PrepLIKEString(TemplateID) + "'", "tbImportTemplateOptions", False), Session.Connections.ReturnDataTable("SELECT * FROM tbImportMap WHERE TemplateID = '" + PrepLIKEString(TemplateID) + "'", "tbImportMap", False), Session.Connections.ReturnDataTable("SELECT * FROM tbImportConversion WHERE TemplateID = '" + PrepLIKEString(TemplateID) + "'", "tbImportConversion", False), Session.Connections.ReturnDataTable("SELECT * FROM tbImportNamespace WHERE TemplateID = '" + PrepLIKEString(TemplateID) + "'", "tbImportNamespace", False), Session.Connections.ReturnDataTable("SELECT * FROM tbImportTable WHERE TemplateID = '" + PrepLIKEString(TemplateID) + "'", "tbImportTable", False), Session.Connections.ReturnDataTable("SELECT * FROM tbImportCodeConversion WHERE TemplateID = '" + PrepLIKEString(TemplateID) + "' ORDER BY AcctivateID, WebID", "tbImportCodeConversion", False), Session.Connections.ReturnDataTable("SELECT * FROM tbImportSku WHERE TemplateID = '" + PrepLIKEString(TemplateID) + "'", "tbImportSku", False), Session.Connections.ReturnDataTable("SELECT ft.* FROM tbImport i INNER JOIN tbImportSourceFile isf ON isf.TemplateID = i.TemplateID AND isf.Source = '0' INNER JOIN tbImpExpFileType ft ON ft.DocumentID = i.DocumentID AND ft.FileType = isf.FileType WHERE i.TemplateID = '" + PrepLIKEString(TemplateID) + "'", "tbImpExpFileType", False))
             ' The chained constructor got an empty DocumentID, so no template is created. An
             ' unknown TemplateID ends up here instead.
             If Me.ImportTable.Rows.Count = 0 Then Throw New ACCTivateException("Import template '" + TemplateID + "' not found")
@@ -175,7 +175,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
                    "SELECT * FROM tbImportConversion WHERE TemplateID = '" + PrepLIKEString(TemplateID) + "' " + _
                    "SELECT * FROM tbImportNamespace WHERE TemplateID = '" + PrepLIKEString(TemplateID) + "' " + _
                    "SELECT * FROM tbImportTable WHERE TemplateID = '" + PrepLIKEString(TemplateID) + "' " + _
-                   "SELECT * FROM tbImportCodeConversion WHERE TemplateID = '" + PrepLIKEString(TemplateID) + "' ORDER BY JaltalorID, WebID " + _
+                   "SELECT * FROM tbImportCodeConversion WHERE TemplateID = '" + PrepLIKEString(TemplateID) + "' ORDER BY AcctivateID, WebID " + _
                    "SELECT * FROM tbImportSku WHERE TemplateID = '" + PrepLIKEString(TemplateID) + "' ORDER BY SKU, WebProductID " + _
                    "SELECT * FROM tbImpExpFileType WHERE DocumentID = (SELECT DocumentID FROM tbImport WHERE TemplateID = '" + PrepLIKEString(TemplateID) + "')"
             ' Result sets are named by position, so adding or reordering a SELECT means changing
@@ -469,8 +469,8 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
                 newRow("GUIDImportCodeConversion") = GetGUID()
                 newRow("TemplateID") = TemplateID
                 newRow("Code") = Code
-                newRow("JaltalorBaseID") = AcctivateBaseID
-                newRow("JaltalorID") = AcctivateID
+                newRow("AcctivateBaseID") = AcctivateBaseID
+                newRow("AcctivateID") = AcctivateID
                 newRow("WebID") = WebID
                 newRow("WebBaseID") = WebBaseID
                 Me.CodeConversionTable.Rows.Add(newRow)
@@ -599,7 +599,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
                         ' Look up the carrier ID previously set to use as the basis of
                         ' First Try the ID conversion
                         Dim drvs As DataRow = Me.FindCodeConversion("Carrier", "", c.BaseID)
-                        If drvs IsNot Nothing Then AcctivateBaseID = CStr2(drvs("JaltalorID"))
+                        If drvs IsNot Nothing Then AcctivateBaseID = CStr2(drvs("AcctivateID"))
                         ' Use magic mapping of carrier descriptions to standard carriers
                         AcctivateID = Connector.State.Session.Company.ConvertCarrierService(AcctivateBaseID, c.Description, "")
                         ' If the code import sets numeric IDs, use magic mapping of carrier IDs to standard carriers

@@ -2,7 +2,7 @@ Imports System.Data.SqlClient
 Namespace ACCTivateApp.ACCTivate.Tables
 Public Class tbImportCodeConversionDataRow
     Inherits TableRow
-    Public Const SmallColumns As String = "[GUIDImportCodeConversion], [TemplateID], [Code], [JaltalorBaseID], [JaltalorID], [WebBaseID], [WebID]"
+    Public Const SmallColumns As String = "[GUIDImportCodeConversion], [TemplateID], [Code], [AcctivateBaseID], [AcctivateID], [WebBaseID], [WebID]"
     Private Const TABLE_NAME As String = "tbImportCodeConversion"
     ''' <summary>
     ''' Return a datatable with the same schema as this table
@@ -17,10 +17,10 @@ Public Class tbImportCodeConversionDataRow
         NewTable.Columns("TemplateID").DefaultValue = ""
         NewTable.Columns.Add("Code", GetType(System.String))
         NewTable.Columns("Code").DefaultValue = ""
-        NewTable.Columns.Add("JaltalorBaseID", GetType(System.String))
+        NewTable.Columns.Add("AcctivateBaseID", GetType(System.String))
         ' The four ID columns get no default, so a new row holds DBNull in them. The getters still
         ' return a string, because VB concatenation treats DBNull as an empty string.
-        NewTable.Columns.Add("JaltalorID", GetType(System.String))
+        NewTable.Columns.Add("AcctivateID", GetType(System.String))
         NewTable.Columns.Add("WebBaseID", GetType(System.String))
         NewTable.Columns.Add("WebID", GetType(System.String))
     End Function
@@ -189,10 +189,10 @@ Public Class tbImportCodeConversionDataRow
     ''' </summary>
     Public Overridable Property AcctivateBaseID() As String
         Get
-            Return "" & m__Row.Item("JaltalorBaseID")
+            Return "" & m__Row.Item("AcctivateBaseID")
         End Get
         Set(ByVal Value As String)
-            m__Row.Item("JaltalorBaseID") = Left(Value, 50)
+            m__Row.Item("AcctivateBaseID") = Left(Value, 50)
         End Set
     End Property
     ''' <summary>
@@ -200,10 +200,10 @@ Public Class tbImportCodeConversionDataRow
     ''' </summary>
     Public Overridable Property AcctivateID() As String
         Get
-            Return "" & m__Row.Item("JaltalorID")
+            Return "" & m__Row.Item("AcctivateID")
         End Get
         Set(ByVal Value As String)
-            m__Row.Item("JaltalorID") = Left(Value, 50)
+            m__Row.Item("AcctivateID") = Left(Value, 50)
         End Set
     End Property
     ''' <summary>
