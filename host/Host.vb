@@ -8,7 +8,8 @@
 ' usage: Host.exe <screen class or ProgId | class | ComInterop job> [LogonID] [Password] [Member[=value;value] ...]
 ' The arguments after the password are the host's calls on the shown screen or made class, in turn: a method
 ' (parameters of the user's or session's type get the logged-on ones) or a property to set (to
-' text, or to what the ComInterop factory named first makes of the values that follow).
+' text, or to what the ComInterop factory named first makes of the values that follow). While a
+' screen's window is open, each line of standard input is one more such call (a save after editing).
 Imports System.Configuration
 
 Public Module Host
@@ -49,7 +50,18 @@ Public Module Host
             Dim Window As New Form With {.Text = Args(0) & " - " & LogonID, .Width = 1024, .Height = 700}
             Control.Dock = DockStyle.Fill
             Window.Controls.Add(Control)
-            AddHandler Window.Shown, Sub() CallMembers(Control, Args.Skip(3), Interop, User, Session)
+            AddHandler Window.Shown, Sub()
+                                         CallMembers(Control, Args.Skip(3), Interop, User, Session)
+                                         ' later calls (such as a save after editing), one a line of standard input, on the window's thread
+                                         Dim Reader As New Threading.Thread(Sub()
+                                                                                Dim Line = Console.ReadLine()
+                                                                                While Line IsNot Nothing
+                                                                                    Window.Invoke(New MethodInvoker(Sub() CallMembers(Control, {Line}, Interop, User, Session)))
+                                                                                    Line = Console.ReadLine()
+                                                                                End While
+                                                                            End Sub) With {.IsBackground = True}
+                                         Reader.Start()
+                                     End Sub
             Windows.Forms.Application.Run(Window)
         ElseIf Screen IsNot Nothing Then
             CallMembers(Screen, Args.Skip(3), Interop, User, Session)

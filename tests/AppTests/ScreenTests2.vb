@@ -303,4 +303,28 @@ Public Class ScreenTests2
         Assert.AreEqual("m", Child(Of WarehouseLayoutPanel)(Editor, "WorkPanel").WHLayout.ScaleUnit)
     End Sub
 
+    <Test>
+    Public Sub WarehouseLayoutEditorSavesTheEditedLayout()
+        Dim Warehouse = WarehouseWithLayout()
+        Dim Editor As New WarehouseLayoutControl
+        Editor.Company = Session.Company
+        Show(Editor)
+        Editor.GUIDWarehouse = Warehouse
+        ' edited as the drawing tools do: an aisle drawn on from the first one's end, B1 placed by it
+        Dim Layout = Child(Of WarehouseLayoutPanel)(Editor, "WorkPanel").WHLayout
+        Layout.Add(New ArrowCanvasItem(Layout) With {.BeginPoint = New Drawing.PointF(100, 0), .EndPoint = New Drawing.PointF(100, 100)})
+        Layout.Add(New WHLocationCanvasItem(Layout, New Drawing.PointF(105, 50), Layout.Font, Layout.WHLocationRecords.Single(Function(R) R.Description = "B1")))
+        Editor.Save()
+        Assert.IsFalse(Editor.Dirty)
+        ' opened again on the warehouse as read afresh from the database
+        Session.Company.RefreshInPlace()
+        Dim Again As New WarehouseLayoutControl
+        Again.Company = Session.Company
+        Show(Again)
+        Again.GUIDWarehouse = Warehouse
+        Dim Saved = Child(Of WarehouseLayoutPanel)(Again, "WorkPanel").WHLayout
+        Assert.AreEqual(2, Saved.Arrows.Count)
+        Assert.AreEqual({"A1", "A2", "B1"}, Saved.Locations.Select(Function(L) L.Caption).ToArray())
+    End Sub
+
 End Class

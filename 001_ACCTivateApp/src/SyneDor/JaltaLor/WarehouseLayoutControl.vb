@@ -1712,6 +1712,19 @@ Public Class WarehouseLayoutControl
         End Get
     End Property
 
+    ''' <summary>
+    ''' The host's save: the layout shown goes into the Layout of the company's warehouse row that
+    ''' GUIDWarehouse read it from, and from there to tbWarehouse; Dirty is cleared.
+    ''' </summary>
+    Public Sub Save()
+        Dim Warehouse As New Tables.tbWarehouseDataRow(Me.Company.GetWarehouseRowFromGUIDWarehouse(Me.GUIDWarehouse))
+        Warehouse.Layout = Me.WHLayout.ToXml()
+        Using Connection As Connections = Me.Company.CompanyConnectionInformation.OpenConnections(15)
+            Connection.ExecuteADODotNetCommand(Warehouse.GenerateUpdateStatement(True))
+        End Using
+        Me.WHLayout.Dirty = False
+    End Sub
+
     Private Sub HeatMapButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles HeatMapButton.Click
         ' The heat map can only be on in read-only mode; in edit mode a click turns it off.
         Me.WorkPanel.ShowHeat = Me.m_ReadOnly AndAlso Not Me.WorkPanel.ShowHeat
