@@ -307,7 +307,20 @@ Namespace DevExpress.XtraGrid.Columns
     End Enum
 
     Public Class OptionsColumn
-        Public Property AllowEdit As Boolean = True
+        Friend m_Column As GridColumn
+        Private m_AllowEdit As Boolean = True
+
+        ''' <summary>Set after the columns are laid out (as on a change of the focused row), it reaches the table's column.</summary>
+        Public Property AllowEdit As Boolean
+            Get
+                Return m_AllowEdit
+            End Get
+            Set(value As Boolean)
+                If m_AllowEdit = value Then Return
+                m_AllowEdit = value
+                m_Column?.m_View?.ColumnsChanged()
+            End Set
+        End Property
         Public Property AllowFocus As Boolean = True
         Public Property AllowMove As Boolean = True
         Public Property AllowShowHide As Boolean = True
@@ -361,7 +374,7 @@ Namespace DevExpress.XtraGrid.Columns
         Public ReadOnly Property GroupFormat As New FormatInfo()
         Public ReadOnly Property AppearanceCell As New AppearanceObject()
         Public ReadOnly Property AppearanceHeader As New AppearanceObject()
-        Public ReadOnly Property OptionsColumn As New OptionsColumn()
+        Public ReadOnly Property OptionsColumn As New OptionsColumn() With {.m_Column = Me}
         Public ReadOnly Property OptionsFilter As New OptionsColumnFilter()
         Public ReadOnly Property Summary As New List(Of GridSummaryItem)
         Public Property SummaryItem As New GridColumnSummaryItem()

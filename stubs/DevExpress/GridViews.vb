@@ -1084,6 +1084,7 @@ Namespace DevExpress.XtraGrid.Views.Base
             AddHandler t.DataError, AddressOf OnDataError
             AddHandler t.CellDoubleClick, AddressOf OnCellDoubleClick
             AddHandler t.CellEndEdit, AddressOf OnCellEndEdit
+            AddHandler t.CellContentClick, AddressOf OnCellContentClick
             AddHandler t.EditingControlShowing, AddressOf OnEditingControlShowing
             AddHandler t.CellPainting, AddressOf OnCellPainting
             AddHandler t.RowPostPaint, AddressOf OnRowPostPaint
@@ -1105,6 +1106,7 @@ Namespace DevExpress.XtraGrid.Views.Base
             RemoveHandler t.DataError, AddressOf OnDataError
             RemoveHandler t.CellDoubleClick, AddressOf OnCellDoubleClick
             RemoveHandler t.CellEndEdit, AddressOf OnCellEndEdit
+            RemoveHandler t.CellContentClick, AddressOf OnCellContentClick
             RemoveHandler t.EditingControlShowing, AddressOf OnEditingControlShowing
             RemoveHandler t.CellPainting, AddressOf OnCellPainting
             RemoveHandler t.RowPostPaint, AddressOf OnRowPostPaint
@@ -1271,6 +1273,14 @@ Namespace DevExpress.XtraGrid.Views.Base
                 m_Editor.EditValue = DirectCast(sender, Control).Text
                 m_EditorTyped = True
             End If
+        End Sub
+
+        ''' <summary>A click or the space bar ticks a check box cell: the column's check editor follows, as when it is clicked itself (a handler of its EditValueChanged may post it at once).</summary>
+        Private Sub OnCellContentClick(sender As Object, e As DataGridViewCellEventArgs)
+            Dim check = TryCast(m_Editor, DevExpress.XtraEditors.CheckEdit)
+            If check Is Nothing OrElse Not Table.IsCurrentCellInEditMode Then Return
+            m_EditorTyped = True
+            check.Checked = CBool(Table.CurrentCell.EditedFormattedValue)
         End Sub
 
         Private Sub OnCellEndEdit(sender As Object, e As DataGridViewCellEventArgs)
@@ -1586,7 +1596,20 @@ Namespace DevExpress.XtraGrid.Views.Grid
     End Class
 
     Public Class GridOptionsBehavior
-        Public Property Editable As Boolean = True
+        Friend m_View As DevExpress.XtraGrid.Views.Base.ColumnView
+        Private m_Editable As Boolean = True
+
+        ''' <summary>Set after the columns are laid out (as a screen's Locked is), it reaches the table.</summary>
+        Public Property Editable As Boolean
+            Get
+                Return m_Editable
+            End Get
+            Set(value As Boolean)
+                If m_Editable = value Then Return
+                m_Editable = value
+                m_View?.ColumnsChanged()
+            End Set
+        End Property
         Public Property [ReadOnly] As Boolean
         Public Property AllowAddRows As DefaultBoolean = DefaultBoolean.Default
         Public Property AllowDeleteRows As DefaultBoolean = DefaultBoolean.Default
@@ -1691,7 +1714,7 @@ Namespace DevExpress.XtraGrid.Views.Grid
         Inherits DevExpress.XtraGrid.Views.Base.ColumnView
         Private m_ShowingFind As Boolean
         Public ReadOnly Property OptionsView As New GridOptionsView()
-        Public ReadOnly Property OptionsBehavior As New GridOptionsBehavior()
+        Public ReadOnly Property OptionsBehavior As New GridOptionsBehavior() With {.m_View = Me}
         Public ReadOnly Property OptionsSelection As New GridOptionsSelection()
         Public ReadOnly Property OptionsCustomization As New GridOptionsCustomization()
         Public ReadOnly Property OptionsMenu As New GridOptionsMenu()

@@ -157,7 +157,11 @@ Public Class ScreenTests
         Dim View As Object = Control.MainView
         Dim Row = Enumerable.Range(0, View.RowCount).First(Function(I) View.GetRowCellValue(I, "Name") = Other)
         Assert.AreEqual("N", View.GetRowCellValue(Row, "Option"))
-        View.SetRowCellValue(Row, "CanMaintain", True)
+        ' Maintain ticked by a click (the content click a mouse click raises); the row's focus makes its boxes editable
+        Dim Table = CType(Control, Windows.Forms.Control).Controls.OfType(Of Windows.Forms.DataGridView)().Single()
+        Dim Cell = Table.Rows(Row).Cells("colCanMaintain")
+        Table.CurrentCell = Cell
+        GetType(Windows.Forms.DataGridView).GetMethod("OnCellContentClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Table, {New Windows.Forms.DataGridViewCellEventArgs(Cell.ColumnIndex, Row)})
         Assert.AreEqual(True, View.GetRowCellValue(Row, "CanView"))
         Assert.AreEqual("M", View.GetRowCellValue(Row, "Option"))
     End Sub
