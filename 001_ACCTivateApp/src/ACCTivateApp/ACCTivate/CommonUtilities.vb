@@ -379,14 +379,14 @@ Namespace ACCTivateApp.ACCTivate
 #Region "Dates"
 
         ''' <summary>
-        ''' Parses with the format when one is given (a format ending in a literal Z reads UTC),
-        ''' else with the culture's own date forms.
+        ''' Parses with the format when one is given (a format ending in a literal Z reads UTC; "u"
+        ''' reads the UTC instant with a space or a T before the time), else with the culture's own date forms.
         ''' </summary>
         Public Shared Function TryParseDate(ByVal Value As String, ByVal Format As String, ByVal Culture As CultureInfo, ByRef Result As Date) As Boolean
             If Value Is Nothing Then Return False
             If Format <> "" Then
                 Dim Styles As DateTimeStyles = If(Format.EndsWith("'Z'") OrElse Format = "u", DateTimeStyles.AssumeUniversal Or DateTimeStyles.AdjustToUniversal, DateTimeStyles.None)
-                Return Date.TryParseExact(Value.Trim(), Format, Culture, Styles, Result)
+                Return Date.TryParseExact(Value.Trim(), If(Format = "u", {Format, "yyyy-MM-dd'T'HH:mm:ss'Z'"}, {Format}), Culture, Styles, Result)
             End If
             Return Date.TryParse(Value.Trim(), Culture, DateTimeStyles.None, Result)
         End Function

@@ -1593,7 +1593,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
                 dvTables.DeleteAll()
                 dvTables.Table.CopyFrom(dtTables)
                 Dim dr As DataRow
-                For Each dr In dvTables.Table.Rows
+                For Each dr In dvTables.Table.Select("", "", DataViewRowState.CurrentRows)
                     ' Null XPaths become "", which the mapping stylesheet turns into a select of
                     ' nothing for that table.
                     If IsDBNull(dr("XPath")) Then dr("XPath") = ""
