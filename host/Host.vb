@@ -109,10 +109,11 @@ Public Module Host
     End Function
 
     ' A result as text: a list an item a line, an item by its public fields and properties (an object
-    ' among them that has no text of its own likewise, one level down).
+    ' among them that has no text of its own likewise, one level down). A line break within a value is
+    ' shown as a space, so that an item stays on its one line.
     Private Function Text(ByVal Value As Object, Optional ByVal Level As Integer = 0) As String
         If TypeOf Value Is Collections.IEnumerable AndAlso Not TypeOf Value Is String Then Return String.Concat(CType(Value, Collections.IEnumerable).Cast(Of Object)().Select(Function(Item) vbLf & "  " & Text(Item, Level + 1)))
-        If Value Is Nothing OrElse Level = 0 OrElse Level > 2 OrElse Value.GetType().GetMethod("ToString", Type.EmptyTypes).DeclaringType IsNot GetType(Object) Then Return Convert.ToString(Value).Trim()
+        If Value Is Nothing OrElse Level = 0 OrElse Level > 2 OrElse Value.GetType().GetMethod("ToString", Type.EmptyTypes).DeclaringType IsNot GetType(Object) Then Return String.Join(" ", Convert.ToString(Value).Split({vbCr, vbLf}, StringSplitOptions.RemoveEmptyEntries)).Trim()
         Dim Members = Value.GetType().GetFields().Select(Function(F) F.Name & "=" & Text(F.GetValue(Value), Level + 1)).Concat(
             Value.GetType().GetProperties().Where(Function(P) P.GetIndexParameters().Length = 0).Select(Function(P) P.Name & "=" & Text(P.GetValue(Value), Level + 1)))
         Return If(Level > 1, "{", "") & String.Join(", ", Members) & If(Level > 1, "}", "")
