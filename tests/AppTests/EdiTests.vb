@@ -66,9 +66,6 @@ Public Class EdiTests
             Run("INSERT INTO tbOrderWorkFlowStatus (GUIDOrderWorkFlowStatus, WorkFlowStatus) SELECT NEWID(), @p0 WHERE NOT EXISTS (SELECT * FROM tbOrderWorkFlowStatus WHERE WorkFlowStatus=@p0)", Status)
         Next
         Run("INSERT INTO tbSystem (GUID, Name) SELECT NEWID(), 'EDI Company' WHERE NOT EXISTS (SELECT * FROM tbSystem)")
-        For Each NumberType In {"SalesOrder", "Shipment"}
-            Run("INSERT INTO tbNumbers (NumberType, Prefix, NextNumber, LowNumber, HighNumber, NoWrap) SELECT @p0, 'E', 1, 1, 999999, 0 WHERE NOT EXISTS (SELECT * FROM tbNumbers WHERE NumberType=@p0)", NumberType)
-        Next
     End Sub
 
     ' A partner with its mailbox folders, its format and the transactions it trades, and a customer

@@ -22,9 +22,6 @@ Public Class IntacctTests
         Interop = New ComInterop
         App = OpenApplication(Interop, Folder)
         AddUser(App, CompanyID, Logon, Password)
-        Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
-            Exec(Cn, "INSERT INTO tbNumbers (NumberType, Prefix, NextNumber, LowNumber, HighNumber, NoWrap) SELECT 'Journal', 'IJ', 1, 1, 99999, 0 WHERE NOT EXISTS (SELECT * FROM tbNumbers WHERE NumberType='Journal')")
-        End Using
         User = OpenUser(App, CompanyID, Logon, Password)
         Session = User.OpenSession()
     End Sub

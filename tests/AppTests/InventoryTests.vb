@@ -27,9 +27,6 @@ Public Class InventoryTests
         Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
             Exec(Cn, "INSERT INTO tbWarehouse (GUIDWarehouse, WarehouseID, Description, Active, MaintainInventory) VALUES (@p0, @p1, 'Inventory Tests', 1, 1)", Warehouse, "IT" & Warehouse.ToString("N").Substring(0, 6))
             Exec(Cn, "INSERT INTO tbWarehouse (GUIDWarehouse, WarehouseID, Description, Active, MaintainInventory) VALUES (@p0, @p1, 'Inventory Tests 2', 1, 1)", ToWarehouse, "IT" & ToWarehouse.ToString("N").Substring(0, 6))
-            For Each NumberType In {"Inventory", "Trace"}
-                Exec(Cn, "INSERT INTO tbNumbers (NumberType, Prefix, NextNumber, LowNumber, HighNumber, NoWrap) SELECT @p0, '', 1, 1, 999999, 1 WHERE NOT EXISTS (SELECT * FROM tbNumbers WHERE NumberType = @p0)", NumberType)
-            Next
         End Using
         User = OpenUser(App, CompanyID, Logon, Password)
         Session = CType(User.OpenSession(), Session)

@@ -19,6 +19,7 @@ Public Class OrderTests
     Private ProductID As String
     Private GUIDBranch As Guid
     Private GUIDPacked As Guid
+    Private GUIDWarehouse As Guid
 
     <OneTimeSetUp>
     Public Sub OpenSession()
@@ -31,13 +32,11 @@ Public Class OrderTests
         Dim Suffix = Guid.NewGuid().ToString("N").Substring(0, 8)
         CustID = "OT" & Suffix
         ProductID = "OTP" & Suffix
-        Dim GUIDWarehouse = Guid.NewGuid(), GUIDProduct = Guid.NewGuid()
+        GUIDWarehouse = Guid.NewGuid()
+        Dim GUIDProduct = Guid.NewGuid()
         GUIDBranch = Guid.NewGuid()
         GUIDPacked = Guid.NewGuid()
         Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
-            For Each Numbers In {"SalesOrder|O", "Picklist|P", "Inventory|"}
-                Exec(Cn, "INSERT INTO tbNumbers (NumberType, Prefix, NextNumber, LowNumber, HighNumber, NoWrap) SELECT @p0, @p1, 1, 1, 99999, 0 WHERE NOT EXISTS (SELECT * FROM tbNumbers WHERE NumberType = @p0)", Numbers.Split("|"c)(0), Numbers.Split("|"c)(1))
-            Next
             Exec(Cn, "INSERT INTO tbWarehouse (GUIDWarehouse, WarehouseID, Description, MaintainInventory, AllowPicklists, Active) VALUES (@p0, @p1, 'Order tests', 1, 1, 1)", GUIDWarehouse, "W" & Suffix)
             Exec(Cn, "INSERT INTO tbProduct (GUIDProduct, ProductID, Description, MaintainInventoryType, Unit, ListPrice, Status) VALUES (@p0, @p1, 'Widget', 1, 'EA', 2.5, 1)", GUIDProduct, ProductID)
             Exec(Cn, "INSERT INTO tbProductWarehouse (GUIDProduct, GUIDWarehouse, Deleted) VALUES (@p0, @p1, 0)", GUIDProduct, GUIDWarehouse)
@@ -57,12 +56,12 @@ Public Class OrderTests
         CloseAll(Session, User, App)
     End Sub
 
-    Private Function NewOrder(ByVal Quantity As Decimal) As SalesOrder
+    Private Function NewOrder(ByVal Quantity As Decimal, Optional ByVal Product As String = Nothing) As SalesOrder
         Dim Order = CType(Interop.NewSalesOrder(Session), SalesOrder)
         Order.CustomerID = CustID
         Order.GUIDBranch = GUIDBranch.ToString("B").ToUpper()
         Dim Line = Order.CreateSalesOrderDetail()
-        Line.ProductID = ProductID
+        Line.ProductID = If(Product, ProductID)
         Line.QtyOrdered = Quantity
         Order.Reprice()
         Order.Schedule()
@@ -96,6 +95,20 @@ Public Class OrderTests
         Loaded.Delete()
         Loaded.Update()
         Assert.IsNull(SalesOrder.LoadOrder(Session, Order.GUIDOrder))
+    End Sub
+
+    ' A lot item with 2 on hand, all held by an order that has 3 more backordered: a new order gets none.
+    <Test>
+    Public Sub LotItemHeldByABackorderIsNotScheduledOnANewOrder()
+        Dim GUIDProduct = Guid.NewGuid(), GUIDLot = Guid.NewGuid(), LotProductID = "OTL" & GUIDProduct.ToString("N").Substring(0, 8)
+        Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
+            Exec(Cn, "INSERT INTO tbProduct (GUIDProduct, ProductID, Description, MaintainInventoryType, InventoryControlType, Unit, ListPrice, Status) VALUES (@p0, @p1, 'Lot widget', 1, 'L', 'EA', 2.5, 1);" &
+                 "INSERT INTO tbProductWarehouse (GUIDProduct, GUIDWarehouse, Deleted) VALUES (@p0, @p2, 0);" &
+                 "INSERT INTO tbINVLotSerial (GUIDINVLotSerial, GUIDProduct, Number) VALUES (@p3, @p0, 'LOT-1');" &
+                 "INSERT INTO tbINVTransactionDetail (GUIDINVTransactionDetail, TransactionType, GUIDProduct, ProductID, GUIDWarehouse, GUIDINVLotSerial, Quantity, PostedToINV) VALUES (NEWID(), 'R', @p0, @p1, @p2, @p3, 2, 1)", GUIDProduct, LotProductID, GUIDWarehouse, GUIDLot)
+        End Using
+        Assert.AreEqual(2D, NewOrder(5D, LotProductID).SalesOrderDetails(0).QtyScheduled)
+        Assert.AreEqual(0D, NewOrder(3D, LotProductID).SalesOrderDetails(0).QtyScheduled)
     End Sub
 
     <Test>

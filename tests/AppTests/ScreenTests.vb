@@ -206,6 +206,15 @@ Public Class ScreenTests
         Assert.AreEqual(Logon, Table.Rows(0)("AddedBy"))
     End Sub
 
+    <Test>
+    Public Sub NoteGridListsANoteAddedByTheProgram()
+        Dim Link = Guid.NewGuid()
+        Note.AddNote(Session, Link, "O", Now, Logon, Today, "", "Ship by noon " & Tag)
+        Dim Notes = Shown(New NoteGrid)
+        Notes.LoadGrid(User, "O", Link)
+        Assert.AreEqual("Ship by noon " & Tag, CType(Find(Of Windows.Forms.DataGridView)(Notes, "NoteGridView").DataSource, DataTable).Rows.Cast(Of DataRow).Single()("Note"))
+    End Sub
+
     Private Function AddNote(ByVal Link As Guid, ByVal DocType As String, ByVal Text As String, ByVal Subject As String, ByVal Completed As Integer) As DataRow
         Dim GUIDNotes = Guid.NewGuid()
         Session.Connections.ExecuteADODotNetCommand("INSERT INTO tbNotes (GUIDNotes, GUIDLink, NoteType, DocType, DateAdded, AddedBy, AssignedTo, Note, EmailSubject, EmailFrom, Completed) VALUES ('" &

@@ -47,8 +47,7 @@ Public Class ScreenTests2
     ' (stocked in a warehouse that allows picklists) with its quantity.
     Private Function NewOrder(ByVal ParamArray ProductsAndQuantities() As Object) As SalesOrder
         Dim Suffix = Guid.NewGuid().ToString("N").Substring(0, 8), Warehouse = Guid.NewGuid(), Branch = Guid.NewGuid()
-        Exec(Session.Connections.ConnectionADODotNet, "INSERT INTO tbNumbers (NumberType, Prefix, NextNumber, LowNumber, HighNumber, NoWrap) SELECT T, P, 1, 1, 99999, 0 FROM (SELECT 'SalesOrder' AS T, 'O' AS P UNION ALL SELECT 'Picklist', 'P') n WHERE NOT EXISTS (SELECT * FROM tbNumbers WHERE NumberType = n.T);" &
-                "INSERT INTO tbWarehouse (GUIDWarehouse, WarehouseID, Description, MaintainInventory, AllowPicklists, Active) VALUES (@p0, @p1, 'Screen tests', 1, 1, 1);" &
+        Exec(Session.Connections.ConnectionADODotNet, "INSERT INTO tbWarehouse (GUIDWarehouse, WarehouseID, Description, MaintainInventory, AllowPicklists, Active) VALUES (@p0, @p1, 'Screen tests', 1, 1, 1);" &
                 "INSERT INTO tbBranch (GUIDBranch, BranchID, Name) VALUES (@p2, @p1, 'Screen tests')", Warehouse, "W" & Suffix, Branch)
         Session.Company.RefreshInPlace()
         Dim Customer = CType(Interop.NewCustomer(Session), Customer)
@@ -97,7 +96,6 @@ Public Class ScreenTests2
 
     ' A register number as the inventory screens take one.
     Private Function NextRegNumber() As Integer
-        Exec(Session.Connections.ConnectionADODotNet, "INSERT INTO tbNumbers (NumberType, Prefix, NextNumber, LowNumber, HighNumber, NoWrap) SELECT 'Inventory', '', 1, 1, 999999, 1 WHERE NOT EXISTS (SELECT * FROM tbNumbers WHERE NumberType = 'Inventory')")
         Return CInt(App.OpenCompanyConnectionInformation(CompanyID).GetNextNumber("Inventory"))
     End Function
 
@@ -201,7 +199,6 @@ Public Class ScreenTests2
     Public Sub TrackAndTraceTracesALotAndSavesTheTrace()
         Dim Product = Guid.NewGuid(), Lot = Guid.NewGuid(), ProductID = "TT" & Product.ToString("N").Substring(0, 8)
         Exec(Session.Connections.ConnectionADODotNet, "INSERT INTO tbProduct (GUIDProduct, ProductID, Description, Unit) VALUES (@p0, @p2, 'Traced item', 'ea');" &
-                "INSERT INTO tbNumbers (NumberType, Prefix, NextNumber, LowNumber, HighNumber, NoWrap) SELECT 'Trace', 'T', 1, 1, 999999, 1 WHERE NOT EXISTS (SELECT * FROM tbNumbers WHERE NumberType = 'Trace');" &
                 "INSERT INTO tbINVLotSerial (GUIDINVLotSerial, GUIDProduct, Number) VALUES (@p1, @p0, 'LOT-7');" &
                 "INSERT INTO tbINVTransactionDetail (GUIDINVTransactionDetail, RegNumber, TransactionNumber, TransactionType, GUIDProduct, GUIDINVLotSerial, Quantity, TransactionDate, PostedToINV) VALUES (NEWID(), @p4, 1, 'R', @p0, @p1, 5, @p3, 1)", Product, Lot, ProductID, Today, NextRegNumber())
         Dim Trace As New TrackAndTrace

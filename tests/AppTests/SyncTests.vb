@@ -39,9 +39,6 @@ Public Class SyncTests
             Exec(Cn, "DELETE FROM tbProductAlt WHERE AltProductID IN ('W-ALT', 'G-ALT'); DELETE FROM tbProduct WHERE ProductID IN ('WIDGET', 'GADGET')")
             Exec(Cn, "INSERT INTO tbProduct (GUIDProduct, ProductID, Description, MaintainInventoryType, Unit, Status) VALUES (NEWID(), 'WIDGET', 'Widget', 1, 'EA', 1), (NEWID(), 'GADGET', 'Gadget', 1, 'EA', 1)")
             Exec(Cn, "DELETE FROM tbSystemOption WHERE OptionGroup = 'ShoppingCart' AND [Option] = 'SkipOrdersWithWarnings'; INSERT INTO tbSystemOption (OptionGroup, [Option], Value) VALUES ('ShoppingCart', 'SkipOrdersWithWarnings', 'True')")
-            For Each Numbers In {"SalesOrder|W", "Inventory|"}
-                Exec(Cn, "INSERT INTO tbNumbers (NumberType, Prefix, NextNumber, LowNumber, HighNumber, NoWrap) SELECT @p0, @p1, 1, 1, 99999, 0 WHERE NOT EXISTS (SELECT * FROM tbNumbers WHERE NumberType = @p0)", Numbers.Split("|"c)(0), Numbers.Split("|"c)(1))
-            Next
             Exec(Cn, "DELETE FROM tbWarehouse WHERE WarehouseID = 'MAIN'; INSERT INTO tbWarehouse (GUIDWarehouse, WarehouseID, Description, MaintainInventory, Active) VALUES (NEWID(), 'MAIN', 'Main', 1, 1)")
 
             ' The File template: the store file, its XPaths and the map from its fields to the columns.
@@ -51,7 +48,7 @@ Public Class SyncTests
                                "RECEIPTS|receipt|Qty|tbINVTransactionDetail|Quantity", "RECEIPTS|receipt|Cost|tbINVTransactionDetail|UnitCost",
                                "CLASSES|productclass|Class|tbProductClass|ProductClassID", "CLASSES|productclass|Name|tbProductClass|Description",
                                "CLASSES|productclass|Sales|tbProductClass|GUIDSalesAccount", "ALTIDS|productalt|Product|tbProductAlt|GUIDProduct",
-                               "ALTIDS|productalt|Alternate|tbProductAlt|AltProductID"}
+                               "ALTIDS|productalt|Alternate|tbProductAlt|AltProductID", "ALTIDS|productalt|Type|tbProductAlt|XrefType"}
                 Dim m = Entry.Split("|"c)
                 Exec(Cn, "INSERT INTO tbImport (GUIDTemplate, TemplateID, TemplateName, Description, DocumentID, [Add], [Update], UpdateWithBlanks, Active) SELECT NEWID(), @p0, @p0, @p0, @p1, 1, 0, 0, 1 WHERE NOT EXISTS (SELECT * FROM tbImport WHERE TemplateID = @p0)", m(0), m(1))
                 Exec(Cn, "INSERT INTO tbImportMap (TemplateID, SubdocumentID, Source, SourceField, Destination) VALUES (@p0, '', 0, @p1, @p2)", m(0), m(2), m(3) & "|" & m(4))
@@ -196,11 +193,15 @@ Public Class SyncTests
     <Test>
     Public Sub AlternateIDsImportFromACsvFileAndTheUnknownProductIsReported()
         Dim File = IO.Path.Combine(Folder, "altids.csv")
-        IO.File.WriteAllLines(File, {"Product,Alternate", "WIDGET,W-ALT", """GADGET"",G-ALT", "NOSUCH,N-ALT"})
+        IO.File.WriteAllLines(File, {"Product,Alternate,Type", "WIDGET,W-ALT,UPC", """GADGET"",G-ALT,ALT", "NOSUCH,N-ALT,ALT"})
         Dim Errors As ArrayList
         Using AppUser = OpenUser(App, CompanyID, Logon, Password)
             Using Session = AppUser.OpenSession()
                 Errors = ImportFile(Interop, Session, "ALTIDS", File, Function(Document) Interop.NewImportProductAlt(Document, True))
+                ' An inventory line finds the product by its UPC.
+                Dim Line = New Documents.InventoryReceiptSession(Session).CreateTransaction().CreateDetail()
+                Line.ProductID = "W-ALT"
+                Assert.AreEqual("WIDGET", Line.ProductID)
             End Using
         End Using
         Assert.IsNull(Errors(0)) : Assert.IsNull(Errors(1))

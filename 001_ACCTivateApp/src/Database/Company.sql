@@ -16,6 +16,10 @@ BEGIN
   UPDATE tbNumbers t SET NextNumber = CASE WHEN n.NextNumber >= n.HighNumber AND COALESCE(n.NoWrap, 0) = 0 THEN n.LowNumber ELSE n.NextNumber + 1 END
     WHERE t.NumberType = n.NumberType;
 END$$;
+-- The number series of the documents that the program numbers: sales orders, shipments, pick
+-- lists, inventory sessions (register numbers, digits only), lot traces and Intacct journals.
+INSERT INTO tbNumbers (NumberType, NextNumber, LowNumber, HighNumber, NoWrap) VALUES ('SalesOrder', 1, 1, 999999, 0),
+  ('Shipment', 1, 1, 999999, 0), ('Picklist', 1, 1, 999999, 0), ('Inventory', 1, 1, 999999, 0), ('Trace', 1, 1, 999999, 0), ('Journal', 1, 1, 999999, 0);
 -- CustomerCreditStatus: a customer's credit status, '' when nothing holds its orders (the 940
 -- export sends an order when this is '' or the order's credit was approved); in its plainest form
 -- the customer's credit hold.
@@ -206,10 +210,10 @@ CREATE VIEW PicklistOrder AS
 
 -- ProductWarehouseSummary: each product's warehouse row with its product and warehouse IDs and
 -- its stock: QtyOnHand from the posted inventory transactions, QtyReserved and QtyBackordered from
--- the lines of open orders, Available, what is on hand and not reserved, and QuantityOnOrder, what
--- open POs of the warehouse have still to bring.
+-- the lines of open orders, Available, what is on hand and neither reserved nor backordered, and
+-- QuantityOnOrder, what open POs of the warehouse have still to bring.
 CREATE VIEW ProductWarehouseSummary AS
-  SELECT pw.*, s.QtyOnHand, s.AvgCost, r.QtyReserved, r.QtyBackordered, s.QtyOnHand - r.QtyReserved AS Available,
+  SELECT pw.*, s.QtyOnHand, s.AvgCost, r.QtyReserved, r.QtyBackordered, s.QtyOnHand - r.QtyReserved - r.QtyBackordered AS Available,
     p.ProductID, p.Description, w.WarehouseID AS Warehouse, po.QuantityOnOrder
   FROM tbProductWarehouse pw
   LEFT JOIN tbProduct p ON p.GUIDProduct = pw.GUIDProduct LEFT JOIN tbWarehouse w ON w.GUIDWarehouse = pw.GUIDWarehouse
