@@ -1,9 +1,10 @@
 ' Store stand-in: the AspDotNetStorefront import web service (ASMX SOAP 1.1) as the
 ' AspDotNetStorefront connector calls it: DoItUsernamePwd with the account and an
 ' <AspDotNetStorefrontImport> request. Get Table="Orders" answers the <Order> XML files held in
-' aspdotnetstorefront/Orders/ that meet the DefaultWhereClause (comparisons "Field op value" joined
-' by And); a Query answers the catalogue (catalog.xml, in the FOR XML form the connector reads);
-' Transactions (updates) are recorded and answered one by one. Another account gets an <Error>.
+' aspdotnetstorefront/Orders/ (Table="Customer" the <Customer> files in Customer/) that meet the
+' DefaultWhereClause (comparisons "Field op value" joined by And) and the Criteria's attributes; a
+' Query answers the catalogue (catalog.xml, in the FOR XML form the connector reads); Transactions
+' (updates) are recorded and answered one by one. Another account gets an <Error>.
 Imports System.Net
 Imports System.Text.RegularExpressions
 Imports System.Xml.Linq
@@ -29,7 +30,7 @@ Public Class AspDotNetStorefrontStore
             For Each Part As XElement In Request.Elements()
                 Select Case Part.Name.LocalName
                     Case "Get"
-                        Dim Where As String = If(CStr(Part.Element("DefaultWhereClause")), "")
+                        Dim Where As String = If(CStr(Part.Element("DefaultWhereClause")), "") & String.Concat(Part.Elements("Criteria").Attributes().Select(Function(A) " And " & A.Name.LocalName & " = '" & A.Value & "'"))
                         Result.Add(New XElement("Get", Part.Attribute("Name"), DataFiles(CStr(Part.Attribute("Table")), ".xml").Select(Function(F) XElement.Load(F)).Where(Function(X) Matches(X, Where))))
                     Case "Query"
                         Result.Add(New XElement("Query", Part.Attribute("Name"), New XElement("row", New XElement("result", IO.File.ReadAllText(IO.Path.Combine(Folder, "catalog.xml"))))))

@@ -513,6 +513,88 @@ INSERT INTO tbImportDocumentOptions (DocumentID, FileType, OptionGroup, "option"
 INSERT INTO tbImportDefaultNamespace (DocumentID, FileType, SubdocumentID, Prefix, URI)
   SELECT f.DocumentID, f.FileType, s.SubdocumentID, 'a', 'http://www.acctivate.com/xmlschema/' FROM tbImpExpFileType f JOIN tbImpExpSubdocument s ON s.DocumentID = f.DocumentID;
 
+
+-- The XML stores' defaults (2): Magento, BigCommerce (xml.php), AspDotNetStorefront, 3dcart, Znode, ChannelAdvisor, Native,
+-- on the XML their connectors hand to the mapping (a line's node relative to its order's); an order names the customer
+-- downloaded with it by the store's customer ID. ChannelAdvisor's code fixes only its order node and ID, Native's only its
+-- namespace. BigCommerce numbers its orders from 100, and its connector asks for one number after another.
+INSERT INTO tbImportDocumentOptions (DocumentID, FileType, OptionGroup, "option", DefaultValue)
+  SELECT 'web', f, 'Customer', 'ImportCustomers', 'True' FROM unnest(ARRAY['Magento', 'BigCommerce', 'AspDotNetStorefront', '3dcart', 'Znode']) f;
+INSERT INTO tbImportDefaultOptions (DocumentID, FileType, OptionGroup, "option", DefaultValue) VALUES ('web', 'BigCommerce', 'Source', 'LastOrder', '99');
+INSERT INTO tbImportDefaultNamespace (DocumentID, FileType, SubdocumentID, Prefix, URI) VALUES
+  ('web', 'ChannelAdvisor', 'order', 'soap', 'http://schemas.xmlsoap.org/soap/envelope/'),
+  ('web', 'ChannelAdvisor', 'order', 'ns1', 'http://api.channeladvisor.com/webservices/'),
+  ('web', 'ChannelAdvisor', 'order', 'q1', 'http://api.channeladvisor.com/datacontracts/orders'),
+  ('web', 'Native', 'order', 'n', 'http://www.jaltalor.com/xmlschema/'), ('web', 'Native', 'customer', 'n', 'http://www.jaltalor.com/xmlschema/');
+INSERT INTO tbImportDefaultTable (DocumentID, FileType, SubdocumentID, TableName, XPath) SELECT 'web', f, s, t, x FROM (VALUES
+  ('Magento', 'order', 'tbOrders', '/array/value'), ('Magento', 'order', 'tbOrderDetail', 'items/array/value'), ('Magento', 'customer', 'tbCustomer', '/array/value'),
+  ('BigCommerce', 'order', 'tbOrders', '/response/data/order'), ('BigCommerce', 'order', 'tbOrderDetail', 'products/product'),
+  ('BigCommerce', 'customer', 'tbCustomer', '/response/data/customer'),
+  ('AspDotNetStorefront', 'order', 'tbOrders', '/AspDotNetStorefrontImportResult/Get/Order'), ('AspDotNetStorefront', 'order', 'tbOrderDetail', 'OrderItems/Item'),
+  ('AspDotNetStorefront', 'customer', 'tbCustomer', '/AspDotNetStorefrontImportResult/Get/Customer'),
+  ('3dcart', 'order', 'tbOrders', '//GetOrdersResponse/Order'), ('3dcart', 'order', 'tbOrderDetail', 'ShoppingCart/Item'),
+  ('3dcart', 'customer', 'tbCustomer', '//GetCustomersResponse/Customer'),
+  ('Znode', 'order', 'tbOrders', '/Orders/Order'), ('Znode', 'order', 'tbOrderDetail', 'OrderLine'), ('Znode', 'customer', 'tbCustomer', '/Customer'),
+  ('ChannelAdvisor', 'order', 'tbOrders', '/soap:Envelope/soap:Body/ns1:GetOrderListResponse/ns1:GetOrderListResult/ns1:ResultData/ns1:OrderResponseItem')) AS v (f, s, t, x);
+INSERT INTO tbImportDefaultSourceFields (DocumentID, FileType, SubdocumentID, Name, Match, "select", Active)
+  SELECT 'web', v.f, t.SubdocumentID, v.n, CASE WHEN t.TableName = 'tbOrderDetail' THEN o.XPath || '/' || t.XPath ELSE t.XPath END, v.x, 1 FROM (VALUES
+    ('Magento', 'tbOrders.WebOrderNumber', 'increment_id'), ('Magento', 'tbOrders.WebOrderID', 'order_id'), ('Magento', 'tbOrders.OrderDate', 'created_at'),
+    ('Magento', 'tbOrders.CustomerID', 'customer_id'), ('Magento', 'tbOrders.WebCustomerID', 'customer_id'),
+    ('Magento', 'tbOrders.ShipToAttention', 'a:Split(concat(shipping_address/firstname, '' '', shipping_address/lastname), ''|'')'),
+    ('Magento', 'tbOrders.ShipToAddress1', 'shipping_address/street'), ('Magento', 'tbOrders.ShipToCity', 'shipping_address/city'),
+    ('Magento', 'tbOrders.ShipToState', 'shipping_address/region'), ('Magento', 'tbOrders.ShipToZip', 'shipping_address/postcode'),
+    ('Magento', 'tbOrders.ShipToCountry', 'shipping_address/country_id'), ('Magento', 'tbOrderDetail.VendorProductID', 'sku'),
+    ('Magento', 'tbOrderDetail.DisplayQtyOrdered', 'qty_ordered'), ('Magento', 'tbOrderDetail.DisplayPrice', 'price'), ('Magento', 'tbOrderDetail.LineID', 'item_id'),
+    ('Magento', 'tbCustomer.WebCustomerID', 'customer_id'), ('Magento', 'tbCustomer.CustId', 'customer_id'), ('Magento', 'tbCustomer.CompanyName', 'a:Split(concat(firstname, '' '', lastname), ''|'')'),
+    ('Magento', 'tbCustomer.FirstName', 'firstname'), ('Magento', 'tbCustomer.LastName', 'lastname'), ('Magento', 'tbCustomer.Email', 'email'),
+    ('BigCommerce', 'tbOrders.WebOrderNumber', 'id'), ('BigCommerce', 'tbOrders.WebOrderID', 'id'), ('BigCommerce', 'tbOrders.OrderDate', 'date_created'),
+    ('BigCommerce', 'tbOrders.CustomerID', 'customer_id'), ('BigCommerce', 'tbOrders.WebCustomerID', 'customer_id'),
+    ('BigCommerce', 'tbOrders.ShipToAttention', 'a:Split(concat(shipping_addresses/address/first_name, '' '', shipping_addresses/address/last_name), ''|'')'),
+    ('BigCommerce', 'tbOrders.ShipToAddress1', 'shipping_addresses/address/street_1'), ('BigCommerce', 'tbOrders.ShipToCity', 'shipping_addresses/address/city'),
+    ('BigCommerce', 'tbOrders.ShipToState', 'shipping_addresses/address/state'), ('BigCommerce', 'tbOrders.ShipToZip', 'shipping_addresses/address/zip'),
+    ('BigCommerce', 'tbOrders.ShipToCountry', 'shipping_addresses/address/country_iso2'), ('BigCommerce', 'tbOrderDetail.VendorProductID', 'sku'),
+    ('BigCommerce', 'tbOrderDetail.DisplayQtyOrdered', 'quantity'), ('BigCommerce', 'tbOrderDetail.DisplayPrice', 'base_price'), ('BigCommerce', 'tbOrderDetail.LineID', 'id'),
+    ('BigCommerce', 'tbCustomer.WebCustomerID', 'id'), ('BigCommerce', 'tbCustomer.CustId', 'id'), ('BigCommerce', 'tbCustomer.CompanyName', 'a:Split(concat(firstname, '' '', lastname), ''|'')'),
+    ('BigCommerce', 'tbCustomer.FirstName', 'firstname'), ('BigCommerce', 'tbCustomer.LastName', 'lastname'), ('BigCommerce', 'tbCustomer.Email', 'email'),
+    ('AspDotNetStorefront', 'tbOrders.WebOrderNumber', 'OrderNumber'), ('AspDotNetStorefront', 'tbOrders.WebOrderID', 'OrderNumber'),
+    ('AspDotNetStorefront', 'tbOrders.OrderDate', 'OrderDate'), ('AspDotNetStorefront', 'tbOrders.CustomerID', 'CustomerID'),
+    ('AspDotNetStorefront', 'tbOrders.WebCustomerID', 'CustomerID'), ('AspDotNetStorefront', 'tbOrders.ShipToAttention', 'a:Split(concat(ShippingFirstName, '' '', ShippingLastName), ''|'')'),
+    ('AspDotNetStorefront', 'tbOrders.ShipToAddress1', 'ShippingAddress1'), ('AspDotNetStorefront', 'tbOrders.ShipToCity', 'ShippingCity'),
+    ('AspDotNetStorefront', 'tbOrders.ShipToState', 'ShippingState'), ('AspDotNetStorefront', 'tbOrders.ShipToZip', 'ShippingZip'),
+    ('AspDotNetStorefront', 'tbOrders.ShipToCountry', 'ShippingCountry'), ('AspDotNetStorefront', 'tbOrderDetail.VendorProductID', 'OrderedProductSKU'),
+    ('AspDotNetStorefront', 'tbOrderDetail.DisplayQtyOrdered', 'Quantity'), ('AspDotNetStorefront', 'tbOrderDetail.DisplayPrice', 'OrderedProductPrice'),
+    ('AspDotNetStorefront', 'tbOrderDetail.LineID', 'ShoppingCartRecID'), ('AspDotNetStorefront', 'tbCustomer.WebCustomerID', 'CustomerID'),
+    ('AspDotNetStorefront', 'tbCustomer.CustId', 'CustomerID'), ('AspDotNetStorefront', 'tbCustomer.CompanyName', 'a:Split(concat(FirstName, '' '', LastName), ''|'')'),
+    ('AspDotNetStorefront', 'tbCustomer.FirstName', 'FirstName'), ('AspDotNetStorefront', 'tbCustomer.LastName', 'LastName'),
+    ('AspDotNetStorefront', 'tbCustomer.Email', 'Email'), ('AspDotNetStorefront', 'tbCustomer.Phone', 'Phone'),
+    ('3dcart', 'tbOrders.WebOrderNumber', 'InvoiceNumber'), ('3dcart', 'tbOrders.WebOrderID', 'OrderID'), ('3dcart', 'tbOrders.OrderDate', 'OrderDate'),
+    ('3dcart', 'tbOrders.CustomerID', 'CustomerID'), ('3dcart', 'tbOrders.WebCustomerID', 'CustomerID'),
+    ('3dcart', 'tbOrders.ShipToAttention', 'a:Split(concat(ShippingInformation/Shipment/FirstName, '' '', ShippingInformation/Shipment/LastName), ''|'')'),
+    ('3dcart', 'tbOrders.ShipToAddress1', 'ShippingInformation/Shipment/Address'), ('3dcart', 'tbOrders.ShipToCity', 'ShippingInformation/Shipment/City'),
+    ('3dcart', 'tbOrders.ShipToState', 'ShippingInformation/Shipment/StateCode'), ('3dcart', 'tbOrders.ShipToZip', 'ShippingInformation/Shipment/ZipCode'),
+    ('3dcart', 'tbOrders.ShipToCountry', 'ShippingInformation/Shipment/CountryCode'), ('3dcart', 'tbOrderDetail.VendorProductID', 'ProductID'),
+    ('3dcart', 'tbOrderDetail.DisplayQtyOrdered', 'Quantity'), ('3dcart', 'tbOrderDetail.DisplayPrice', 'UnitPrice'), ('3dcart', 'tbOrderDetail.LineID', 'ItemID'),
+    ('3dcart', 'tbCustomer.WebCustomerID', 'CustomerID'), ('3dcart', 'tbCustomer.CustId', 'CustomerID'), ('3dcart', 'tbCustomer.CompanyName', 'a:Split(concat(FirstName, '' '', LastName), ''|'')'),
+    ('3dcart', 'tbCustomer.FirstName', 'FirstName'), ('3dcart', 'tbCustomer.LastName', 'LastName'), ('3dcart', 'tbCustomer.Email', 'Email'),
+    ('3dcart', 'tbCustomer.City', 'City'), ('3dcart', 'tbCustomer.State', 'StateCode'),
+    ('Znode', 'tbOrders.WebOrderNumber', 'OrderId'), ('Znode', 'tbOrders.WebOrderID', 'OrderId'), ('Znode', 'tbOrders.OrderDate', 'OrderDate'),
+    ('Znode', 'tbOrders.CustomerID', 'AccountId'), ('Znode', 'tbOrders.WebCustomerID', 'AccountId'),
+    ('Znode', 'tbOrders.ShipToAttention', 'a:Split(concat(ShipFirstName, '' '', ShipLastName), ''|'')'),
+    ('Znode', 'tbOrders.ShipToAddress1', 'ShipStreet'), ('Znode', 'tbOrders.ShipToAddress2', 'ShipStreet1'), ('Znode', 'tbOrders.ShipToCity', 'ShipCity'),
+    ('Znode', 'tbOrders.ShipToState', 'ShipStateCode'), ('Znode', 'tbOrders.ShipToZip', 'ShipPostalCode'), ('Znode', 'tbOrderDetail.VendorProductID', 'SKU'),
+    ('Znode', 'tbOrderDetail.DisplayQtyOrdered', 'Quantity'), ('Znode', 'tbOrderDetail.DisplayPrice', 'Price'), ('Znode', 'tbOrderDetail.LineID', 'OrderLineItemId'),
+    ('Znode', 'tbCustomer.WebCustomerID', 'AccountId'), ('Znode', 'tbCustomer.CustId', 'AccountId'),
+    ('Znode', 'tbCustomer.CompanyName', 'a:Split(concat(BillingFirstName, '' '', BillingLastName), ''|'')'), ('Znode', 'tbCustomer.FirstName', 'BillingFirstName'),
+    ('Znode', 'tbCustomer.LastName', 'BillingLastName'), ('Znode', 'tbCustomer.Email', 'BillingEmailId'), ('Znode', 'tbCustomer.Phone', 'BillingPhoneNumber'),
+    ('Znode', 'tbCustomer.Address', 'BillingStreet'), ('Znode', 'tbCustomer.Address2', 'BillingStreet1'), ('Znode', 'tbCustomer.City', 'BillingCity'),
+    ('Znode', 'tbCustomer.State', 'BillingStateCode'), ('Znode', 'tbCustomer.Zip', 'BillingPostalCode'), ('Znode', 'tbCustomer.Country', 'BillingCountryCode'),
+    ('ChannelAdvisor', 'tbOrders.WebOrderNumber', 'q1:OrderID')) AS v (f, n, x)
+  JOIN tbImportDefaultTable t ON t.DocumentID = 'web' AND t.FileType = v.f AND t.TableName = split_part(v.n, '.', 1)
+  LEFT JOIN tbImportDefaultTable o ON o.DocumentID = 'web' AND o.FileType = v.f AND o.TableName = 'tbOrders';
+INSERT INTO tbImportDefaultMap (DocumentID, FileType, SubdocumentID, SourceField, Destination)
+  SELECT DocumentID, FileType, SubdocumentID, Name, Name FROM tbImportDefaultSourceFields
+  WHERE FileType IN ('Magento', 'BigCommerce', 'AspDotNetStorefront', '3dcart', 'Znode', 'ChannelAdvisor');
+
 -- Import*: a template's rows as the verbose sync log lists them (Utilities.GenerateTemplateSummary);
 -- Override is 1 for a row that the defaults of the template's document and store type do not
 -- hold as it is (added or changed), else 0.
