@@ -96,7 +96,7 @@ Public Class ConnectorJobTests
         Dim XmlStore As New ConnectorXmlTests
         XmlStore.MakeCompany()
         Try
-            Dim Notes = XmlStore.Sync("Ebay", "ebay/", "secret", "//e:Order", "e:OrderID", "e:BuyerUserID", "e:TransactionArray/e:Transaction", "e:Item/e:SKU", "e:QuantityPurchased", "e:TransactionPrice", "Source|LastOrderTimestamp|2026-11-01 00:00:00Z", "Namespace|e|urn:ebay:apis:eBLBaseComponents")
+            Dim Notes = XmlStore.Sync("Ebay", "ebay/", "secret", "Source|LastOrderTimestamp|2026-11-01 00:00:00Z")
             Assert.AreEqual(0, XmlStore.OrderCount("ebay"))
             Dim SignIn = Notes.FirstOrDefault(Function(N) N.Contains("SessID="))
             Assert.IsNotNull(SignIn, String.Join(vbLf, Notes))

@@ -6,7 +6,7 @@ Imports ACCTivateApp.ACCTivateAppInterfaces
 ' The web-store sync from the start for the store connectors that speak XML, XML-RPC and SOAP, each
 ' against its store in the store stand-in (stubs/StoreServer, which .ci/run starts, on
 ' STORESERVER_PORT, writing uploads to STORESERVER_UPLOADS). The template's URL points the
-' connector at the stand-in; its XPaths read the store's own download, as no store XSLT ships.
+' connector at the stand-in; the mapping is its store type's defaults, which read the store's own download.
 <TestFixture>
 Public Class ConnectorXmlTests
 
@@ -44,12 +44,12 @@ Public Class ConnectorXmlTests
     End Sub
 
     ''' <summary>
-    ''' Makes the template of a store type (URL, account, the XPaths of its orders, the options),
-    ''' runs a sync from the start and returns its log. The template ID is the store's name.
+    ''' Makes a new template of a store type as a user does (its store type's defaults, the URL,
+    ''' account and the options given as "Group|Option|Value"), runs a sync from the start and
+    ''' returns its log. The template ID is the store's name.
     ''' </summary>
-    Public Function Sync(FileType As String, UrlPath As String, Secret As String, OrderMatch As String, NumberSelect As String, CustomerSelect As String, LineMatch As String, ProductSelect As String, QuantitySelect As String, PriceSelect As String, ParamArray Options() As String) As List(Of String)
+    Public Function Sync(FileType As String, UrlPath As String, Secret As String, ParamArray Options() As String) As List(Of String)
         Dim TemplateID = UrlPath.Split("/"c)(0).ToUpper()
-        Dim GUIDTemplate = Guid.NewGuid()
         Started = Date.Now
         Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
             Exec(Cn, "DELETE FROM tbOrderDetail WHERE GUIDOrder IN (SELECT GUIDOrder FROM tbOrders WHERE GUIDTemplate IN (SELECT GUIDTemplate FROM tbImport WHERE TemplateID = @p0))", TemplateID)
@@ -57,35 +57,18 @@ Public Class ConnectorXmlTests
             For Each Table In {"tbImport", "tbImportSourceFile", "tbImportSourceFields", "tbImportTemplateOptions", "tbImportMap", "tbImportNamespace", "tbImportTable"}
                 Exec(Cn, "DELETE FROM " & Table & " WHERE TemplateID = @p0", TemplateID)
             Next
-            Exec(Cn, "INSERT INTO tbImport (GUIDTemplate, TemplateID, TemplateName, Description, DocumentID, [Add], [Update], UpdateWithBlanks, Active) VALUES (@p0, @p1, @p1, @p1, 'web', 1, 1, 0, 1)", GUIDTemplate, TemplateID)
-            Exec(Cn, "INSERT INTO tbImportSourceFile (TemplateID, Source, FileType, FilePath, Username) VALUES (@p0, 0, @p1, @p2, 'api')", TemplateID, FileType, "http://127.0.0.1:" & Port & "/" & UrlPath)
-            ' Options, "Namespace|prefix|URI" for the XPaths of a store whose XML has a namespace, and
-            ' "tbOrders|column|select" or "tbOrderDetail|column|select" for one more column of the orders or their lines.
-            For Each OptionRow In {"Order|ImportOrders|True", "Inventory|ExportInventory|True", "Shipment|ExportShipments|True", "Order|ExportStatusChanges|True", "Namespace|a|http://www.acctivate.com/xmlschema/"}.Concat(Options)
-                Dim Parts = OptionRow.Split({"|"c}, 3)
-                If Parts(0).StartsWith("tbOrder") Then
-                    Exec(Cn, "INSERT INTO tbImportSourceFields (TemplateID, SubdocumentID, Source, Name, Match, [Select], Active) VALUES (@p0, 'order', 0, @p1, @p2, @p3, 1)", TemplateID, Parts(1), If(Parts(0) = "tbOrders", OrderMatch, OrderMatch & "/" & LineMatch), Parts(2))
-                    Exec(Cn, "INSERT INTO tbImportMap (TemplateID, SubdocumentID, Source, SourceField, Destination) VALUES (@p0, 'order', 0, @p1, @p2)", TemplateID, Parts(1), Parts(0) & "." & Parts(1))
-                ElseIf Parts(0) = "Namespace" Then
-                    Exec(Cn, "INSERT INTO tbImportNamespace (TemplateID, SubdocumentID, Source, Prefix, URI) VALUES (@p0, 'order', 0, @p1, @p2)", TemplateID, Parts(1), Parts(2))
-                Else
-                    Exec(Cn, "INSERT INTO tbImportTemplateOptions (TemplateID, OptionGroup, [Option], [Value]) VALUES (@p0, @p1, @p2, @p3)", TemplateID, Parts(0), Parts(1), Parts(2))
-                End If
-            Next
-            ' Table|Table XPath|Column|Field|Match|Select
-            For Each Entry In {"tbOrders|" & OrderMatch & "|WebOrderNumber|Number|" & OrderMatch & "|" & NumberSelect, "tbOrders||CustomerID|Customer|" & OrderMatch & "|" & CustomerSelect,
-                               "tbOrderDetail|" & LineMatch & "|VendorProductID|Product|" & OrderMatch & "/" & LineMatch & "|" & ProductSelect,
-                               "tbOrderDetail||DisplayQtyOrdered|Quantity|" & OrderMatch & "/" & LineMatch & "|" & QuantitySelect, "tbOrderDetail||DisplayPrice|Price|" & OrderMatch & "/" & LineMatch & "|" & PriceSelect}
-                Dim m = Entry.Split("|"c)
-                If m(1) <> "" Then Exec(Cn, "INSERT INTO tbImportTable (TemplateID, SubdocumentID, Source, TableName, XPath) VALUES (@p0, 'order', 0, @p1, @p2)", TemplateID, m(0), m(1))
-                Exec(Cn, "INSERT INTO tbImportSourceFields (TemplateID, SubdocumentID, Source, Name, Match, [Select], Active) VALUES (@p0, 'order', 0, @p1, @p2, @p3, 1)", TemplateID, m(3), m(4), m(5))
-                Exec(Cn, "INSERT INTO tbImportMap (TemplateID, SubdocumentID, Source, SourceField, Destination) VALUES (@p0, 'order', 0, @p1, @p2)", TemplateID, m(3), m(0) & "." & m(2))
-            Next
         End Using
         Using AppUser = App.OpenUser(CompanyID, Logon, Password, Environment.MachineName, True)
             Using Session = AppUser.OpenSession()
-                Dim Template = DirectCast(Interop.NewShoppingCartTemplate2(Session, TemplateID), ShoppingCartTemplate)
+                Dim Template = Interop.NewShoppingCartTemplate(Session, TemplateID, "web")
+                Template.SetSource(Session, FileType)
+                Template.Url = "http://127.0.0.1:" & Port & "/" & UrlPath
+                Template.Username = "api"
                 Template.Password = Secret
+                For Each OptionRow In {"Inventory|ExportInventory|True", "Shipment|ExportShipments|True", "Order|ExportStatusChanges|True"}.Concat(Options)
+                    Dim Parts = OptionRow.Split({"|"c}, 3)
+                    Template.SetOption(Parts(0), Parts(1), Parts(2))
+                Next
                 Template.Update(Session)
             End Using
         End Using
@@ -151,7 +134,7 @@ Public Class ConnectorXmlTests
 
     <Test>
     Public Sub VolusionSyncDownloadsOrdersAndUploadsStockAndShipments()
-        Dim Notes = Sync("Volusion", "volusion/", StorePassword, "/xmldata/Orders", "OrderID", "CustomerID", "OrderDetails", "ProductCode", "Quantity", "ProductPrice", "Source|LastOrder|5000")
+        Dim Notes = Sync("Volusion", "volusion/", StorePassword, "Source|LastOrder|5000")
         AssertSynced(Notes, "volusion")
         StringAssert.Contains("<StockStatus>", Uploaded("volusion"), String.Join(vbLf, Notes))
         Notes = ShipFirstOrder("volusion")
@@ -164,7 +147,7 @@ Public Class ConnectorXmlTests
 
     <Test>
     Public Sub CoreCommerceSyncDownloadsOrdersAndUploadsStockAndShipments()
-        Dim Notes = Sync("CoreCommerce", "corecommerce/", StorePassword, "/Response/List/Order", "OrderNumber", "CustomerId", "Items/Item", "Sku", "Quantity", "Price", Since)
+        Dim Notes = Sync("CoreCommerce", "corecommerce/", StorePassword, Since)
         AssertSynced(Notes, "corecommerce")
         StringAssert.Contains("<InventoryLevel>", Uploaded("corecommerce"), String.Join(vbLf, Notes))
         Notes = ShipFirstOrder("corecommerce")
@@ -173,7 +156,7 @@ Public Class ConnectorXmlTests
 
     <Test>
     Public Sub OverstockSyncDownloadsOrdersAndUploadsAcknowledgmentsStockAndShipments()
-        Dim Notes = Sync("Overstock", "overstock/", StorePassword, "//o:Order", "o:Id", "o:ShipToAddress/o:Name", "o:InvoiceLines/o:InvoiceLine", "o:VendorSku", "o:Quantity", "o:UnitCost", Since, "Namespace|o|http://www.overstock.com/shoppingApi", "tbOrderDetail|LineID|o:InvoiceLineId", ByOrderedLines)
+        Dim Notes = Sync("Overstock", "overstock/", StorePassword, Since, ByOrderedLines)
         AssertSynced(Notes, "overstock")
         StringAssert.Contains("<ProcessingOrders><InvoiceLineId>", Uploaded("overstock"), String.Join(vbLf, Notes))
         StringAssert.Contains("<OptionSku>GADGET-2-BLUE</OptionSku>", Uploaded("overstock"), String.Join(vbLf, Notes))
@@ -183,7 +166,7 @@ Public Class ConnectorXmlTests
 
     <Test>
     Public Sub EbaySyncDownloadsOrdersAndUploadsStockAndShipments()
-        Dim Notes = Sync("Ebay", "ebay/", StorePassword, "//e:Order", "e:OrderID", "e:BuyerUserID", "e:TransactionArray/e:Transaction", "e:Item/e:SKU", "e:QuantityPurchased", "e:TransactionPrice", Since, "Source|Token|" & StorePassword, "Namespace|e|urn:ebay:apis:eBLBaseComponents", "tbOrderDetail|LineID|e:OrderLineItemID", "tbOrders|WebOrderID|e:OrderID", ByOrderedLines)
+        Dim Notes = Sync("Ebay", "ebay/", StorePassword, Since, "Source|Token|" & StorePassword, ByOrderedLines)
         AssertSynced(Notes, "ebay")
         StringAssert.Contains("ReviseInventoryStatus", Uploaded("ebay"), String.Join(vbLf, Notes))
         Notes = ShipFirstOrder("ebay")
@@ -192,7 +175,7 @@ Public Class ConnectorXmlTests
 
     <Test>
     Public Sub AmazonSyncDownloadsOrdersAndUploadsStockAndShipments()
-        Dim Notes = Sync("Amazon", "amazon/", StorePassword, "//m:Order", "m:AmazonOrderId", "m:ShippingAddress/m:Name", "m:OrderItems/m:OrderItem", "m:SellerSKU", "m:QuantityOrdered", "m:ItemPrice/m:Amount", Since, "Namespace|m|https://mws.amazonservices.com/Orders/2013-09-01", "tbOrderDetail|LineID|m:OrderItemId", ByOrderedLines)
+        Dim Notes = Sync("Amazon", "amazon/", StorePassword, Since, ByOrderedLines)
         AssertSynced(Notes, "amazon")
         StringAssert.Contains("SubmitFeed", Uploaded("amazon"), String.Join(vbLf, Notes))
         Notes = ShipFirstOrder("amazon")
@@ -201,7 +184,7 @@ Public Class ConnectorXmlTests
 
     <Test>
     Public Sub MagentoSyncDownloadsOrdersAndUploadsStockShipmentsAndStatus()
-        Dim Notes = Sync("Magento", "magento/", StorePassword, "//value[increment_id]", "increment_id", "customer_id", "items//value[sku]", "sku", "qty_ordered", "price")
+        Dim Notes = Sync("Magento", "magento/", StorePassword)
         AssertSynced(Notes, "magento")
         StringAssert.Contains("inventory", Uploaded("magento"), String.Join(vbLf, Notes))
         Notes = ShipFirstOrder("magento")
@@ -211,13 +194,13 @@ Public Class ConnectorXmlTests
 
     <Test>
     Public Sub BigCommerceXmlSyncDownloadsOrders()
-        Dim Notes = Sync("BigCommerce", "bigcommerce/xml.php", StorePassword, "//order", "id", "customer_id", "products/product", "sku", "quantity", "base_price", "Source|LastOrder|99")
+        Dim Notes = Sync("BigCommerce", "bigcommerce/xml.php", StorePassword, "Source|LastOrder|99")
         AssertSynced(Notes, "bigcommerce")
     End Sub
 
     <Test>
     Public Sub AspDotNetStorefrontSyncDownloadsOrdersAndUploadsStockAndShipments()
-        Dim Notes = Sync("AspDotNetStorefront", "aspdotnetstorefront/", StorePassword, "/AspDotNetStorefrontImportResult/Get/Order", "OrderNumber", "CustomerID", "OrderItems/Item", "OrderedProductSKU", "Quantity", "OrderedProductPrice", "Source|LastOrder|4000")
+        Dim Notes = Sync("AspDotNetStorefront", "aspdotnetstorefront/", StorePassword, "Source|LastOrder|4000")
         AssertSynced(Notes, "aspdotnetstorefront")
         StringAssert.Contains("<Inventory>", Uploaded("aspdotnetstorefront"), String.Join(vbLf, Notes))
         Notes = ShipFirstOrder("aspdotnetstorefront")
@@ -229,21 +212,21 @@ Public Class ConnectorXmlTests
     ' refused signature.
     <Test>
     Public Sub OverstockWithAnUnknownKeyIsNotAuthorized()
-        Dim Notes = Sync("Overstock", "overstock/", "wrong", "//o:Order", "o:Id", "o:ShipToAddress/o:Name", "o:InvoiceLines/o:InvoiceLine", "o:VendorSku", "o:Quantity", "o:UnitCost", Since, "Namespace|o|http://www.overstock.com/shoppingApi")
+        Dim Notes = Sync("Overstock", "overstock/", "wrong", Since)
         Assert.AreEqual(0, OrderCount("overstock"))
         Assert.IsTrue(Notes.Any(Function(N) N.StartsWith("Not yet authorized by web store.")), String.Join(vbLf, Notes))
     End Sub
 
     <Test>
     Public Sub MagentoRefusesAWrongPasswordWithAFault()
-        Dim Notes = Sync("Magento", "magento/", "wrong", "//value[increment_id]", "increment_id", "customer_id", "items//value[sku]", "sku", "qty_ordered", "price")
+        Dim Notes = Sync("Magento", "magento/", "wrong")
         Assert.AreEqual(0, OrderCount("magento"))
         Assert.IsTrue(Notes.Any(Function(N) N.StartsWith("XML-RPC webservice returned error")), String.Join(vbLf, Notes))
     End Sub
 
     <Test>
     Public Sub AmazonRefusesAWrongSecretKey()
-        Dim Notes = Sync("Amazon", "amazon/", "wrong", "//m:Order", "m:AmazonOrderId", "m:ShippingAddress/m:Name", "m:OrderItems/m:OrderItem", "m:SellerSKU", "m:QuantityOrdered", "m:ItemPrice/m:Amount", Since, "Namespace|m|https://mws.amazonservices.com/Orders/2013-09-01")
+        Dim Notes = Sync("Amazon", "amazon/", "wrong", Since)
         Assert.AreEqual(0, OrderCount("amazon"))
         Assert.IsTrue(Notes.Any(Function(N) N.StartsWith("The request signature we calculated does not match")), String.Join(vbLf, Notes))
     End Sub
