@@ -22,6 +22,9 @@ Public Class ConnectorXmlTests
 
     <OneTimeSetUp>
     Public Sub MakeCompany()
+        ' The 3dcart web service of app.config, on this run's port of the store stand-in.
+        Dim Settings = LoadSettings()
+        Settings("ThreeDCartServiceURL") = (New UriBuilder(CStr(Settings("ThreeDCartServiceURL"))) With {.Port = CInt(Port)}).ToString()
         Interop = New ComInterop
         App = Interop.NewApplication2(Interop.NewApplicationConfiguration3("Acctivate", "1.0", MakeInstallationFolder("ConnectorXmlTests", CompanyID)), ENAllocApplicationLicense.ALLOCATION)
         AddUser(App, CompanyID, Logon, Password)
@@ -183,6 +186,15 @@ Public Class ConnectorXmlTests
     End Sub
 
     <Test>
+    Public Sub ThreeDCartSyncDownloadsOrdersAndUploadsStockAndShipments()
+        Dim Notes = Sync("3dcart", "3dcart/", StorePassword, Since)
+        AssertSynced(Notes, "3dcart")
+        StringAssert.Contains("<updateProductInventory", Uploaded("3dcart"), String.Join(vbLf, Notes))
+        Notes = ShipFirstOrder("3dcart")
+        StringAssert.Contains("<tracking>1Z999</tracking>", Uploaded("3dcart"), String.Join(vbLf, Notes))
+    End Sub
+
+    <Test>
     Public Sub MagentoSyncDownloadsOrdersAndUploadsStockShipmentsAndStatus()
         Dim Notes = Sync("Magento", "magento/", StorePassword)
         AssertSynced(Notes, "magento")
@@ -194,13 +206,13 @@ Public Class ConnectorXmlTests
 
     <Test>
     Public Sub BigCommerceXmlSyncDownloadsOrders()
-        Dim Notes = Sync("BigCommerce", "bigcommerce/xml.php", StorePassword, "Source|LastOrder|99")
+        Dim Notes = Sync("BigCommerce", "bigcommerce/xml.php", StorePassword)
         AssertSynced(Notes, "bigcommerce")
     End Sub
 
     <Test>
     Public Sub AspDotNetStorefrontSyncDownloadsOrdersAndUploadsStockAndShipments()
-        Dim Notes = Sync("AspDotNetStorefront", "aspdotnetstorefront/", StorePassword, "Source|LastOrder|4000")
+        Dim Notes = Sync("AspDotNetStorefront", "aspdotnetstorefront/", StorePassword)
         AssertSynced(Notes, "aspdotnetstorefront")
         StringAssert.Contains("<Inventory>", Uploaded("aspdotnetstorefront"), String.Join(vbLf, Notes))
         Notes = ShipFirstOrder("aspdotnetstorefront")
@@ -208,8 +220,8 @@ Public Class ConnectorXmlTests
     End Sub
 
     ' A wrong account, where the store's refusal takes a path of its own: Overstock's authorization
-    ' gate (a new key that waits for the merchant), Magento's XML-RPC fault and the MWS client's
-    ' refused signature.
+    ' gate (a new key that waits for the merchant), Magento's XML-RPC fault, the MWS client's
+    ' refused signature and the error that 3dcart answers in its result.
     <Test>
     Public Sub OverstockWithAnUnknownKeyIsNotAuthorized()
         Dim Notes = Sync("Overstock", "overstock/", "wrong", Since)
@@ -229,6 +241,13 @@ Public Class ConnectorXmlTests
         Dim Notes = Sync("Amazon", "amazon/", "wrong", Since)
         Assert.AreEqual(0, OrderCount("amazon"))
         Assert.IsTrue(Notes.Any(Function(N) N.StartsWith("The request signature we calculated does not match")), String.Join(vbLf, Notes))
+    End Sub
+
+    <Test>
+    Public Sub ThreeDCartRefusesAWrongUserKey()
+        Dim Notes = Sync("3dcart", "3dcart/", "wrong", Since)
+        Assert.AreEqual(0, OrderCount("3dcart"))
+        Assert.IsTrue(Notes.Any(Function(N) N.StartsWith("3dcart returned error 1: Invalid user key.")), String.Join(vbLf, Notes))
     End Sub
 
 End Class
