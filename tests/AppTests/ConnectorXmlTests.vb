@@ -5,8 +5,8 @@ Imports ACCTivateApp.ACCTivateAppInterfaces
 
 ' The web-store sync from the start for the store connectors that speak XML, XML-RPC and SOAP, each
 ' against its store in the store stand-in (stubs/StoreServer, which .ci/run starts, on
-' STORESERVER_PORT, writing uploads to STORESERVER_UPLOADS). The template's URL points the
-' connector at the stand-in; the mapping is its store type's defaults, which read the store's own download.
+' STORESERVER_PORT, answering from STORESERVER_DATA, writing uploads to STORESERVER_UPLOADS). The
+' template's URL points the connector at the stand-in; its mapping is its store type's defaults.
 <TestFixture>
 Public Class ConnectorXmlTests
 
@@ -18,6 +18,7 @@ Public Class ConnectorXmlTests
     Private App As Application
     Private ReadOnly Port As String = If(Environment.GetEnvironmentVariable("STORESERVER_PORT"), "8091")
     Private ReadOnly Uploads As String = If(Environment.GetEnvironmentVariable("STORESERVER_UPLOADS"), IO.Path.Combine(IO.Path.GetTempPath(), "storeserver-uploads"))
+    Private ReadOnly Data As String = If(Environment.GetEnvironmentVariable("STORESERVER_DATA"), IO.Path.Combine(IO.Path.GetTempPath(), "storeserver-data"))
     Private Started As Date
 
     <OneTimeSetUp>
@@ -27,8 +28,10 @@ Public Class ConnectorXmlTests
         AddUser(App, CompanyID, Logon, Password)
         Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
             Exec(Cn, "INSERT INTO tbNumbers (NumberType, Prefix, NextNumber, LowNumber, HighNumber, NoWrap) SELECT 'SalesOrder', 'W', 1, 1, 99999, 0 WHERE NOT EXISTS (SELECT * FROM tbNumbers WHERE NumberType = 'SalesOrder')")
-            ' The buyers of the stores' orders, by the IDs that the templates map.
-            For Each Buyer In {"91", "92", "55", "56", "11", "12", "7", "8", "ann_lee", "bo_diaz", "Ann Lee", "Bo Diaz"}
+            ' The customers that the Volusion and CoreCommerce syncs download and make, and the buyers of
+            ' the other stores' orders, by the IDs that the templates map.
+            Exec(Cn, "DELETE FROM tbCustomer WHERE CustId IN ('91', '92', '93', '55', '56')")
+            For Each Buyer In {"11", "12", "7", "8", "ann_lee", "bo_diaz", "Ann Lee", "Bo Diaz"}
                 Exec(Cn, "DELETE FROM tbCustomer WHERE CustId = @p0; INSERT INTO tbCustomer (GUIDCustomer, CustId, CompanyName) VALUES (NEWID(), @p0, @p0)", Buyer)
             Next
             ' The stores' products, on the web and kept without stock.
@@ -46,10 +49,10 @@ Public Class ConnectorXmlTests
     ''' <summary>
     ''' Makes a new template of a store type as a user does (its store type's defaults, the URL,
     ''' account and the options given as "Group|Option|Value"), runs a sync from the start and
-    ''' returns its log. The template ID is the store's name.
+    ''' returns its log. The template ID is the store's name (its first 15 letters, all a template ID holds).
     ''' </summary>
     Public Function Sync(FileType As String, UrlPath As String, Secret As String, ParamArray Options() As String) As List(Of String)
-        Dim TemplateID = UrlPath.Split("/"c)(0).ToUpper()
+        Dim TemplateID = UCase(Left(UrlPath.Split("/"c)(0), 15))
         Started = Date.Now
         Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
             Exec(Cn, "DELETE FROM tbOrderDetail WHERE GUIDOrder IN (SELECT GUIDOrder FROM tbOrders WHERE GUIDTemplate IN (SELECT GUIDTemplate FROM tbImport WHERE TemplateID = @p0))", TemplateID)
@@ -103,11 +106,11 @@ Public Class ConnectorXmlTests
         Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
             Dim GUIDShipment = Guid.NewGuid()
             Exec(Cn, "INSERT INTO tbShipment (GUIDShipment, ShipmentNumber, ShipmentStatus, ShipmentDate, Carrier) VALUES (@p0, 1, 'S', GETDATE(), 'UPS')", GUIDShipment)
-            Exec(Cn, "INSERT INTO tbShipmentOrder (GUIDShipmentOrder, GUIDShipment, GUIDOrder) SELECT TOP 1 NEWID(), @p0, o.GUIDOrder FROM tbOrders o INNER JOIN tbImport i ON i.GUIDTemplate = o.GUIDTemplate WHERE i.TemplateID = @p1 ORDER BY o.WebOrderNumber", GUIDShipment, Store.ToUpper())
+            Exec(Cn, "INSERT INTO tbShipmentOrder (GUIDShipmentOrder, GUIDShipment, GUIDOrder) SELECT TOP 1 NEWID(), @p0, o.GUIDOrder FROM tbOrders o INNER JOIN tbImport i ON i.GUIDTemplate = o.GUIDTemplate WHERE i.TemplateID = @p1 ORDER BY o.WebOrderNumber", GUIDShipment, UCase(Left(Store, 15)))
             Exec(Cn, "INSERT INTO tbShipmentPack (GUIDShipmentPack, GUIDShipment, PackNumber, PackageID, CarrierPackageID, Voided) VALUES (NEWID(), @p0, 1, '1', '1Z999', 0)", GUIDShipment)
             Exec(Cn, "UPDATE tbOrders SET Completed = 1, UpdatedDate = GETDATE() WHERE GUIDOrder IN (SELECT GUIDOrder FROM tbShipmentOrder WHERE GUIDShipment = @p0)", GUIDShipment)
         End Using
-        Dim Notes = RunSync(Store.ToUpper())
+        Dim Notes = RunSync(UCase(Left(Store, 15)))
         CollectionAssert.Contains(Notes, "Complete", String.Join(vbLf, Notes))
         Return Notes
     End Function
@@ -121,7 +124,7 @@ Public Class ConnectorXmlTests
     Public Function OrderCount(Store As String) As Integer
         Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
             Using Cmd As New SqlCommand("SELECT COUNT(*) FROM tbOrders o INNER JOIN tbImport i ON i.GUIDTemplate = o.GUIDTemplate WHERE i.TemplateID = @p0", Cn)
-                Cmd.Parameters.AddWithValue("@p0", Store.ToUpper())
+                Cmd.Parameters.AddWithValue("@p0", UCase(Left(Store, 15)))
                 Return CInt(Cmd.ExecuteScalar())
             End Using
         End Using
@@ -132,13 +135,22 @@ Public Class ConnectorXmlTests
         Return String.Join(vbLf, IO.Directory.GetFiles(Uploads, Store & "-*.txt").Where(Function(F) IO.File.GetLastWriteTime(F) >= Started).Select(Function(F) IO.File.ReadAllText(F)))
     End Function
 
+    ' An order placed after the template was made, by a new customer, comes in on the next sync
+    ' with its line and its customer, whom the sync downloads.
     <Test>
     Public Sub VolusionSyncDownloadsOrdersAndUploadsStockAndShipments()
+        Dim Folder = IO.Path.Combine(Data, "volusion")
+        IO.File.Delete(IO.Path.Combine(Folder, "Orders", "5003.xml"))
         Dim Notes = Sync("Volusion", "volusion/", StorePassword, "Source|LastOrder|5000")
         AssertSynced(Notes, "volusion")
         StringAssert.Contains("<StockStatus>", Uploaded("volusion"), String.Join(vbLf, Notes))
+        IO.File.WriteAllText(IO.Path.Combine(Folder, "Orders", "5003.xml"), IO.File.ReadAllText(IO.Path.Combine(Folder, "Orders", "5002.xml")).Replace("5002", "5003").Replace(">92<", ">93<"))
+        IO.File.WriteAllText(IO.Path.Combine(Folder, "Customers", "93.xml"), IO.File.ReadAllText(IO.Path.Combine(Folder, "Customers", "92.xml")).Replace("92", "93").Replace("Bo<", "Cy<"))
         Notes = ShipFirstOrder("volusion")
         StringAssert.Contains("1Z999", Uploaded("volusion"), String.Join(vbLf, Notes))
+        Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
+            Assert.AreEqual(1, CInt(Scalar(Cn, "SELECT COUNT(*) FROM tbOrders o INNER JOIN tbOrderDetail d ON d.GUIDOrder = o.GUIDOrder INNER JOIN tbCustomer c ON c.GUIDCustomer = o.GUIDCustomer WHERE o.WebOrderNumber = '5003' AND d.ProductID = 'GADGET-2' AND c.CustId = '93' AND c.CompanyName = 'Cy Diaz'")), String.Join(vbLf, Notes))
+        End Using
     End Sub
 
     Private Const Since As String = "Source|LastOrderTimestamp|2026-11-01 00:00:00Z"
@@ -152,6 +164,14 @@ Public Class ConnectorXmlTests
         StringAssert.Contains("<InventoryLevel>", Uploaded("corecommerce"), String.Join(vbLf, Notes))
         Notes = ShipFirstOrder("corecommerce")
         StringAssert.Contains("1Z999", Uploaded("corecommerce"), String.Join(vbLf, Notes))
+    End Sub
+
+    ' A new template starts at the moment it is made: the store's older orders stay behind.
+    <Test>
+    Public Sub OverstockNewTemplateLeavesTheOlderOrders()
+        Dim Notes = Sync("Overstock", "overstock/", StorePassword)
+        CollectionAssert.Contains(Notes, "Complete", String.Join(vbLf, Notes))
+        Assert.AreEqual(0, OrderCount("overstock"), String.Join(vbLf, Notes))
     End Sub
 
     <Test>

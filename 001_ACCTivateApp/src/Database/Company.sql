@@ -513,6 +513,64 @@ INSERT INTO tbImportDocumentOptions (DocumentID, FileType, OptionGroup, "option"
 INSERT INTO tbImportDefaultNamespace (DocumentID, FileType, SubdocumentID, Prefix, URI)
   SELECT f.DocumentID, f.FileType, s.SubdocumentID, 'a', 'http://www.acctivate.com/xmlschema/' FROM tbImpExpFileType f JOIN tbImpExpSubdocument s ON s.DocumentID = f.DocumentID;
 
+-- The XML stores' defaults (1): Volusion, CoreCommerce, Overstock, Ebay, Amazon, on the XML their connectors write (a line's node relative to its order's).
+-- An order names the customer downloaded with it (Volusion, CoreCommerce), else its buyer, an existing customer; Amazon's item price is the line's.
+INSERT INTO tbImportDefaultNamespace (DocumentID, FileType, SubdocumentID, Prefix, URI) VALUES ('web', 'Overstock', 'order', 'o', 'http://www.overstock.com/shoppingApi'),
+  ('web', 'Ebay', 'order', 'e', 'urn:ebay:apis:eBLBaseComponents'), ('web', 'Amazon', 'order', 'm', 'https://mws.amazonservices.com/Orders/2013-09-01');
+INSERT INTO tbImportDocumentOptions (DocumentID, FileType, OptionGroup, "option", DefaultValue)
+  SELECT 'web', f, 'Customer', 'ImportCustomers', 'True' FROM unnest(ARRAY['Volusion', 'CoreCommerce']) f;
+INSERT INTO tbImportDefaultTable (DocumentID, FileType, SubdocumentID, TableName, XPath) VALUES
+  ('web', 'Volusion', 'order', 'tbOrders', '/xmldata/Orders'), ('web', 'Volusion', 'order', 'tbOrderDetail', 'OrderDetails'),
+  ('web', 'Volusion', 'customer', 'tbCustomer', '/xmldata/Customers'), ('web', 'CoreCommerce', 'order', 'tbOrders', '/Response/List/Order'),
+  ('web', 'CoreCommerce', 'order', 'tbOrderDetail', 'Items/Item'), ('web', 'CoreCommerce', 'customer', 'tbCustomer', '/Response/List/Customer'),
+  ('web', 'Overstock', 'order', 'tbOrders', '/o:Result/o:GetOrders2Response/o:Order'), ('web', 'Overstock', 'order', 'tbOrderDetail', 'o:InvoiceLines/o:InvoiceLine'),
+  ('web', 'Ebay', 'order', 'tbOrders', '/e:GetOrdersResponse/e:OrderArray/e:Order'), ('web', 'Ebay', 'order', 'tbOrderDetail', 'e:TransactionArray/e:Transaction'),
+  ('web', 'Amazon', 'order', 'tbOrders', '/m:Orders/m:Order'), ('web', 'Amazon', 'order', 'tbOrderDetail', 'm:OrderItems/m:OrderItem');
+INSERT INTO tbImportDefaultSourceFields (DocumentID, FileType, SubdocumentID, Name, Match, "select", Active)
+  SELECT 'web', f.FileType, t.SubdocumentID, f.Name, COALESCE(o.XPath || '/', '') || t.XPath, f.s, 1 FROM (VALUES
+    ('Volusion', 'tbOrders.WebOrderNumber', 'OrderID'), ('Volusion', 'tbOrders.WebOrderID', 'OrderID'), ('Volusion', 'tbOrders.OrderDate', 'OrderDate'),
+    ('Volusion', 'tbOrders.CustomerID', 'CustomerID'), ('Volusion', 'tbOrders.WebCustomerID', 'CustomerID'),
+    ('Volusion', 'tbOrders.ShipToAttention', 'a:Split(concat(ShipFirstName, '' '', ShipLastName), ''|'')'), ('Volusion', 'tbOrders.ShipToAddress1', 'ShipAddress1'),
+    ('Volusion', 'tbOrders.ShipToCity', 'ShipCity'), ('Volusion', 'tbOrders.ShipToState', 'ShipState'), ('Volusion', 'tbOrders.ShipToZip', 'ShipPostalCode'),
+    ('Volusion', 'tbOrders.ShipToCountry', 'ShipCountry'), ('Volusion', 'tbOrderDetail.VendorProductID', 'ProductCode'),
+    ('Volusion', 'tbOrderDetail.DisplayQtyOrdered', 'Quantity'), ('Volusion', 'tbOrderDetail.DisplayPrice', 'ProductPrice'), ('Volusion', 'tbOrderDetail.LineID', 'OrderDetailID'),
+    ('Volusion', 'tbCustomer.WebCustomerID', 'CustomerID'), ('Volusion', 'tbCustomer.CustId', 'CustomerID'),
+    ('Volusion', 'tbCustomer.CompanyName', 'a:Split(concat(FirstName, '' '', LastName), ''|'')'), ('Volusion', 'tbCustomer.FirstName', 'FirstName'),
+    ('Volusion', 'tbCustomer.LastName', 'LastName'), ('Volusion', 'tbCustomer.Email', 'EmailAddress'), ('Volusion', 'tbCustomer.City', 'City'), ('Volusion', 'tbCustomer.State', 'State'),
+    ('CoreCommerce', 'tbOrders.WebOrderNumber', 'OrderNumber'), ('CoreCommerce', 'tbOrders.WebOrderID', '@id'), ('CoreCommerce', 'tbOrders.OrderDate', 'DateCreated'),
+    ('CoreCommerce', 'tbOrders.CustomerID', 'CustomerId'), ('CoreCommerce', 'tbOrders.WebCustomerID', 'CustomerId'),
+    ('CoreCommerce', 'tbOrders.ShipToAttention', 'a:Split(concat(ShippingAddress/FirstName, '' '', ShippingAddress/LastName), ''|'')'),
+    ('CoreCommerce', 'tbOrders.ShipToAddress1', 'ShippingAddress/Address1'), ('CoreCommerce', 'tbOrders.ShipToCity', 'ShippingAddress/City'),
+    ('CoreCommerce', 'tbOrders.ShipToState', 'ShippingAddress/State'), ('CoreCommerce', 'tbOrders.ShipToZip', 'ShippingAddress/Zip'),
+    ('CoreCommerce', 'tbOrders.ShipToCountry', 'ShippingAddress/Country'), ('CoreCommerce', 'tbOrderDetail.VendorProductID', 'Sku'),
+    ('CoreCommerce', 'tbOrderDetail.DisplayQtyOrdered', 'Quantity'), ('CoreCommerce', 'tbOrderDetail.DisplayPrice', 'Price'),
+    ('CoreCommerce', 'tbCustomer.WebCustomerID', '@id'), ('CoreCommerce', 'tbCustomer.CustId', '@id'),
+    ('CoreCommerce', 'tbCustomer.CompanyName', 'a:Split(concat(FirstName, '' '', LastName), ''|'')'), ('CoreCommerce', 'tbCustomer.FirstName', 'FirstName'),
+    ('CoreCommerce', 'tbCustomer.LastName', 'LastName'), ('CoreCommerce', 'tbCustomer.Email', 'Email'),
+    ('Overstock', 'tbOrders.WebOrderNumber', 'o:Id'), ('Overstock', 'tbOrders.WebOrderID', 'o:Id'), ('Overstock', 'tbOrders.OrderDate', 'o:Date'),
+    ('Overstock', 'tbOrders.CustomerID', 'o:ShipToAddress/o:Name'), ('Overstock', 'tbOrders.ShipToAttention', 'o:ShipToAddress/o:Name'),
+    ('Overstock', 'tbOrders.ShipToAddress1', 'o:ShipToAddress/o:Address1'), ('Overstock', 'tbOrders.ShipToCity', 'o:ShipToAddress/o:City'),
+    ('Overstock', 'tbOrders.ShipToState', 'o:ShipToAddress/o:State'), ('Overstock', 'tbOrders.ShipToZip', 'o:ShipToAddress/o:Zip'),
+    ('Overstock', 'tbOrders.ShipToCountry', 'o:ShipToAddress/o:Country'), ('Overstock', 'tbOrderDetail.VendorProductID', 'o:VendorSku'),
+    ('Overstock', 'tbOrderDetail.DisplayQtyOrdered', 'o:Quantity'), ('Overstock', 'tbOrderDetail.DisplayPrice', 'o:UnitCost'), ('Overstock', 'tbOrderDetail.LineID', 'o:InvoiceLineId'),
+    ('Ebay', 'tbOrders.WebOrderNumber', 'e:OrderID'), ('Ebay', 'tbOrders.WebOrderID', 'e:OrderID'), ('Ebay', 'tbOrders.OrderDate', 'e:CreatedTime'),
+    ('Ebay', 'tbOrders.CustomerID', 'e:BuyerUserID'), ('Ebay', 'tbOrders.ShipToAttention', 'e:ShippingAddress/e:Name'),
+    ('Ebay', 'tbOrders.ShipToAddress1', 'e:ShippingAddress/e:Street1'), ('Ebay', 'tbOrders.ShipToCity', 'e:ShippingAddress/e:CityName'),
+    ('Ebay', 'tbOrders.ShipToState', 'e:ShippingAddress/e:StateOrProvince'), ('Ebay', 'tbOrders.ShipToZip', 'e:ShippingAddress/e:PostalCode'),
+    ('Ebay', 'tbOrders.ShipToCountry', 'e:ShippingAddress/e:Country'), ('Ebay', 'tbOrderDetail.VendorProductID', 'e:Item/e:SKU'),
+    ('Ebay', 'tbOrderDetail.DisplayQtyOrdered', 'e:QuantityPurchased'), ('Ebay', 'tbOrderDetail.DisplayPrice', 'e:TransactionPrice'), ('Ebay', 'tbOrderDetail.LineID', 'e:OrderLineItemID'),
+    ('Amazon', 'tbOrders.WebOrderNumber', 'm:AmazonOrderId'), ('Amazon', 'tbOrders.WebOrderID', 'm:AmazonOrderId'), ('Amazon', 'tbOrders.OrderDate', 'm:PurchaseDate'),
+    ('Amazon', 'tbOrders.CustomerID', 'm:BuyerName'), ('Amazon', 'tbOrders.ShipToAttention', 'm:ShippingAddress/m:Name'),
+    ('Amazon', 'tbOrders.ShipToAddress1', 'm:ShippingAddress/m:AddressLine1'), ('Amazon', 'tbOrders.ShipToCity', 'm:ShippingAddress/m:City'),
+    ('Amazon', 'tbOrders.ShipToState', 'm:ShippingAddress/m:StateOrRegion'), ('Amazon', 'tbOrders.ShipToZip', 'm:ShippingAddress/m:PostalCode'),
+    ('Amazon', 'tbOrders.ShipToCountry', 'm:ShippingAddress/m:CountryCode'), ('Amazon', 'tbOrderDetail.VendorProductID', 'm:SellerSKU'),
+    ('Amazon', 'tbOrderDetail.DisplayQtyOrdered', 'm:QuantityOrdered'), ('Amazon', 'tbOrderDetail.DisplayPrice', 'a:Split(string(m:ItemPrice/m:Amount div m:QuantityOrdered), ''|'')'),
+    ('Amazon', 'tbOrderDetail.LineID', 'm:OrderItemId')) AS f (FileType, Name, s)
+  JOIN tbImportDefaultTable t ON t.DocumentID = 'web' AND t.FileType = f.FileType AND t.TableName = split_part(f.Name, '.', 1)
+  LEFT JOIN tbImportDefaultTable o ON o.DocumentID = 'web' AND o.FileType = f.FileType AND o.TableName = 'tbOrders' AND t.TableName = 'tbOrderDetail';
+INSERT INTO tbImportDefaultMap (DocumentID, FileType, SubdocumentID, SourceField, Destination)
+  SELECT DocumentID, FileType, SubdocumentID, Name, Name FROM tbImportDefaultSourceFields WHERE FileType IN ('Volusion', 'CoreCommerce', 'Overstock', 'Ebay', 'Amazon');
+
 -- Import*: a template's rows as the verbose sync log lists them (Utilities.GenerateTemplateSummary);
 -- Override is 1 for a row that the defaults of the template's document and store type do not
 -- hold as it is (added or changed), else 0.

@@ -126,8 +126,8 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
         End Function
         ''' <summary>
         ''' Filtering is done here, not by the service: GetOrders always downloads the full
-        ''' GetOrders2 list. A date that fails to parse keeps its node. A missing start or end bound
-        ''' leaves that side open.
+        ''' GetOrders2 list, and the orders dated out of the range are dropped from it. An order whose
+        ''' date fails to parse is kept. A missing start or end bound leaves that side open.
         ''' </summary>
         Public Sub DownloadOrders(StartOrderDate As Date?, EndOrderDate As Date?, OutBasename As String) Implements IDownloadOrdersByDateRange.DownloadOrders
             Dim toDelete As New List(Of XPathNavigator)
@@ -143,9 +143,9 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
                 Dim tempDate As Date
                 If Common.TryParseDate(dateNode.Value, "", CultureInfo.InvariantCulture, tempDate) Then
                     If StartOrderDate.HasValue AndAlso tempDate < StartOrderDate.Value Then
-                        toDelete.Add(dateNode)
+                        toDelete.Add(dateNode.SelectSingleNode(".."))
                     ElseIf EndOrderDate.HasValue AndAlso tempDate > EndOrderDate.Value Then
-                        toDelete.Add(dateNode)
+                        toDelete.Add(dateNode.SelectSingleNode(".."))
                     End If
                 End If
             Next
@@ -170,10 +170,10 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
             AddNamespaces(namespaces)
             Dim iter As XPathNodeIterator = nav.Select("/o:Result/o:GetOrders2Response/o:Order/o:Id", namespaces)
             For Each idNode As XPathNavigator In iter
-                ' The match is exact and case-sensitive. An empty OrderNumbers list marks every Id
-                ' node for removal.
+                ' The match is exact and case-sensitive. An empty OrderNumbers list marks every order
+                ' for removal.
                 If Not OrderNumbers.Contains(idNode.Value) Then
-                    toDelete.Add(idNode)
+                    toDelete.Add(idNode.SelectSingleNode(".."))
                 End If
             Next
             For Each nodeToDelete In toDelete
