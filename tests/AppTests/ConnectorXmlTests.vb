@@ -5,8 +5,8 @@ Imports ACCTivateApp.ACCTivateAppInterfaces
 
 ' The web-store sync from the start for the store connectors that speak XML, XML-RPC and SOAP, each
 ' against its store in the store stand-in (stubs/StoreServer, which .ci/run starts, on
-' STORESERVER_PORT, writing uploads to STORESERVER_UPLOADS). The template's URL points the
-' connector at the stand-in; its XPaths read the store's own download, as no store XSLT ships.
+' STORESERVER_PORT, answering from STORESERVER_DATA, writing uploads to STORESERVER_UPLOADS). The
+' template's URL points the connector at the stand-in; its mapping is its store type's defaults.
 <TestFixture>
 Public Class ConnectorXmlTests
 
@@ -18,16 +18,22 @@ Public Class ConnectorXmlTests
     Private App As Application
     Private ReadOnly Port As String = If(Environment.GetEnvironmentVariable("STORESERVER_PORT"), "8091")
     Private ReadOnly Uploads As String = If(Environment.GetEnvironmentVariable("STORESERVER_UPLOADS"), IO.Path.Combine(IO.Path.GetTempPath(), "storeserver-uploads"))
+    Private ReadOnly Data As String = If(Environment.GetEnvironmentVariable("STORESERVER_DATA"), IO.Path.Combine(IO.Path.GetTempPath(), "storeserver-data"))
     Private Started As Date
 
     <OneTimeSetUp>
     Public Sub MakeCompany()
+        ' The 3dcart web service of app.config, on this run's port of the store stand-in.
+        Dim Settings = LoadSettings()
+        Settings("ThreeDCartServiceURL") = (New UriBuilder(CStr(Settings("ThreeDCartServiceURL"))) With {.Port = CInt(Port)}).ToString()
         Interop = New ComInterop
         App = Interop.NewApplication2(Interop.NewApplicationConfiguration3("Acctivate", "1.0", MakeInstallationFolder("ConnectorXmlTests", CompanyID)), ENAllocApplicationLicense.ALLOCATION)
         AddUser(App, CompanyID, Logon, Password)
         Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
-            ' The buyers of the stores' orders, by the IDs that the templates map.
-            For Each Buyer In {"91", "92", "55", "56", "11", "12", "7", "8", "ann_lee", "bo_diaz", "Ann Lee", "Bo Diaz"}
+            ' The customers that the syncs of the stores with a customer download make, and the buyers of
+            ' the other stores' orders, by the IDs that the templates map.
+            Exec(Cn, "DELETE FROM tbCustomer WHERE CustId IN ('91', '92', '93', '55', '56', '11', '12', '7', '8')")
+            For Each Buyer In {"ann_lee", "bo_diaz", "Ann Lee", "Bo Diaz"}
                 Exec(Cn, "DELETE FROM tbCustomer WHERE CustId = @p0; INSERT INTO tbCustomer (GUIDCustomer, CustId, CompanyName) VALUES (NEWID(), @p0, @p0)", Buyer)
             Next
             ' The stores' products, on the web and kept without stock.
@@ -43,12 +49,12 @@ Public Class ConnectorXmlTests
     End Sub
 
     ''' <summary>
-    ''' Makes the template of a store type (URL, account, the XPaths of its orders, the options),
-    ''' runs a sync from the start and returns its log. The template ID is the store's name.
+    ''' Makes a new template of a store type as a user does (its store type's defaults, the URL,
+    ''' account and the options given as "Group|Option|Value"), runs a sync from the start and
+    ''' returns its log. The template ID is the store's name (its first 15 letters, all a template ID holds).
     ''' </summary>
-    Public Function Sync(FileType As String, UrlPath As String, Secret As String, OrderMatch As String, NumberSelect As String, CustomerSelect As String, LineMatch As String, ProductSelect As String, QuantitySelect As String, PriceSelect As String, ParamArray Options() As String) As List(Of String)
-        Dim TemplateID = UrlPath.Split("/"c)(0).ToUpper()
-        Dim GUIDTemplate = Guid.NewGuid()
+    Public Function Sync(FileType As String, UrlPath As String, Secret As String, ParamArray Options() As String) As List(Of String)
+        Dim TemplateID = UCase(Left(UrlPath.Split("/"c)(0), 15))
         Started = Date.Now
         Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
             Exec(Cn, "DELETE FROM tbOrderDetail WHERE GUIDOrder IN (SELECT GUIDOrder FROM tbOrders WHERE GUIDTemplate IN (SELECT GUIDTemplate FROM tbImport WHERE TemplateID = @p0))", TemplateID)
@@ -56,35 +62,18 @@ Public Class ConnectorXmlTests
             For Each Table In {"tbImport", "tbImportSourceFile", "tbImportSourceFields", "tbImportTemplateOptions", "tbImportMap", "tbImportNamespace", "tbImportTable"}
                 Exec(Cn, "DELETE FROM " & Table & " WHERE TemplateID = @p0", TemplateID)
             Next
-            Exec(Cn, "INSERT INTO tbImport (GUIDTemplate, TemplateID, TemplateName, Description, DocumentID, [Add], [Update], UpdateWithBlanks, Active) VALUES (@p0, @p1, @p1, @p1, 'web', 1, 1, 0, 1)", GUIDTemplate, TemplateID)
-            Exec(Cn, "INSERT INTO tbImportSourceFile (TemplateID, Source, FileType, FilePath, Username) VALUES (@p0, 0, @p1, @p2, 'api')", TemplateID, FileType, "http://127.0.0.1:" & Port & "/" & UrlPath)
-            ' Options, "Namespace|prefix|URI" for the XPaths of a store whose XML has a namespace, and
-            ' "tbOrders|column|select" or "tbOrderDetail|column|select" for one more column of the orders or their lines.
-            For Each OptionRow In {"Order|ImportOrders|True", "Inventory|ExportInventory|True", "Shipment|ExportShipments|True", "Order|ExportStatusChanges|True", "Namespace|a|http://www.acctivate.com/xmlschema/"}.Concat(Options)
-                Dim Parts = OptionRow.Split({"|"c}, 3)
-                If Parts(0).StartsWith("tbOrder") Then
-                    Exec(Cn, "INSERT INTO tbImportSourceFields (TemplateID, SubdocumentID, Source, Name, Match, [Select], Active) VALUES (@p0, 'order', 0, @p1, @p2, @p3, 1)", TemplateID, Parts(1), If(Parts(0) = "tbOrders", OrderMatch, OrderMatch & "/" & LineMatch), Parts(2))
-                    Exec(Cn, "INSERT INTO tbImportMap (TemplateID, SubdocumentID, Source, SourceField, Destination) VALUES (@p0, 'order', 0, @p1, @p2)", TemplateID, Parts(1), Parts(0) & "." & Parts(1))
-                ElseIf Parts(0) = "Namespace" Then
-                    Exec(Cn, "INSERT INTO tbImportNamespace (TemplateID, SubdocumentID, Source, Prefix, URI) VALUES (@p0, 'order', 0, @p1, @p2)", TemplateID, Parts(1), Parts(2))
-                Else
-                    Exec(Cn, "INSERT INTO tbImportTemplateOptions (TemplateID, OptionGroup, [Option], [Value]) VALUES (@p0, @p1, @p2, @p3)", TemplateID, Parts(0), Parts(1), Parts(2))
-                End If
-            Next
-            ' Table|Table XPath|Column|Field|Match|Select
-            For Each Entry In {"tbOrders|" & OrderMatch & "|WebOrderNumber|Number|" & OrderMatch & "|" & NumberSelect, "tbOrders||CustomerID|Customer|" & OrderMatch & "|" & CustomerSelect,
-                               "tbOrderDetail|" & LineMatch & "|VendorProductID|Product|" & OrderMatch & "/" & LineMatch & "|" & ProductSelect,
-                               "tbOrderDetail||DisplayQtyOrdered|Quantity|" & OrderMatch & "/" & LineMatch & "|" & QuantitySelect, "tbOrderDetail||DisplayPrice|Price|" & OrderMatch & "/" & LineMatch & "|" & PriceSelect}
-                Dim m = Entry.Split("|"c)
-                If m(1) <> "" Then Exec(Cn, "INSERT INTO tbImportTable (TemplateID, SubdocumentID, Source, TableName, XPath) VALUES (@p0, 'order', 0, @p1, @p2)", TemplateID, m(0), m(1))
-                Exec(Cn, "INSERT INTO tbImportSourceFields (TemplateID, SubdocumentID, Source, Name, Match, [Select], Active) VALUES (@p0, 'order', 0, @p1, @p2, @p3, 1)", TemplateID, m(3), m(4), m(5))
-                Exec(Cn, "INSERT INTO tbImportMap (TemplateID, SubdocumentID, Source, SourceField, Destination) VALUES (@p0, 'order', 0, @p1, @p2)", TemplateID, m(3), m(0) & "." & m(2))
-            Next
         End Using
         Using AppUser = App.OpenUser(CompanyID, Logon, Password, Environment.MachineName, True)
             Using Session = AppUser.OpenSession()
-                Dim Template = DirectCast(Interop.NewShoppingCartTemplate2(Session, TemplateID), ShoppingCartTemplate)
+                Dim Template = Interop.NewShoppingCartTemplate(Session, TemplateID, "web")
+                Template.SetSource(Session, FileType)
+                Template.Url = "http://127.0.0.1:" & Port & "/" & UrlPath
+                Template.Username = "api"
                 Template.Password = Secret
+                For Each OptionRow In {"Inventory|ExportInventory|True", "Shipment|ExportShipments|True", "Order|ExportStatusChanges|True"}.Concat(Options)
+                    Dim Parts = OptionRow.Split({"|"c}, 3)
+                    Template.SetOption(Parts(0), Parts(1), Parts(2))
+                Next
                 Template.Update(Session)
             End Using
         End Using
@@ -119,11 +108,11 @@ Public Class ConnectorXmlTests
         Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
             Dim GUIDShipment = Guid.NewGuid()
             Exec(Cn, "INSERT INTO tbShipment (GUIDShipment, ShipmentNumber, ShipmentStatus, ShipmentDate, Carrier) VALUES (@p0, 1, 'S', GETDATE(), 'UPS')", GUIDShipment)
-            Exec(Cn, "INSERT INTO tbShipmentOrder (GUIDShipmentOrder, GUIDShipment, GUIDOrder) SELECT TOP 1 NEWID(), @p0, o.GUIDOrder FROM tbOrders o INNER JOIN tbImport i ON i.GUIDTemplate = o.GUIDTemplate WHERE i.TemplateID = @p1 ORDER BY o.WebOrderNumber", GUIDShipment, Store.ToUpper())
+            Exec(Cn, "INSERT INTO tbShipmentOrder (GUIDShipmentOrder, GUIDShipment, GUIDOrder) SELECT TOP 1 NEWID(), @p0, o.GUIDOrder FROM tbOrders o INNER JOIN tbImport i ON i.GUIDTemplate = o.GUIDTemplate WHERE i.TemplateID = @p1 ORDER BY o.WebOrderNumber", GUIDShipment, UCase(Left(Store, 15)))
             Exec(Cn, "INSERT INTO tbShipmentPack (GUIDShipmentPack, GUIDShipment, PackNumber, PackageID, CarrierPackageID, Voided) VALUES (NEWID(), @p0, 1, '1', '1Z999', 0)", GUIDShipment)
             Exec(Cn, "UPDATE tbOrders SET Completed = 1, UpdatedDate = GETDATE() WHERE GUIDOrder IN (SELECT GUIDOrder FROM tbShipmentOrder WHERE GUIDShipment = @p0)", GUIDShipment)
         End Using
-        Dim Notes = RunSync(Store.ToUpper())
+        Dim Notes = RunSync(UCase(Left(Store, 15)))
         CollectionAssert.Contains(Notes, "Complete", String.Join(vbLf, Notes))
         Return Notes
     End Function
@@ -137,7 +126,7 @@ Public Class ConnectorXmlTests
     Public Function OrderCount(Store As String) As Integer
         Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
             Using Cmd As New SqlCommand("SELECT COUNT(*) FROM tbOrders o INNER JOIN tbImport i ON i.GUIDTemplate = o.GUIDTemplate WHERE i.TemplateID = @p0", Cn)
-                Cmd.Parameters.AddWithValue("@p0", Store.ToUpper())
+                Cmd.Parameters.AddWithValue("@p0", UCase(Left(Store, 15)))
                 Return CInt(Cmd.ExecuteScalar())
             End Using
         End Using
@@ -148,13 +137,22 @@ Public Class ConnectorXmlTests
         Return String.Join(vbLf, IO.Directory.GetFiles(Uploads, Store & "-*.txt").Where(Function(F) IO.File.GetLastWriteTime(F) >= Started).Select(Function(F) IO.File.ReadAllText(F)))
     End Function
 
+    ' An order placed after the template was made, by a new customer, comes in on the next sync
+    ' with its line and its customer, whom the sync downloads.
     <Test>
     Public Sub VolusionSyncDownloadsOrdersAndUploadsStockAndShipments()
-        Dim Notes = Sync("Volusion", "volusion/", StorePassword, "/xmldata/Orders", "OrderID", "CustomerID", "OrderDetails", "ProductCode", "Quantity", "ProductPrice", "Source|LastOrder|5000")
+        Dim Folder = IO.Path.Combine(Data, "volusion")
+        IO.File.Delete(IO.Path.Combine(Folder, "Orders", "5003.xml"))
+        Dim Notes = Sync("Volusion", "volusion/", StorePassword, "Source|LastOrder|5000")
         AssertSynced(Notes, "volusion")
         StringAssert.Contains("<StockStatus>", Uploaded("volusion"), String.Join(vbLf, Notes))
+        IO.File.WriteAllText(IO.Path.Combine(Folder, "Orders", "5003.xml"), IO.File.ReadAllText(IO.Path.Combine(Folder, "Orders", "5002.xml")).Replace("5002", "5003").Replace(">92<", ">93<"))
+        IO.File.WriteAllText(IO.Path.Combine(Folder, "Customers", "93.xml"), IO.File.ReadAllText(IO.Path.Combine(Folder, "Customers", "92.xml")).Replace("92", "93").Replace("Bo<", "Cy<"))
         Notes = ShipFirstOrder("volusion")
         StringAssert.Contains("1Z999", Uploaded("volusion"), String.Join(vbLf, Notes))
+        Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
+            Assert.AreEqual(1, CInt(Scalar(Cn, "SELECT COUNT(*) FROM tbOrders o INNER JOIN tbOrderDetail d ON d.GUIDOrder = o.GUIDOrder INNER JOIN tbCustomer c ON c.GUIDCustomer = o.GUIDCustomer WHERE o.WebOrderNumber = '5003' AND d.ProductID = 'GADGET-2' AND c.CustId = '93' AND c.CompanyName = 'Cy Diaz'")), String.Join(vbLf, Notes))
+        End Using
     End Sub
 
     Private Const Since As String = "Source|LastOrderTimestamp|2026-11-01 00:00:00Z"
@@ -163,16 +161,24 @@ Public Class ConnectorXmlTests
 
     <Test>
     Public Sub CoreCommerceSyncDownloadsOrdersAndUploadsStockAndShipments()
-        Dim Notes = Sync("CoreCommerce", "corecommerce/", StorePassword, "/Response/List/Order", "OrderNumber", "CustomerId", "Items/Item", "Sku", "Quantity", "Price", Since)
+        Dim Notes = Sync("CoreCommerce", "corecommerce/", StorePassword, Since)
         AssertSynced(Notes, "corecommerce")
         StringAssert.Contains("<InventoryLevel>", Uploaded("corecommerce"), String.Join(vbLf, Notes))
         Notes = ShipFirstOrder("corecommerce")
         StringAssert.Contains("1Z999", Uploaded("corecommerce"), String.Join(vbLf, Notes))
     End Sub
 
+    ' A new template starts at the moment it is made: the store's older orders stay behind.
+    <Test>
+    Public Sub OverstockNewTemplateLeavesTheOlderOrders()
+        Dim Notes = Sync("Overstock", "overstock/", StorePassword)
+        CollectionAssert.Contains(Notes, "Complete", String.Join(vbLf, Notes))
+        Assert.AreEqual(0, OrderCount("overstock"), String.Join(vbLf, Notes))
+    End Sub
+
     <Test>
     Public Sub OverstockSyncDownloadsOrdersAndUploadsAcknowledgmentsStockAndShipments()
-        Dim Notes = Sync("Overstock", "overstock/", StorePassword, "//o:Order", "o:Id", "o:ShipToAddress/o:Name", "o:InvoiceLines/o:InvoiceLine", "o:VendorSku", "o:Quantity", "o:UnitCost", Since, "Namespace|o|http://www.overstock.com/shoppingApi", "tbOrderDetail|LineID|o:InvoiceLineId", ByOrderedLines)
+        Dim Notes = Sync("Overstock", "overstock/", StorePassword, Since, ByOrderedLines)
         AssertSynced(Notes, "overstock")
         StringAssert.Contains("<ProcessingOrders><InvoiceLineId>", Uploaded("overstock"), String.Join(vbLf, Notes))
         StringAssert.Contains("<OptionSku>GADGET-2-BLUE</OptionSku>", Uploaded("overstock"), String.Join(vbLf, Notes))
@@ -182,7 +188,7 @@ Public Class ConnectorXmlTests
 
     <Test>
     Public Sub EbaySyncDownloadsOrdersAndUploadsStockAndShipments()
-        Dim Notes = Sync("Ebay", "ebay/", StorePassword, "//e:Order", "e:OrderID", "e:BuyerUserID", "e:TransactionArray/e:Transaction", "e:Item/e:SKU", "e:QuantityPurchased", "e:TransactionPrice", Since, "Source|Token|" & StorePassword, "Namespace|e|urn:ebay:apis:eBLBaseComponents", "tbOrderDetail|LineID|e:OrderLineItemID", "tbOrders|WebOrderID|e:OrderID", ByOrderedLines)
+        Dim Notes = Sync("Ebay", "ebay/", StorePassword, Since, "Source|Token|" & StorePassword, ByOrderedLines)
         AssertSynced(Notes, "ebay")
         StringAssert.Contains("ReviseInventoryStatus", Uploaded("ebay"), String.Join(vbLf, Notes))
         Notes = ShipFirstOrder("ebay")
@@ -191,7 +197,7 @@ Public Class ConnectorXmlTests
 
     <Test>
     Public Sub AmazonSyncDownloadsOrdersAndUploadsStockAndShipments()
-        Dim Notes = Sync("Amazon", "amazon/", StorePassword, "//m:Order", "m:AmazonOrderId", "m:ShippingAddress/m:Name", "m:OrderItems/m:OrderItem", "m:SellerSKU", "m:QuantityOrdered", "m:ItemPrice/m:Amount", Since, "Namespace|m|https://mws.amazonservices.com/Orders/2013-09-01", "tbOrderDetail|LineID|m:OrderItemId", ByOrderedLines)
+        Dim Notes = Sync("Amazon", "amazon/", StorePassword, Since, ByOrderedLines)
         AssertSynced(Notes, "amazon")
         StringAssert.Contains("SubmitFeed", Uploaded("amazon"), String.Join(vbLf, Notes))
         Notes = ShipFirstOrder("amazon")
@@ -199,8 +205,17 @@ Public Class ConnectorXmlTests
     End Sub
 
     <Test>
+    Public Sub ThreeDCartSyncDownloadsOrdersAndUploadsStockAndShipments()
+        Dim Notes = Sync("3dcart", "3dcart/", StorePassword, Since)
+        AssertSynced(Notes, "3dcart")
+        StringAssert.Contains("<updateProductInventory", Uploaded("3dcart"), String.Join(vbLf, Notes))
+        Notes = ShipFirstOrder("3dcart")
+        StringAssert.Contains("<tracking>1Z999</tracking>", Uploaded("3dcart"), String.Join(vbLf, Notes))
+    End Sub
+
+    <Test>
     Public Sub MagentoSyncDownloadsOrdersAndUploadsStockShipmentsAndStatus()
-        Dim Notes = Sync("Magento", "magento/", StorePassword, "//value[increment_id]", "increment_id", "customer_id", "items//value[sku]", "sku", "qty_ordered", "price")
+        Dim Notes = Sync("Magento", "magento/", StorePassword)
         AssertSynced(Notes, "magento")
         StringAssert.Contains("inventory", Uploaded("magento"), String.Join(vbLf, Notes))
         Notes = ShipFirstOrder("magento")
@@ -210,13 +225,13 @@ Public Class ConnectorXmlTests
 
     <Test>
     Public Sub BigCommerceXmlSyncDownloadsOrders()
-        Dim Notes = Sync("BigCommerce", "bigcommerce/xml.php", StorePassword, "//order", "id", "customer_id", "products/product", "sku", "quantity", "base_price", "Source|LastOrder|99")
+        Dim Notes = Sync("BigCommerce", "bigcommerce/xml.php", StorePassword)
         AssertSynced(Notes, "bigcommerce")
     End Sub
 
     <Test>
     Public Sub AspDotNetStorefrontSyncDownloadsOrdersAndUploadsStockAndShipments()
-        Dim Notes = Sync("AspDotNetStorefront", "aspdotnetstorefront/", StorePassword, "/AspDotNetStorefrontImportResult/Get/Order", "OrderNumber", "CustomerID", "OrderItems/Item", "OrderedProductSKU", "Quantity", "OrderedProductPrice", "Source|LastOrder|4000")
+        Dim Notes = Sync("AspDotNetStorefront", "aspdotnetstorefront/", StorePassword)
         AssertSynced(Notes, "aspdotnetstorefront")
         StringAssert.Contains("<Inventory>", Uploaded("aspdotnetstorefront"), String.Join(vbLf, Notes))
         Notes = ShipFirstOrder("aspdotnetstorefront")
@@ -224,27 +239,34 @@ Public Class ConnectorXmlTests
     End Sub
 
     ' A wrong account, where the store's refusal takes a path of its own: Overstock's authorization
-    ' gate (a new key that waits for the merchant), Magento's XML-RPC fault and the MWS client's
-    ' refused signature.
+    ' gate (a new key that waits for the merchant), Magento's XML-RPC fault, the MWS client's
+    ' refused signature and the error that 3dcart answers in its result.
     <Test>
     Public Sub OverstockWithAnUnknownKeyIsNotAuthorized()
-        Dim Notes = Sync("Overstock", "overstock/", "wrong", "//o:Order", "o:Id", "o:ShipToAddress/o:Name", "o:InvoiceLines/o:InvoiceLine", "o:VendorSku", "o:Quantity", "o:UnitCost", Since, "Namespace|o|http://www.overstock.com/shoppingApi")
+        Dim Notes = Sync("Overstock", "overstock/", "wrong", Since)
         Assert.AreEqual(0, OrderCount("overstock"))
         Assert.IsTrue(Notes.Any(Function(N) N.StartsWith("Not yet authorized by web store.")), String.Join(vbLf, Notes))
     End Sub
 
     <Test>
     Public Sub MagentoRefusesAWrongPasswordWithAFault()
-        Dim Notes = Sync("Magento", "magento/", "wrong", "//value[increment_id]", "increment_id", "customer_id", "items//value[sku]", "sku", "qty_ordered", "price")
+        Dim Notes = Sync("Magento", "magento/", "wrong")
         Assert.AreEqual(0, OrderCount("magento"))
         Assert.IsTrue(Notes.Any(Function(N) N.StartsWith("XML-RPC webservice returned error")), String.Join(vbLf, Notes))
     End Sub
 
     <Test>
     Public Sub AmazonRefusesAWrongSecretKey()
-        Dim Notes = Sync("Amazon", "amazon/", "wrong", "//m:Order", "m:AmazonOrderId", "m:ShippingAddress/m:Name", "m:OrderItems/m:OrderItem", "m:SellerSKU", "m:QuantityOrdered", "m:ItemPrice/m:Amount", Since, "Namespace|m|https://mws.amazonservices.com/Orders/2013-09-01")
+        Dim Notes = Sync("Amazon", "amazon/", "wrong", Since)
         Assert.AreEqual(0, OrderCount("amazon"))
         Assert.IsTrue(Notes.Any(Function(N) N.StartsWith("The request signature we calculated does not match")), String.Join(vbLf, Notes))
+    End Sub
+
+    <Test>
+    Public Sub ThreeDCartRefusesAWrongUserKey()
+        Dim Notes = Sync("3dcart", "3dcart/", "wrong", Since)
+        Assert.AreEqual(0, OrderCount("3dcart"))
+        Assert.IsTrue(Notes.Any(Function(N) N.StartsWith("3dcart returned error 1: Invalid user key.")), String.Join(vbLf, Notes))
     End Sub
 
 End Class
