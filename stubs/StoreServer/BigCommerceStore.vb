@@ -1,9 +1,10 @@
 ' Store stand-in: the BigCommerce API (v2 XML, v3 catalogue JSON) as the BigCommerce connector
 ' calls it. Orders are held as <order> XML files in bigcommerce/orders/ with their products,
 ' shipping addresses and coupons inside; the list answers them with links to those, as the store
-' does. The catalogue is products.json (v3 form), the order statuses order_statuses.xml. Requests
-' carry the store account by Basic authentication or the token in X-Auth-Token. The older XML
-' API (xml.php) answers GetOrder and GetCustomers from the same orders and bigcommerce/customers/.
+' does; customers, held as <customer> XML files in bigcommerce/customers/, are answered with a link
+' to their addresses. The catalogue is products.json (v3 form), the order statuses
+' order_statuses.xml. Requests carry the store account by Basic authentication or the token in
+' X-Auth-Token. The older XML API (xml.php) answers GetOrder and GetCustomers from the same files.
 Imports System.IO
 Imports System.Net
 Imports System.Text.Json.Nodes
@@ -58,6 +59,10 @@ Public Class BigCommerceStore
             Dim Changed As New XElement(Order)
             Changed.SetElementValue("status_id", CStr(XElement.Parse(Body).Element("status_id")))
             Answer(Context, 200, Changed)
+        ElseIf Method = "GET" AndAlso Path = "v2/customers.xml" Then
+            ListCustomers(Context)
+        ElseIf Method = "GET" AndAlso Regex.IsMatch(Path, "^v2/customers/\d+/addresses(\.xml)?$") Then
+            Answer(Context, 200, New XElement("addresses", Customers().Where(Function(X) CStr(X.Element("id")) = Path.Split("/"c)(2)).Elements("addresses").Elements("address")))
         ElseIf Method = "GET" AndAlso Path = "v2/order_statuses.xml" Then
             Reply(Context, 200, "application/xml", File.ReadAllText(IO.Path.Combine(Folder, "order_statuses.xml")))
         ElseIf Method = "GET" AndAlso Path = "v2/products" Then
@@ -87,8 +92,7 @@ Public Class BigCommerceStore
         If CStr(Request.Element("requestmethod")) = "GetOrder" Then
             Found = Orders().Where(Function(X) CStr(X.Element("id")) = CStr(Details.Element("orderId")))
         Else
-            Found = DataFiles("customers", ".xml").Select(Function(F) XElement.Load(F)).
-                Where(Function(X) CLng(X.Element("id")) >= CLng(Details.Element("idFrom")) AndAlso CLng(X.Element("id")) <= CLng(Details.Element("idTo")))
+            Found = Customers().Where(Function(X) CLng(X.Element("id")) >= CLng(Details.Element("idFrom")) AndAlso CLng(X.Element("id")) <= CLng(Details.Element("idTo")))
         End If
         Answer(Context, 200, New XElement("response", New XElement("status", "SUCCESS"), New XElement("data", Found)))
     End Sub
@@ -96,6 +100,21 @@ Public Class BigCommerceStore
     Private Function Orders() As IEnumerable(Of XElement)
         Return DataFiles("orders", ".xml").Select(Function(F) XElement.Load(F))
     End Function
+
+    Private Function Customers() As IEnumerable(Of XElement)
+        Return DataFiles("customers", ".xml").Select(Function(F) XElement.Load(F))
+    End Function
+
+    ''' <summary>Customers by ID range (min_id, max_id), each with a link to its addresses in place of them.</summary>
+    Private Sub ListCustomers(Context As HttpListenerContext)
+        Dim Query = Context.Request.QueryString
+        Dim Base As String = Context.Request.Url.GetLeftPart(UriPartial.Authority) & Regex.Replace(Context.Request.Url.AbsolutePath, "\.xml$", "")
+        Dim Found = Customers().Where(Function(X) CLng(X.Element("id")) >= CLng(Query("min_id")) AndAlso CLng(X.Element("id")) <= CLng(Query("max_id"))).ToList()
+        For Each Customer As XElement In Found
+            Customer.Element("addresses")?.ReplaceNodes(New XElement("link", New XAttribute("href", Base & "/" & CStr(Customer.Element("id")) & "/addresses")))
+        Next
+        Answer(Context, 200, New XElement("customers", Found))
+    End Sub
 
     Private Function Products() As IEnumerable(Of JsonNode)
         Return JsonNode.Parse(File.ReadAllText(IO.Path.Combine(Folder, "products.json")))("data").AsArray()

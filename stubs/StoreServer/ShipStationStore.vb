@@ -1,7 +1,7 @@
-' Store stand-in: the ShipStation API as the ShipStation connector calls it. Orders, shipments and
-' fulfillments are held as JSON files in shipstation/orders/, shipments/ and fulfillments/, the
-' carriers with their services in carriers.json. Requests carry the store account by Basic
-' authentication; others get ShipStation's 401 answer.
+' Store stand-in: the ShipStation API as the ShipStation connector calls it. Orders, customers,
+' shipments and fulfillments are held as JSON files in shipstation/orders/, customers/, shipments/
+' and fulfillments/, the carriers with their services in carriers.json. Requests carry the store
+' account by Basic authentication; others get ShipStation's 401 answer.
 Imports System.IO
 Imports System.Net
 Imports System.Text.Json.Nodes
@@ -25,12 +25,13 @@ Public Class ShipStationStore
         Dim Method As String = Context.Request.HttpMethod
         If Method = "GET" AndAlso RelativePath = "orders" Then
             List(Context, Orders(), "orders", "createDate")
-        ElseIf Method = "GET" AndAlso Segments.Length = 2 AndAlso Segments(0) = "orders" Then
-            Dim Order As JsonObject = Orders().FirstOrDefault(Function(X) Text(X("orderId")) = Segments(1))
-            If Order Is Nothing Then
-                Reply(Context, 404, "application/json", "{""Message"":""The requested order was not found.""}")
+        ElseIf Method = "GET" AndAlso Segments.Length = 2 AndAlso (Segments(0) = "orders" OrElse Segments(0) = "customers") Then
+            Dim IsOrder As Boolean = Segments(0) = "orders"
+            Dim Found As JsonObject = If(IsOrder, Orders(), Held("customers")).FirstOrDefault(Function(X) Text(X(If(IsOrder, "orderId", "customerId"))) = Segments(1))
+            If Found Is Nothing Then
+                Reply(Context, 404, "application/json", "{""Message"":""The requested " & If(IsOrder, "order", "customer") & " was not found.""}")
             Else
-                Reply(Context, 200, "application/json", Order.ToJsonString())
+                Reply(Context, 200, "application/json", Found.ToJsonString())
             End If
         ElseIf Method = "GET" AndAlso (RelativePath = "shipments" OrElse RelativePath = "fulfillments") Then
             List(Context, Held(RelativePath), RelativePath, "createDate")

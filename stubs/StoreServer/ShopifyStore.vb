@@ -1,7 +1,8 @@
 ' Store stand-in: the Shopify admin API (2020-10) as the Shopify connector calls it. Orders are
-' held as <order> XML files in shopify/orders/, the shop settings in shop.json, the catalogue in
-' products.json and the locations in locations.json. Requests carry the access token
-' (X-Shopify-Access-Token) or, with BasicAuth, the store account; others get Shopify's 401 errors.
+' held as <order> XML files in shopify/orders/, customers as <customer> files in customers/, the
+' shop settings in shop.json, the catalogue in products.json and the locations in locations.json.
+' Requests carry the access token (X-Shopify-Access-Token) or, with BasicAuth, the store account;
+' others get Shopify's 401 errors.
 Imports System.IO
 Imports System.Net
 Imports System.Text.RegularExpressions
@@ -45,6 +46,8 @@ Public Class ShopifyStore
             End If
         ElseIf Method = "POST" AndAlso OrderMatch.Groups(2).Success Then
             Fulfil(Context, OrderMatch.Groups(1).Value, Body)
+        ElseIf Method = "GET" AndAlso IsXml AndAlso Regex.IsMatch(Resource, "^customers/\d+$") AndAlso File.Exists(Path.Combine(Folder, Resource & ".xml")) Then
+            Reply(Context, 200, "application/xml", File.ReadAllText(Path.Combine(Folder, Resource & ".xml")))
         ElseIf Method = "GET" AndAlso Not IsXml AndAlso Array.IndexOf(New String() {"shop", "products", "locations"}, Resource) >= 0 Then
             Reply(Context, 200, "application/json", File.ReadAllText(Path.Combine(Folder, Resource & ".json")))
         ElseIf Method = "POST" AndAlso Resource = "inventory_levels/set" Then

@@ -21,26 +21,23 @@ Public Class ConnectorJobTests
     End Sub
 
     Private Sub MakeShipStationTemplate()
-        Store.MakeTemplate("ShipStation", ":1/", "api", "secret", "/root/orders/item", "items/item",
-                           "orderNumber", "orderId", "createDate", "sku", "quantity", "unitPrice", "orderItemId")
+        Store.MakeTemplate("ShipStation", ":1/", "api", "secret", "")
     End Sub
 
     <Test>
     Public Sub ShipStationDownloadsAnOrderByID()
-        Store.MakeTemplate("ShipStation", ":1/", "api", "secret", "/root", "items/item",
-                           "orderNumber", "orderId", "createDate", "sku", "quantity", "unitPrice", "orderItemId")
+        MakeShipStationTemplate()
         Dim Notes = Store.Sync("SHIPSTATION", "94113593", "OrderID")
-        Assert.AreEqual(1, Store.Count("SELECT COUNT(*) FROM tbOrders WHERE " & ConnectorTests.WebShopOrders & " AND WebOrderID = '94113593'"), String.Join(vbLf, Notes))
-        Assert.AreEqual(1, Store.Count("SELECT COUNT(*) FROM tbOrders WHERE " & ConnectorTests.WebShopOrders), String.Join(vbLf, Notes))
+        Assert.AreEqual(1, Store.Count("SELECT COUNT(*) FROM tbOrders WHERE WebOrderID = '94113593' AND " & ConnectorTests.TemplateOrders, "SHIPSTATION"), String.Join(vbLf, Notes))
+        Assert.AreEqual(1, Store.SyncedOrders("SHIPSTATION"), String.Join(vbLf, Notes))
     End Sub
 
     <Test>
     Public Sub BigCommerceDownloadsOrdersByNumberRange()
-        Store.MakeTemplate("BigcommerceV2", "bigcommerce/", "api", "secret", "/orders/order", "products/product",
-                           "id", "id", "date_created", "sku", "quantity", "base_price", "id", "shipping_addresses/address/id")
+        Store.MakeTemplate("BigcommerceV2", "bigcommerce/", "api", "secret", "")
         Dim Notes = Store.Sync("BIGCOMMERCEV2", "101-200", "OrderNumber")
-        Assert.AreEqual(1, Store.Count("SELECT COUNT(*) FROM tbOrders WHERE " & ConnectorTests.WebShopOrders & " AND WebOrderNumber = '101'"), String.Join(vbLf, Notes))
-        Assert.AreEqual(1, Store.Count("SELECT COUNT(*) FROM tbOrders WHERE " & ConnectorTests.WebShopOrders), String.Join(vbLf, Notes))
+        Assert.AreEqual(1, Store.Count("SELECT COUNT(*) FROM tbOrders WHERE WebOrderNumber = '101' AND " & ConnectorTests.TemplateOrders, "BIGCOMMERCEV2"), String.Join(vbLf, Notes))
+        Assert.AreEqual(1, Store.SyncedOrders("BIGCOMMERCEV2"), String.Join(vbLf, Notes))
     End Sub
 
     ''' <summary>The store's two carriers and three services are recorded once, and the template then holds its codes as imported.</summary>
@@ -64,26 +61,16 @@ Public Class ConnectorJobTests
     End Sub
 
     ''' <summary>
-    ''' With ImportCustomers on, the buyers named by the orders (WooCommerce's customer_id) come down
-    ''' after them, one request each, and are written as customers through the template's customer part.
+    ''' The buyers named by the orders (WooCommerce's customer_id) come down after them, one request
+    ''' each, and are written as customers through the template's customer part.
     ''' </summary>
     <Test>
     Public Sub WooCommerceDownloadsTheCustomersOfItsOrders()
-        Store.MakeTemplate("WooCommerce", "woocommerce/", "api", "secret", "/root/item", "line_items/item",
-                           "number", "id", "date_created", "sku", "quantity", "price", "id")
-        Store.Exec("DELETE FROM tbCustomer WHERE CustId IN ('WOO-26', 'WOO-27')")
-        Store.Exec("INSERT INTO tbImportTemplateOptions (TemplateID, OptionGroup, [Option], [Value]) VALUES ('WOOCOMMERCE', 'Customer', 'ImportCustomers', 'True')")
-        Store.Exec("INSERT INTO tbImportNamespace (TemplateID, SubdocumentID, Source, Prefix, URI) VALUES ('WOOCOMMERCE', 'customer', 0, 'a', 'http://www.acctivate.com/xmlschema/')")
-        Store.Exec("INSERT INTO tbImportTable (TemplateID, SubdocumentID, Source, TableName, XPath) VALUES ('WOOCOMMERCE', 'customer', 0, 'tbCustomer', '/root/item')")
-        ' Subdocument|Table|Column|Match|Select
-        For Each Field In {"order|tbOrders|WebCustomerID|/root/item|customer_id", "customer|tbCustomer|WebCustomerID|/root/item|id", "customer|tbCustomer|CustId|/root/item|a:Split(concat('WOO-', id), ',')", "customer|tbCustomer|CompanyName|/root/item|a:Split(concat(first_name, ' ', last_name), ',')"}
-            Dim f = Field.Split("|"c)
-            Store.Exec("INSERT INTO tbImportSourceFields (TemplateID, SubdocumentID, Source, Name, Match, [Select], Active) VALUES ('WOOCOMMERCE', @p0, 0, @p1, @p2, @p3, 1)", f(0), f(1) & "." & f(2), f(3), f(4))
-            Store.Exec("INSERT INTO tbImportMap (TemplateID, SubdocumentID, Source, SourceField, Destination) VALUES ('WOOCOMMERCE', @p0, 0, @p1, @p1)", f(0), f(1) & "." & f(2))
-        Next
+        Store.MakeTemplate("WooCommerce", "woocommerce/", "api", "secret", ConnectorTests.Since)
+        Store.Exec("DELETE FROM tbCustomer WHERE CustId IN ('26', '27')")
         Dim Notes = Store.Sync("WOOCOMMERCE")
-        Assert.AreEqual(1, Store.Count("SELECT COUNT(*) FROM tbCustomer WHERE CustId = 'WOO-27' AND CompanyName = 'Bo Diaz'"), String.Join(vbLf, Notes))
-        Assert.AreEqual(2, Store.Count("SELECT COUNT(*) FROM tbCustomer WHERE CustId IN ('WOO-26', 'WOO-27')"), String.Join(vbLf, Notes))
+        Assert.AreEqual(1, Store.Count("SELECT COUNT(*) FROM tbCustomer WHERE CustId = '27' AND CompanyName = 'Bo Diaz' AND City = 'Omaha'"), String.Join(vbLf, Notes))
+        Assert.AreEqual(2, Store.Count("SELECT COUNT(*) FROM tbCustomer WHERE CustId IN ('26', '27')"), String.Join(vbLf, Notes))
     End Sub
 
     ''' <summary>

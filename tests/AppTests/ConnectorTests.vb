@@ -4,9 +4,9 @@ Imports ACCTivateApp.ACCTivate.DataExchange
 Imports ACCTivateApp.ACCTivateAppInterfaces
 
 ' The REST store connectors, each synced from the start through ComInterop against its stand-in in
-' stubs/StoreServer (which .ci/run starts; it writes each upload it takes to STORESERVER_UPLOADS).
-' A web store template per connector points at the stand-in through its URL and maps the store's
-' own order XML to the order columns of the company's web document.
+' stubs/StoreServer (which .ci/run starts; it writes each upload it takes to STORESERVER_UPLOADS and
+' answers from the orders in STORESERVER_DATA). A web store template per connector is made as a user
+' makes it and points at the stand-in through its URL; its mapping is its store type's defaults.
 <TestFixture>
 Public Class ConnectorTests
 
@@ -17,14 +17,13 @@ Public Class ConnectorTests
     Public App As Application
     Private ReadOnly Port As Integer = CInt(If(Environment.GetEnvironmentVariable("STORESERVER_PORT"), "8091"))
     Private ReadOnly Uploads As String = If(Environment.GetEnvironmentVariable("STORESERVER_UPLOADS"), IO.Path.Combine(IO.Path.GetTempPath(), "storeserver-uploads"))
+    Private ReadOnly Data As String = If(Environment.GetEnvironmentVariable("STORESERVER_DATA"), IO.Path.Combine(IO.Path.GetTempPath(), "storeserver-data"))
 
     <OneTimeSetUp>
     Public Sub MakeCompany()
         Interop = New ComInterop
         App = Interop.NewApplication2(Interop.NewApplicationConfiguration3("Acctivate", "1.0", MakeInstallationFolder("ConnectorTests", CompanyID)), ENAllocApplicationLicense.ALLOCATION)
         AddUser(App, CompanyID, Logon, Password)
-        Exec("DELETE FROM tbOrderDetail WHERE GUIDOrder IN (SELECT GUIDOrder FROM tbOrders WHERE " & WebShopOrders & "); DELETE FROM tbOrders WHERE " & WebShopOrders)
-        Exec("DELETE FROM tbCustomer WHERE CustId = 'WEBSHOP'; INSERT INTO tbCustomer (GUIDCustomer, CustId, CompanyName) VALUES (NEWID(), 'WEBSHOP', 'Web shoppers')")
         Exec("DELETE FROM tbWarehouse WHERE WarehouseID = 'WEB'; INSERT INTO tbWarehouse (GUIDWarehouse, WarehouseID, Description, MaintainInventory, Active) VALUES (NEWID(), 'WEB', 'Web', 1, 1)")
         For Each Product In {"WIDGET-1", "GADGET-2"}
             Exec("DELETE FROM tbProduct WHERE ProductID = @p0; INSERT INTO tbProduct (GUIDProduct, ProductID, Description, MaintainInventoryType, Unit, Status) VALUES (NEWID(), @p0, @p0, 1, 'EA', 1); " &
@@ -38,11 +37,11 @@ Public Class ConnectorTests
         If App IsNot Nothing Then App.Close()
     End Sub
 
-    ' The columns each store's order fields are mapped to, in the order of the Selects given to MakeTemplate.
-    Private Shared ReadOnly Columns As String() = {"tbOrders.WebOrderNumber", "tbOrders.WebOrderID", "tbOrders.OrderDate", "tbOrders.CustomerID",
-                                                  "tbOrderDetail.VendorProductID", "tbOrderDetail.DisplayQtyOrdered", "tbOrderDetail.DisplayPrice", "tbOrderDetail.LineID", "tbOrders.Reference2"}
-
-    Public Const WebShopOrders As String = "GUIDCustomer IN (SELECT GUIDCustomer FROM tbCustomer WHERE CustId = 'WEBSHOP')"
+    ' The orders of the template whose ID is @p0.
+    Public Const TemplateOrders As String = "GUIDTemplate IN (SELECT GUIDTemplate FROM tbImport WHERE TemplateID = @p0)"
+    ' A time stamp set back before the stand-in's orders, and the uploads the sync tests turn on.
+    Public Const Since As String = "2026-01-01 00:00:00Z"
+    Private Shared ReadOnly Exports As String() = {"Inventory|ExportInventory|True", "Shipment|ExportShipments|True", "Shipment|ExportItems|True", "Order|ExportStatusChanges|True"}
 
     Public Sub Exec(Sql As String, ParamArray Values() As Object)
         Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
@@ -55,52 +54,48 @@ Public Class ConnectorTests
         End Using
     End Sub
 
-    Public Function Count(Sql As String) As Integer
+    Public Function Count(Sql As String, ParamArray Values() As Object) As Integer
         Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
             Using Cmd As New SqlCommand(Sql, Cn)
+                For i = 0 To Values.Length - 1
+                    Cmd.Parameters.AddWithValue("@p" & i, Values(i))
+                Next
                 Return CInt(Cmd.ExecuteScalar())
             End Using
         End Using
     End Function
 
+    ''' <summary>The template's orders that have a line and, as buyer, the store's customer that the sync made or found (with its e-mail).</summary>
+    Public Function SyncedOrders(TemplateID As String) As Integer
+        Return Count("SELECT COUNT(*) FROM tbOrders o JOIN tbCustomer c ON c.GUIDCustomer = o.GUIDCustomer WHERE o." & TemplateOrders &
+                     " AND c.Email LIKE '%@example.com' AND EXISTS (SELECT * FROM tbOrderDetail d WHERE d.GUIDOrder = o.GUIDOrder)", TemplateID)
+    End Function
+
     ''' <summary>
-    ''' Makes the template FileType (its ID) at the stand-in's Url (a path on the store server, or
-    ''' ":1/..." for the port + 1) with the store account. Orders are the nodes at OrderPath and
-    ''' lines at LinePath below them; Selects are the XPaths of the order number, ID and date and the
-    ''' line's SKU, quantity, price and ID, and optionally the order's Reference2. Orders are asked
-    ''' for since a timestamp or since order number 0, as the store type syncs.
+    ''' Makes the template FileType (its ID) as a user makes it: a new web template of that store type
+    ''' at the stand-in's Url (a path on the store server, or ":1/..." for the port + 1) with the store
+    ''' account, its time stamp set to LastOrderTimestamp unless that is "", and the Options given as
+    ''' "Group|Option|Value".
     ''' </summary>
-    Public Sub MakeTemplate(FileType As String, Url As String, Username As String, StorePassword As String,
-                             OrderPath As String, LinePath As String, ParamArray Selects() As String)
+    Public Sub MakeTemplate(FileType As String, Url As String, Username As String, StorePassword As String, LastOrderTimestamp As String, ParamArray Options() As String)
         Dim TemplateID = UCase(Left(FileType, 15))
+        Exec("DELETE FROM tbOrderDetail WHERE GUIDOrder IN (SELECT GUIDOrder FROM tbOrders WHERE " & TemplateOrders & "); DELETE FROM tbOrders WHERE " & TemplateOrders, TemplateID)
         For Each Table In {"tbImport", "tbImportSourceFile", "tbImportSourceFields", "tbImportTemplateOptions", "tbImportMap", "tbImportTable", "tbImportNamespace"}
             Exec("DELETE FROM " & Table & " WHERE TemplateID = @p0", TemplateID)
         Next
-        Exec("DELETE FROM tbOrderDetail WHERE GUIDOrder IN (SELECT GUIDOrder FROM tbOrders WHERE " & WebShopOrders & "); DELETE FROM tbOrders WHERE " & WebShopOrders)
         Dim PortOffset = If(Url.StartsWith(":"), CInt(Url.Substring(1, 1)), 0)
-        Exec("INSERT INTO tbImport (GUIDTemplate, TemplateID, TemplateName, Description, DocumentID, [Add], [Update], UpdateWithBlanks, Active) VALUES (NEWID(), @p0, @p0, @p0, 'web', 1, 1, 0, 1)", TemplateID)
-        Exec("INSERT INTO tbImportSourceFile (TemplateID, Source, FileType, FilePath, Username) VALUES (@p0, 0, @p1, @p2, @p3)", TemplateID, FileType,
-             "http://127.0.0.1:" & (Port + PortOffset) & "/" & If(PortOffset > 0, Url.Substring(3), Url), Username)
-        For Each OptionRow In {"Order|ImportOrders|True", "Shipment|ExportItems|True", "Inventory|ExportInventory|True", "Shipment|ExportShipments|True", "Order|ExportStatusChanges|True",
-                               "Source|LastOrderTimestamp|2026-01-01 00:00:00Z", "Source|LastOrder|0"}
-            Dim Parts = OptionRow.Split("|"c)
-            Exec("INSERT INTO tbImportTemplateOptions (TemplateID, OptionGroup, [Option], [Value]) VALUES (@p0, @p1, @p2, @p3)", TemplateID, Parts(0), Parts(1), Parts(2))
-        Next
-        Exec("INSERT INTO tbImportNamespace (TemplateID, SubdocumentID, Source, Prefix, URI) VALUES (@p0, 'order', 0, 'a', 'http://www.acctivate.com/xmlschema/')", TemplateID)
-        Exec("INSERT INTO tbImportTable (TemplateID, SubdocumentID, Source, TableName, XPath) VALUES (@p0, 'order', 0, 'tbOrders', @p1), (@p0, 'order', 0, 'tbOrderDetail', @p2)", TemplateID, OrderPath, LinePath)
-        For i = 0 To Columns.Length - 1
-            ' Every order goes to the customer WEBSHOP (a:Split makes a node of the text).
-            Dim Select_ = If(i = 3, "a:Split('WEBSHOP', ',')", If(i > 3, If(i > Selects.Length, "", Selects(i - 1)), Selects(i)))
-            If Select_ = "" Then Continue For
-            Exec("INSERT INTO tbImportSourceFields (TemplateID, SubdocumentID, Source, Name, Match, [Select], Active) VALUES (@p0, 'order', 0, @p1, @p2, @p3, 1)",
-                 TemplateID, Columns(i), If(Columns(i).StartsWith("tbOrders."), OrderPath, OrderPath & "/" & LinePath), Select_)
-            Exec("INSERT INTO tbImportMap (TemplateID, SubdocumentID, Source, SourceField, Destination) VALUES (@p0, 'order', 0, @p1, @p1)", TemplateID, Columns(i))
-        Next
         Using AppUser = App.OpenUser(CompanyID, Logon, Password, Environment.MachineName, True)
             Using Session = AppUser.OpenSession()
-                ' The password is kept as the template keeps it (encrypted).
-                Dim Template = DirectCast(Interop.NewShoppingCartTemplate2(Session, TemplateID), ShoppingCartTemplate)
+                Dim Template = Interop.NewShoppingCartTemplate(Session, TemplateID, "web")
+                Template.SetSource(Session, FileType)
+                Template.Url = "http://127.0.0.1:" & (Port + PortOffset) & "/" & If(PortOffset > 0, Url.Substring(3), Url)
+                Template.Username = Username
                 Template.Password = StorePassword
+                If LastOrderTimestamp <> "" Then Template.LastOrderTimestamp = LastOrderTimestamp
+                For Each OptionRow In Options
+                    Dim Parts = OptionRow.Split("|"c)
+                    Template.SetOption(Parts(0), Parts(1), Parts(2))
+                Next
                 Template.Update(Session)
             End Using
         End Using
@@ -126,22 +121,22 @@ Public Class ConnectorTests
     End Function
 
     ''' <summary>
-    ''' Syncs the template: two orders come down; then, with the first line of the first order
-    ''' shipped in a package with a new tracking number and that order completed, a second sync
-    ''' uploads. Returns the uploads the stand-in recorded for the store.
+    ''' Syncs the template: two orders come down with their lines and buyers; then, with the first
+    ''' line of the first order shipped in a package with a new tracking number and that order
+    ''' completed, a second sync uploads. Returns the uploads the stand-in recorded for the store.
     ''' </summary>
     Private Function SyncTwice(TemplateID As String, Store As String) As List(Of String)
         Dim Start = Date.UtcNow.AddSeconds(-1), Tracking = "1Z" & Now.Ticks
         Dim Notes = Sync(TemplateID)
-        Assert.AreEqual(2, Count("SELECT COUNT(*) FROM tbOrders WHERE " & WebShopOrders), String.Join(vbLf, Notes))
+        Assert.AreEqual(2, SyncedOrders(TemplateID), String.Join(vbLf, Notes))
         Assert.AreEqual("Complete", Notes.Last(), String.Join(vbLf, Notes))
         Exec("DECLARE @Shipment uniqueidentifier = NEWID(), @Order uniqueidentifier, @Detail uniqueidentifier, @Pack uniqueidentifier = NEWID() " &
-             "SELECT TOP 1 @Order = o.GUIDOrder, @Detail = d.GUIDOrderDetail FROM tbOrders o INNER JOIN tbOrderDetail d ON d.GUIDOrder = o.GUIDOrder WHERE o." & WebShopOrders & " ORDER BY o.WebOrderNumber " &
+             "SELECT TOP 1 @Order = o.GUIDOrder, @Detail = d.GUIDOrderDetail FROM tbOrders o INNER JOIN tbOrderDetail d ON d.GUIDOrder = o.GUIDOrder WHERE o." & TemplateOrders & " ORDER BY o.WebOrderNumber " &
              "INSERT INTO tbShipment (GUIDShipment, ShipmentNumber, ShipmentStatus, Carrier, ShipmentDate) VALUES (@Shipment, 'S1', 'S', 'UPS', GETDATE()) " &
              "INSERT INTO tbShipmentOrder (GUIDShipment, GUIDOrder) VALUES (@Shipment, @Order) " &
              "UPDATE tbOrders SET Completed = 1, UpdatedDate = GETDATE() WHERE GUIDOrder = @Order " &
-             "INSERT INTO tbShipmentPack (GUIDShipmentPack, GUIDShipment, PackNumber, CarrierPackageID, Voided) VALUES (@Pack, @Shipment, 1, @p0, 0) " &
-             "INSERT INTO tbShipmentItem (GUIDShipmentPack, GUIDOrderDetail, QtyShipped) VALUES (@Pack, @Detail, 1)", Tracking)
+             "INSERT INTO tbShipmentPack (GUIDShipmentPack, GUIDShipment, PackNumber, CarrierPackageID, Voided) VALUES (@Pack, @Shipment, 1, @p1, 0) " &
+             "INSERT INTO tbShipmentItem (GUIDShipmentPack, GUIDOrderDetail, QtyShipped) VALUES (@Pack, @Detail, 1)", TemplateID, Tracking)
         Dim Second = Sync(TemplateID)
         Notes.AddRange(Second)
         Assert.AreEqual("Complete", Second.Last(), String.Join(vbLf, Notes))
@@ -153,17 +148,38 @@ Public Class ConnectorTests
 
     <Test>
     Public Sub ShopifySyncDownloadsOrdersAndUploads()
-        MakeTemplate("Shopify", "shopify/admin/", "", "secret", "/orders/order", "line-items/line-item",
-                     "order-number", "id", "created-at", "sku", "quantity", "price", "id")
+        MakeTemplate("Shopify", "shopify/admin/", "", "secret", Since, Exports)
         Dim Sent = SyncTwice("SHOPIFY", "shopify")
         Assert.IsTrue(Sent.Any(Function(S) S.Contains("inventory_levels")))
         Assert.IsTrue(Sent.Any(Function(S) S.Contains("fulfillments") AndAlso S.Contains("<id type=""integer"">466157049</id>")))
     End Sub
 
+    ''' <summary>
+    ''' A new template starts from the moment it was made: its first sync asks for the orders since
+    ''' then and gets none of the store's older orders; an order placed later comes in on the next sync.
+    ''' </summary>
+    <Test>
+    Public Sub NewTemplateSyncsTheOrdersPlacedSinceItWasMade()
+        MakeTemplate("Shopify", "shopify/admin/", "", "secret", "")
+        Dim Notes = Sync("SHOPIFY")
+        Assert.IsTrue(Notes.Any(Function(N) N.StartsWith("* Downloading orders since ")), String.Join(vbLf, Notes))
+        Assert.AreEqual(0, Count("SELECT COUNT(*) FROM tbOrders WHERE " & TemplateOrders, "SHOPIFY"), String.Join(vbLf, Notes))
+        ' Order 1001 placed again now, as 1099.
+        Dim Placed = IO.Path.Combine(Data, "shopify", "orders", "1099.xml")
+        IO.File.WriteAllText(Placed, IO.File.ReadAllText(IO.Path.Combine(Data, "shopify", "orders", "1001.xml")).Replace("450789469", "450789499").Replace(">1001<", ">1099<").
+                             Replace("2026-12-01T10:15:00-05:00", DateTimeOffset.Now.ToString("yyyy-MM-dd'T'HH:mm:sszzz")))
+        Try
+            Notes = Sync("SHOPIFY")
+        Finally
+            IO.File.Delete(Placed)
+        End Try
+        Assert.AreEqual(1, SyncedOrders("SHOPIFY"), String.Join(vbLf, Notes))
+        Assert.AreEqual(1, Count("SELECT COUNT(*) FROM tbOrders WHERE WebOrderNumber = '1099' AND " & TemplateOrders, "SHOPIFY"), String.Join(vbLf, Notes))
+    End Sub
+
     <Test>
     Public Sub WooCommerceSyncDownloadsOrdersAndUploads()
-        MakeTemplate("WooCommerce", "woocommerce/", "api", "secret", "/root/item", "line_items/item",
-                     "number", "id", "date_created", "sku", "quantity", "price", "id")
+        MakeTemplate("WooCommerce", "woocommerce/", "api", "secret", Since, Exports)
         Dim Sent = SyncTwice("WOOCOMMERCE", "woocommerce")
         Assert.IsTrue(Sent.Any(Function(S) S.Contains("products/batch")))
         Assert.IsTrue(Sent.Any(Function(S) S.StartsWith("PUT") AndAlso S.Contains("completed")))
@@ -171,16 +187,14 @@ Public Class ConnectorTests
 
     <Test>
     Public Sub SparkPaySyncDownloadsOrdersAndUploads()
-        MakeTemplate("SparkPay", ":2/", "", "secret", "/root/orders/item", "items/item",
-                     "id", "id", "ordered_at", "item_number", "quantity", "price", "id")
+        MakeTemplate("SparkPay", ":2/", "", "secret", Since, Exports)
         Dim Sent = SyncTwice("SPARKPAY", "sparkpay")
         Assert.IsTrue(Sent.Any(Function(S) S.Contains("inventory/set")))
     End Sub
 
     <Test>
     Public Sub BigCommerceSyncDownloadsOrdersAndUploads()
-        MakeTemplate("BigcommerceV2", "bigcommerce/", "api", "secret", "/orders/order", "products/product",
-                     "id", "id", "date_created", "sku", "quantity", "base_price", "id", "shipping_addresses/address/id")
+        MakeTemplate("BigcommerceV2", "bigcommerce/", "api", "secret", "", Exports)
         Dim Sent = SyncTwice("BIGCOMMERCEV2", "bigcommerce")
         Assert.IsTrue(Sent.Any(Function(S) S.StartsWith("PUT /bigcommerce/api/v2/products/")))
     End Sub
@@ -191,16 +205,14 @@ Public Class ConnectorTests
     ''' </summary>
     <Test>
     Public Sub ShipStationSyncDownloadsOrders()
-        MakeTemplate("ShipStation", ":1/", "api", "secret", "/root/orders/item", "items/item",
-                     "orderNumber", "orderId", "createDate", "sku", "quantity", "unitPrice", "orderItemId")
+        MakeTemplate("ShipStation", ":1/", "api", "secret", Since)
         Dim Notes = Sync("SHIPSTATION")
-        Assert.AreEqual(2, Count("SELECT COUNT(*) FROM tbOrders WHERE " & WebShopOrders), String.Join(vbLf, Notes))
+        Assert.AreEqual(2, SyncedOrders("SHIPSTATION"), String.Join(vbLf, Notes))
     End Sub
 
     <Test>
     Public Sub MagentoV2SyncDownloadsOrdersAndUploads()
-        MakeTemplate("MagentoV2", "magento2/", "", "secret", "/root/items/item", "items/item",
-                     "increment_id", "entity_id", "created_at", "sku", "qty_ordered", "price", "item_id")
+        MakeTemplate("MagentoV2", "magento2/", "", "secret", "", Exports)
         Dim Sent = SyncTwice("MAGENTOV2", "magento2")
         Assert.IsTrue(Sent.Any(Function(S) S.Contains("/stockItems/")))
         Assert.IsTrue(Sent.Any(Function(S) S.Contains("/comments") AndAlso S.Contains("complete")))
@@ -209,9 +221,7 @@ Public Class ConnectorTests
     ''' <summary>BigCommerce by OAuth (X-Auth-Client and X-Auth-Token) sends stock through the v3 catalogue.</summary>
     <Test>
     Public Sub BigCommerceOAuthSyncUploadsStockThroughV3()
-        MakeTemplate("BigcommerceV2", "bigcommerce/", "client", "secret", "/orders/order", "products/product",
-                     "id", "id", "date_created", "sku", "quantity", "base_price", "id", "shipping_addresses/address/id")
-        Exec("INSERT INTO tbImportTemplateOptions (TemplateID, OptionGroup, [Option], [Value]) VALUES ('BIGCOMMERCEV2', 'Source', 'UseOAuth', 'True')")
+        MakeTemplate("BigcommerceV2", "bigcommerce/", "client", "secret", "", Exports.Concat({"Source|UseOAuth|True"}).ToArray())
         Dim Sent = SyncTwice("BIGCOMMERCEV2", "bigcommerce")
         Assert.IsTrue(Sent.Any(Function(S) S.StartsWith("PUT /bigcommerce/api/v3/catalog/products/")))
     End Sub
@@ -224,10 +234,35 @@ Public Class ConnectorTests
     <TestCase("ShipStation", ":1/", "api", "ShipStation returned an authentication error")>
     <TestCase("MagentoV2", "magento2/", "", "The consumer isn't authorized")>
     Public Sub WrongPasswordIsRefusedByTheStore(FileType As String, Url As String, Username As String, Message As String)
-        MakeTemplate(FileType, Url, Username, "wrong", True, "/*", "*", "*", "*", "*", "*", "*", "*", "*") ' nothing is to come down
+        MakeTemplate(FileType, Url, Username, "wrong", Since)
         Dim Notes = Sync(UCase(FileType))
         Assert.IsTrue(Notes.Any(Function(Note) Note.Contains(Message)), String.Join(vbLf, Notes))
-        Assert.AreEqual(0, Count("SELECT COUNT(*) FROM tbOrders WHERE " & WebShopOrders))
+        Assert.AreEqual(0, Count("SELECT COUNT(*) FROM tbOrders WHERE " & TemplateOrders, UCase(FileType)))
+    End Sub
+
+    ''' <summary>
+    ''' ResetSource on a saved template whose mapping was edited gives back its store type's default
+    ''' tables, source fields and map rows, and the template saves whole.
+    ''' </summary>
+    <Test>
+    Public Sub ResetSourceGivesASavedTemplateItsStoreTypesDefaults()
+        MakeTemplate("MagentoV2", "magento2/", "", "secret", "")
+        Using AppUser = App.OpenUser(CompanyID, Logon, Password, Environment.MachineName, True)
+            Using Session = AppUser.OpenSession()
+                Dim Template = DirectCast(Interop.NewShoppingCartTemplate2(Session, "MAGENTOV2"), ShoppingCartTemplate)
+                Template.TableMapTable.Rows(0)("XPath") = "/changed"
+                Template.ImportSourceFieldsTable.Rows(0).Delete()
+                Template.ImportMapTable.Rows(0).Delete()
+                Template.Update(Session)
+                Template = DirectCast(Interop.NewShoppingCartTemplate2(Session, "MAGENTOV2"), ShoppingCartTemplate)
+                Template.ResetSource(Session, True, True, True, True, True)
+                Template.Update(Session)
+            End Using
+        End Using
+        For Each Table In {"Table", "SourceFields", "Map"}
+            Assert.AreEqual(Count("SELECT COUNT(*) FROM tbImportDefault" & Table & " WHERE FileType = 'MagentoV2'"), Count("SELECT COUNT(*) FROM Import" & Table & " WHERE TemplateID = 'MAGENTOV2' AND Override = 0"), Table)
+            Assert.AreEqual(0, Count("SELECT COUNT(*) FROM Import" & Table & " WHERE TemplateID = 'MAGENTOV2' AND Override = 1"), Table)
+        Next
     End Sub
 
 End Class

@@ -513,6 +513,73 @@ INSERT INTO tbImportDocumentOptions (DocumentID, FileType, OptionGroup, "option"
 INSERT INTO tbImportDefaultNamespace (DocumentID, FileType, SubdocumentID, Prefix, URI)
   SELECT f.DocumentID, f.FileType, s.SubdocumentID, 'a', 'http://www.acctivate.com/xmlschema/' FROM tbImpExpFileType f JOIN tbImpExpSubdocument s ON s.DocumentID = f.DocumentID;
 
+-- The REST stores' defaults: Shopify, WooCommerce, SparkPay, BigcommerceV2, ShipStation, MagentoV2.
+-- Their connectors hand on the store's XML (Shopify, BigCommerce) or its JSON as XML (an object as
+-- root, an array's members as item); ShipStation's orders are a list's items or, by ID, the root.
+-- The buyer is the store's customer: the sync downloads those the orders' WebCustomerID names
+-- (ImportCustomers) and finds or makes each by the store's customer ID, which CustomerID names.
+INSERT INTO tbImportDocumentOptions (DocumentID, FileType, OptionGroup, "option", DefaultValue)
+  SELECT 'web', f, 'Customer', 'ImportCustomers', 'True' FROM unnest(ARRAY['Shopify', 'WooCommerce', 'SparkPay', 'BigcommerceV2', 'ShipStation', 'MagentoV2']) f;
+INSERT INTO tbImportDefaultTable (DocumentID, FileType, SubdocumentID, TableName, XPath)
+  SELECT 'web', f, s, t, (ARRAY[o, l, c])[i] FROM (VALUES ('order', 'tbOrders', 1), ('order', 'tbOrderDetail', 2), ('customer', 'tbCustomer', 3)) AS p (s, t, i),
+    unnest(ARRAY['Shopify', 'WooCommerce', 'SparkPay', 'BigcommerceV2', 'ShipStation', 'MagentoV2'],
+      ARRAY['/orders/order', '/root/item', '/root/orders/item', '/orders/order', '//*[orderKey]', '/root/items/item'],
+      ARRAY['line-items/line-item', 'line_items/item', 'items/item', 'products/product', 'items/item', 'items/item'],
+      ARRAY['/customer', '/root/item', '/root/customers/item', '/customers/customer', '/root', '/root/items/item']) AS v (f, o, l, c);
+-- Each field's select in Shopify, WooCommerce, SparkPay, BigcommerceV2, ShipStation and MagentoV2.
+INSERT INTO tbImportDefaultSourceFields (DocumentID, FileType, SubdocumentID, Name, Match, "select", Active)
+  SELECT 'web', t.FileType, t.SubdocumentID, n, CASE WHEN n LIKE 'tbOrderDetail.%' THEN o.XPath || '/' || t.XPath ELSE t.XPath END, x, 1
+  FROM (VALUES
+    ('tbOrders.WebOrderNumber', 'order-number', 'number', 'id', 'id', 'orderNumber', 'increment_id'),
+    ('tbOrders.WebOrderID', 'id', 'id', 'id', 'id', 'orderId', 'entity_id'),
+    ('tbOrders.OrderDate', 'created-at', 'date_created', 'ordered_at', 'date_created', 'createDate', 'created_at'),
+    ('tbOrders.WebCustomerID', 'customer/id', 'customer_id', 'customer_id', 'customer_id', 'customerId', 'customer_id'),
+    ('tbOrders.CustomerID', 'customer/id', 'customer_id', 'customer_id', 'customer_id', 'customerId', 'customer_id'),
+    ('tbOrders.ShipToAttention', 'a:Split(normalize-space(concat(shipping-address/first-name, " ", shipping-address/last-name)), "")',
+      'a:Split(normalize-space(concat(shipping/first_name, " ", shipping/last_name)), "")',
+      'a:Split(normalize-space(concat(addresses/item[id = ../../order_shipping_address_id]/first_name, " ", addresses/item[id = ../../order_shipping_address_id]/last_name)), "")',
+      'a:Split(normalize-space(concat(shipping_addresses/address/first_name, " ", shipping_addresses/address/last_name)), "")', 'shipTo/name',
+      'a:Split(normalize-space(concat(extension_attributes/shipping_assignments/item/shipping/address/firstname, " ", extension_attributes/shipping_assignments/item/shipping/address/lastname)), "")'),
+    ('tbOrders.ShipToAddress1', 'shipping-address/address1', 'shipping/address_1', 'addresses/item[id = ../../order_shipping_address_id]/address_line_1',
+      'shipping_addresses/address/street_1', 'shipTo/street1', 'extension_attributes/shipping_assignments/item/shipping/address/street/item[1]'),
+    ('tbOrders.ShipToAddress2', 'shipping-address/address2', 'shipping/address_2', 'addresses/item[id = ../../order_shipping_address_id]/address_line_2',
+      'shipping_addresses/address/street_2', 'shipTo/street2', 'extension_attributes/shipping_assignments/item/shipping/address/street/item[2]'),
+    ('tbOrders.ShipToCity', 'shipping-address/city', 'shipping/city', 'addresses/item[id = ../../order_shipping_address_id]/city',
+      'shipping_addresses/address/city', 'shipTo/city', 'extension_attributes/shipping_assignments/item/shipping/address/city'),
+    ('tbOrders.ShipToState', 'shipping-address/province-code', 'shipping/state', 'addresses/item[id = ../../order_shipping_address_id]/state',
+      'shipping_addresses/address/state', 'shipTo/state', 'extension_attributes/shipping_assignments/item/shipping/address/region_code'),
+    ('tbOrders.ShipToZip', 'shipping-address/zip', 'shipping/postcode', 'addresses/item[id = ../../order_shipping_address_id]/postal_code',
+      'shipping_addresses/address/zip', 'shipTo/postalCode', 'extension_attributes/shipping_assignments/item/shipping/address/postcode'),
+    ('tbOrders.ShipToCountry', 'shipping-address/country-code', 'shipping/country', 'addresses/item[id = ../../order_shipping_address_id]/country',
+      'shipping_addresses/address/country_iso2', 'shipTo/country', 'extension_attributes/shipping_assignments/item/shipping/address/country_id'),
+    -- BigCommerce ships a package to the order address that Reference2 keeps.
+    ('tbOrders.Reference2', NULL, NULL, NULL, 'shipping_addresses/address/id', NULL, NULL),
+    ('tbOrderDetail.VendorProductID', 'sku', 'sku', 'item_number', 'sku', 'sku', 'sku'),
+    ('tbOrderDetail.DisplayQtyOrdered', 'quantity', 'quantity', 'quantity', 'quantity', 'quantity', 'qty_ordered'),
+    ('tbOrderDetail.DisplayPrice', 'price', 'price', 'price', 'base_price', 'unitPrice', 'price'),
+    ('tbOrderDetail.LineID', 'id', 'id', 'id', 'id', 'orderItemId', 'item_id'),
+    ('tbCustomer.WebCustomerID', 'id', 'id', 'id', 'id', 'customerId', 'id'),
+    ('tbCustomer.CustId', 'id', 'id', 'id', 'id', 'customerId', 'id'),
+    ('tbCustomer.CompanyName', 'a:Split(normalize-space(concat(first-name, " ", last-name)), "")', 'a:Split(normalize-space(concat(first_name, " ", last_name)), "")',
+      'a:Split(normalize-space(concat(first_name, " ", last_name)), "")', 'a:Split(normalize-space(concat(first_name, " ", last_name)), "")', 'name',
+      'a:Split(normalize-space(concat(firstname, " ", lastname)), "")'),
+    ('tbCustomer.FirstName', 'first-name', 'first_name', 'first_name', 'first_name', NULL, 'firstname'),
+    ('tbCustomer.LastName', 'last-name', 'last_name', 'last_name', 'last_name', NULL, 'lastname'),
+    ('tbCustomer.Email', 'email', 'email', 'email', 'email', 'email', 'email'),
+    ('tbCustomer.Phone', 'default-address/phone', 'billing/phone', 'phone_number', 'phone', 'phone', 'addresses/item[1]/telephone'),
+    ('tbCustomer.Address', 'default-address/address1', 'billing/address_1', 'addresses/item[1]/address_line_1', 'addresses/address[1]/street_1', 'street1', 'addresses/item[1]/street/item[1]'),
+    ('tbCustomer.City', 'default-address/city', 'billing/city', 'addresses/item[1]/city', 'addresses/address[1]/city', 'city', 'addresses/item[1]/city'),
+    ('tbCustomer.State', 'default-address/province-code', 'billing/state', 'addresses/item[1]/state', 'addresses/address[1]/state', 'state', 'addresses/item[1]/region/region_code'),
+    ('tbCustomer.Zip', 'default-address/zip', 'billing/postcode', 'addresses/item[1]/postal_code', 'addresses/address[1]/zip', 'postalCode', 'addresses/item[1]/postcode'),
+    ('tbCustomer.Country', 'default-address/country-code', 'billing/country', 'addresses/item[1]/country', 'addresses/address[1]/country_iso2', 'countryCode', 'addresses/item[1]/country_id')
+  ) AS v (n, a, b, c, d, e, f),
+    unnest(ARRAY['Shopify', 'WooCommerce', 'SparkPay', 'BigcommerceV2', 'ShipStation', 'MagentoV2'], ARRAY[a, b, c, d, e, f]) AS s (FileType, x),
+    tbImportDefaultTable t, tbImportDefaultTable o
+  WHERE x IS NOT NULL AND t.FileType = s.FileType AND t.TableName = split_part(n, '.', 1) AND o.FileType = s.FileType AND o.TableName = 'tbOrders';
+INSERT INTO tbImportDefaultMap (DocumentID, FileType, SubdocumentID, SourceField, Destination)
+  SELECT DocumentID, FileType, SubdocumentID, Name, Name FROM tbImportDefaultSourceFields
+  WHERE FileType IN ('Shopify', 'WooCommerce', 'SparkPay', 'BigcommerceV2', 'ShipStation', 'MagentoV2');
+
 -- Import*: a template's rows as the verbose sync log lists them (Utilities.GenerateTemplateSummary);
 -- Override is 1 for a row that the defaults of the template's document and store type do not
 -- hold as it is (added or changed), else 0.
