@@ -517,13 +517,16 @@ INSERT INTO tbImportDocumentOptions (DocumentID, FileType, OptionGroup, "option"
 INSERT INTO tbImportDefaultNamespace (DocumentID, FileType, SubdocumentID, Prefix, URI)
   SELECT f.DocumentID, f.FileType, s.SubdocumentID, 'a', 'http://www.acctivate.com/xmlschema/' FROM tbImpExpFileType f JOIN tbImpExpSubdocument s ON s.DocumentID = f.DocumentID;
 
+-- The stores whose connectors download the customers that their orders name import them.
+INSERT INTO tbImportDocumentOptions (DocumentID, FileType, OptionGroup, "option", DefaultValue)
+  SELECT 'web', f, 'Customer', 'ImportCustomers', 'True' FROM unnest(ARRAY['Shopify', 'WooCommerce', 'SparkPay', 'BigcommerceV2', 'ShipStation', 'MagentoV2',
+    'Volusion', 'CoreCommerce', 'Magento', 'BigCommerce', 'AspDotNetStorefront', '3dcart', 'Znode']) f;
+
 -- The REST stores' defaults: Shopify, WooCommerce, SparkPay, BigcommerceV2, ShipStation, MagentoV2.
 -- Their connectors hand on the store's XML (Shopify, BigCommerce) or its JSON as XML (an object as
 -- root, an array's members as item); ShipStation's orders are a list's items or, by ID, the root.
 -- The buyer is the store's customer: the sync downloads those the orders' WebCustomerID names
 -- (ImportCustomers) and finds or makes each by the store's customer ID, which CustomerID names.
-INSERT INTO tbImportDocumentOptions (DocumentID, FileType, OptionGroup, "option", DefaultValue)
-  SELECT 'web', f, 'Customer', 'ImportCustomers', 'True' FROM unnest(ARRAY['Shopify', 'WooCommerce', 'SparkPay', 'BigcommerceV2', 'ShipStation', 'MagentoV2']) f;
 INSERT INTO tbImportDefaultTable (DocumentID, FileType, SubdocumentID, TableName, XPath)
   SELECT 'web', f, s, t, (ARRAY[o, l, c])[i] FROM (VALUES ('order', 'tbOrders', 1), ('order', 'tbOrderDetail', 2), ('customer', 'tbCustomer', 3)) AS p (s, t, i),
     unnest(ARRAY['Shopify', 'WooCommerce', 'SparkPay', 'BigcommerceV2', 'ShipStation', 'MagentoV2'],
@@ -581,21 +584,37 @@ INSERT INTO tbImportDefaultSourceFields (DocumentID, FileType, SubdocumentID, Na
     tbImportDefaultTable t, tbImportDefaultTable o
   WHERE x IS NOT NULL AND t.FileType = s.FileType AND t.TableName = split_part(n, '.', 1) AND o.FileType = s.FileType AND o.TableName = 'tbOrders';
 
--- The XML stores' defaults (1): Volusion, CoreCommerce, Overstock, Ebay, Amazon, on the XML their connectors write (a line's node relative to its order's).
--- An order names the customer downloaded with it (Volusion, CoreCommerce), else its buyer, an existing customer; Amazon's item price is the line's.
+-- The XML stores' defaults: Volusion, CoreCommerce, Overstock, Ebay, Amazon, Magento, BigCommerce (xml.php),
+-- AspDotNetStorefront, 3dcart, Znode, ChannelAdvisor, Native, on the XML their connectors hand to the mapping (a line's
+-- node relative to its order's). An order names the customer downloaded with it by the store's customer ID, else
+-- (Overstock, Ebay, Amazon) its buyer, an existing customer; Amazon's item price is the line's. ChannelAdvisor's code
+-- fixes only its order node and ID, Native's only its namespace. BigCommerce numbers its orders from 100, and its
+-- connector asks for one number after another.
+INSERT INTO tbImportDefaultOptions (DocumentID, FileType, OptionGroup, "option", DefaultValue) VALUES ('web', 'BigCommerce', 'Source', 'LastOrder', '99');
 INSERT INTO tbImportDefaultNamespace (DocumentID, FileType, SubdocumentID, Prefix, URI) VALUES ('web', 'Overstock', 'order', 'o', 'http://www.overstock.com/shoppingApi'),
-  ('web', 'Ebay', 'order', 'e', 'urn:ebay:apis:eBLBaseComponents'), ('web', 'Amazon', 'order', 'm', 'https://mws.amazonservices.com/Orders/2013-09-01');
-INSERT INTO tbImportDocumentOptions (DocumentID, FileType, OptionGroup, "option", DefaultValue)
-  SELECT 'web', f, 'Customer', 'ImportCustomers', 'True' FROM unnest(ARRAY['Volusion', 'CoreCommerce']) f;
-INSERT INTO tbImportDefaultTable (DocumentID, FileType, SubdocumentID, TableName, XPath) VALUES
-  ('web', 'Volusion', 'order', 'tbOrders', '/xmldata/Orders'), ('web', 'Volusion', 'order', 'tbOrderDetail', 'OrderDetails'),
-  ('web', 'Volusion', 'customer', 'tbCustomer', '/xmldata/Customers'), ('web', 'CoreCommerce', 'order', 'tbOrders', '/Response/List/Order'),
-  ('web', 'CoreCommerce', 'order', 'tbOrderDetail', 'Items/Item'), ('web', 'CoreCommerce', 'customer', 'tbCustomer', '/Response/List/Customer'),
-  ('web', 'Overstock', 'order', 'tbOrders', '/o:Result/o:GetOrders2Response/o:Order'), ('web', 'Overstock', 'order', 'tbOrderDetail', 'o:InvoiceLines/o:InvoiceLine'),
-  ('web', 'Ebay', 'order', 'tbOrders', '/e:GetOrdersResponse/e:OrderArray/e:Order'), ('web', 'Ebay', 'order', 'tbOrderDetail', 'e:TransactionArray/e:Transaction'),
-  ('web', 'Amazon', 'order', 'tbOrders', '/m:Orders/m:Order'), ('web', 'Amazon', 'order', 'tbOrderDetail', 'm:OrderItems/m:OrderItem');
+  ('web', 'Ebay', 'order', 'e', 'urn:ebay:apis:eBLBaseComponents'), ('web', 'Amazon', 'order', 'm', 'https://mws.amazonservices.com/Orders/2013-09-01'),
+  ('web', 'ChannelAdvisor', 'order', 'soap', 'http://schemas.xmlsoap.org/soap/envelope/'),
+  ('web', 'ChannelAdvisor', 'order', 'ns1', 'http://api.channeladvisor.com/webservices/'),
+  ('web', 'ChannelAdvisor', 'order', 'q1', 'http://api.channeladvisor.com/datacontracts/orders'),
+  ('web', 'Native', 'order', 'n', 'http://www.jaltalor.com/xmlschema/'), ('web', 'Native', 'customer', 'n', 'http://www.jaltalor.com/xmlschema/');
+INSERT INTO tbImportDefaultTable (DocumentID, FileType, SubdocumentID, TableName, XPath) SELECT 'web', f, s, t, x FROM (VALUES
+  ('Volusion', 'order', 'tbOrders', '/xmldata/Orders'), ('Volusion', 'order', 'tbOrderDetail', 'OrderDetails'),
+  ('Volusion', 'customer', 'tbCustomer', '/xmldata/Customers'), ('CoreCommerce', 'order', 'tbOrders', '/Response/List/Order'),
+  ('CoreCommerce', 'order', 'tbOrderDetail', 'Items/Item'), ('CoreCommerce', 'customer', 'tbCustomer', '/Response/List/Customer'),
+  ('Overstock', 'order', 'tbOrders', '/o:Result/o:GetOrders2Response/o:Order'), ('Overstock', 'order', 'tbOrderDetail', 'o:InvoiceLines/o:InvoiceLine'),
+  ('Ebay', 'order', 'tbOrders', '/e:GetOrdersResponse/e:OrderArray/e:Order'), ('Ebay', 'order', 'tbOrderDetail', 'e:TransactionArray/e:Transaction'),
+  ('Amazon', 'order', 'tbOrders', '/m:Orders/m:Order'), ('Amazon', 'order', 'tbOrderDetail', 'm:OrderItems/m:OrderItem'),
+  ('Magento', 'order', 'tbOrders', '/array/value'), ('Magento', 'order', 'tbOrderDetail', 'items/array/value'), ('Magento', 'customer', 'tbCustomer', '/array/value'),
+  ('BigCommerce', 'order', 'tbOrders', '/response/data/order'), ('BigCommerce', 'order', 'tbOrderDetail', 'products/product'),
+  ('BigCommerce', 'customer', 'tbCustomer', '/response/data/customer'),
+  ('AspDotNetStorefront', 'order', 'tbOrders', '/AspDotNetStorefrontImportResult/Get/Order'), ('AspDotNetStorefront', 'order', 'tbOrderDetail', 'OrderItems/Item'),
+  ('AspDotNetStorefront', 'customer', 'tbCustomer', '/AspDotNetStorefrontImportResult/Get/Customer'),
+  ('3dcart', 'order', 'tbOrders', '//GetOrdersResponse/Order'), ('3dcart', 'order', 'tbOrderDetail', 'ShoppingCart/Item'),
+  ('3dcart', 'customer', 'tbCustomer', '//GetCustomersResponse/Customer'),
+  ('Znode', 'order', 'tbOrders', '/Orders/Order'), ('Znode', 'order', 'tbOrderDetail', 'OrderLine'), ('Znode', 'customer', 'tbCustomer', '/Customer'),
+  ('ChannelAdvisor', 'order', 'tbOrders', '/soap:Envelope/soap:Body/ns1:GetOrderListResponse/ns1:GetOrderListResult/ns1:ResultData/ns1:OrderResponseItem')) AS v (f, s, t, x);
 INSERT INTO tbImportDefaultSourceFields (DocumentID, FileType, SubdocumentID, Name, Match, "select", Active)
-  SELECT 'web', f.FileType, t.SubdocumentID, f.Name, COALESCE(o.XPath || '/', '') || t.XPath, f.s, 1 FROM (VALUES
+  SELECT 'web', v.f, t.SubdocumentID, v.n, CASE WHEN t.TableName = 'tbOrderDetail' THEN o.XPath || '/' || t.XPath ELSE t.XPath END, v.x, 1 FROM (VALUES
     ('Volusion', 'tbOrders.WebOrderNumber', 'OrderID'), ('Volusion', 'tbOrders.WebOrderID', 'OrderID'), ('Volusion', 'tbOrders.OrderDate', 'OrderDate'),
     ('Volusion', 'tbOrders.CustomerID', 'CustomerID'), ('Volusion', 'tbOrders.WebCustomerID', 'CustomerID'),
     ('Volusion', 'tbOrders.ShipToAttention', 'a:Split(concat(ShipFirstName, '' '', ShipLastName), ''|'')'), ('Volusion', 'tbOrders.ShipToAddress1', 'ShipAddress1'),
@@ -633,34 +652,7 @@ INSERT INTO tbImportDefaultSourceFields (DocumentID, FileType, SubdocumentID, Na
     ('Amazon', 'tbOrders.ShipToState', 'm:ShippingAddress/m:StateOrRegion'), ('Amazon', 'tbOrders.ShipToZip', 'm:ShippingAddress/m:PostalCode'),
     ('Amazon', 'tbOrders.ShipToCountry', 'm:ShippingAddress/m:CountryCode'), ('Amazon', 'tbOrderDetail.VendorProductID', 'm:SellerSKU'),
     ('Amazon', 'tbOrderDetail.DisplayQtyOrdered', 'm:QuantityOrdered'), ('Amazon', 'tbOrderDetail.DisplayPrice', 'a:Split(string(m:ItemPrice/m:Amount div m:QuantityOrdered), ''|'')'),
-    ('Amazon', 'tbOrderDetail.LineID', 'm:OrderItemId')) AS f (FileType, Name, s)
-  JOIN tbImportDefaultTable t ON t.DocumentID = 'web' AND t.FileType = f.FileType AND t.TableName = split_part(f.Name, '.', 1)
-  LEFT JOIN tbImportDefaultTable o ON o.DocumentID = 'web' AND o.FileType = f.FileType AND o.TableName = 'tbOrders' AND t.TableName = 'tbOrderDetail';
-
--- The XML stores' defaults (2): Magento, BigCommerce (xml.php), AspDotNetStorefront, 3dcart, Znode, ChannelAdvisor, Native,
--- on the XML their connectors hand to the mapping (a line's node relative to its order's); an order names the customer
--- downloaded with it by the store's customer ID. ChannelAdvisor's code fixes only its order node and ID, Native's only its
--- namespace. BigCommerce numbers its orders from 100, and its connector asks for one number after another.
-INSERT INTO tbImportDocumentOptions (DocumentID, FileType, OptionGroup, "option", DefaultValue)
-  SELECT 'web', f, 'Customer', 'ImportCustomers', 'True' FROM unnest(ARRAY['Magento', 'BigCommerce', 'AspDotNetStorefront', '3dcart', 'Znode']) f;
-INSERT INTO tbImportDefaultOptions (DocumentID, FileType, OptionGroup, "option", DefaultValue) VALUES ('web', 'BigCommerce', 'Source', 'LastOrder', '99');
-INSERT INTO tbImportDefaultNamespace (DocumentID, FileType, SubdocumentID, Prefix, URI) VALUES
-  ('web', 'ChannelAdvisor', 'order', 'soap', 'http://schemas.xmlsoap.org/soap/envelope/'),
-  ('web', 'ChannelAdvisor', 'order', 'ns1', 'http://api.channeladvisor.com/webservices/'),
-  ('web', 'ChannelAdvisor', 'order', 'q1', 'http://api.channeladvisor.com/datacontracts/orders'),
-  ('web', 'Native', 'order', 'n', 'http://www.jaltalor.com/xmlschema/'), ('web', 'Native', 'customer', 'n', 'http://www.jaltalor.com/xmlschema/');
-INSERT INTO tbImportDefaultTable (DocumentID, FileType, SubdocumentID, TableName, XPath) SELECT 'web', f, s, t, x FROM (VALUES
-  ('Magento', 'order', 'tbOrders', '/array/value'), ('Magento', 'order', 'tbOrderDetail', 'items/array/value'), ('Magento', 'customer', 'tbCustomer', '/array/value'),
-  ('BigCommerce', 'order', 'tbOrders', '/response/data/order'), ('BigCommerce', 'order', 'tbOrderDetail', 'products/product'),
-  ('BigCommerce', 'customer', 'tbCustomer', '/response/data/customer'),
-  ('AspDotNetStorefront', 'order', 'tbOrders', '/AspDotNetStorefrontImportResult/Get/Order'), ('AspDotNetStorefront', 'order', 'tbOrderDetail', 'OrderItems/Item'),
-  ('AspDotNetStorefront', 'customer', 'tbCustomer', '/AspDotNetStorefrontImportResult/Get/Customer'),
-  ('3dcart', 'order', 'tbOrders', '//GetOrdersResponse/Order'), ('3dcart', 'order', 'tbOrderDetail', 'ShoppingCart/Item'),
-  ('3dcart', 'customer', 'tbCustomer', '//GetCustomersResponse/Customer'),
-  ('Znode', 'order', 'tbOrders', '/Orders/Order'), ('Znode', 'order', 'tbOrderDetail', 'OrderLine'), ('Znode', 'customer', 'tbCustomer', '/Customer'),
-  ('ChannelAdvisor', 'order', 'tbOrders', '/soap:Envelope/soap:Body/ns1:GetOrderListResponse/ns1:GetOrderListResult/ns1:ResultData/ns1:OrderResponseItem')) AS v (f, s, t, x);
-INSERT INTO tbImportDefaultSourceFields (DocumentID, FileType, SubdocumentID, Name, Match, "select", Active)
-  SELECT 'web', v.f, t.SubdocumentID, v.n, CASE WHEN t.TableName = 'tbOrderDetail' THEN o.XPath || '/' || t.XPath ELSE t.XPath END, v.x, 1 FROM (VALUES
+    ('Amazon', 'tbOrderDetail.LineID', 'm:OrderItemId'),
     ('Magento', 'tbOrders.WebOrderNumber', 'increment_id'), ('Magento', 'tbOrders.WebOrderID', 'order_id'), ('Magento', 'tbOrders.OrderDate', 'created_at'),
     ('Magento', 'tbOrders.CustomerID', 'customer_id'), ('Magento', 'tbOrders.WebCustomerID', 'customer_id'),
     ('Magento', 'tbOrders.ShipToAttention', 'a:Split(concat(shipping_address/firstname, '' '', shipping_address/lastname), ''|'')'),
