@@ -109,6 +109,7 @@ Public Class ConnectorTests
             Do While Job.Running AndAlso Now < Until
                 Threading.Thread.Sleep(100)
             Loop
+            Assert.IsFalse(Job.Running)
             Dim Notes As New List(Of String)
             For i = 0 To Job.LogRowCount - 1
                 Dim Time As Date, Line As String = "", Note As String = "", Type As Integer, Ex As Exception = Nothing

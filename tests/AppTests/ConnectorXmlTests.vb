@@ -1,4 +1,3 @@
-Imports System.Data.SqlClient
 Imports ACCTivateApp.ACCTivate
 Imports ACCTivateApp.ACCTivate.DataExchange
 Imports ACCTivateApp.ACCTivateAppInterfaces
@@ -10,12 +9,9 @@ Imports ACCTivateApp.ACCTivateAppInterfaces
 <TestFixture>
 Public Class ConnectorXmlTests
 
-    Private Const CompanyID As String = "TEST"
-    Private Const Logon As String = "CXT"
-    Private Const Password As String = "pw3"
     Private Const StorePassword As String = "secret"
-    Private Interop As ComInterop
-    Private App As Application
+    ' The company, the template a user makes and the sync run are ConnectorTests'.
+    Private ReadOnly Connectors As New ConnectorTests
     Private ReadOnly Port As String = If(Environment.GetEnvironmentVariable("STORESERVER_PORT"), "8091")
     Private ReadOnly Uploads As String = If(Environment.GetEnvironmentVariable("STORESERVER_UPLOADS"), IO.Path.Combine(IO.Path.GetTempPath(), "storeserver-uploads"))
     Private ReadOnly Data As String = If(Environment.GetEnvironmentVariable("STORESERVER_DATA"), IO.Path.Combine(IO.Path.GetTempPath(), "storeserver-data"))
@@ -26,10 +22,8 @@ Public Class ConnectorXmlTests
         ' The 3dcart web service of app.config, on this run's port of the store stand-in.
         Dim Settings = LoadSettings()
         Settings("ThreeDCartServiceURL") = (New UriBuilder(CStr(Settings("ThreeDCartServiceURL"))) With {.Port = CInt(Port)}).ToString()
-        Interop = New ComInterop
-        App = Interop.NewApplication2(Interop.NewApplicationConfiguration3("Acctivate", "1.0", MakeInstallationFolder("ConnectorXmlTests", CompanyID)), ENAllocApplicationLicense.ALLOCATION)
-        AddUser(App, CompanyID, Logon, Password)
-        Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
+        Connectors.MakeCompany()
+        Using Cn = Connectors.App.OpenCompanyConnectionInformation(ConnectorTests.CompanyID).OpenDBConnectionADODotNet()
             ' The customers that the syncs of the stores with a customer download make, and the buyers of
             ' the other stores' orders, by the IDs that the templates map.
             Exec(Cn, "DELETE FROM tbCustomer WHERE CustId IN ('91', '92', '93', '55', '56', '11', '12', '7', '8')")
@@ -45,59 +39,23 @@ Public Class ConnectorXmlTests
 
     <OneTimeTearDown>
     Public Sub CloseApplication()
-        If App IsNot Nothing Then App.Close()
+        Connectors.CloseApplication()
     End Sub
 
     ''' <summary>
     ''' Makes a new template of a store type as a user does (its store type's defaults, the URL,
     ''' account and the options given as "Group|Option|Value"), runs a sync from the start and
-    ''' returns its log. The template ID is the store's name (its first 15 letters, all a template ID holds).
+    ''' returns its log. The template ID is the store type's (its first 15 letters, all a template ID holds).
     ''' </summary>
     Public Function Sync(FileType As String, UrlPath As String, Secret As String, ParamArray Options() As String) As List(Of String)
-        Dim TemplateID = UCase(Left(UrlPath.Split("/"c)(0), 15))
         Started = Date.Now
-        Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
-            Exec(Cn, "DELETE FROM tbOrderDetail WHERE GUIDOrder IN (SELECT GUIDOrder FROM tbOrders WHERE GUIDTemplate IN (SELECT GUIDTemplate FROM tbImport WHERE TemplateID = @p0))", TemplateID)
-            Exec(Cn, "DELETE FROM tbOrders WHERE GUIDTemplate IN (SELECT GUIDTemplate FROM tbImport WHERE TemplateID = @p0)", TemplateID)
-            For Each Table In {"tbImport", "tbImportSourceFile", "tbImportSourceFields", "tbImportTemplateOptions", "tbImportMap", "tbImportNamespace", "tbImportTable"}
-                Exec(Cn, "DELETE FROM " & Table & " WHERE TemplateID = @p0", TemplateID)
-            Next
-        End Using
-        Using AppUser = App.OpenUser(CompanyID, Logon, Password, Environment.MachineName, True)
-            Using Session = AppUser.OpenSession()
-                Dim Template = Interop.NewShoppingCartTemplate(Session, TemplateID, "web")
-                Template.SetSource(Session, FileType)
-                Template.Url = "http://127.0.0.1:" & Port & "/" & UrlPath
-                Template.Username = "api"
-                Template.Password = Secret
-                For Each OptionRow In {"Inventory|ExportInventory|True", "Shipment|ExportShipments|True", "Order|ExportStatusChanges|True"}.Concat(Options)
-                    Dim Parts = OptionRow.Split({"|"c}, 3)
-                    Template.SetOption(Parts(0), Parts(1), Parts(2))
-                Next
-                Template.Update(Session)
-            End Using
-        End Using
-        Return RunSync(TemplateID)
+        Connectors.MakeTemplate(FileType, UrlPath, "api", Secret, "", {"Inventory|ExportInventory|True", "Shipment|ExportShipments|True", "Order|ExportStatusChanges|True"}.Concat(Options).ToArray())
+        Return RunSync(UCase(Left(FileType, 15)))
     End Function
 
     ''' <summary>Runs a sync of a template from the start, as the host's sync window does, and returns its log.</summary>
     Public Function RunSync(TemplateID As String) As List(Of String)
-        Using AppUser = App.OpenUser(CompanyID, Logon, Password, Environment.MachineName, True)
-            Dim Job = DirectCast(Interop.NewWebShoppingCartSync3(AppUser, TemplateID), WebShoppingCartSync)
-            Job.StartSync()
-            Dim Until = Now.AddMinutes(2)
-            Do While Job.Running AndAlso Now < Until
-                Threading.Thread.Sleep(100)
-            Loop
-            Assert.IsFalse(Job.Running)
-            Dim Notes As New List(Of String)
-            For i = 0 To Job.LogRowCount - 1
-                Dim Time As Date, Line As String = "", Note As String = "", Type As Integer, Ex As Exception = Nothing
-                Job.GetLogRow(i, Time, Line, Note, Type, Ex)
-                Notes.Add(Note & If(Ex Is Nothing, "", " " & Ex.ToString()))
-            Next
-            Return Notes
-        End Using
+        Return Connectors.Sync(TemplateID)
     End Function
 
     ''' <summary>
@@ -105,7 +63,7 @@ Public Class ConnectorXmlTests
     ''' again, so the shipment and the status change go up; returns the log of that sync.
     ''' </summary>
     Private Function ShipFirstOrder(Store As String) As List(Of String)
-        Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
+        Using Cn = Connectors.App.OpenCompanyConnectionInformation(ConnectorTests.CompanyID).OpenDBConnectionADODotNet()
             Dim GUIDShipment = Guid.NewGuid()
             Exec(Cn, "INSERT INTO tbShipment (GUIDShipment, ShipmentNumber, ShipmentStatus, ShipmentDate, Carrier) VALUES (@p0, 1, 'S', GETDATE(), 'UPS')", GUIDShipment)
             Exec(Cn, "INSERT INTO tbShipmentOrder (GUIDShipmentOrder, GUIDShipment, GUIDOrder) SELECT TOP 1 NEWID(), @p0, o.GUIDOrder FROM tbOrders o INNER JOIN tbImport i ON i.GUIDTemplate = o.GUIDTemplate WHERE i.TemplateID = @p1 ORDER BY o.WebOrderNumber", GUIDShipment, UCase(Left(Store, 15)))
@@ -124,12 +82,7 @@ Public Class ConnectorXmlTests
     End Sub
 
     Public Function OrderCount(Store As String) As Integer
-        Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
-            Using Cmd As New SqlCommand("SELECT COUNT(*) FROM tbOrders o INNER JOIN tbImport i ON i.GUIDTemplate = o.GUIDTemplate WHERE i.TemplateID = @p0", Cn)
-                Cmd.Parameters.AddWithValue("@p0", UCase(Left(Store, 15)))
-                Return CInt(Cmd.ExecuteScalar())
-            End Using
-        End Using
+        Return Connectors.Count("SELECT COUNT(*) FROM tbOrders WHERE " & ConnectorTests.TemplateOrders, UCase(Left(Store, 15)))
     End Function
 
     ''' <summary>The uploads that the stand-in recorded for a store since the test's template was made, as text.</summary>
@@ -150,7 +103,7 @@ Public Class ConnectorXmlTests
         IO.File.WriteAllText(IO.Path.Combine(Folder, "Customers", "93.xml"), IO.File.ReadAllText(IO.Path.Combine(Folder, "Customers", "92.xml")).Replace("92", "93").Replace("Bo<", "Cy<"))
         Notes = ShipFirstOrder("volusion")
         StringAssert.Contains("1Z999", Uploaded("volusion"), String.Join(vbLf, Notes))
-        Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
+        Using Cn = Connectors.App.OpenCompanyConnectionInformation(ConnectorTests.CompanyID).OpenDBConnectionADODotNet()
             Assert.AreEqual(1, CInt(Scalar(Cn, "SELECT COUNT(*) FROM tbOrders o INNER JOIN tbOrderDetail d ON d.GUIDOrder = o.GUIDOrder INNER JOIN tbCustomer c ON c.GUIDCustomer = o.GUIDCustomer WHERE o.WebOrderNumber = '5003' AND d.ProductID = 'GADGET-2' AND c.CustId = '93' AND c.CompanyName = 'Cy Diaz'")), String.Join(vbLf, Notes))
         End Using
     End Sub
