@@ -152,6 +152,17 @@ Public Class ConnectorTests
         Dim Sent = SyncTwice("SHOPIFY", "shopify")
         Assert.IsTrue(Sent.Any(Function(S) S.Contains("inventory_levels")))
         Assert.IsTrue(Sent.Any(Function(S) S.Contains("fulfillments") AndAlso S.Contains("<id type=""integer"">466157049</id>")))
+        ' Each order is saved with the amounts that the order screen's Recompute gives it.
+        Using AppUser = App.OpenUser(CompanyID, Logon, Password, Environment.MachineName, True), Session = AppUser.OpenSession(), Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
+            For Each Number In {"1001", "1002"}
+                Dim Order = CType(Interop.NewSalesOrder3(Session, Scalar(Cn, "SELECT GUIDOrder FROM tbOrders WHERE WebOrderNumber = @p1 AND " & TemplateOrders, "SHOPIFY", Number).ToString()), Documents.SalesOrder)
+                Dim Amounts = Function() {Order.SubTotal, Order.TotalAmount, Order.SchedSubTotal}.Concat(Order.SalesOrderDetails.Select(Function(D) CDec(D.Amount))).ToArray()
+                Dim Saved = Amounts()
+                Order.Recompute()
+                Assert.AreEqual(Amounts(), Saved, Number)
+                Assert.Greater(Order.SubTotal, 0D, Number)
+            Next
+        End Using
     End Sub
 
     ''' <summary>

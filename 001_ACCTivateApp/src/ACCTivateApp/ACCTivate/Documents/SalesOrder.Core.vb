@@ -644,6 +644,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
         ''' saved again.
         ''' </summary>
         Public Overridable Sub Update(Optional ByVal serverSide As Boolean = False)
+            If Not mg.MarkedAsDeleted AndAlso (m_OrderedAmountsInvalidated OrElse m_ScheduledAmountsInvalidated) Then Recompute()
             Dim Statements As New ArrayList
             GenerateUpdateStatements(Statements)
             Session.Connections.ExecuteADODotNetCommands(Statements, True)
