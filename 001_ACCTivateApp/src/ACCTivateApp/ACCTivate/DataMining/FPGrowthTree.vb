@@ -588,7 +588,7 @@ Namespace ACCTivateApp.ACCTivate.DataMining
                                                  SortValues(AllGroup, AllGroup, False)
                                                  Dim BothCount As Integer = GetCount(AllGroup)
                                                  If MinSupport <= Support(AllGroup) Then
-                                                     For LeftCount As Integer = MinLeft To MaxLeft
+                                                     For LeftCount As Integer = Math.Max(MinLeft, NumElements - MaxRight) To Math.Min(MaxLeft, NumElements - MinRight)
                                                          Dim ChooseBoth As New Chooser(Of T)(AllGroup.ToArray, LeftCount)
                                                          While ChooseBoth.ComputeNext
                                                              ToList(ChooseBoth, ChooseLeft)
