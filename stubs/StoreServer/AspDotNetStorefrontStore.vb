@@ -1,10 +1,11 @@
 ' Store stand-in: the AspDotNetStorefront import web service (ASMX SOAP 1.1) as the
-' AspDotNetStorefront connector calls it: DoItUsernamePwd with the account and an
-' <AspDotNetStorefrontImport> request. Get Table="Orders" answers the <Order> XML files held in
-' aspdotnetstorefront/Orders/ (Table="Customer" the <Customer> files in Customer/) that meet the
-' DefaultWhereClause (comparisons "Field op value" joined by And) and the Criteria's attributes; a
-' Query answers the catalogue (catalog.xml, in the FOR XML form the connector reads); Transactions
-' (updates) are recorded and answered one by one. Another account gets an <Error>.
+' AspDotNetStorefront connector calls it: DoItUsernamePwd (and DoIt, which ImportOrdersFromXML calls,
+' the same way) with the account and an <AspDotNetStorefrontImport> request. Get Table="Orders"
+' answers the <Order> XML files held in aspdotnetstorefront/Orders/ (Table="Customer" the <Customer>
+' files in Customer/) that meet the DefaultWhereClause (comparisons "Field op value" joined by And)
+' and the Criteria's attributes; a Query answers the catalogue (catalog.xml, in the FOR XML form the
+' connector reads); Transactions (updates) are recorded and answered one by one. Another account
+' gets an <Error>.
 Imports System.Net
 Imports System.Text.RegularExpressions
 Imports System.Xml.Linq
@@ -20,7 +21,7 @@ Public Class AspDotNetStorefrontStore
     End Sub
 
     Public Overrides Sub Handle(Context As HttpListenerContext, RelativePath As String, Body As String)
-        Dim Call_ As XElement = XDocument.Parse(Body).Root.Element(Soap + "Body").Element(Ns + "DoItUsernamePwd")
+        Dim Call_ As XElement = XDocument.Parse(Body).Root.Element(Soap + "Body").Elements().First(Function(E) E.Name = Ns + "DoItUsernamePwd" OrElse E.Name = Ns + "DoIt")
         Dim Result As XElement
         If CStr(Call_.Element(Ns + "AuthenticationEMail")) <> Username OrElse CStr(Call_.Element(Ns + "AuthenticationPassword")) <> Password Then
             Result = New XElement("Error", New XAttribute("Message", "Invalid username or password."))
@@ -41,7 +42,7 @@ Public Class AspDotNetStorefrontStore
             Next
         End If
         Reply(Context, 200, "text/xml; charset=utf-8", New XDocument(New XElement(Soap + "Envelope", New XElement(Soap + "Body",
-            New XElement(Ns + "DoItUsernamePwdResponse", New XElement(Ns + "DoItUsernamePwdResult", Result.ToString()))))).ToString())
+            New XElement(Ns + (Call_.Name.LocalName & "Response"), New XElement(Ns + (Call_.Name.LocalName & "Result"), Result.ToString()))))).ToString())
     End Sub
 
     ''' <summary>True when the record meets every "Field op value" comparison of the clause.</summary>

@@ -191,6 +191,22 @@ Public Class ConnectorXmlTests
         StringAssert.Contains("1Z999", Uploaded("aspdotnetstorefront"), String.Join(vbLf, Notes))
     End Sub
 
+    ' ImportOrdersFromXML asks the store's import web service (DoIt) for its new orders: an order
+    ' flagged new comes back as XML, the others do not; a wrong password gets the store's error.
+    <Test>
+    Public Sub AspDotNetStorefrontGetXmlReturnsTheNewOrders()
+        Dim Folder = IO.Path.Combine(Data, "aspdotnetstorefront", "Orders"), Url = "http://127.0.0.1:" & Port & "/aspdotnetstorefront/"
+        IO.File.WriteAllText(IO.Path.Combine(Folder, "4003.xml"), IO.File.ReadAllText(IO.Path.Combine(Folder, "4002.xml")).Replace(">4002<", ">4003<").Replace("</Order>", "<IsNew>1</IsNew></Order>"))
+        Try
+            Dim Xml = ImportOrdersFromXML.GetXml("AspDotNetStorefront", Url, "api", StorePassword)
+            StringAssert.Contains("<OrderNumber>4003</OrderNumber>", Xml)
+            StringAssert.DoesNotContain("<OrderNumber>4001</OrderNumber>", Xml)
+            StringAssert.StartsWith("<Error Message=""Invalid username or password.""", ImportOrdersFromXML.GetXml("AspDotNetStorefront", Url, "api", "wrong"))
+        Finally
+            IO.File.Delete(IO.Path.Combine(Folder, "4003.xml"))
+        End Try
+    End Sub
+
     ' A wrong account, where the store's refusal takes a path of its own: Overstock's authorization
     ' gate (a new key that waits for the merchant), Magento's XML-RPC fault, the MWS client's
     ' refused signature and the error that 3dcart answers in its result.
