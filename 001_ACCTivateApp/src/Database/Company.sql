@@ -208,6 +208,60 @@ CREATE VIEW PicklistOrder AS
     AND pld.GUIDOrder = plo.GUIDOrder AND COALESCE(pld.QtyPicked, 0) <> 0) THEN 0 ELSE 1 END AS NothingPicked
   FROM tbPicklistOrder plo INNER JOIN tbPicklist pl ON pl.GUIDPicklist = plo.GUIDPicklist;
 
+-- OrderDetail: the order lines with their bin Location (the line's own, else the product's in the
+-- line's warehouse) and the quantities ordered and scheduled in the display unit; OrderDetailLot: the lots picked for them with their order, lot number, expiry,
+-- reference and specification. The handheld's order entry and picking, and the shipping export.
+CREATE VIEW OrderDetail AS
+  SELECT od.*, od.QtyOrdered / COALESCE(NULLIF(od.DisplayUnitFactor, 0), 1) AS DisplayQtyOrdered,
+    od.QtyScheduled / COALESCE(NULLIF(od.DisplayUnitFactor, 0), 1) AS DisplayQtyScheduled,
+    COALESCE(wl.Description, (SELECT pw.Location FROM tbProductWarehouse pw WHERE pw.GUIDProduct = od.GUIDProduct AND pw.GUIDWarehouse = od.GUIDWarehouse LIMIT 1)) AS Location
+  FROM tbOrderDetail od LEFT JOIN tbWHLocation wl ON wl.GUIDWHLocation = od.GUIDWHLocation;
+
+CREATE VIEW OrderDetailLot AS
+  SELECT odl.*, od.GUIDOrder, ls.Number AS LotNumber, ls.ExpirationDate, ls.Reference, ls.Specification
+  FROM tbOrderDetailLot odl INNER JOIN tbOrderDetail od ON od.GUIDOrderDetail = odl.GUIDOrderDetail
+    LEFT JOIN tbINVLotSerial ls ON ls.GUIDINVLotSerial = odl.GUIDINVLotSerial;
+
+-- PicklistDetail: each pick list line with what the desktop's PicklistDetail shows of it: its
+-- order's number and line, the product, and the bin Location (the line's own, else its order
+-- line's); PicklistDetailLot: each lot of a line with its number, expiry, reference and
+-- specification. The handheld picks from these.
+CREATE VIEW PicklistDetail AS
+  SELECT pld.*, o.OrderNumber, od.LineNumber AS OrderLineNumber, od.GUIDProduct, p.ProductID, od.Description, od.Unit, p.UPC,
+    p.InventoryControlType, COALESCE(wl.Description, od.Location) AS Location
+  FROM tbPicklistDetail pld LEFT JOIN tbOrders o ON o.GUIDOrder = pld.GUIDOrder LEFT JOIN OrderDetail od ON od.GUIDOrderDetail = pld.GUIDOrderDetail
+    LEFT JOIN Product p ON p.GUIDProduct = od.GUIDProduct LEFT JOIN tbWHLocation wl ON wl.GUIDWHLocation = pld.GUIDWHLocation;
+
+CREATE VIEW PicklistDetailLot AS
+  SELECT pdl.*, ls.Number AS LotNumber, ls.ExpirationDate, ls.Reference, ls.Specification
+  FROM tbPicklistDetailLot pdl LEFT JOIN tbINVLotSerial ls ON ls.GUIDINVLotSerial = pdl.GUIDINVLotSerial;
+
+-- The order workflow statuses that pick lists set by their GUIDs (Documents/Picklist.vb), with
+-- the codes the pick list and handheld code test: R ready to pick, N not ready, P pick pending, I
+-- pick in progress, D picked, H pick on hold.
+INSERT INTO tbOrderWorkFlowStatus (GUIDOrderWorkFlowStatus, WorkFlowStatus, Description, Abbreviation) VALUES
+  ('B252DE42-8847-4392-9182-4104E6F9AE55', 'R', 'Ready To Pick', 'Ready'), ('FB76FC0A-DAFB-4D9B-BD39-C3870F498ED9', 'N', 'Not Ready To Pick', 'Not Ready'),
+  ('F4F16A1E-1C71-4D42-AE2A-C90F46665EE0', 'P', 'Pick Pending', 'Pending'), ('C805B689-57BD-4386-B122-D460B9D06B25', 'I', 'Pick In Progress', 'Picking'),
+  ('096F7F59-3881-482D-B7E4-11FDEE7ABEBF', 'D', 'Picked', 'Picked'), ('DF58E305-4A71-41DF-A66F-868333C42E7C', 'H', 'Pick On Hold', 'On Hold');
+
+-- fnFindProduct2(ID, GUIDCustomer, XrefType, GUIDLink, MatchAlternateID, GUIDVendor): the products
+-- that a scanned or typed ID names, the best match first by Priority: 1 its product ID; with
+-- MatchAlternateID also 2 its UPC (its own or a UPC alternate ID, leading zeros aside, so that a
+-- GTIN-14 finds a 12-digit UPC) and 3 another alternate ID (of XrefType and GUIDLink when given,
+-- as Product.GetProductRecordADODotNet matches them); 4 the customer's or the vendor's own ID of
+-- the product (tbProductCustomer, tbProductSupplier).
+CREATE FUNCTION fnFindProduct2(ID citext, GUIDCustomer uuid, XrefType citext, GUIDLink uuid, MatchAlternateID integer, GUIDVendor uuid)
+  RETURNS TABLE (GUIDProduct uuid, ProductID citext, Priority integer) LANGUAGE sql STABLE AS $$
+  SELECT p.GUIDProduct, p.ProductID, m.Priority FROM tbProduct p CROSS JOIN LATERAL (
+    SELECT 1 WHERE p.ProductID = fnFindProduct2.ID
+    UNION ALL SELECT 2 WHERE fnFindProduct2.MatchAlternateID <> 0 AND ltrim(p.UPC, '0') = NULLIF(ltrim(fnFindProduct2.ID, '0'), '')
+    UNION ALL SELECT CASE WHEN a.XrefType = 'UPC' THEN 2 ELSE 3 END FROM tbProductAlt a WHERE fnFindProduct2.MatchAlternateID <> 0 AND a.GUIDProduct = p.GUIDProduct
+      AND CASE WHEN a.XrefType = 'UPC' THEN ltrim(a.AltProductID, '0') = NULLIF(ltrim(fnFindProduct2.ID, '0'), '') ELSE a.AltProductID = fnFindProduct2.ID END
+      AND (fnFindProduct2.XrefType IS NULL OR a.XrefType = fnFindProduct2.XrefType) AND (fnFindProduct2.GUIDLink IS NULL OR a.GUIDLink = fnFindProduct2.GUIDLink)
+    UNION ALL SELECT 4 FROM tbProductCustomer c WHERE c.GUIDProduct = p.GUIDProduct AND c.GUIDCustomer = fnFindProduct2.GUIDCustomer AND c.CustomerProductID = fnFindProduct2.ID
+    UNION ALL SELECT 4 FROM tbProductSupplier s WHERE s.GUIDProduct = p.GUIDProduct AND s.GUIDVendor = fnFindProduct2.GUIDVendor AND s.VendorProductID = fnFindProduct2.ID) m (Priority)
+$$;
+
 -- ProductWarehouseSummary: each product's warehouse row with its product and warehouse IDs and
 -- its stock: QtyOnHand from the posted inventory transactions, QtyReserved and QtyBackordered from
 -- the lines of open orders, Available, what is on hand and neither reserved nor backordered, and

@@ -91,13 +91,16 @@ Namespace ACCTivateApp.ACCTivate
 
         ''' <summary>
         ''' A reader on the product's row with the given columns, already moved to that row. The
-        ''' caller closes it.
+        ''' caller closes it. An unknown product is refused (the reader is closed first).
         ''' </summary>
         Public Shared Function FindProductByID(ByVal Session As Session, ByVal ProductID As String, ByVal Columns As String) As SqlDataReader
             Dim Cmd As New SqlCommand("SELECT " & Columns & " FROM tbProduct WHERE ProductID = @ProductID")
             Cmd.Parameters.AddWithValue("@ProductID", ProductID & "")
             Dim Reader As SqlDataReader = Session.Connections.ReturnDataReader(Cmd)
-            Reader.Read()
+            If Not Reader.Read() Then
+                Reader.Close()
+                Throw New ACCTivateWarningException("Could not find product '" & ProductID & "'")
+            End If
             Return Reader
         End Function
 

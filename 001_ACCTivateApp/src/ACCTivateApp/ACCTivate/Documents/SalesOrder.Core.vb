@@ -300,6 +300,11 @@ Namespace ACCTivateApp.ACCTivate.Documents
                 Return Customer.GetCustomerIDFromGUIDCustomer(Session, ToAdoDotNetGuid(mg.GUIDCustomer))
             End Get
             Set(ByVal Value As String)
+                ' Nothing or "" leaves the order without a customer.
+                If Value = "" Then
+                    CustomerPK = ""
+                    Return
+                End If
                 Dim NewGUIDCustomer As Object = Customer.GetGUIDCustomerFromCustomerID(Session, Value)
                 If NewGUIDCustomer Is Nothing Then Throw New ACCTivateWarningException("Unknown customer ID '" & Value & "'")
                 CustomerPK = ToAdodbGuid(NewGUIDCustomer)

@@ -1,0 +1,162 @@
+Imports ACCTivateApp.ACCTivate
+Imports ACCTivateApp.ACCTivate.Documents
+Imports Evvobex.Acctivate.Mobile.BusinessLogic
+
+' The handheld's calls (Mobile.Order, Mobile.Inventory), as its device program makes them, against the
+' SQL Server stand-in (stubs/SqlServer, which .ci/run starts). The setup writes a warehouse, a customer
+' and two stocked products as the company's own screens would.
+<TestFixture>
+Public Class HandheldTests
+
+    Private Const CompanyID As String = "TEST"
+    Private Const Logon As String = "HHT"
+    Private Const Password As String = "pw5"
+    Private Interop As ComInterop
+    Private App As Application
+    Private User As User
+    Private Session As Session
+    Private CustID As String
+    Private WarehouseID As String
+    Private GUIDWarehouse As Guid = Guid.NewGuid()
+    Private Products As New List(Of String)
+
+    <OneTimeSetUp>
+    Public Sub OpenSession()
+        Interop = New ComInterop
+        App = OpenApplication(Interop, MakeInstallationFolder("HandheldTests", CompanyID))
+        AddUser(App, CompanyID, Logon, Password)
+        User = OpenUser(App, CompanyID, Logon, Password)
+        Session = CType(User.OpenSession(), Session)
+        Dim Suffix = Guid.NewGuid().ToString("N").Substring(0, 6)
+        CustID = "HH" & Suffix
+        WarehouseID = "H" & Suffix
+        Exec(Session.Connections.ConnectionADODotNet, "INSERT INTO tbWarehouse (GUIDWarehouse, WarehouseID, Description, MaintainInventory, AllowPicklists, Active) VALUES (@p0, @p1, 'Handheld tests', 1, 1, 1)", GUIDWarehouse, WarehouseID)
+        For Each ID In {"HA" & Suffix, "HB" & Suffix}
+            Dim GUIDProduct = Guid.NewGuid()
+            Exec(Session.Connections.ConnectionADODotNet, "INSERT INTO tbProduct (GUIDProduct, ProductID, Description, MaintainInventoryType, InventoryControlType, Unit, ListPrice, Status) VALUES (@p0, @p1, 'Handheld item', 1, 'S', 'EA', 2, 1);" &
+                 "INSERT INTO tbProductWarehouse (GUIDProduct, GUIDWarehouse, Location, Deleted) VALUES (@p0, @p2, 'A1', 0);" &
+                 "INSERT INTO tbINVTransactionDetail (GUIDINVTransactionDetail, TransactionType, GUIDProduct, ProductID, GUIDWarehouse, Quantity, PostedToINV) VALUES (NEWID(), 'R', @p0, @p1, @p2, 100, 1)", GUIDProduct, ID, GUIDWarehouse)
+            Products.Add(ID)
+        Next
+        Dim Customer = CType(Interop.NewCustomer(Session), Customer)
+        Customer.CustId = CustID
+        Customer.Name = "Handheld Tests"
+        Customer.Update()
+    End Sub
+
+    <OneTimeTearDown>
+    Public Sub CloseApplication()
+        CloseAll(Session, User, App)
+    End Sub
+
+    ' A scheduled order of the first product, made at the desktop.
+    Private Function NewOrder(ByVal Quantity As Decimal) As SalesOrder
+        Dim Order = CType(Interop.NewSalesOrder(Session), SalesOrder)
+        Order.CustomerID = CustID
+        Order.RequestedShipDate = Today
+        Dim Line = Order.CreateSalesOrderDetail()
+        Line.ProductID = Products(0)
+        Line.GUIDWarehouse = GUIDWarehouse.ToString("B").ToUpper()
+        Line.QtyOrdered = Quantity
+        Order.Schedule()
+        Order.Recompute()
+        Order.Update()
+        Return Order
+    End Function
+
+    <Test>
+    Public Sub OrderIsEnteredWithOrWithoutACustomerAndReadBack()
+        For Each Customer In {CustID, Nothing}
+            Dim Data = Mobile.Order.GetNewOrderForOrderEntry(Session, Customer)
+            ' The device sends its form's header fields.
+            For Each Column In {"Comment", "SpecialInstructions", "ShippingInstructions"}
+                Data.Tables("Orders").Rows(0)(Column) = ""
+            Next
+            Data.Tables("Orders").Rows(0)("SoldToOverride") = False
+            Data.Tables("Orders").Rows(0)("ShipToOverride") = False
+            Dim Lines = Data.Tables.Add("OrderDetail")
+            For Each Column In {"Product", "PriceUnit", "PriceCode", "DisplayUnit", "Location"}
+                Lines.Columns.Add(Column, GetType(String))
+            Next
+            Lines.Columns.Add("GUIDOrderDetail", GetType(Guid))
+            Lines.Columns.Add("Price", GetType(Decimal))
+            Lines.Columns.Add("Quantity", GetType(Decimal))
+            For i = 0 To 1
+                Dim Line = Lines.NewRow()
+                Line("GUIDOrderDetail") = Guid.NewGuid()
+                Line("Product") = Products(i)
+                Line("Quantity") = i + 2
+                Lines.Rows.Add(Line)
+            Next
+            Dim Number = Mobile.Order.SubmitOrder(Session, Logon, WarehouseID, Nothing, Data, Nothing, Customer, False)
+            Dim Read = Mobile.Order.GetOrderForOrderEntry(Session, Number, WarehouseID, "GUIDOrderDetail, OrderDetail.ProductID AS Product, DisplayQtyOrdered AS Quantity, OrderDetail.Location", "odl.GUIDOrderDetail, Number AS LotNumber, Quantity")
+            Assert.AreEqual(If(Customer, ""), Read.Tables("Orders").Rows(0)("CustomerID") & "")
+            Assert.AreEqual({Products(0), Products(1)}, Read.Tables("OrderDetail").Rows.Cast(Of DataRow).Select(Function(R) R("Product")).ToArray())
+            Assert.AreEqual({2D, 3D}, Read.Tables("OrderDetail").Rows.Cast(Of DataRow).Select(Function(R) CDec(R("Quantity"))).ToArray())
+        Next
+        StringAssert.Contains("Unknown customer ID", Assert.Throws(Of ACCTivateWarningException)(Sub() Mobile.Order.GetNewOrderForOrderEntry(Session, "NO" & CustID)).Message)
+    End Sub
+
+    <Test>
+    Public Sub OrderIsListedToPickPickedAndSubmitted()
+        Dim Order = NewOrder(4D)
+        Dim GUIDOrder = Guid.Parse(Order.GUIDOrder)
+        Mobile.Order.SetOrderWorkFlowStatus(Session, Logon, GUIDOrder, Guid.Parse(Picklist.PickInProgressGUID), Nothing)
+        Dim Picking = Mobile.Order.GetOrdersToPick(Session, False, GUIDOrder, Nothing, Nothing, Today, "I", True, True, "", "", 0, 10)
+        Assert.AreEqual(1, Picking.Tables("Orders").Rows.Count)
+        Dim Line = Picking.Tables("OrderDetail").Rows.Cast(Of DataRow).Single()
+        Assert.AreEqual({Products(0), 4D, "A1"}, {Line("ProductID"), CDec(Line("QtyScheduled")), Line("Location")})
+        Line("QtyPicked") = 4D
+        Picking.Tables("Orders").Rows(0)("SpecialInstructions") = "Picked by handheld"
+        Mobile.Order.SubmitOrderPickingDataset(Session, Picking)
+        Assert.AreEqual(4D, CDec(Session.Connections.ReturnValue("SELECT QtyPicked FROM tbOrderDetail WHERE GUIDOrder = '" & Order.GUIDOrder & "'", Nothing)))
+    End Sub
+
+    <Test>
+    Public Sub PicklistIsReadByItsIDPickedAndSubmitted()
+        Dim Order = NewOrder(3D)
+        Dim Made = Picklist.CreateAndUpdatePicklists(Session, {Guid.Parse(Order.GUIDOrder)}, "", False)
+        Dim PicklistID = CStr(Session.Connections.ReturnValue("SELECT PicklistID FROM tbPicklist WHERE GUIDPicklist = '" & Made(0).GUIDPicklist.ToString() & "'", Nothing))
+        Dim Data = Mobile.Order.GetPicklistByID(Session, PicklistID)
+        Assert.AreEqual(Guid.Parse(Picklist.PickInProgressGUID), Session.Connections.ReturnValue("SELECT GUIDOrderWorkFlowStatus FROM tbOrders WHERE GUIDOrder = '" & Order.GUIDOrder & "'", Nothing))
+        Dim Line = Data.Tables("PicklistDetail").Rows.Cast(Of DataRow).Single()
+        Assert.AreEqual({Order.OrderNumber, Products(0), 3D}, {Line("OrderNumber"), Line("ProductID"), CDec(Line("QtyToPick"))})
+        Line("QtyPicked") = 3D
+        Mobile.Order.SubmitPicklist(Session, Data)
+        Dim Saved = CType(Interop.NewPicklist(Session, Made(0).GUIDPicklist.ToString()), Picklist)
+        Assert.AreEqual(3D, Saved.Details(0).QtyPicked)
+        Assert.AreEqual(Picklist.Status.ReadyToPick, Saved.PicklistStatus)
+    End Sub
+
+    ' A plain-text scan of a GS1 string (GTIN and lot) is re-read when the product's preferred
+    ' supplier marks its labels so, found by the scan's GTIN (its UPC with leading zeros) or by the product.
+    <Test>
+    Public Sub PlainTextScanIsReReadForASupplierThatAsksForIt()
+        Dim Vendor = Guid.NewGuid(), GUIDProduct = Guid.NewGuid(), UPC = "0" & (Now.Ticks Mod 100000000000L).ToString("00000000000")
+        Exec(Session.Connections.ConnectionADODotNet, "INSERT INTO tbVendor (GUIDVendor, VendorID, Name, Active) VALUES (@p0, @p1, 'Barcode supplier', 1);" &
+             "INSERT INTO tbVendorInfo (GUIDVendor, BarcodeTypeID) VALUES (@p0, 'TEXTGS1');" &
+             "INSERT INTO tbProduct (GUIDProduct, ProductID, Description, UPC, Unit, Status) VALUES (@p2, @p3, 'Scanned item', @p4, 'EA', 1);" &
+             "INSERT INTO tbProductSupplier (GUIDProduct, GUIDVendor, Preferred) VALUES (@p2, @p0, 1)", Vendor, "V" & CustID, GUIDProduct, "S" & CustID, UPC)
+        Dim Scan As New BarcodeData("0100" & UPC & "10LOT7")
+        Dim Read = Mobile.Inventory.RepairBarcode(Session, Scan, Nothing, "", "")
+        Assert.AreNotSame(Scan, Read)
+        Assert.AreEqual("LOT7", Read.LotNumber)
+        Assert.AreNotSame(Scan, Mobile.Inventory.RepairBarcode(Session, Scan, GUIDProduct, "", ""))
+        Exec(Session.Connections.ConnectionADODotNet, "UPDATE tbVendorInfo SET BarcodeTypeID = '' WHERE GUIDVendor = @p0", Vendor)
+        Assert.AreSame(Scan, Mobile.Inventory.RepairBarcode(Session, Scan, Nothing, "", ""))
+    End Sub
+
+    <Test>
+    Public Sub ReceiptOfAnUnknownProductIsRefused()
+        Dim Data As New DataSet
+        Dim Lines = Data.Tables.Add("Details")
+        For Each Column In {"ProductID", "LotNumber", "DisplayUnit", "Location"}
+            Lines.Columns.Add(Column, GetType(String))
+        Next
+        Lines.Columns.Add("Quantity", GetType(Decimal))
+        Lines.Columns.Add("GUIDPODetail", GetType(Guid))
+        Lines.Columns.Add("DisplayUnitFactor", GetType(Decimal))
+        Lines.Rows.Add("NO" & CustID, DBNull.Value, "", DBNull.Value, 1D, DBNull.Value, DBNull.Value)
+        StringAssert.Contains("Could not find product 'NO" & CustID & "'", Assert.Throws(Of ACCTivateWarningException)(Sub() Mobile.Inventory.SubmitInventoryReceipts(Session, "", GUIDWarehouse, 1D, Data)).Message)
+    End Sub
+End Class
