@@ -128,6 +128,25 @@ Public Class HandheldTests
         Assert.AreEqual(Picklist.Status.ReadyToPick, Saved.PicklistStatus)
     End Sub
 
+    ' A count sheet as the desktop makes it: one section in the test warehouse with a line of each product.
+    <Test, Ignore("needs the lot views that the section reads (LotSerialInventory.QtyReceived, LotSerialInventoryReceipts), which another branch ships")>
+    Public Sub CountSheetSectionIsReadCountedConfirmedSubmittedAndUnlocked()
+        Dim Sheet = CInt(App.OpenCompanyConnectionInformation(CompanyID).GetNextNumber("Inventory"))
+        Exec(Session.Connections.ConnectionADODotNet, "INSERT INTO tbINVRegister (GUIDINVRegister, RegNumber, RegDate, TransactionDate, Source, OpenedBy, PostedToINV) VALUES (NEWID(), @p0, @p1, @p1, 'N', @p2, 0);" &
+             "INSERT INTO tbINVTransaction (GUIDINVTransaction, RegNumber, TransactionNumber, GUIDWarehouse, DocumentType) VALUES (NEWID(), @p0, 1, @p3, 'N');" &
+             "INSERT INTO tbINVTransactionDetail (GUIDINVTransactionDetail, RegNumber, TransactionNumber, TransactionType, CountLineNumber, GUIDProduct, ProductID, GUIDWarehouse, Unit)" &
+             " SELECT NEWID(), @p0, 1, 'N', ROW_NUMBER() OVER (ORDER BY ProductID), GUIDProduct, ProductID, @p3, 'EA' FROM tbProduct WHERE ProductID IN (@p4, @p5)", Sheet, Today, Logon, GUIDWarehouse, Products(0), Products(1))
+        Dim LockDate As Date, LockMessage As String = Nothing
+        Dim Section = Mobile.Inventory.GetCountSheetSectionDataSet(Session, Sheet, 1, False, LockDate, LockMessage)
+        Assert.AreEqual("", LockMessage)
+        Section.Tables("CountSheetSectionDetails").Rows(0)("PhysicalCount") = 7D
+        Dim Uncounted = Mobile.Inventory.GetCountConfirmationTable(Session, Section)
+        Assert.AreEqual({Products(1)}, Uncounted.Rows.Cast(Of DataRow).Select(Function(R) R("ProductID")).ToArray())
+        Assert.AreEqual("", Mobile.Inventory.SubmitCountSheetSectionChanges(Session, Section, True, Nothing))
+        Assert.IsTrue(Mobile.Inventory.UnlockCountSection(Session, Sheet, 1, LockDate))
+        Assert.AreEqual({7D, 0D}, Session.Connections.ReturnDataTable("SELECT PhysicalCount FROM tbINVTransactionDetail WHERE RegNumber = " & Sheet & " ORDER BY CountLineNumber", "Counts").Rows.Cast(Of DataRow).Select(Function(R) CDec(R(0))).ToArray())
+    End Sub
+
     ' A plain-text scan of a GS1 string (GTIN and lot) is re-read when the product's preferred
     ' supplier marks its labels so, found by the scan's GTIN (its UPC with leading zeros) or by the product.
     <Test>
