@@ -68,16 +68,6 @@ CREATE VIEW Picklist AS
     w.WarehouseID AS Warehouse
   FROM tbPicklist pl LEFT JOIN tbWarehouse w ON w.GUIDWarehouse = pl.GUIDWarehouse;
 
--- LotSerialInventory: each lot/serial number's stock at each location of a warehouse (posted
--- inventory transactions), all of it Available to pick.
-CREATE VIEW LotSerialInventory AS
-  SELECT ls.GUIDINVLotSerial, ls.GUIDProduct, d.GUIDWarehouse, d.GUIDWHLocation, COALESCE(wl.Description, ls.Location) AS Location,
-    ls.Number AS LotNumber, ls.ExpirationDate, ls.Reference, ls.Specification, SUM(d.Quantity) AS OnHand, SUM(d.Quantity) AS Available
-  FROM tbINVLotSerial ls INNER JOIN tbINVTransactionDetail d ON d.GUIDINVLotSerial = ls.GUIDINVLotSerial AND d.PostedToINV = 1
-  LEFT JOIN tbWHLocation wl ON wl.GUIDWHLocation = d.GUIDWHLocation
-  GROUP BY ls.GUIDINVLotSerial, ls.GUIDProduct, d.GUIDWarehouse, d.GUIDWHLocation, wl.Description, ls.Location, ls.Number, ls.ExpirationDate, ls.Reference, ls.Specification
-  HAVING SUM(d.Quantity) > 0;
-
 -- PODetail: the PO lines with their product's ID and unit, and the quantity still to receive:
 -- what was ordered less the posted receipts, not below 0.
 CREATE VIEW PODetail AS
@@ -265,6 +255,65 @@ CREATE VIEW UnpostedComponentSummary AS
   WHERE d.TransactionType = 'C' AND COALESCE(d.PostedToINV, 0) = 0 AND r.VoidedBy IS NULL
   GROUP BY d.GUIDProduct, d.GUIDWarehouse;
 
+-- UnpostedComponentLotSummary: the same by lot, as the lines carry it (what they take is below 0,
+-- Inventory.GetLotsCommand adds it to a lot's Available); UnpostedTransferLotSummary: what the
+-- unposted transfers of unvoided sessions will take of each lot out of their From warehouse.
+CREATE VIEW UnpostedComponentLotSummary AS
+  SELECT d.GUIDProduct, d.GUIDWarehouse, d.GUIDINVLotSerial, SUM(d.Quantity) AS Quantity
+  FROM tbINVTransactionDetail d INNER JOIN tbINVRegister r ON r.RegNumber = d.RegNumber
+  WHERE d.TransactionType = 'C' AND COALESCE(d.PostedToINV, 0) = 0 AND r.VoidedBy IS NULL AND d.GUIDINVLotSerial IS NOT NULL
+  GROUP BY d.GUIDProduct, d.GUIDWarehouse, d.GUIDINVLotSerial;
+
+CREATE VIEW UnpostedTransferLotSummary AS
+  SELECT d.GUIDProduct, t.GUIDWarehouse, d.GUIDINVLotSerial, SUM(d.Quantity) AS Quantity
+  FROM tbINVTransactionDetail d INNER JOIN tbINVRegister r ON r.RegNumber = d.RegNumber
+  INNER JOIN tbINVTransaction t ON t.RegNumber = d.RegNumber AND t.TransactionNumber = d.TransactionNumber
+  WHERE d.TransactionType = 'X' AND COALESCE(d.PostedToINV, 0) = 0 AND r.VoidedBy IS NULL AND d.GUIDINVLotSerial IS NOT NULL
+  GROUP BY d.GUIDProduct, t.GUIDWarehouse, d.GUIDINVLotSerial;
+
+-- LotSerialInventory: each lot/serial number in each warehouse it was in, from the posted inventory
+-- lines, as Inventory.GetLotsCommand reckons a lot: LotClosed -1 once nothing is on hand, else 0;
+-- QtyReceived and QtyIssued, the lines that brought it in and took it out (a transfer line without
+-- an amount in neither), TransactionDate the last that brought it in; Available, what is on hand
+-- less what scheduled orders hold of it (until a pick list takes them up), what open pick lists
+-- picked of it and what unposted assemblies and transfers will take (Transfer); UnitCost, its
+-- amount over what is on hand (else over what came in); Location and PONumber, those of the last
+-- line that brought it in.
+CREATE VIEW LotSerialInventory AS
+  SELECT ls.GUIDINVLotSerial, s.GUIDProduct, s.GUIDWarehouse, lr.GUIDWHLocation, COALESCE(wl.Description, lr.Location, ls.Location) AS Location,
+    ls.Number AS LotNumber, ls.ExpirationDate, ls.Reference, ls.Specification, (CASE WHEN s.OnHand = 0 THEN -1 ELSE 0 END) AS LotClosed,
+    s.TransactionDate, s.QtyReceived, s.QtyIssued, s.OnHand,
+    s.OnHand - COALESCE((SELECT SUM(odl.Quantity) FROM tbOrders o INNER JOIN tbOrderDetail od ON od.GUIDOrder = o.GUIDOrder
+      INNER JOIN tbOrderDetailLot odl ON odl.GUIDOrderDetail = od.GUIDOrderDetail WHERE od.GUIDProduct = s.GUIDProduct AND od.GUIDWarehouse = s.GUIDWarehouse
+      AND odl.GUIDINVLotSerial = s.GUIDINVLotSerial AND odl.GUIDInvoiceDetail IS NULL AND o.OrderStatus = 'S' AND NOT EXISTS (SELECT 1 FROM tbPicklistDetail pd
+      INNER JOIN tbPicklist pl ON pl.GUIDPicklist = pd.GUIDPicklist WHERE pl.PicklistStatus IN ('O', 'C', 'B') AND pd.GUIDOrderDetail = od.GUIDOrderDetail)), 0)
+    - COALESCE((SELECT SUM(pdl.QtyPicked) FROM tbPicklistDetailLot pdl INNER JOIN tbPicklistDetail pd ON pd.GUIDPicklistDetail = pdl.GUIDPicklistDetail
+      INNER JOIN tbOrderDetail od ON od.GUIDOrderDetail = pd.GUIDOrderDetail INNER JOIN tbPicklist pl ON pl.GUIDPicklist = pdl.GUIDPicklist
+      WHERE pl.PicklistStatus IN ('O', 'C', 'B') AND od.GUIDProduct = s.GUIDProduct AND od.GUIDWarehouse = s.GUIDWarehouse AND pdl.GUIDINVLotSerial = s.GUIDINVLotSerial), 0)
+    + COALESCE(uc.Quantity, 0) - COALESCE(ut.Quantity, 0) AS Available, COALESCE(ut.Quantity, 0) AS Transfer, lr.PONumber,
+    COALESCE(NULLIF(s.Amount, 0), s.AmtReceived) / COALESCE(NULLIF(s.OnHand, 0), NULLIF(s.QtyIn, 0), 1) AS UnitCost, s.Amount
+  FROM (SELECT d.GUIDProduct, d.GUIDWarehouse, d.GUIDINVLotSerial, COALESCE(SUM(d.Quantity), 0) AS OnHand, COALESCE(SUM(d.Amount), 0) AS Amount,
+      MAX(CASE WHEN d.Quantity > 0 AND NOT (d.TransactionType = 'X' AND d.Amount IS NULL) THEN d.TransactionDate END) AS TransactionDate,
+      SUM(CASE WHEN d.Quantity > 0 AND NOT (d.TransactionType = 'X' AND d.Amount IS NULL) THEN d.Quantity ELSE 0 END) AS QtyReceived,
+      SUM(CASE WHEN d.Quantity <= 0 AND NOT (d.TransactionType = 'X' AND d.Amount IS NULL) THEN d.Quantity ELSE 0 END) AS QtyIssued,
+      SUM(CASE WHEN d.Quantity > 0 THEN d.Quantity ELSE 0 END) AS QtyIn, SUM(CASE WHEN d.Quantity > 0 THEN COALESCE(d.Amount, 0) ELSE 0 END) AS AmtReceived
+    FROM tbINVTransactionDetail d WHERE d.PostedToINV = 1 AND d.GUIDINVLotSerial IS NOT NULL GROUP BY d.GUIDProduct, d.GUIDWarehouse, d.GUIDINVLotSerial) s
+  INNER JOIN tbINVLotSerial ls ON ls.GUIDINVLotSerial = s.GUIDINVLotSerial
+  LEFT JOIN LATERAL (SELECT d.GUIDWHLocation, d.Location, d.PONumber FROM tbINVTransactionDetail d WHERE d.GUIDProduct = s.GUIDProduct
+    AND d.GUIDWarehouse = s.GUIDWarehouse AND d.GUIDINVLotSerial = s.GUIDINVLotSerial AND d.PostedToINV = 1 AND d.Quantity > 0
+    AND d.TransactionType IN ('R', 'P', 'C', 'N', 'X') ORDER BY d.TransactionDate DESC, d.PostedTimestamp DESC, d.PKIDINVTransactionDetail DESC LIMIT 1) lr ON true
+  LEFT JOIN tbWHLocation wl ON wl.GUIDWHLocation = lr.GUIDWHLocation
+  LEFT JOIN UnpostedComponentLotSummary uc ON uc.GUIDProduct = s.GUIDProduct AND uc.GUIDWarehouse = s.GUIDWarehouse AND uc.GUIDINVLotSerial = s.GUIDINVLotSerial
+  LEFT JOIN UnpostedTransferLotSummary ut ON ut.GUIDProduct = s.GUIDProduct AND ut.GUIDWarehouse = s.GUIDWarehouse AND ut.GUIDINVLotSerial = s.GUIDINVLotSerial;
+
+-- LotSerialInventoryReceipts: the posted receipt lines that brought a lot/serial number in, with
+-- its number.
+CREATE VIEW LotSerialInventoryReceipts AS
+  SELECT d.GUIDINVTransactionDetail, d.RegNumber, d.TransactionNumber, d.GUIDProduct, d.GUIDWarehouse, d.GUIDWHLocation, d.Location, d.GUIDINVLotSerial,
+    ls.Number AS LotNumber, ls.ExpirationDate, d.TransactionDate, d.PONumber, d.Quantity, d.UnitCost, d.Amount
+  FROM tbINVTransactionDetail d INNER JOIN tbINVLotSerial ls ON ls.GUIDINVLotSerial = d.GUIDINVLotSerial
+  WHERE d.TransactionType = 'R' AND d.PostedToINV = 1 AND d.Quantity > 0;
+
 -- Customer payments with their method and what is left to apply (ForeignUnappliedAmount, in the
 -- payment's currency); the customer's statement: its invoices and credit memos (DocumentTypeID
 -- 'I' and 'C') and its payments ('P', as credits), a credit with a balance below zero.
@@ -318,6 +367,20 @@ CREATE VIEW LotSerialLocation AS
 -- transactions), Available to pick.
 CREATE VIEW LocationSummary AS
   SELECT d.GUIDProduct, d.GUIDWarehouse, d.GUIDWHLocation, SUM(d.Quantity) AS Available
+  FROM tbINVTransactionDetail d WHERE d.PostedToINV = 1 GROUP BY d.GUIDProduct, d.GUIDWarehouse, d.GUIDWHLocation;
+
+-- LotSerialLocationSummary: each lot/serial number's stock at each location of a warehouse,
+-- nothing left included (posted inventory lines), all of it Available to pick;
+-- LocationSummaryNoAvailability: each product's stock at each location, as LocationSummary
+-- without what is available.
+CREATE VIEW LotSerialLocationSummary AS
+  SELECT d.GUIDProduct, d.GUIDWarehouse, d.GUIDWHLocation, COALESCE(wl.Description, d.Location) AS Location, d.GUIDINVLotSerial, ls.Number AS LotNumber,
+    SUM(d.Quantity) AS OnHand, SUM(d.Quantity) AS Available
+  FROM tbINVTransactionDetail d INNER JOIN tbINVLotSerial ls ON ls.GUIDINVLotSerial = d.GUIDINVLotSerial LEFT JOIN tbWHLocation wl ON wl.GUIDWHLocation = d.GUIDWHLocation
+  WHERE d.PostedToINV = 1 GROUP BY d.GUIDProduct, d.GUIDWarehouse, d.GUIDWHLocation, COALESCE(wl.Description, d.Location), d.GUIDINVLotSerial, ls.Number;
+
+CREATE VIEW LocationSummaryNoAvailability AS
+  SELECT d.GUIDProduct, d.GUIDWarehouse, d.GUIDWHLocation, SUM(d.Quantity) AS OnHand
   FROM tbINVTransactionDetail d WHERE d.PostedToINV = 1 GROUP BY d.GUIDProduct, d.GUIDWarehouse, d.GUIDWHLocation;
 
 -- ShipmentPicklistDetail: the shipments made from each pick list line (the shipment's items of
