@@ -231,6 +231,26 @@ Public Class InventoryTests
         Assert.AreEqual("Mill 7", Found.Reference)
     End Sub
 
+    ' A balance-adjustment file naming a lot: the lot's count is imported and posted (the template's
+    ' Inventory/Post option), a lot the warehouse never had is refused.
+    <Test>
+    Public Sub LotBalanceAdjustmentIsImportedAndPostedAndAnUnknownLotRefused()
+        Dim Product = NewProduct("L"), TemplateID = "BA" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Receive(Product, 10D, 2D, "LOT-B")
+        Exec(Session.Connections.ConnectionADODotNet, "INSERT INTO tbImport (GUIDTemplate, TemplateID, TemplateName, Description, DocumentID, [Add], [Update], UpdateWithBlanks, Active) VALUES (NEWID(), @p0, @p0, @p0, 'balanceadj', 1, 0, 0, 1);" &
+                "INSERT INTO tbImportTemplateOptions (TemplateID, OptionGroup, [Option], [Value]) VALUES (@p0, 'Inventory', 'Post', 'True')", TemplateID)
+        For Each Field In {"Warehouse|tbINVTransaction|Warehouse", "Item|tbINVTransactionDetail|ProductID", "Lot|tbINVTransactionDetail|LotNumber", "Count|tbINVTransactionDetail|PhysicalCount", "Value|tbINVTransactionDetail|ValueDiscrepancy"}
+            Dim m = Field.Split("|"c)
+            Exec(Session.Connections.ConnectionADODotNet, "INSERT INTO tbImportMap (TemplateID, SubdocumentID, Source, SourceField, Destination) VALUES (@p0, '', 0, @p1, @p2)", TemplateID, m(0), m(1) & "|" & m(2))
+        Next
+        Dim File = IO.Path.Combine(IO.Path.GetTempPath(), TemplateID & ".csv"), Line = ",IT" & Product.ToString("N").Substring(0, 8) & ","
+        IO.File.WriteAllLines(File, {"Warehouse,Item,Lot,Count,Value", "IT" & Warehouse.ToString("N").Substring(0, 6) & Line & "LOT-B,7,14", "IT" & Warehouse.ToString("N").Substring(0, 6) & Line & "NOLOT,3,6"})
+        Dim Errors = ImportFile(Interop, Session, TemplateID, File, Function(Document) Interop.NewImportInventoryBalanceAdjustments(Document, True, Today))
+        Assert.IsNull(Errors(0))
+        Assert.AreEqual("Lot/Serial number not found.", DirectCast(DirectCast(Errors(1), ArrayList)(0), Hashtable)("Error"))
+        Assert.AreEqual(7D, OnHand(Product))
+    End Sub
+
     <Test>
     Public Sub LotTraceIsRunAndSaved()
         Dim Product = NewProduct("L")
