@@ -169,16 +169,96 @@ Public Class ValnoTixTests
         Assert.AreEqual("Check", Q.GetInvoiceTimelineAsync(GUIDInvoice, Nothing, Nothing, 0, 50).Result.Cast(Of DataRowView)().Single()("PayMethod"))
     End Sub
 
+    ''' <summary>Every call of the browser's view models, with the arguments they pass (each list's first page and count,
+    ''' every timeline type selected), returns rows for ADM given the permissions that the queries ask for (the filter
+    ''' columns: an empty table's columns). For a user who may see none of its types the PO timeline is empty.</summary>
     <Test>
-    Public Sub EveryListOffersItsFilterColumns()
-        Dim Q As New Queries(User), None = Threading.CancellationToken.None
-        For Each Columns In {Q.GetActivityFilterColumnsAsync(None), Q.GetCustomerFilterColumnsAsync(None), Q.GetInvoiceFilterColumnsAsync(None),
-                             Q.GetOrderFilterColumnsAsync(None), Q.GetPOFilterColumnsAsync(None), Q.GetPOInvoiceFilterColumnsAsync(None),
-                             Q.GetProductFilterColumnsAsync(None), Q.GetTransactionFilterColumnsAsync(None), Q.GetVendorFilterColumnsAsync(None)}
-            Assert.AreEqual(0, Columns.Result.Rows.Count)
-            Assert.Greater(Columns.Result.Columns.Count, 20)
+    Public Sub EveryBrowserQueryReturnsItsRows()
+        Dim GUIDPO, GUIDProduct As Guid
+        Dim GUIDVendor = MakeVendor(GUIDPO, GUIDProduct), VendorID = "V" & GUIDVendor.ToString("N").Substring(0, 8), ID = "B" & GUIDPO.ToString("N").Substring(0, 8)
+        Dim GUIDWarehouse = Guid.NewGuid(), GUIDReceipt = Guid.NewGuid(), RegNumber = New Random().Next(100000, Integer.MaxValue)
+        Dim GUIDCustomer = Guid.NewGuid(), GUIDOrder = Guid.NewGuid(), GUIDInvoice = Guid.NewGuid(), GUIDBill = Guid.NewGuid(), GUIDIssue = Guid.NewGuid()
+        Dim Cn = Session.Connections.ConnectionADODotNet
+        Exec(Cn, "UPDATE tbProduct SET InventoryControlType = 'L' WHERE GUIDProduct = @p2; UPDATE tbProductSupplier SET Preferred = 1, LeadTime = 5 WHERE GUIDProduct = @p2;" &
+             "INSERT INTO tbWarehouse (GUIDWarehouse, WarehouseID, Description, Active, MaintainInventory) VALUES (@p0, @p1, 'Browser', 1, 1); INSERT INTO tbProductWarehouse (GUIDProduct, GUIDWarehouse, Location) VALUES (@p2, @p0, 'A1');" &
+             "INSERT INTO tbINVLotSerial (GUIDINVLotSerial, GUIDProduct, Number) VALUES (@p3, @p2, 'LOT-1'); INSERT INTO tbINVRegister (RegNumber, RegDate, Source, PostedToINV) VALUES (@p4, @p6, 'R', 1);" &
+             "INSERT INTO tbINVTransaction (GUIDINVTransaction, RegNumber, TransactionNumber, GUIDWarehouse, GUIDVendor, PONumber) VALUES (@p5, @p4, 1, @p0, @p7, @p8);" &
+             "INSERT INTO tbINVTransactionDetail (RegNumber, TransactionNumber, TransactionType, GUIDProduct, GUIDWarehouse, GUIDINVLotSerial, Location, Quantity, UnitCost, Amount, Unit, PONumber, TransactionDate, PostedToINV) VALUES (@p4, 1, 'R', @p2, @p0, @p3, 'A1', 20, 3.1, 62, 'EA', @p8, @p6, 1);" &
+             "INSERT INTO tbPOInvoice (GUIDPOInvoice, GUIDVendor, VendorID, GUIDPO, InvoiceNumber, InvoiceDate, Amount, Balance, FromQB) VALUES (@p9, @p7, @p10, @p11, 'B1', @p6, 65, 65, 0)",
+             GUIDWarehouse, ID, GUIDProduct, Guid.NewGuid(), RegNumber, GUIDReceipt, Today, GUIDVendor, "PO" & VendorID, GUIDBill, VendorID, GUIDPO)
+        Exec(Cn, "INSERT INTO tbCustomer (GUIDCustomer, CustId, CompanyName, Status) VALUES (@p0, @p1, 'Print Shop', 1); INSERT INTO tbOrders (GUIDOrder, OrderNumber, OrderDate, Type, GUIDCustomer, TotalAmount) VALUES (@p2, @p1, @p5, 'O', @p0, 95);" &
+             "INSERT INTO tbOrderDetail (GUIDOrderDetail, GUIDOrder, LineNumber, GUIDProduct, GUIDWarehouse, QtyOrdered, Amount) VALUES (NEWID(), @p2, 1, @p3, @p6, 20, 95);" &
+             "INSERT INTO tbInvoice (GUIDInvoice, GUIDCustomer, GUIDOrder, InvoiceNumber, InvoiceDate, Type, TotalAmount, AmtPaid) VALUES (@p4, @p0, @p2, @p1, @p5, 'O', 95, 0);" &
+             "INSERT INTO tbIssue (GUIDIssue, IssueID, Description, Completed, DateOpened) VALUES (@p7, @p1, 'Jammed press', 0, @p5); INSERT INTO tbIssueXref (GUIDIssue, GUIDLink, XrefType, PrimaryReference, TreePosition) VALUES (@p7, @p0, 'C', 1, 1);" &
+             "INSERT INTO tbNotes (GUIDLink, NoteType, DocType, DateAdded, Note, Completed) VALUES (@p7, 'S', 'N', @p5, 'Called back', 0), (@p4, 'N', 'N', @p5, 'Sent', 0); INSERT INTO tbProductPrice (GUIDProduct, PriceCode, PriceType, Price, PriceUnit) VALUES (@p3, 'A', 'P', 4.75, 'EA');" &
+             "INSERT INTO tbReportDefinition (ReportID, Description, DocumentType) VALUES (@p1, 'Product sheet', 'ProdInfo'); INSERT INTO tbPresentationFilter (FilterType, Description, Definition, [Default]) VALUES ('Product', @p1, '[Discontinued] = False', 1)",
+             GUIDCustomer, ID, GUIDOrder, GUIDProduct, GUIDInvoice, Today, GUIDWarehouse, GUIDIssue)
+        For Each Permission In {"CustomerInfo|CreditInfo", "Inventory|InventoryTransactions", "Inventory|ViewCost", "IssueTracking|Issue", "OrderProcessing|CreditMemo", "OrderProcessing|Order",
+                                "OrderProcessing|Quote", "OrderProcessing|ViewInvoice", "Purchasing|PurchaseInvoice", "Purchasing|PurchaseOrder", "Purchasing|VendorBalance"}
+            Exec(Cn, "INSERT INTO tbAccessPermission (GUIDAccess, PermissionGroup, Permission, [Option]) SELECT GUIDAccess, @p0, @p1, 'Y' FROM tbAccess a WHERE ID = 'ADM' AND NOT EXISTS (SELECT * FROM tbAccessPermission p WHERE p.GUIDAccess = a.GUIDAccess AND p.PermissionGroup = @p0 AND p.Permission = @p1)", Permission.Split("|"c))
         Next
+        ' ADM logs on at a desktop of its own (an installation's one user seat is the fixture's).
+        Dim AdminApp = OpenApplication(New ComInterop, MakeInstallationFolder("ValnoTixAdmin", CompanyID))
+        Using Admin = OpenUser(AdminApp, CompanyID, "ADM", "")
+            Dim Q As New Queries(Admin), None = Threading.CancellationToken.None
+            Dim All = Function(Types As List(Of Tuple(Of String, String))) Types.Select(Function(t) t.Item1).ToList()
+            Dim Calls As New Dictionary(Of String, Func(Of Object)) From {
+                {"ActivityList", Function() Q.GetActivityListAsync(0, 50, True, "", Nothing, None)}, {"ActivityCount", Function() Q.GetActivityCountAsync("", Nothing, None)},
+                {"CustomerList", Function() Q.GetCustomerListAsync(0, 50, True, "", Nothing, None)}, {"CustomerCount", Function() Q.GetCustomerCountAsync("", Nothing, None)},
+                {"InvoiceList", Function() Q.GetInvoiceListAsync(0, 50, True, "", Nothing, None)}, {"InvoiceCount", Function() Q.GetInvoiceCountAsync("", Nothing, None)},
+                {"OrderList", Function() Q.GetOrderListAsync(0, 50, True, "", Nothing, None)}, {"OrderCount", Function() Q.GetOrderCountAsync("", Nothing, None)},
+                {"POList", Function() Q.GetPOListAsync(0, 50, True, "", Nothing, None)}, {"POCount", Function() Q.GetPOCountAsync("", Nothing, None)},
+                {"POInvoiceList", Function() Q.GetPOInvoiceListAsync(0, 50, True, "", Nothing, None)}, {"POInvoiceCount", Function() Q.GetPOInvoiceCountAsync("", Nothing, None)},
+                {"ProductList", Function() Q.GetProductListAsync(0, 50, True, "", Nothing, None)}, {"ProductCount", Function() Q.GetProductCountAsync("", Nothing, None)},
+                {"TransactionList", Function() Q.GetTransactionListAsync(0, 50, True, "", Nothing, None)}, {"TransactionCount", Function() Q.GetTransactionCountAsync("", Nothing, None)},
+                {"VendorList", Function() Q.GetVendorListAsync(0, 50, True, "", Nothing, None)}, {"VendorCount", Function() Q.GetVendorCountAsync("", Nothing, None)},
+                {"ActivityFilterColumns", Function() Q.GetActivityFilterColumnsAsync(None).Result.Columns}, {"CustomerFilterColumns", Function() Q.GetCustomerFilterColumnsAsync(None).Result.Columns},
+                {"InvoiceFilterColumns", Function() Q.GetInvoiceFilterColumnsAsync(None).Result.Columns}, {"OrderFilterColumns", Function() Q.GetOrderFilterColumnsAsync(None).Result.Columns},
+                {"POFilterColumns", Function() Q.GetPOFilterColumnsAsync(None).Result.Columns}, {"POInvoiceFilterColumns", Function() Q.GetPOInvoiceFilterColumnsAsync(None).Result.Columns},
+                {"ProductFilterColumns", Function() Q.GetProductFilterColumnsAsync(None).Result.Columns}, {"TransactionFilterColumns", Function() Q.GetTransactionFilterColumnsAsync(None).Result.Columns},
+                {"VendorFilterColumns", Function() Q.GetVendorFilterColumnsAsync(None).Result.Columns},
+                {"ActivityDetail", Function() Q.GetActivityDetailAsync(GUIDIssue)}, {"CustomerDetail", Function() Q.GetCustomerDetailAsync(GUIDCustomer)},
+                {"InvoiceDetail", Function() Q.GetInvoiceDetailAsync(GUIDInvoice)}, {"OrderDetail", Function() Q.GetOrderDetailAsync(GUIDOrder)}, {"PODetail", Function() Q.GetPODetailAsync(GUIDPO)},
+                {"POInvoiceDetail", Function() Q.GetPOInvoiceDetailAsync(GUIDBill)}, {"ProductDetail", Function() Q.GetProductDetailAsync(GUIDProduct)},
+                {"TransactionDetail", Function() Q.GetTransactionDetailAsync(GUIDReceipt)}, {"VendorDetail", Function() Q.GetVendorDetailAsync(GUIDVendor)},
+                {"ProductPriceList", Function() Q.GetProductPriceListAsync(GUIDProduct)}, {"ProductVariations", Function() Q.GetProductVariationsAsync(GUIDProduct, GUIDWarehouse, False)},
+                {"ProductVariationsByLoc", Function() Q.GetProductVariationsByLocAsync(GUIDProduct, GUIDWarehouse, False)},
+                {"ProductAnalysis", Function() Q.GetProductAnalysisAsync(GUIDProduct, Nothing, 12, True).Result.Tables.Cast(Of DataTable).Where(Function(t) t.Rows.Count > 0).ToList()},
+                {"ActivityTimeline", Function() Q.GetActivityTimelineAsync(GUIDIssue, All(Q.GetActivityTimelineTypes()), "", 0, 50)}, {"ActivityTimelineCount", Function() Q.GetActivityTimelineCountAsync(GUIDIssue, All(Q.GetActivityTimelineTypes()), "")},
+                {"CustomerTimeline", Function() Q.GetCustomerTimelineAsync(GUIDCustomer, All(Q.GetCustomerTimelineTypes()), "", 0, 50)}, {"CustomerTimelineCount", Function() Q.GetCustomerTimelineCountAsync(GUIDCustomer, All(Q.GetCustomerTimelineTypes()), "")},
+                {"InvoiceTimeline", Function() Q.GetInvoiceTimelineAsync(GUIDInvoice, All(Q.GetInvoiceTimelineTypes()), "", 0, 50)}, {"InvoiceTimelineCount", Function() Q.GetInvoiceTimelineCountAsync(GUIDInvoice, All(Q.GetInvoiceTimelineTypes()), "")},
+                {"OrderTimeline", Function() Q.GetOrderTimelineAsync(GUIDOrder, All(Q.GetOrderTimelineTypes()), "", 0, 50)}, {"OrderTimelineCount", Function() Q.GetOrderTimelineCountAsync(GUIDOrder, All(Q.GetOrderTimelineTypes()), "")},
+                {"POTimeline", Function() Q.GetPOTimelineAsync(GUIDPO, All(Q.GetPOTimelineTypes()), "", 0, 50)}, {"POTimelineCount", Function() Q.GetPOTimelineCountAsync(GUIDPO, All(Q.GetPOTimelineTypes()), "")},
+                {"ProductTimeline", Function() Q.GetProductTimelineAsync(GUIDProduct, All(Q.GetProductTimelineTypes()), "", 0, 50)}, {"ProductTimelineCount", Function() Q.GetProductTimelineCountAsync(GUIDProduct, All(Q.GetProductTimelineTypes()), "")},
+                {"VendorTimeline", Function() Q.GetVendorTimelineAsync(GUIDVendor, All(Q.GetVendorTimelineTypes()), "", 0, 50)}, {"VendorTimelineCount", Function() Q.GetVendorTimelineCountAsync(GUIDVendor, All(Q.GetVendorTimelineTypes()), "")},
+                {"Filters", Function() Q.GetFilters(DataPresentationTypes.Product, Admin.GUIDAccess.ToString, Nothing)}, {"DefaultFilterExpression", Function() Q.GetDefaultFilterExpression(DataPresentationTypes.Product)},
+                {"ReportList", Function() Q.GetReportListAsync("ProdInfo", "")}, {"ReportLists", Function() Q.GetReportListAsync({"ProdInfo", "PO"}, "")}, {"ReportInfo", Function() Q.GetReportInfoAsync("ProdInfo")}}
+            Dim Failed As New List(Of String)
+            For Each C In Calls
+                Try
+                    If Size(C.Value.Invoke()) = 0 Then Failed.Add(C.Key & ": no rows")
+                Catch Ex As Exception
+                    Failed.Add(C.Key & ": " & Ex.GetBaseException().Message)
+                End Try
+            Next
+            Assert.IsEmpty(Failed, String.Join(vbLf, Failed))
+            Assert.AreEqual(2, Q.GetPOTimelineCountAsync(GUIDPO, All(Q.GetPOTimelineTypes()), "").Result)
+        End Using
+        AdminApp.Close()
+        Dim NoPOTypes As New Queries(User)
+        Assert.AreEqual({CStr(Nothing)}, NoPOTypes.GetPOTimelineTypes().Select(Function(t) t.Item1).ToArray())
+        Assert.AreEqual(0, NoPOTypes.GetPOTimelineAsync(GUIDPO, {CStr(Nothing)}.ToList(), "", 0, 50).Result.Count)
+        Assert.AreEqual(0, NoPOTypes.GetPOTimelineCountAsync(GUIDPO, {CStr(Nothing)}.ToList(), "").Result)
     End Sub
+
+    ''' <summary>How many rows a query's result holds (a task's, once it has run).</summary>
+    Private Shared Function Size(Result As Object) As Integer
+        If TypeOf Result Is Threading.Tasks.Task Then Result = Result.Result
+        If TypeOf Result Is DataSet Then Return Result.Tables(0).Rows.Count
+        If TypeOf Result Is DataTable Then Return Result.Rows.Count
+        If TypeOf Result Is DataView OrElse TypeOf Result Is ICollection Then Return Result.Count
+        Return If(TypeOf Result Is String, Len(Result), CInt(Result))
+    End Function
 
     ''' <summary>An order of a new customer, and a card that expires in ExpirationYear.</summary>
     Private Function NewCard(CC As IProcessCreditCard, ExpirationYear As Integer, ByRef GUIDOrder As Guid) As ICreditCard

@@ -170,7 +170,7 @@ CREATE VIEW PO AS
     LEFT JOIN tbGLAccount ap ON ap.GUIDAccount = p.GUIDAPAccount LEFT JOIN tbGLAccount pa ON pa.GUIDAccount = p.GUIDPurchaseAccount LEFT JOIN tbWarehouse w ON w.GUIDWarehouse = p.GUIDWarehouse;
 
 CREATE VIEW POInvoice AS
-  SELECT i.*, v.VendorID, v.Name AS SupplierName, p.PONumber, cur.CurrencyCode, cur.CurrencyCode AS CurrencyName,
+  SELECT i.*, v.Name AS SupplierName, p.PONumber, cur.CurrencyCode, cur.CurrencyCode AS CurrencyName,
     v.Address1 AS SupplierAddress1, v.Address2 AS SupplierAddress2, v.Address3 AS SupplierAddress3, v.Address4 AS SupplierAddress4,
     v.City AS SupplierCity, v.State AS SupplierState, v.Zip AS SupplierZip, v.Country AS SupplierCountry,
     concat_ws(E'\n', v.Address1, v.Address2, v.Address3, v.Address4, concat_ws(' ', v.City, v.State, v.Zip), v.Country)::citext AS SupplierAddress,
@@ -190,6 +190,26 @@ CREATE VIEW Product AS
     (CASE p.MaintainInventoryType WHEN 0 THEN 'Non-inventoried' WHEN 1 THEN 'Inventoried' WHEN 2 THEN 'Drop Ship only' WHEN 3 THEN 'Special Order only'
       WHEN 100 THEN 'Labor' WHEN 101 THEN 'Other charge' WHEN 102 THEN 'Shipping' END)::citext AS ItemType
   FROM tbProduct p LEFT JOIN tbProductClass pc ON pc.GUIDProductClass = p.GUIDProductClass LEFT JOIN tbVendor v ON v.GUIDVendor = p.GUIDPreferredVendor;
+
+-- ProductAnalysisByMonth: each product's shipments due in each warehouse, by the month (its last
+-- day) they were due in: the lines of sales orders due to ship (by the date promised, else the one
+-- requested), on time when a shipment of the line went by then; the lines of POs due to come in
+-- (by the date promised, else the one requested), on time when a posted receipt of the line came by then.
+CREATE VIEW ProductAnalysisByMonth AS
+  SELECT s.GUIDProduct, s.GUIDWarehouse, (date_trunc('month', s.Due) + interval '1 month - 1 day')::timestamp AS MonthEnd,
+    SUM(s.Cust)::integer AS CustShipmentsRequested, SUM(s.Cust * s.OnTime)::integer AS CustShipmentsOnTime,
+    SUM(1 - s.Cust)::integer AS VendorShipmentsRequested, SUM((1 - s.Cust) * s.OnTime)::integer AS VendorShipmentsOnTime
+  FROM (SELECT od.GUIDProduct, od.GUIDWarehouse, COALESCE(o.ShipmentPromisedDate, o.RequestedShipDate) AS Due, 1 AS Cust,
+      CASE WHEN EXISTS (SELECT 1 FROM tbShipmentItem si INNER JOIN tbShipmentOrder so ON so.GUIDShipmentOrder = si.GUIDShipmentOrder
+        INNER JOIN tbShipment sh ON sh.GUIDShipment = so.GUIDShipment WHERE si.GUIDOrderDetail = od.GUIDOrderDetail
+        AND sh.ShipmentDate <= COALESCE(o.ShipmentPromisedDate, o.RequestedShipDate)) THEN 1 ELSE 0 END AS OnTime
+    FROM tbOrderDetail od INNER JOIN tbOrders o ON o.GUIDOrder = od.GUIDOrder WHERE o.Type = 'O' AND od.GUIDProduct IS NOT NULL
+    UNION ALL SELECT pod.GUIDProduct, p.GUIDWarehouse, COALESCE(p.PromisedDate, p.DateRequested), 0,
+      CASE WHEN EXISTS (SELECT 1 FROM tbINVTransactionDetail d WHERE d.GUIDPODetail = pod.GUIDPODetail AND d.PostedToINV = 1
+        AND d.TransactionDate <= COALESCE(p.PromisedDate, p.DateRequested)) THEN 1 ELSE 0 END
+    FROM tbPODetail pod INNER JOIN tbPO p ON p.GUIDPO = pod.GUIDPO WHERE COALESCE(p.POStatus, '') <> 'X' AND pod.GUIDProduct IS NOT NULL) s
+  WHERE s.Due IS NOT NULL
+  GROUP BY s.GUIDProduct, s.GUIDWarehouse, date_trunc('month', s.Due);
 
 -- PicklistOrder: each order on a pick list with the list's status, and NothingPicked (1 while no
 -- line of the order on that list has a quantity picked).

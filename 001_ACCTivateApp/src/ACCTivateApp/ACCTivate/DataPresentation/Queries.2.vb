@@ -500,6 +500,8 @@ Namespace ACCTivateApp.ACCTivate.DataPresentation
                 End If
                 UC.Append(")")
             Next
+            ' No type left (the user may see none of them): a constant zero as well.
+            If UC.Length = 0 Then Return "SELECT 0"
             Return "SELECT " & UC.ToString
         End Function
     End Class

@@ -15,6 +15,8 @@ Partial Public Class Queries
 		' A filter whose first entry is Nothing, such as the "All" entry from GetTimelineTypes,
 		' also selects every type.
 		Dim ValidTypes = If(TypeFilter Is Nothing OrElse TypeFilter(0) Is Nothing, UnionInfo.AsEnumerable(), UnionInfo.Where(Function(i) TypeFilter.Contains(i.TypeKey)))
+		' No type left (the user may see none of them): the same empty form.
+		If Not ValidTypes.Any() Then Return "SELECT 0 AS rn WHERE 1=0"
 		Dim SB As New Text.StringBuilder()
 		SB.Append("SELECT ROW_NUMBER() OVER (ORDER BY SortTimestamp DESC) As rn,* FROM (")
 		' Column names from all selected types are combined case-insensitively, keeping the order
