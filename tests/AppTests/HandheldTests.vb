@@ -129,7 +129,7 @@ Public Class HandheldTests
     End Sub
 
     ' A count sheet as the desktop makes it: one section in the test warehouse with a line of each product.
-    <Test, Ignore("needs the lot views that the section reads (LotSerialInventory.QtyReceived, LotSerialInventoryReceipts), which another branch ships")>
+    <Test>
     Public Sub CountSheetSectionIsReadCountedConfirmedSubmittedAndUnlocked()
         Dim Sheet = CInt(App.OpenCompanyConnectionInformation(CompanyID).GetNextNumber("Inventory"))
         Exec(Session.Connections.ConnectionADODotNet, "INSERT INTO tbINVRegister (GUIDINVRegister, RegNumber, RegDate, TransactionDate, Source, OpenedBy, PostedToINV) VALUES (NEWID(), @p0, @p1, @p1, 'N', @p2, 0);" &
