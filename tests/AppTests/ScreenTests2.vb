@@ -11,8 +11,9 @@ Imports ACCTivateApp.ACCTivate.Documents
 Public Class ScreenTests2
 
     Private Const CompanyID As String = "TEST"
-    Private Const Logon As String = "TST"
-    Private Const Password As String = "pw1"
+    ' The administrator of a fresh company, with the permissions it ships with (the void screen asks for one).
+    Private Const Logon As String = "ADM"
+    Private Const Password As String = ""
     Private Interop As ComInterop
     Private App As Application
     Private User As User
@@ -22,11 +23,6 @@ Public Class ScreenTests2
     Public Sub OpenSession()
         Interop = New ComInterop
         App = OpenApplication(Interop, MakeInstallationFolder("ScreenTests2", CompanyID))
-        AddUser(App, CompanyID, Logon, Password)
-        ' The administrator's grant that the void screen asks for.
-        Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
-            Exec(Cn, "INSERT INTO tbAccessPermission (GUIDAccess, PermissionGroup, Permission, [Option]) SELECT GUIDAccess, 'Inventory', 'VoidTransaction', 'Y' FROM tbAccess WHERE ID = @p0", Logon)
-        End Using
         User = OpenUser(App, CompanyID, Logon, Password)
         Session = CType(User.OpenSession(), Session)
     End Sub

@@ -11,8 +11,9 @@ Imports ACCTivateApp.ACCTivateAppInterfaces
 Public Class ValnoTixTests
 
     Private Const CompanyID As String = "TEST"
-    Private Const Logon As String = "VNT"
-    Private Const Password As String = "pw1"
+    ' The administrator of a fresh company, with the permissions it ships with.
+    Private Const Logon As String = "ADM"
+    Private Const Password As String = ""
     Private Interop As ComInterop
     Private App As Application
     Private User As User
@@ -22,10 +23,6 @@ Public Class ValnoTixTests
     Public Sub OpenSession()
         Interop = New ComInterop
         App = OpenApplication(Interop, MakeInstallationFolder("ValnoTixTests", CompanyID))
-        AddUser(App, CompanyID, Logon, Password)
-        Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
-            Exec(Cn, "INSERT INTO tbAccessPermission (GUIDAccess, PermissionGroup, Permission, [Option]) SELECT GUIDAccess, 'Purchasing', 'PurchaseOrder', 'Y' FROM tbAccess WHERE ID=@p0; INSERT INTO tbAccessPermission (GUIDAccess, PermissionGroup, Permission, [Option]) SELECT GUIDAccess, 'OrderProcessing', 'ViewInvoice', 'Y' FROM tbAccess WHERE ID=@p0", Logon)
-        End Using
         User = OpenUser(App, CompanyID, Logon, Password)
         Session = User.OpenSession()
         ' Authorize.Net in test mode, pointed at the stand-in

@@ -359,6 +359,20 @@ CREATE VIEW ProductAvailabilityByTemplate AS
 -- The administrator the host example logs on as (host/App.config), with an empty password, stored
 -- as its hash (Common.HashPassword: SHA-256 in base 64).
 INSERT INTO tbAccess (ID, Name, Password, Active) VALUES ('ADM', 'Administrator', '47DEQpj8HBSa+/TImW+5JCeuQeRkm5NMpJWZG3hSuFU=', 1);
+-- The permissions that the program asks a user for (User.GetAccessPermission), by group, each with
+-- the Option letter a user is given (Y allowed, V read only, M modify, else none): in their plainest
+-- form every one allowed. The administrator above is given each of them, as DBVerify's
+-- UpdateAccessPermissions gives them.
+INSERT INTO tbAccessPermissionMaster (PermissionGroup, Permission, "default") SELECT g, p, 'Y' FROM (VALUES
+  ('CustomerInfo', 'CreditInfo'), ('CustomerInfo', 'Customer'), ('CustomerInfo', 'Email'), ('CustomerInfo', 'Reports'), ('CustomerInfo', 'SalesHistory'),
+  ('Inventory', 'InventoryTransactions'), ('Inventory', 'Prices'), ('Inventory', 'Product'), ('Inventory', 'ProductVendors'), ('Inventory', 'ViewCost'),
+  ('Inventory', 'VoidTransaction'), ('IssueTracking', 'Issue'), ('IssueTracking', 'Reports'), ('OrderProcessing', 'CreditMemo'), ('OrderProcessing', 'Order'),
+  ('OrderProcessing', 'OverrideInvoiceDiscount'), ('OrderProcessing', 'OverrideScheduledQty'), ('OrderProcessing', 'PriceCodeOverride'),
+  ('OrderProcessing', 'PriceOverride'), ('OrderProcessing', 'PrintInvoices'), ('OrderProcessing', 'PrintOrders'), ('OrderProcessing', 'Quote'),
+  ('OrderProcessing', 'ViewInvoice'), ('Purchasing', 'DropShip'), ('Purchasing', 'IssuePO'), ('Purchasing', 'PurchaseInvoice'), ('Purchasing', 'PurchaseOrder'),
+  ('Purchasing', 'SpecialOrder'), ('Purchasing', 'VendorBalance'), ('Shipping', 'Shipments')) AS m (g, p);
+INSERT INTO tbAccessPermission (GUIDAccess, PermissionGroup, Permission, "option")
+  SELECT a.GUIDAccess, m.PermissionGroup, m.Permission, m."default" FROM tbAccess a CROSS JOIN tbAccessPermissionMaster m;
 
 -- fnLotSerialTrackAndTrace(Level, GUIDINVLotSerial, GUIDProduct, GUIDWarehouse, StartDate, EndDate,
 -- Trace, Track): the posted inventory lines of a lot (or of every lot of a product) at Level, and
