@@ -108,6 +108,19 @@ Public Class DocumentTests
         Assert.Throws(Of ACCTivateException)(Sub() Customer.LoadByCustomerID(Session, ""))
     End Sub
 
+    ' A customer referred by another name (ReferredByType O) reads the name back when loaded.
+    <Test>
+    Public Sub CustomerReferredByAnotherNameReadsItBack()
+        Dim ID = "DR" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Exec(Session.Connections.ConnectionADODotNet, "INSERT INTO tbOtherName (GUIDOtherName, Name) VALUES (NEWID(), @p0)", "Trade show " & ID)
+        Dim Customer = CType(Interop.NewCustomer(Session), Customer)
+        Customer.CustId = ID
+        Customer.ReferredByType = "O"
+        Customer.ReferredBy = "Trade show " & ID
+        Customer.Update()
+        Assert.AreEqual("Trade show " & ID, Customer.LoadByCustomerID(Session, ID).ReferredBy)
+    End Sub
+
     <Test>
     Public Sub CustomerIsSavedAndLoadedBackWithAShipToAndAContact()
         Dim ID = "DT" & Guid.NewGuid().ToString("N").Substring(0, 8)

@@ -97,6 +97,41 @@ Public Class OrderTests
         Assert.IsNull(SalesOrder.LoadOrder(Session, Order.GUIDOrder))
     End Sub
 
+    ' With class tracking on, an order takes a class by its name and reads it back when loaded; an unknown name is refused.
+    <Test>
+    Public Sub OrderTakesAClassByNameWithClassTracking()
+        Dim Name = "OTC" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Exec(Session.Connections.ConnectionADODotNet, "INSERT INTO tbClass (GUIDClass, Name, FullName, IsActive) VALUES (NEWID(), @p0, @p1, 1)", Name, "Regions:" & Name)
+        Session.Company.SetOption("OrderProcessing", "UseClassTracking", "1")
+        Try
+            Dim Order = CType(Interop.NewSalesOrder(Session), SalesOrder)
+            Order.CustomerID = CustID
+            Order.GUIDBranch = GUIDBranch.ToString("B").ToUpper()
+            Order.ClassID = Name
+            Order.Update()
+            Dim Loaded = CType(Interop.NewSalesOrder3(Session, Order.GUIDOrder), SalesOrder)
+            Assert.AreEqual(Name, Loaded.ClassID)
+            Assert.Throws(Of ACCTivateWarningException)(Sub() Loaded.ClassID = "No such class")
+        Finally
+            Session.Company.SetOption("OrderProcessing", "UseClassTracking", "")
+        End Try
+    End Sub
+
+    ' An order reads the type of its customer.
+    <Test>
+    Public Sub OrderReadsItsCustomersType()
+        Dim ID = "OY" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Exec(Session.Connections.ConnectionADODotNet, "INSERT INTO tbCustomerTypeInfo (GUIDCustomerType, CustomerType) VALUES (NEWID(), @p0)", "Retail " & ID)
+        Session.Company.RefreshInPlace()
+        Dim Customer = CType(Interop.NewCustomer(Session), Customer)
+        Customer.CustId = ID
+        Customer.CustomerType = "Retail " & ID
+        Customer.Update()
+        Dim Order = CType(Interop.NewSalesOrder(Session), SalesOrder)
+        Order.CustomerID = ID
+        Assert.AreEqual("Retail " & ID, Order.CustomerType)
+    End Sub
+
     ' A lot item with 2 on hand, all held by an order that has 3 more backordered: a new order gets none.
     <Test>
     Public Sub LotItemHeldByABackorderIsNotScheduledOnANewOrder()

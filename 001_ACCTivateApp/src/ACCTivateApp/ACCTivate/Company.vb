@@ -349,7 +349,7 @@ Public Class Company
     ''' The customer type ID of a customer type GUID; "" for none.
     ''' </summary>
     Public Function GetCustomerTypeFromGUIDCustomer(ByVal GUIDCustomerType As Object) As String
-        Dim Row As DataRow = FindRow(GetTable("tbCustomerType", "SELECT * FROM tbCustomerType"), Common.CustomerTypePK, GUIDCustomerType)
+        Dim Row As DataRow = FindRow(GetTable("tbCustomerTypeInfo", "SELECT * FROM tbCustomerTypeInfo"), Common.CustomerTypePK, GUIDCustomerType)
         Return If(Row Is Nothing, "", Row("CustomerType") & "")
     End Function
 

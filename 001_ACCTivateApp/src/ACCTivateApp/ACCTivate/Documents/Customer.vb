@@ -1517,7 +1517,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
           Else
             Return ""
           End If
-          cmd.Parameters.Add("GUID", SqlDbType.UniqueIdentifier).Value = m_CustomerInfoRow.GUIDReferredBy
+          cmd.Parameters.Add("GUID", SqlDbType.UniqueIdentifier).Value = StringToDBGUID(m_CustomerInfoRow.GUIDReferredBy)
           Return DefaultIfNull(Session.Connections.ReturnValue(cmd, "Name"), "")
         End Using
       End Get
