@@ -121,6 +121,35 @@ Public Class DocumentTests
         Assert.AreEqual("Trade show " & ID, Customer.LoadByCustomerID(Session, ID).ReferredBy)
     End Sub
 
+    ' A terms code of the user's with the columns given, as the company's list (Company.TermsCode) hands it to Terms.CalculateTerms.
+    Private Function NewTerms(ByVal Columns As String, ByVal ParamArray Values() As Object) As DataRow
+        Dim Code = "DT" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Exec(Session.Connections.ConnectionADODotNet, "INSERT INTO tbTermsCode (GUIDTerms, Status, TermsCode, " & Columns & ") VALUES (NEWID(), 1, @p0" & String.Concat(Enumerable.Range(1, Values.Length).Select(Function(i) ", @p" & i)) & ")", {CObj(Code)}.Concat(Values).ToArray())
+        Session.Company.RefreshInPlace()
+        Return Session.Company.TermsCode.Select("TermsCode = '" & Code & "'").Single()
+    End Function
+
+    ' From the 31st into a shorter month: end of month, end of next month, and day 31 of next month.
+    <Test>
+    Public Sub EndOfMonthTermsFromThe31stFallInTheirMonth()
+        Assert.AreEqual(#2024-01-31#, Terms.CalculateTerms(NewTerms("DueDays, TypeOfDueDays", 0, Terms.ENTermsType.ttLastDayOfMonth), #2024-01-31#).DueDate)
+        Assert.AreEqual(#2024-02-29#, Terms.CalculateTerms(NewTerms("DueDays, TypeOfDueDays", 0, Terms.ENTermsType.ttLastDayOfNextMonth), #2024-01-31#).DueDate)
+        Assert.AreEqual(#2024-02-29#, Terms.CalculateTerms(NewTerms("DueDays, TypeOfDueDays", 31, Terms.ENTermsType.ttDayOfNextMonth), #2024-01-31#).DueDate)
+    End Sub
+
+    ' 2% in 10 days, net 30, stored as the Intacct sync stores it (no type of discount days); and
+    ' the 15th, or the 15th of next month when that is within 10 days, 1% by the 25th.
+    <Test>
+    Public Sub DiscountAndNextDateTermsGiveTheirDueAndDiscountDates()
+        Dim Net30 = Terms.CalculateTerms(NewTerms("DueDays, TypeOfDueDays, DiscountDays, DiscountPct", 30, Terms.ENTermsType.ttNumberOfDays, 10, 2), #2024-01-10#, 250D)
+        Assert.AreEqual(#2024-02-09#, Net30.DueDate)
+        Assert.AreEqual(#2024-01-20#, Net30.DiscountDate)
+        Assert.AreEqual(5D, Net30.DiscountAvailable)
+        Dim NextDate = Terms.CalculateTerms(NewTerms("DueDays, TypeOfDueDays, DueNextMonthDays, DiscountDays, TypeOfDiscountDays, DiscountPct", 15, Terms.ENTermsType.ttNextDate, 10, 25, Terms.ENTermsType.ttNextDate, 1), #2024-01-10#)
+        Assert.AreEqual(#2024-02-15#, NextDate.DueDate)
+        Assert.AreEqual(#2024-01-25#, NextDate.DiscountDate)
+    End Sub
+
     <Test>
     Public Sub CustomerIsSavedAndLoadedBackWithAShipToAndAContact()
         Dim ID = "DT" & Guid.NewGuid().ToString("N").Substring(0, 8)

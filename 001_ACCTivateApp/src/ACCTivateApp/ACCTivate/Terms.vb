@@ -24,7 +24,7 @@ Public Class Terms
 		Dim Terms As New ComputedTerms
 		If Not IsNothing(TransactionDate) Then
 			Terms.DueDate = FindTermsDate(TermsRow, CDate(TransactionDate), CInt(TermsRow.Item("TypeOfDueDays")), CInt(TermsRow.Item("DueDays")))
-			If TermsRow.Item("DiscountPct") <> 0 Then
+			If ZeroIfNull(TermsRow.Item("DiscountPct")) <> 0 Then
 				Terms.DiscountDate = FindTermsDate(TermsRow, CDate(TransactionDate), CInt(TermsRow.Item("TypeOfDiscountDays")), CInt(TermsRow.Item("DiscountDays")))
 			End If
 		End If
@@ -52,8 +52,9 @@ Public Class Terms
 					ReturnDate = FindTermsDate(TermsRow, TransactionDate, Terms.ENTermsType.ttLastDayOfNextMonth, Days)
 				End If
 			Case ENTermsType.ttLastDayOfMonth
-				' Days is ignored. For example, Jan 15 moves 31 - 15 = 16 days on, to Jan 31.
-				ReturnDate = DateAdd("d", DateDiff("d", TransactionDate, DateAdd("m", 1, TransactionDate)) - DatePart("d", TransactionDate), TransactionDate)
+				' Days is ignored. The same day next month (the last day there if it has fewer days),
+				' less its own day of the month: from Jan 15, Feb 15 less 15 days, Jan 31.
+				ReturnDate = DateAdd("d", -DatePart("d", DateAdd("m", 1, TransactionDate)), DateAdd("m", 1, TransactionDate))
 			Case ENTermsType.ttNextDate
 				ReturnDate = DateAdd("d", Days - DatePart("d", TransactionDate), TransactionDate)
 				If DatePart("d", ReturnDate) <> Days Then
