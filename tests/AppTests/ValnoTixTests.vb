@@ -11,8 +11,9 @@ Imports ACCTivateApp.ACCTivateAppInterfaces
 Public Class ValnoTixTests
 
     Private Const CompanyID As String = "TEST"
-    Private Const Logon As String = "VNT"
-    Private Const Password As String = "pw1"
+    ' The administrator of a fresh company, with the permissions it ships with.
+    Private Const Logon As String = "ADM"
+    Private Const Password As String = ""
     Private Interop As ComInterop
     Private App As Application
     Private User As User
@@ -22,10 +23,6 @@ Public Class ValnoTixTests
     Public Sub OpenSession()
         Interop = New ComInterop
         App = OpenApplication(Interop, MakeInstallationFolder("ValnoTixTests", CompanyID))
-        AddUser(App, CompanyID, Logon, Password)
-        Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
-            Exec(Cn, "INSERT INTO tbAccessPermission (GUIDAccess, PermissionGroup, Permission, [Option]) SELECT GUIDAccess, 'Purchasing', 'PurchaseOrder', 'Y' FROM tbAccess WHERE ID=@p0; INSERT INTO tbAccessPermission (GUIDAccess, PermissionGroup, Permission, [Option]) SELECT GUIDAccess, 'OrderProcessing', 'ViewInvoice', 'Y' FROM tbAccess WHERE ID=@p0", Logon)
-        End Using
         User = OpenUser(App, CompanyID, Logon, Password)
         Session = User.OpenSession()
         ' Authorize.Net in test mode, pointed at the stand-in
@@ -170,7 +167,7 @@ Public Class ValnoTixTests
     End Sub
 
     ''' <summary>Every call of the browser's view models, with the arguments they pass (each list's first page and count,
-    ''' every timeline type selected), returns rows for ADM given the permissions that the queries ask for (the filter
+    ''' every timeline type selected), returns rows for ADM with the permissions the company ships with (the filter
     ''' columns: an empty table's columns). For a user who may see none of its types the PO timeline is empty.</summary>
     <Test>
     Public Sub EveryBrowserQueryReturnsItsRows()
@@ -193,62 +190,59 @@ Public Class ValnoTixTests
              "INSERT INTO tbNotes (GUIDLink, NoteType, DocType, DateAdded, Note, Completed) VALUES (@p7, 'S', 'N', @p5, 'Called back', 0), (@p4, 'N', 'N', @p5, 'Sent', 0); INSERT INTO tbProductPrice (GUIDProduct, PriceCode, PriceType, Price, PriceUnit) VALUES (@p3, 'A', 'P', 4.75, 'EA');" &
              "INSERT INTO tbReportDefinition (ReportID, Description, DocumentType) VALUES (@p1, 'Product sheet', 'ProdInfo'); INSERT INTO tbPresentationFilter (FilterType, Description, Definition, [Default]) VALUES ('Product', @p1, '[Discontinued] = False', 1)",
              GUIDCustomer, ID, GUIDOrder, GUIDProduct, GUIDInvoice, Today, GUIDWarehouse, GUIDIssue)
-        For Each Permission In {"CustomerInfo|CreditInfo", "Inventory|InventoryTransactions", "Inventory|ViewCost", "IssueTracking|Issue", "OrderProcessing|CreditMemo", "OrderProcessing|Order",
-                                "OrderProcessing|Quote", "OrderProcessing|ViewInvoice", "Purchasing|PurchaseInvoice", "Purchasing|PurchaseOrder", "Purchasing|VendorBalance"}
-            Exec(Cn, "INSERT INTO tbAccessPermission (GUIDAccess, PermissionGroup, Permission, [Option]) SELECT GUIDAccess, @p0, @p1, 'Y' FROM tbAccess a WHERE ID = 'ADM' AND NOT EXISTS (SELECT * FROM tbAccessPermission p WHERE p.GUIDAccess = a.GUIDAccess AND p.PermissionGroup = @p0 AND p.Permission = @p1)", Permission.Split("|"c))
+        Dim Q As New Queries(User), None = Threading.CancellationToken.None
+        Dim All = Function(Types As List(Of Tuple(Of String, String))) Types.Select(Function(t) t.Item1).ToList()
+        Dim Calls As New Dictionary(Of String, Func(Of Object)) From {
+            {"ActivityList", Function() Q.GetActivityListAsync(0, 50, True, "", Nothing, None)}, {"ActivityCount", Function() Q.GetActivityCountAsync("", Nothing, None)},
+            {"CustomerList", Function() Q.GetCustomerListAsync(0, 50, True, "", Nothing, None)}, {"CustomerCount", Function() Q.GetCustomerCountAsync("", Nothing, None)},
+            {"InvoiceList", Function() Q.GetInvoiceListAsync(0, 50, True, "", Nothing, None)}, {"InvoiceCount", Function() Q.GetInvoiceCountAsync("", Nothing, None)},
+            {"OrderList", Function() Q.GetOrderListAsync(0, 50, True, "", Nothing, None)}, {"OrderCount", Function() Q.GetOrderCountAsync("", Nothing, None)},
+            {"POList", Function() Q.GetPOListAsync(0, 50, True, "", Nothing, None)}, {"POCount", Function() Q.GetPOCountAsync("", Nothing, None)},
+            {"POInvoiceList", Function() Q.GetPOInvoiceListAsync(0, 50, True, "", Nothing, None)}, {"POInvoiceCount", Function() Q.GetPOInvoiceCountAsync("", Nothing, None)},
+            {"ProductList", Function() Q.GetProductListAsync(0, 50, True, "", Nothing, None)}, {"ProductCount", Function() Q.GetProductCountAsync("", Nothing, None)},
+            {"TransactionList", Function() Q.GetTransactionListAsync(0, 50, True, "", Nothing, None)}, {"TransactionCount", Function() Q.GetTransactionCountAsync("", Nothing, None)},
+            {"VendorList", Function() Q.GetVendorListAsync(0, 50, True, "", Nothing, None)}, {"VendorCount", Function() Q.GetVendorCountAsync("", Nothing, None)},
+            {"ActivityFilterColumns", Function() Q.GetActivityFilterColumnsAsync(None).Result.Columns}, {"CustomerFilterColumns", Function() Q.GetCustomerFilterColumnsAsync(None).Result.Columns},
+            {"InvoiceFilterColumns", Function() Q.GetInvoiceFilterColumnsAsync(None).Result.Columns}, {"OrderFilterColumns", Function() Q.GetOrderFilterColumnsAsync(None).Result.Columns},
+            {"POFilterColumns", Function() Q.GetPOFilterColumnsAsync(None).Result.Columns}, {"POInvoiceFilterColumns", Function() Q.GetPOInvoiceFilterColumnsAsync(None).Result.Columns},
+            {"ProductFilterColumns", Function() Q.GetProductFilterColumnsAsync(None).Result.Columns}, {"TransactionFilterColumns", Function() Q.GetTransactionFilterColumnsAsync(None).Result.Columns},
+            {"VendorFilterColumns", Function() Q.GetVendorFilterColumnsAsync(None).Result.Columns},
+            {"ActivityDetail", Function() Q.GetActivityDetailAsync(GUIDIssue)}, {"CustomerDetail", Function() Q.GetCustomerDetailAsync(GUIDCustomer)},
+            {"InvoiceDetail", Function() Q.GetInvoiceDetailAsync(GUIDInvoice)}, {"OrderDetail", Function() Q.GetOrderDetailAsync(GUIDOrder)}, {"PODetail", Function() Q.GetPODetailAsync(GUIDPO)},
+            {"POInvoiceDetail", Function() Q.GetPOInvoiceDetailAsync(GUIDBill)}, {"ProductDetail", Function() Q.GetProductDetailAsync(GUIDProduct)},
+            {"TransactionDetail", Function() Q.GetTransactionDetailAsync(GUIDReceipt)}, {"VendorDetail", Function() Q.GetVendorDetailAsync(GUIDVendor)},
+            {"ProductPriceList", Function() Q.GetProductPriceListAsync(GUIDProduct)}, {"ProductVariations", Function() Q.GetProductVariationsAsync(GUIDProduct, GUIDWarehouse, False)},
+            {"ProductVariationsByLoc", Function() Q.GetProductVariationsByLocAsync(GUIDProduct, GUIDWarehouse, False)},
+            {"ProductAnalysis", Function() Q.GetProductAnalysisAsync(GUIDProduct, Nothing, 12, True).Result.Tables.Cast(Of DataTable).Where(Function(t) t.Rows.Count > 0).ToList()},
+            {"ActivityTimeline", Function() Q.GetActivityTimelineAsync(GUIDIssue, All(Q.GetActivityTimelineTypes()), "", 0, 50)}, {"ActivityTimelineCount", Function() Q.GetActivityTimelineCountAsync(GUIDIssue, All(Q.GetActivityTimelineTypes()), "")},
+            {"CustomerTimeline", Function() Q.GetCustomerTimelineAsync(GUIDCustomer, All(Q.GetCustomerTimelineTypes()), "", 0, 50)}, {"CustomerTimelineCount", Function() Q.GetCustomerTimelineCountAsync(GUIDCustomer, All(Q.GetCustomerTimelineTypes()), "")},
+            {"InvoiceTimeline", Function() Q.GetInvoiceTimelineAsync(GUIDInvoice, All(Q.GetInvoiceTimelineTypes()), "", 0, 50)}, {"InvoiceTimelineCount", Function() Q.GetInvoiceTimelineCountAsync(GUIDInvoice, All(Q.GetInvoiceTimelineTypes()), "")},
+            {"OrderTimeline", Function() Q.GetOrderTimelineAsync(GUIDOrder, All(Q.GetOrderTimelineTypes()), "", 0, 50)}, {"OrderTimelineCount", Function() Q.GetOrderTimelineCountAsync(GUIDOrder, All(Q.GetOrderTimelineTypes()), "")},
+            {"POTimeline", Function() Q.GetPOTimelineAsync(GUIDPO, All(Q.GetPOTimelineTypes()), "", 0, 50)}, {"POTimelineCount", Function() Q.GetPOTimelineCountAsync(GUIDPO, All(Q.GetPOTimelineTypes()), "")},
+            {"ProductTimeline", Function() Q.GetProductTimelineAsync(GUIDProduct, All(Q.GetProductTimelineTypes()), "", 0, 50)}, {"ProductTimelineCount", Function() Q.GetProductTimelineCountAsync(GUIDProduct, All(Q.GetProductTimelineTypes()), "")},
+            {"VendorTimeline", Function() Q.GetVendorTimelineAsync(GUIDVendor, All(Q.GetVendorTimelineTypes()), "", 0, 50)}, {"VendorTimelineCount", Function() Q.GetVendorTimelineCountAsync(GUIDVendor, All(Q.GetVendorTimelineTypes()), "")},
+            {"Filters", Function() Q.GetFilters(DataPresentationTypes.Product, User.GUIDAccess.ToString, Nothing)}, {"DefaultFilterExpression", Function() Q.GetDefaultFilterExpression(DataPresentationTypes.Product)},
+            {"ReportList", Function() Q.GetReportListAsync("ProdInfo", "")}, {"ReportLists", Function() Q.GetReportListAsync({"ProdInfo", "PO"}, "")}, {"ReportInfo", Function() Q.GetReportInfoAsync("ProdInfo")}}
+        Dim Failed As New List(Of String)
+        For Each C In Calls
+            Try
+                If Size(C.Value.Invoke()) = 0 Then Failed.Add(C.Key & ": no rows")
+            Catch Ex As Exception
+                Failed.Add(C.Key & ": " & Ex.GetBaseException().Message)
+            End Try
         Next
-        ' ADM logs on at a desktop of its own (an installation's one user seat is the fixture's).
-        Dim AdminApp = OpenApplication(New ComInterop, MakeInstallationFolder("ValnoTixAdmin", CompanyID))
-        Using Admin = OpenUser(AdminApp, CompanyID, "ADM", "")
-            Dim Q As New Queries(Admin), None = Threading.CancellationToken.None
-            Dim All = Function(Types As List(Of Tuple(Of String, String))) Types.Select(Function(t) t.Item1).ToList()
-            Dim Calls As New Dictionary(Of String, Func(Of Object)) From {
-                {"ActivityList", Function() Q.GetActivityListAsync(0, 50, True, "", Nothing, None)}, {"ActivityCount", Function() Q.GetActivityCountAsync("", Nothing, None)},
-                {"CustomerList", Function() Q.GetCustomerListAsync(0, 50, True, "", Nothing, None)}, {"CustomerCount", Function() Q.GetCustomerCountAsync("", Nothing, None)},
-                {"InvoiceList", Function() Q.GetInvoiceListAsync(0, 50, True, "", Nothing, None)}, {"InvoiceCount", Function() Q.GetInvoiceCountAsync("", Nothing, None)},
-                {"OrderList", Function() Q.GetOrderListAsync(0, 50, True, "", Nothing, None)}, {"OrderCount", Function() Q.GetOrderCountAsync("", Nothing, None)},
-                {"POList", Function() Q.GetPOListAsync(0, 50, True, "", Nothing, None)}, {"POCount", Function() Q.GetPOCountAsync("", Nothing, None)},
-                {"POInvoiceList", Function() Q.GetPOInvoiceListAsync(0, 50, True, "", Nothing, None)}, {"POInvoiceCount", Function() Q.GetPOInvoiceCountAsync("", Nothing, None)},
-                {"ProductList", Function() Q.GetProductListAsync(0, 50, True, "", Nothing, None)}, {"ProductCount", Function() Q.GetProductCountAsync("", Nothing, None)},
-                {"TransactionList", Function() Q.GetTransactionListAsync(0, 50, True, "", Nothing, None)}, {"TransactionCount", Function() Q.GetTransactionCountAsync("", Nothing, None)},
-                {"VendorList", Function() Q.GetVendorListAsync(0, 50, True, "", Nothing, None)}, {"VendorCount", Function() Q.GetVendorCountAsync("", Nothing, None)},
-                {"ActivityFilterColumns", Function() Q.GetActivityFilterColumnsAsync(None).Result.Columns}, {"CustomerFilterColumns", Function() Q.GetCustomerFilterColumnsAsync(None).Result.Columns},
-                {"InvoiceFilterColumns", Function() Q.GetInvoiceFilterColumnsAsync(None).Result.Columns}, {"OrderFilterColumns", Function() Q.GetOrderFilterColumnsAsync(None).Result.Columns},
-                {"POFilterColumns", Function() Q.GetPOFilterColumnsAsync(None).Result.Columns}, {"POInvoiceFilterColumns", Function() Q.GetPOInvoiceFilterColumnsAsync(None).Result.Columns},
-                {"ProductFilterColumns", Function() Q.GetProductFilterColumnsAsync(None).Result.Columns}, {"TransactionFilterColumns", Function() Q.GetTransactionFilterColumnsAsync(None).Result.Columns},
-                {"VendorFilterColumns", Function() Q.GetVendorFilterColumnsAsync(None).Result.Columns},
-                {"ActivityDetail", Function() Q.GetActivityDetailAsync(GUIDIssue)}, {"CustomerDetail", Function() Q.GetCustomerDetailAsync(GUIDCustomer)},
-                {"InvoiceDetail", Function() Q.GetInvoiceDetailAsync(GUIDInvoice)}, {"OrderDetail", Function() Q.GetOrderDetailAsync(GUIDOrder)}, {"PODetail", Function() Q.GetPODetailAsync(GUIDPO)},
-                {"POInvoiceDetail", Function() Q.GetPOInvoiceDetailAsync(GUIDBill)}, {"ProductDetail", Function() Q.GetProductDetailAsync(GUIDProduct)},
-                {"TransactionDetail", Function() Q.GetTransactionDetailAsync(GUIDReceipt)}, {"VendorDetail", Function() Q.GetVendorDetailAsync(GUIDVendor)},
-                {"ProductPriceList", Function() Q.GetProductPriceListAsync(GUIDProduct)}, {"ProductVariations", Function() Q.GetProductVariationsAsync(GUIDProduct, GUIDWarehouse, False)},
-                {"ProductVariationsByLoc", Function() Q.GetProductVariationsByLocAsync(GUIDProduct, GUIDWarehouse, False)},
-                {"ProductAnalysis", Function() Q.GetProductAnalysisAsync(GUIDProduct, Nothing, 12, True).Result.Tables.Cast(Of DataTable).Where(Function(t) t.Rows.Count > 0).ToList()},
-                {"ActivityTimeline", Function() Q.GetActivityTimelineAsync(GUIDIssue, All(Q.GetActivityTimelineTypes()), "", 0, 50)}, {"ActivityTimelineCount", Function() Q.GetActivityTimelineCountAsync(GUIDIssue, All(Q.GetActivityTimelineTypes()), "")},
-                {"CustomerTimeline", Function() Q.GetCustomerTimelineAsync(GUIDCustomer, All(Q.GetCustomerTimelineTypes()), "", 0, 50)}, {"CustomerTimelineCount", Function() Q.GetCustomerTimelineCountAsync(GUIDCustomer, All(Q.GetCustomerTimelineTypes()), "")},
-                {"InvoiceTimeline", Function() Q.GetInvoiceTimelineAsync(GUIDInvoice, All(Q.GetInvoiceTimelineTypes()), "", 0, 50)}, {"InvoiceTimelineCount", Function() Q.GetInvoiceTimelineCountAsync(GUIDInvoice, All(Q.GetInvoiceTimelineTypes()), "")},
-                {"OrderTimeline", Function() Q.GetOrderTimelineAsync(GUIDOrder, All(Q.GetOrderTimelineTypes()), "", 0, 50)}, {"OrderTimelineCount", Function() Q.GetOrderTimelineCountAsync(GUIDOrder, All(Q.GetOrderTimelineTypes()), "")},
-                {"POTimeline", Function() Q.GetPOTimelineAsync(GUIDPO, All(Q.GetPOTimelineTypes()), "", 0, 50)}, {"POTimelineCount", Function() Q.GetPOTimelineCountAsync(GUIDPO, All(Q.GetPOTimelineTypes()), "")},
-                {"ProductTimeline", Function() Q.GetProductTimelineAsync(GUIDProduct, All(Q.GetProductTimelineTypes()), "", 0, 50)}, {"ProductTimelineCount", Function() Q.GetProductTimelineCountAsync(GUIDProduct, All(Q.GetProductTimelineTypes()), "")},
-                {"VendorTimeline", Function() Q.GetVendorTimelineAsync(GUIDVendor, All(Q.GetVendorTimelineTypes()), "", 0, 50)}, {"VendorTimelineCount", Function() Q.GetVendorTimelineCountAsync(GUIDVendor, All(Q.GetVendorTimelineTypes()), "")},
-                {"Filters", Function() Q.GetFilters(DataPresentationTypes.Product, Admin.GUIDAccess.ToString, Nothing)}, {"DefaultFilterExpression", Function() Q.GetDefaultFilterExpression(DataPresentationTypes.Product)},
-                {"ReportList", Function() Q.GetReportListAsync("ProdInfo", "")}, {"ReportLists", Function() Q.GetReportListAsync({"ProdInfo", "PO"}, "")}, {"ReportInfo", Function() Q.GetReportInfoAsync("ProdInfo")}}
-            Dim Failed As New List(Of String)
-            For Each C In Calls
-                Try
-                    If Size(C.Value.Invoke()) = 0 Then Failed.Add(C.Key & ": no rows")
-                Catch Ex As Exception
-                    Failed.Add(C.Key & ": " & Ex.GetBaseException().Message)
-                End Try
-            Next
-            Assert.IsEmpty(Failed, String.Join(vbLf, Failed))
-            Assert.AreEqual(2, Q.GetPOTimelineCountAsync(GUIDPO, All(Q.GetPOTimelineTypes()), "").Result)
+        Assert.IsEmpty(Failed, String.Join(vbLf, Failed))
+        Assert.AreEqual(2, Q.GetPOTimelineCountAsync(GUIDPO, All(Q.GetPOTimelineTypes()), "").Result)
+        ' A user given no permission logs on at a desktop of its own (an installation's one user seat is the fixture's).
+        AddUser(App, CompanyID, "NOP", "pw")
+        Dim OtherApp = OpenApplication(New ComInterop, MakeInstallationFolder("ValnoTixNoPermission", CompanyID))
+        Using Other = OpenUser(OtherApp, CompanyID, "NOP", "pw")
+            Dim NoPOTypes As New Queries(Other)
+            Assert.AreEqual({CStr(Nothing)}, NoPOTypes.GetPOTimelineTypes().Select(Function(t) t.Item1).ToArray())
+            Assert.AreEqual(0, NoPOTypes.GetPOTimelineAsync(GUIDPO, {CStr(Nothing)}.ToList(), "", 0, 50).Result.Count)
+            Assert.AreEqual(0, NoPOTypes.GetPOTimelineCountAsync(GUIDPO, {CStr(Nothing)}.ToList(), "").Result)
         End Using
-        AdminApp.Close()
-        Dim NoPOTypes As New Queries(User)
-        Assert.AreEqual({CStr(Nothing)}, NoPOTypes.GetPOTimelineTypes().Select(Function(t) t.Item1).ToArray())
-        Assert.AreEqual(0, NoPOTypes.GetPOTimelineAsync(GUIDPO, {CStr(Nothing)}.ToList(), "", 0, 50).Result.Count)
-        Assert.AreEqual(0, NoPOTypes.GetPOTimelineCountAsync(GUIDPO, {CStr(Nothing)}.ToList(), "").Result)
+        OtherApp.Close()
     End Sub
 
     ''' <summary>How many rows a query's result holds (a task's, once it has run).</summary>
