@@ -445,8 +445,8 @@ CREATE VIEW LocationSummary AS
 
 -- LotSerialLocationSummary: each lot/serial number's stock at each location of a warehouse,
 -- nothing left included (posted inventory lines), all of it Available to pick;
--- LocationSummaryNoAvailability: each product's stock at each location, as LocationSummary
--- without what is available.
+-- LocationSummaryNoAvailability: each product's stock at each location, LocationSummary's
+-- Available as OnHand.
 CREATE VIEW LotSerialLocationSummary AS
   SELECT d.GUIDProduct, d.GUIDWarehouse, d.GUIDWHLocation, COALESCE(wl.Description, d.Location) AS Location, d.GUIDINVLotSerial, ls.Number AS LotNumber,
     SUM(d.Quantity) AS OnHand, SUM(d.Quantity) AS Available
@@ -454,8 +454,7 @@ CREATE VIEW LotSerialLocationSummary AS
   WHERE d.PostedToINV = 1 GROUP BY d.GUIDProduct, d.GUIDWarehouse, d.GUIDWHLocation, COALESCE(wl.Description, d.Location), d.GUIDINVLotSerial, ls.Number;
 
 CREATE VIEW LocationSummaryNoAvailability AS
-  SELECT d.GUIDProduct, d.GUIDWarehouse, d.GUIDWHLocation, SUM(d.Quantity) AS OnHand
-  FROM tbINVTransactionDetail d WHERE d.PostedToINV = 1 GROUP BY d.GUIDProduct, d.GUIDWarehouse, d.GUIDWHLocation;
+  SELECT GUIDProduct, GUIDWarehouse, GUIDWHLocation, Available AS OnHand FROM LocationSummary;
 
 -- ShipmentPicklistDetail: the shipments made from each pick list line (the shipment's items of
 -- the line's order detail), ShipmentNumberSort ordering the numbers by length, then text.
