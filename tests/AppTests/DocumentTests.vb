@@ -121,6 +121,22 @@ Public Class DocumentTests
         Assert.AreEqual("Trade show " & ID, Customer.LoadByCustomerID(Session, ID).ReferredBy)
     End Sub
 
+    ' A customer referred by a vendor reads back the vendor's ID, and saving that value keeps the referrer.
+    <Test>
+    Public Sub CustomerReferredByAVendorKeepsItWhenSavedAgain()
+        Dim ID = "DV" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Exec(Session.Connections.ConnectionADODotNet, "INSERT INTO tbVendor (GUIDVendor, VendorID, Name, Active) VALUES (NEWID(), @p0, @p1, 1)", "K" & ID, "Kiln Pottery " & ID)
+        Dim Customer = CType(Interop.NewCustomer(Session), Customer)
+        Customer.CustId = ID
+        Customer.ReferredByType = "V"
+        Customer.ReferredBy = "K" & ID
+        Customer.Update()
+        Dim Loaded = Customer.LoadByCustomerID(Session, ID)
+        Loaded.ReferredBy = Loaded.ReferredBy
+        Loaded.Update()
+        Assert.AreEqual("K" & ID, Customer.LoadByCustomerID(Session, ID).ReferredBy)
+    End Sub
+
     ' A terms code of the user's with the columns given, as the company's list (Company.TermsCode) hands it to Terms.CalculateTerms.
     Private Function NewTerms(ByVal Columns As String, ByVal ParamArray Values() As Object) As DataRow
         Dim Code = "DT" & Guid.NewGuid().ToString("N").Substring(0, 8)

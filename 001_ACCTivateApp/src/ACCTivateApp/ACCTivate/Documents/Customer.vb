@@ -1532,7 +1532,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
               ' form.
               cmd.CommandText = "SELECT GUIDCustomer AS GUID FROM CustomerFullName WHERE FullName = @Name"
             ElseIf ReferredByType = "V" Then
-              cmd.CommandText = "SELECT GUIDVendor AS GUID FROM tbVendor WHERE Name = @Name"
+              cmd.CommandText = "SELECT GUIDVendor AS GUID FROM tbVendor WHERE VendorID = @Name"
             ElseIf ReferredByType = "O" Then
               cmd.CommandText = "SELECT GUIDOtherName AS GUID FROM tbOtherName WHERE Name = @Name"
             Else
