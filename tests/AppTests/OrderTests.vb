@@ -98,23 +98,36 @@ Public Class OrderTests
     End Sub
 
     ' With class tracking on, an order takes a class by its name and reads it back when loaded; an unknown name is refused.
+    ' The Orders view gives each order its class's full name, and the Sales Orders bar filtered on one class counts its order.
     <Test>
     Public Sub OrderTakesAClassByNameWithClassTracking()
-        Dim Name = "OTC" & Guid.NewGuid().ToString("N").Substring(0, 8)
-        Exec(Session.Connections.ConnectionADODotNet, "INSERT INTO tbClass (GUIDClass, Name, FullName, IsActive) VALUES (NEWID(), @p0, @p1, 1)", Name, "Regions:" & Name)
+        Dim Suffix = Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim Names = {"East" & Suffix, "West" & Suffix}, Orders As New List(Of SalesOrder)
         Session.Company.SetOption("OrderProcessing", "UseClassTracking", "1")
         Try
-            Dim Order = CType(Interop.NewSalesOrder(Session), SalesOrder)
-            Order.CustomerID = CustID
-            Order.GUIDBranch = GUIDBranch.ToString("B").ToUpper()
-            Order.ClassID = Name
-            Order.Update()
-            Dim Loaded = CType(Interop.NewSalesOrder3(Session, Order.GUIDOrder), SalesOrder)
-            Assert.AreEqual(Name, Loaded.ClassID)
+            For Each Name In Names
+                Exec(Session.Connections.ConnectionADODotNet, "INSERT INTO tbClass (GUIDClass, Name, FullName, IsActive) VALUES (NEWID(), @p0, @p1, 1)", Name, "Regions:" & Name)
+                Dim Order = CType(Interop.NewSalesOrder(Session), SalesOrder)
+                Order.CustomerID = CustID
+                Order.GUIDBranch = GUIDBranch.ToString("B").ToUpper()
+                Order.ClassID = Name
+                Order.Update()
+                Orders.Add(Order)
+            Next
+            Dim Loaded = CType(Interop.NewSalesOrder3(Session, Orders(0).GUIDOrder), SalesOrder)
+            Assert.AreEqual(Names(0), Loaded.ClassID)
             Assert.Throws(Of ACCTivateWarningException)(Sub() Loaded.ClassID = "No such class")
         Finally
             Session.Company.SetOption("OrderProcessing", "UseClassTracking", "")
         End Try
+        For i = 0 To 1
+            Assert.AreEqual("Regions:" & Names(i), Scalar(Session.Connections.ConnectionADODotNet, "SELECT Class FROM Orders WHERE GUIDOrder = @p0", Guid.Parse(Orders(i).GUIDOrder)))
+        Next
+        Dim Bars = CType(Interop.NewOrderManagementBars(Session), OrderManagementBars)
+        Bars.QuickFilters.Add(New AdhocFilter With {.AsString = "[Class] = 'Regions:" & Names(0) & "'"})
+        Dim Bar = Bars.LoadSystemBar(New Guid(OrderManagementBars.GUIDDOCUMENTMGMTBAR_SALES_ORDERS))
+        Dim Sums = Session.Connections.ReturnDataTable(Bar.GetSummaryQuery(Bars.SummaryColumnExpressions), "Summary", False).Rows(0)
+        Assert.AreEqual(1, CInt(Sums(Bar.IndexOf(Bar.Single(Function(B) B.Description = "Open")) * Bars.SummaryColumnList.Length)))
     End Sub
 
     ' An order reads the type of its customer.

@@ -124,9 +124,9 @@ CREATE VIEW Invoice AS
     COALESCE(i.DiscountAvailable / NULLIF(i.ExchangeRate, 0), i.DiscountAvailable) AS ForeignDiscountAvailable,
     COALESCE(i.AmtPaid / NULLIF(i.ExchangeRate, 0), i.AmtPaid) AS ForeignAmtPaid,
     COALESCE((i.TotalAmount - COALESCE(i.AmtPaid, 0)) / NULLIF(i.ExchangeRate, 0), i.TotalAmount - COALESCE(i.AmtPaid, 0)) AS ForeignBalance,
-    cur.CurrencyCode, cur.CurrencyCode AS CurrencyName, d.DimensionID AS Class
+    cur.CurrencyCode, cur.CurrencyCode AS CurrencyName, cl.FullName AS Class
   FROM tbInvoice i LEFT JOIN tbCustomer c ON c.GUIDCustomer = i.GUIDCustomer LEFT JOIN tbCurrency cur ON cur.GUIDCurrency = c.GUIDCurrency
-    LEFT JOIN tbDimension d ON d.GUIDDimension = i.GUIDClass;
+    LEFT JOIN tbClass cl ON cl.GUIDClass = i.GUIDClass;
 
 CREATE VIEW InvoiceDetail AS SELECT * FROM tbInvoiceDetail;
 
@@ -137,13 +137,13 @@ CREATE VIEW Orders AS
     concat_ws(E'\n', o.ShipToAddress1, o.ShipToAddress2, o.ShipToAddress3, o.ShipToAddress4, concat_ws(' ', o.ShipToCity, o.ShipToState, o.ShipToZip), o.ShipToCountry)::citext AS ShipToAddress,
     COALESCE((SELECT SUM(i.ShippingCharge) FROM tbInvoice i WHERE i.GUIDOrder = o.GUIDOrder), 0) + COALESCE(o.PendingShippingCharges, 0) AS TotalShippingCharges,
     ro.OrderNumber AS RelatedOrderNumber, b.BranchID, cs.LocationID, tcat.TaxCatID, t.TermsCode, w.Description AS WorkFlowStatus, r.Route, tpl.TemplateID,
-    (CASE WHEN o.WebOrderNumber IS NULL THEN 0 ELSE 1 END)::smallint AS WebOrder, sp.Name AS SalespersonName, d.DimensionID AS Class
+    (CASE WHEN o.WebOrderNumber IS NULL THEN 0 ELSE 1 END)::smallint AS WebOrder, sp.Name AS SalespersonName, cl.FullName AS Class
   FROM tbOrders o LEFT JOIN tbCustomer c ON c.GUIDCustomer = o.GUIDCustomer LEFT JOIN tbCurrency cur ON cur.GUIDCurrency = c.GUIDCurrency
     LEFT JOIN tbOrders ro ON ro.GUIDOrder = o.GUIDRelatedOrder LEFT JOIN tbBranch b ON b.GUIDBranch = o.GUIDBranch LEFT JOIN tbCustomerShip cs ON cs.GUIDLocation = o.GUIDLocation
     LEFT JOIN tbTaxCategory tcat ON tcat.GUIDTaxCategory = o.GUIDTaxCategory LEFT JOIN tbTermsCode t ON t.GUIDTerms = o.GUIDTerms
     LEFT JOIN tbOrderWorkFlowStatus w ON w.GUIDOrderWorkFlowStatus = o.GUIDOrderWorkFlowStatus LEFT JOIN tbRoute r ON r.GUIDRoute = o.GUIDRoute
     LEFT JOIN tbImport tpl ON tpl.GUIDTemplate = o.GUIDTemplate LEFT JOIN tbSalespersonInfo sp ON sp.GUIDSalesperson = o.GUIDSalesperson
-    LEFT JOIN tbDimension d ON d.GUIDDimension = o.GUIDClass;
+    LEFT JOIN tbClass cl ON cl.GUIDClass = o.GUIDClass;
 
 CREATE VIEW PO AS
   SELECT p.*, v.VendorID, v.Name AS SupplierName, v.Address1 AS SupplierAddress1, v.Address2 AS SupplierAddress2, v.City AS SupplierCity, v.State AS SupplierState,
@@ -644,7 +644,7 @@ INSERT INTO tbImpExpDocumentColumn (DocumentID, SubdocumentID, "table", Internal
   ('productalt', '', 'tbProductAlt', 'Primary', 'Primary', 'O', NULL, 0, 0),
   ('productclass', '', 'tbProductClass', 'ProductClassID', 'ProductClassID', 'K', NULL, 0, 0),
   ('productclass', '', 'tbProductClass', 'Description', 'Description', 'O', NULL, 0, 0), ('productclass', '', 'tbProductClass', 'Active', 'Active', 'O', NULL, 0, 0),
-  ('productclass', '', 'tbProductClass', 'GUIDClass', 'Class', 'O', 'SELECT GUIDDimension AS [Key], DimensionID AS [Value] FROM tbDimension', 1, 1),
+  ('productclass', '', 'tbProductClass', 'GUIDClass', 'Class', 'O', 'SELECT GUIDClass AS [Key], Name AS [Value] FROM tbClass', 1, 1),
   ('producttype', '', 'tbProductType', 'ProductType', 'ProductType', 'K', NULL, 0, 0), ('producttype', '', 'tbProductType', 'Description', 'Description', 'O', NULL, 0, 0),
   ('producttype', '', 'tbProductType', 'Active', 'Active', 'O', NULL, 0, 0);
 INSERT INTO tbImpExpDocumentColumn (DocumentID, SubdocumentID, "table", InternalName, ExternalName, FieldType, "values", ValuesAreFromSql, ConstrainValuesToList)
