@@ -16,4 +16,18 @@ Public Class DataMiningTests
         Assert.IsTrue(Rules.All(Function(R) R.Left.Count >= 1 AndAlso R.Left.Count <= 2 AndAlso R.Right.Count = 1), Shown)
         CollectionAssert.Contains(Rules.Select(Function(R) String.Join(",", R.Left) & " => " & String.Join(",", R.Right)), "MUG,TEA => CUP", Shown)
     End Sub
+
+    ' CUP and SAUCER share three baskets that lie on three paths of the tree, each below the minimum
+    ' support: every rule that holds by hand is given, with its support in baskets (of eight).
+    <Test>
+    Public Sub AssociationRulesCountASetOverAllItsPaths()
+        Dim Tree As New FPGrowthTree(Of String)({"TEA", "CUP", "MUG", "SPOON", "SAUCER"})
+        For Each Basket In {"CUP MUG SPOON", "CUP MUG SPOON", "CUP SAUCER", "CUP MUG", "TEA SPOON", "CUP MUG SAUCER", "TEA SAUCER", "TEA CUP SAUCER"}
+            Tree.AddTransaction(Basket.Split(" "c))
+        Next
+        Dim Rules = Tree.GenerateAssociations(100, 0.25, 1, 2, 1, 1, Function(A) A.Lift, Function(A) True, New FPGrowthTree(Of String).ProcessControl)
+        CollectionAssert.AreEquivalent({"CUP => MUG 4", "MUG => CUP 4", "CUP => SAUCER 3", "SAUCER => CUP 3", "CUP => SPOON 2", "SPOON => CUP 2",
+                                        "MUG => SPOON 2", "SPOON => MUG 2", "TEA => SAUCER 2", "SAUCER => TEA 2", "CUP,MUG => SPOON 2", "CUP,SPOON => MUG 2", "MUG,SPOON => CUP 2"},
+                                       Rules.Select(Function(R) String.Join(",", R.Left) & " => " & String.Join(",", R.Right) & " " & R.Support * 8))
+    End Sub
 End Class

@@ -302,7 +302,9 @@ Namespace ACCTivateApp.ACCTivate.DataMining
                 Dim Chooser2K As Integer = Math.Min(m_OptionalList.Count, m_K - 1)
                 Dim Chooser1K As Integer = Math.Max(0, K - Chooser2K)
                 m_Chooser1 = New Chooser(Of T)(m_RequiredList.ToArray, Chooser1K)
-                m_Chooser2 = New Chooser(Of T)(m_OptionalList.ToArray, Chooser2K)
+                ' The second chooser starts empty, so the first ComputeNext starts the first one,
+                ' which ends it when the first list holds fewer items, and only then the second.
+                m_Chooser2 = New Chooser(Of T)(m_OptionalList.ToArray, 0)
             End Sub
 
             Public ReadOnly Property K As Integer
@@ -559,7 +561,8 @@ Namespace ACCTivateApp.ACCTivate.DataMining
                                  ' Children are visited before parents, so a node already marked
                                  ' as an ancestor of an earlier branch is skipped.
                                  If Not TrackingDictionary.ContainsKey(Node) Then
-                                     ' Instantly reject nodes below the required support level.  That is much faster than
+                                     ' Instantly reject nodes whose value, counted over the whole tree, is below the required
+                                     ' support level, as no set holding it can reach it.  That is much faster than
                                      ' actually doing the computations.
                                      If MinSupport <= Support(Node) Then
                                          Dim ParentNode As Node = Node
@@ -674,7 +677,7 @@ Namespace ACCTivateApp.ACCTivate.DataMining
             Return GetCount(Items) / TransactionCount
         End Function
         Private Function Support(Node As Node) As Double
-            Return Node.Count / TransactionCount
+            Return GetCount(New List(Of T)({Node.Value})) / TransactionCount
         End Function
 
 #End Region
