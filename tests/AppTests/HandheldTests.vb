@@ -65,15 +65,13 @@ Public Class HandheldTests
     End Function
 
     <Test>
-    Public Sub OrderIsEnteredWithOrWithoutACustomerAndReadBack()
+    Public Sub OrderIsEnteredWithOrWithoutACustomerReadBackAndListedToPick()
         For Each Customer In {CustID, Nothing}
             Dim Data = Mobile.Order.GetNewOrderForOrderEntry(Session, Customer)
             ' The device sends its form's header fields.
             For Each Column In {"Comment", "SpecialInstructions", "ShippingInstructions"}
                 Data.Tables("Orders").Rows(0)(Column) = ""
             Next
-            Data.Tables("Orders").Rows(0)("SoldToOverride") = False
-            Data.Tables("Orders").Rows(0)("ShipToOverride") = False
             Dim Lines = Data.Tables.Add("OrderDetail")
             For Each Column In {"Product", "PriceUnit", "PriceCode", "DisplayUnit", "Location"}
                 Lines.Columns.Add(Column, GetType(String))
@@ -93,6 +91,8 @@ Public Class HandheldTests
             Assert.AreEqual(If(Customer, ""), Read.Tables("Orders").Rows(0)("CustomerID") & "")
             Assert.AreEqual({Products(0), Products(1)}, Read.Tables("OrderDetail").Rows.Cast(Of DataRow).Select(Function(R) R("Product")).ToArray())
             Assert.AreEqual({2D, 3D}, Read.Tables("OrderDetail").Rows.Cast(Of DataRow).Select(Function(R) CDec(R("Quantity"))).ToArray())
+            Dim ToPick = Mobile.Order.GetOrdersToPick(Session, True, CType(Read.Tables("Orders").Rows(0)("GUIDOrder"), Guid), Nothing, Nothing, Today, "R", True, True, "", "", 0, 10)
+            Assert.AreEqual({Number}, ToPick.Tables("Orders").Rows.Cast(Of DataRow).Select(Function(R) R("OrderNumber")).ToArray())
         Next
         StringAssert.Contains("Unknown customer ID", Assert.Throws(Of ACCTivateWarningException)(Sub() Mobile.Order.GetNewOrderForOrderEntry(Session, "NO" & CustID)).Message)
     End Sub

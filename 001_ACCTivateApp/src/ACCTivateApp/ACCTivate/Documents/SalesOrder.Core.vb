@@ -74,6 +74,9 @@ Namespace ACCTivateApp.ACCTivate.Documents
             mg.EntryDate = Now()
             mg.EnteredBy = Session.User.LogonID
             mg.OrderDate = Today
+            mg.RequestedShipDate = mg.OrderDate
+            mg.SoldToOverride = False
+            mg.ShipToOverride = False
             mg.DiscountType = "%"
             mg.ExchangeRate = 1D
             OrderType = "O"
