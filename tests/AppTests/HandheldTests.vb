@@ -68,10 +68,6 @@ Public Class HandheldTests
     Public Sub OrderIsEnteredWithOrWithoutACustomerReadBackAndListedToPick()
         For Each Customer In {CustID, Nothing}
             Dim Data = Mobile.Order.GetNewOrderForOrderEntry(Session, Customer)
-            ' The device sends its form's header fields.
-            For Each Column In {"Comment", "SpecialInstructions", "ShippingInstructions"}
-                Data.Tables("Orders").Rows(0)(Column) = ""
-            Next
             Dim Lines = Data.Tables.Add("OrderDetail")
             For Each Column In {"Product", "PriceUnit", "PriceCode", "DisplayUnit", "Location"}
                 Lines.Columns.Add(Column, GetType(String))

@@ -122,9 +122,9 @@ Namespace ACCTivateApp.ACCTivate.Mobile
 					End If
 				End If
 
-				OrderDocument.Comment = OrderRow("Comment")
-				OrderDocument.SpecialInstructions = OrderRow("SpecialInstructions")
-				OrderDocument.ShippingInstructions = OrderRow("ShippingInstructions")
+				OrderDocument.Comment = "" & OrderRow("Comment")
+				OrderDocument.SpecialInstructions = "" & OrderRow("SpecialInstructions")
+				OrderDocument.ShippingInstructions = "" & OrderRow("ShippingInstructions")
 				OrderDocument.SoldToOverride = OrderRow("SoldToOverride")
 				OrderDocument.ShipToOverride = OrderRow("ShipToOverride")
 
