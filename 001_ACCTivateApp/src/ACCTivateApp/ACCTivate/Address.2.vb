@@ -23,6 +23,7 @@ Partial Public Class Address
     m_Address1 = Address1
     m_Address2 = Address2
     m_Address3 = Address3
+    m_Address4 = Address4
     m_City = City
     m_State = State
     m_Zip = Zip
