@@ -220,6 +220,7 @@ Partial Public MustInherit Class AddressBase
         ' State is replaced only when a full or alternate name resolves to an abbreviation.
         If Abbr <> "" Then
           Me.State = Abbr
+          CheckAddress = True
         End If
       End If
     End Using
@@ -306,7 +307,7 @@ Partial Public MustInherit Class AddressBase
       ' A direction word, a word under 3 characters, a numeric second word or "city" joins the
       ' first two words into the city. For example, "San Jose CA" gives City "San Jose" and State
       ' "CA". Value must contain a space, because Values(1) is read without a guard.
-      If String_IsIn(Values(0), "north", "northeast", "east", "southeast", "south", "west", "southwest", "southeast", "san", "new") _
+      If String_IsIn(Values(0), "north", "northeast", "east", "southeast", "south", "west", "southwest", "northwest", "san", "new") _
           Or Len(Values(0)) < 3 _
           Or IsDigits(Values(1)) _
           Or String_IsIn(Values(1), "city") Then
@@ -1027,7 +1028,7 @@ Partial Public MustInherit Class AddressBase
 
     Public Sub FlagSet(ByVal Value As FlagEnum)
       If Value = FlagEnum.feNone Then
-        Flags = FlagEnum.feUSA
+        Flags = CType(CInt(2 ^ CInt(FlagEnum.feUSA)), FlagEnum)
       Else
         Flags = CType(Flags Or CInt(2 ^ CInt(Value)), FlagEnum)
       End If
