@@ -83,7 +83,9 @@ Namespace ACCTivateApp.ACCTivate
 
         Public ReadOnly Property AsString As String
             Get
-                Return AsExpression.ToString()
+                Dim Expression As CriteriaOperator = AsExpression
+                If (Expression Is Nothing) Then Return ""
+                Return Expression.ToString()
             End Get
         End Property
 
