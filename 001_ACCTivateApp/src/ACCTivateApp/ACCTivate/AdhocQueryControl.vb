@@ -813,7 +813,10 @@ Namespace ACCTivateApp.ACCTivate
 #End Region
 
     Private Sub DataSetList_LostFocus(ByVal sender As Object, ByVal e As EventArgs) Handles DataSetList.LostFocus
-      If m_DataSetListTextChanged Then DataSetList_SelectedIndexChanged(sender, e)
+      If m_DataSetListTextChanged Then
+        m_DataSetListTextChanged = False
+        DataSetList_SelectedIndexChanged(sender, e)
+      End If
     End Sub
 
     Private Sub DataSetList_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles DataSetList.SelectedIndexChanged
@@ -1389,6 +1392,7 @@ Namespace ACCTivateApp.ACCTivate
     ' ReSharper disable once UnusedMember.Global
     Private Sub ViewListQuery_ExceptionThrown(ByVal Ex As System.Exception) Handles ViewListQuery.ExceptionThrown
       Me.m_ViewListLoaded = True
+      RaiseEvent ExceptionThrownByEventHandler(Ex)
     End Sub
 #End Region
 
@@ -1531,6 +1535,8 @@ Namespace ACCTivateApp.ACCTivate
 
   Private Sub AsyncPagingQuery_ExceptionThrown(Ex As Exception) Handles AsyncPagingQuery.ExceptionThrown
     Me.Cursor = Cursors.Default
+    Me.LoadingPanel_Visible = False
+    RaiseEvent ExceptionThrownByEventHandler(Ex)
   End Sub
 
 #End Region
