@@ -77,18 +77,18 @@ Namespace ACCTivateApp.ACCTivate
 
             Const METHODNAME As String = "SetSyncDirection"
 
-            'add events
-            AddHandler m_DataTable.ColumnChanging, AddressOf m_DataTable_ColumnChanging
-            AddHandler m_DataTable.RowChanged, AddressOf m_DataTable_RowChanged
-            AddHandler m_DataTable.RowDeleted, AddressOf m_DataTable_RowDeleted
+            'remove events
+            RemoveHandler m_DataTable.ColumnChanging, AddressOf m_DataTable_ColumnChanging
+            RemoveHandler m_DataTable.RowChanged, AddressOf m_DataTable_RowChanged
+            RemoveHandler m_DataTable.RowDeleted, AddressOf m_DataTable_RowDeleted
 
-            ' When AdoDotNetToAdodb is False, the handlers just added are removed again, so grid
+            ' When AdoDotNetToAdodb is False, the handlers are not added again, so grid
             ' edits stay in the DataTable only.
-            If Not AdoDotNetToAdodb Then
-                'remove events
-                RemoveHandler m_DataTable.ColumnChanging, AddressOf m_DataTable_ColumnChanging
-                RemoveHandler m_DataTable.RowChanged, AddressOf m_DataTable_RowChanged
-                RemoveHandler m_DataTable.RowDeleted, AddressOf m_DataTable_RowDeleted
+            If AdoDotNetToAdodb Then
+                'add events
+                AddHandler m_DataTable.ColumnChanging, AddressOf m_DataTable_ColumnChanging
+                AddHandler m_DataTable.RowChanged, AddressOf m_DataTable_RowChanged
+                AddHandler m_DataTable.RowDeleted, AddressOf m_DataTable_RowDeleted
 
             End If
 
@@ -186,8 +186,10 @@ Namespace ACCTivateApp.ACCTivate
                     Row.Delete()
 
                     'remove row from bookmark dictionaries
-                    BookmarkToDataRow.Remove(Me.DataRowToBookmark(Row))
-                    DataRowToBookmark.Remove(Row)
+                    If DataRowToBookmark.ContainsKey(Row) Then
+                        BookmarkToDataRow.Remove(Me.DataRowToBookmark(Row))
+                        DataRowToBookmark.Remove(Row)
+                    End If
 
                 End If
             Else
