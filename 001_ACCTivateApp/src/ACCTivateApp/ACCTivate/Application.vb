@@ -515,6 +515,9 @@ L5:
                     If RS.State <> ADODB.ObjectStateEnum.adStateClosed Then
                         ' Setting C to 10 is what ends the loop after a successful open.
                         C = 10
+                    Else
+                        ' A statement that returns no row set has already run, so it is not run again.
+                        Exit While
                     End If
                 Catch ex As Exception
                     RT = ex
