@@ -527,7 +527,7 @@ Partial Public Class Attachments
             .FindControl(, 10004).Enabled = (Me.AttachmentReport.FocusedRow IsNot Nothing) AndAlso Not (Me.LoadingLabel.Visible)
             .FindControl(, 10042).Enabled = (Me.AttachmentReport.FocusedRow IsNot Nothing) AndAlso Not (Me.LoadingLabel.Visible)
             .FindControl(, 10010).Enabled = ((Me.AttachmentReport.FocusedRow IsNot Nothing) And Not (NoDocType)) AndAlso (SelectedAttachment?.CanDelete) AndAlso Not (Me.LoadingLabel.Visible)
-            .FindControl(, 10005).Enabled = (m_Model IsNot Nothing) AndAlso m_Model.Location.DocumentType <> "" AndAlso Not (Me.LoadingLabel.Visible)
+            .FindControl(, 10005).Enabled = (m_Model IsNot Nothing) AndAlso (m_Model.Location IsNot Nothing) AndAlso m_Model.Location.DocumentType <> "" AndAlso Not (Me.LoadingLabel.Visible)
         End With
         If Me.AttentionLabel.Visible Then
             ' With warnings showing, the grid ends where the label starts. With the designer sizes
@@ -617,9 +617,19 @@ Partial Public Class Attachments
         Select Case e.control.Id
             Case 61000, 61001
                 Dim Service As IAttachmentService = Nothing
-                ' Index is the clicked control's 1-based position. Outside 1..Services.Count
-                ' Service stays Nothing, and OpenAttachmentWindow then uses the first service.
-                If (Not e.control.Index < 1) And (Not e.control.Index > m_Model.Services.Count) Then Service = m_Model.Services.Item(e.control.Index - 1)
+                ' Index is the clicked control's 1-based position among the services that have a
+                ' document ID, as listed by UpdateServicesUI. Outside that range Service stays
+                ' Nothing, and OpenAttachmentWindow then uses the first service.
+                Dim Position As Integer = 0
+                For Each Candidate As IAttachmentService In m_Model.Services
+                    If m_Model.GetDocumentID(Candidate) <> "" Then
+                        Position += 1
+                        If Position = e.control.Index Then
+                            Service = Candidate
+                            Exit For
+                        End If
+                    End If
+                Next
                 OpenAttachmentWindow(Service)
             Case 10004 ' Open
                 If SelectedAttachment IsNot Nothing Then
