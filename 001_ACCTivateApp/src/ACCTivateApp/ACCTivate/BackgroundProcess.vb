@@ -503,6 +503,7 @@ Public Class BackgroundProcess
                     Process.ProgressTracker.SetProgress(DefaultStatus, I, NewT, New ProgressTracker)
 
                     Task = Dequeue()
+                    m_Working = True
                 Else
                     If m_StopRequested Then
                         ' 0/0 reads as 100% with no message while idle or stopped.
