@@ -24,7 +24,7 @@ Public Class BasicLookUpEdit
 
     Public Overrides ReadOnly Property EditorTypeName() As String
         Get
-            Return "LookUpEdit"
+            Return "UserLookUpEdit"
         End Get
     End Property
 
