@@ -246,7 +246,12 @@ Partial Public Class ButtonBarControl
         End If
     End Sub
     Private Sub ClearButtonsInternal()
+        Dim OldButtons(InnerPanel.Controls.Count - 1) As Control
+        InnerPanel.Controls.CopyTo(OldButtons, 0)
         InnerPanel.Controls.Clear()
+        For Each OldButton As Control In OldButtons
+            OldButton.Dispose()
+        Next
         m_NextButtonPosition = 0
         If Not m_InUpdate Then
             UpdateOuterPanelSize()
@@ -334,15 +339,15 @@ Partial Public Class ButtonBarControl
             RelayoutButtons()
         End Set
     End Property
-    Private Sub MoveButtonInternal(ByVal PreviousIndex As Integer, ByVal NewIndex As Integer) ' Cannot be called in bound mode
-        If m_DataSource IsNot Nothing Then Throw New Exception("Cannot move buttons in bound mode.")
+    Private Sub MoveButtonInternal(ByVal PreviousIndex As Integer, ByVal NewIndex As Integer)
         ' Layout order is the order of InnerPanel.Controls, so changing the child index moves the
         ' button on screen.
         InnerPanel.Controls.SetChildIndex(Buttons(PreviousIndex), NewIndex)
         RelayoutButtons()
         ShowSelected()
     End Sub
-    Public Sub MoveButton(ByVal PreviousIndex As Integer, ByVal NewIndex As Integer)
+    Public Sub MoveButton(ByVal PreviousIndex As Integer, ByVal NewIndex As Integer) ' Cannot be called in bound mode
+        If m_DataSource IsNot Nothing Then Throw New Exception("Cannot move buttons in bound mode.")
         MoveButtonInternal(PreviousIndex, NewIndex)
     End Sub
     Private Sub RemoveButtonAtInternal(ByVal Index As Integer) ' Cannot be called in bound mode
@@ -501,7 +506,7 @@ Partial Public Class ButtonBarControl
             PrevButton.Left = 0
             PrevButton.Top = 0
             If PrevButton.Text <> "" Then
-                PrevButton.Text = "^"
+                PrevButton.Text = ""
                 PrevButton.Image = CommandBarUtilities.GetImage(10041, 16, XTPImageState.xtpImageNormal)
             End If
             PrevButton.AutoSize = False
