@@ -50,7 +50,7 @@ Public MustInherit Class CanvasItem
         ' Starts from a zero-size rectangle at the first vertex so the union covers only vertices
         ' and not the origin.
         Dim r As New RectangleF([Point](0), SizeF.Empty)
-        For i = 1 To PointCount
+        For i = 1 To PointCount - 1
             r = r.Union(New RectangleF([Point](i), SizeF.Empty))
         Next
         Return r
