@@ -110,10 +110,12 @@ Namespace ACCTivateApp.ACCTivate
         End Sub
 
         ''' <summary>
-        ''' Removes the instance from Objects so it stops collecting exceptions. Handlers added in
-        ''' the constructor stay attached.
+        ''' Removes the instance from Objects so it stops collecting exceptions, and detaches the
+        ''' handlers added in the constructor.
         ''' </summary>
         Private Sub Close()
+            RemoveHandler System.Windows.Forms.Application.ThreadException, AddressOf ThreadExceptionHandler
+            RemoveHandler System.AppDomain.CurrentDomain.UnhandledException, AddressOf UnhandledExceptionHandler
             SyncLock Objects
                 If Objects.Contains(Me) Then
                     Objects.Remove(Me)
@@ -645,7 +647,7 @@ Namespace ACCTivateApp.ACCTivate
         ' IDisposable
         Protected Overridable Sub Dispose(disposing As Boolean)
             ' Calling Dispose a second time does nothing. The only cleanup is unregistering from
-            ' Objects; the disposing branch is empty.
+            ' Objects and detaching the handlers; the disposing branch is empty.
             If Not Me.disposedValue Then
                 If disposing Then
                 End If
