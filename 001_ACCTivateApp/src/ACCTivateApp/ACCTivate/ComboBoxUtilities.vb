@@ -48,7 +48,7 @@ Public Class ComboBoxUtilities
     ''' </summary>
     Public Shared Function AccessTable(User As User, Optional ByVal BlankRow As Boolean = False) As DataTable
         Using Session As Session = User.OpenSession(15)
-            Return Session.Connections.ReturnDataTable("SELECT * FROM (SELECT GUIDAccess, ID, Name FROM tbAccess" & If(BlankRow, " UNION SELECT NULL AS GUIDAccess, '' AS ID, '' AS Name", "") & ") Items ORDER BY ID", "tbAccess", False)
+            Return Session.Connections.ReturnDataTable("SELECT * FROM (SELECT GUIDAccess, ID, Name, Active FROM tbAccess" & If(BlankRow, " UNION SELECT NULL AS GUIDAccess, '' AS ID, '' AS Name, NULL AS Active", "") & ") Items ORDER BY ID", "tbAccess", False)
         End Using
     End Function
     Public Shared Sub PopulateBranches(User As User, Combo As ComboBoxEdit, Optional ActiveOnly As Boolean = True, Optional GUIDBranch As Guid? = Nothing, Optional ByVal BranchID As String = "")
