@@ -251,13 +251,13 @@ Namespace ACCTivateApp.ACCTivate
                 If years > 1 Then _
                   Return "in " & years & " year" & If(years = 1, "", "s")
 
-                years = DifferenceInWeeks(dt, timestamp)
-                If years > 1 Then _
-                  Return "in " & years & " week" & If(years = 1, "", "s")
-
                 years = DifferenceInMonths(dt, timestamp)
                 If years > 1 Then _
                   Return "in " & years & " month" & If(years = 1, "", "s")
+
+                years = DifferenceInWeeks(dt, timestamp)
+                If years > 1 Then _
+                  Return "in " & years & " week" & If(years = 1, "", "s")
 
                 Dim ts As TimeSpan = dt.Subtract(timestamp)
                 If ts.TotalIntegralDays > 1 Then
@@ -572,7 +572,7 @@ Namespace ACCTivateApp.ACCTivate
                 Return "SELECT TOP " & RowCount & " NULL AS _RowNum, " & Columns & " FROM (" & _
                   Query & ") T" & If(Sort <> "", " ORDER BY " & Sort, "")
             Else
-                Return "SELECT " & Columns & " FROM (SELECT ROW_NUMBER() OVER (ORDER BY " & Sort & ") AS _RowNum" & _
+                Return "SELECT " & Columns & " FROM (SELECT ROW_NUMBER() OVER (ORDER BY " & If(Sort <> "", Sort, "(SELECT NULL)") & ") AS _RowNum" & _
                     If(IncludeCount, ", COUNT(*) OVER() AS [_RowCount]", "") & ", * FROM (" & _
                     Query & ") Q) T" & " WHERE _RowNum BETWEEN " & StartRow + 1 & " AND " & StartRow + RowCount & " ORDER BY _RowNum"
             End If
