@@ -92,9 +92,9 @@ Partial Public Class Common
     Public Shared Function Lookup_FilterClauseSql(Columns As String, SelText As String, IsDate As Boolean, PrependAnd As Boolean, PreSortOrder As String, PostSortOrder As String, ByRef SortOrder As String, BeginsWith As Boolean) As String
         Dim Sql As String = ""
         Dim RawSort As String = ""
-        Dim FirstColumn As String = "[" & Columns & "]"
+        Dim FirstColumn As String = "[" & RemoveBrackets(Columns) & "]"
         'multiple columns - add no brackets
-        If InStr(Columns, ",") <= 0 And Not String_BeginsWith(Columns, "[", CompareMethod.Text) And Not String_EndsWith(Columns, "]", CompareMethod.Text) Then Columns = FirstColumn
+        If Columns <> "" And InStr(Columns, ",") <= 0 And Not String_BeginsWith(Columns, "[", CompareMethod.Text) And Not String_EndsWith(Columns, "]", CompareMethod.Text) Then Columns = FirstColumn
         ' Empty search text adds no filter, but the sort orders are still merged below.
         If SelText = "" Then
         ElseIf IsDate Then
@@ -322,7 +322,7 @@ Partial Public Class Common
             strParentname &= "]."
         End If
 
-        Dim s As String = "[{1}].[ProcessKeyEvent].[{2}].[{3}].[{4}]".FormatWith(strParentname, ctl.Name, e.KeyCode, e.KeyValue, sWhichKey)
+        Dim s As String = "{0}[{1}].[ProcessKeyEvent].[{2}].[{3}].[{4}]".FormatWith(strParentname, ctl.Name, e.KeyCode, e.KeyValue, sWhichKey)
         DebugPrint(s)
     End Sub
 
@@ -447,8 +447,13 @@ Partial Public Class Common
             Split = Nothing
             m.Items.Add(Item)
         Next
+        DisposeMenuWhenClosed(m)
         m.Show(Control, XPos, YPos)
         m = Nothing
+    End Sub
+
+    Private Shared Sub DisposeMenuWhenClosed(cms As ContextMenuStrip)
+        AddHandler cms.Closed, Sub(ms As Object, ce As ToolStripDropDownClosedEventArgs) cms.BeginInvoke(New MethodInvoker(AddressOf cms.Dispose))
     End Sub
 
     Public Shared Sub PopupMenu(sender As Object, MenuItems As Hashtable, Control As Control, XPos As Integer, YPos As Integer, MenuHandler As EventHandler)
@@ -459,6 +464,7 @@ Partial Public Class Common
             Mi.Tag = Item.Value
             m.Items.Add(Mi)
         Next
+        DisposeMenuWhenClosed(m)
         m.Show(Control, XPos, YPos)
         m = Nothing
     End Sub
@@ -489,7 +495,7 @@ Partial Public Class Common
         Dim datareader As SqlClient.SqlDataReader = command.ExecuteReader
         ' The reader is returned already on the first row and the caller owns it; it must be
         ' closed before another command runs on this connection unless MARS is enabled.
-        If Not datareader.Read Then Throw New ACCTivateWarningException("Could not find vendor by GUID, GUIDVendor: " & GUIDVendor.ToString)
+        If Not datareader.Read Then datareader.Close() : Throw New ACCTivateWarningException("Could not find vendor by GUID, GUIDVendor: " & GUIDVendor.ToString)
         Return datareader
     End Function
 
@@ -498,7 +504,7 @@ Partial Public Class Common
         command.Parameters.Add("@VendorID", SqlDbType.VarChar)
         command.Parameters("@VendorID").Value = VendorID
         Dim datareader As SqlClient.SqlDataReader = command.ExecuteReader
-        If Not datareader.Read Then Throw New ACCTivateWarningException("Could not find vendor '" & VendorID & "'")
+        If Not datareader.Read Then datareader.Close() : Throw New ACCTivateWarningException("Could not find vendor '" & VendorID & "'")
         Return datareader
     End Function
 
