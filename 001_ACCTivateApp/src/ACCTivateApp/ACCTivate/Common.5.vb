@@ -189,10 +189,10 @@ Namespace ACCTivateApp.ACCTivate
         Public Shared Function JoinCSV(Row As DataRow) As String
             Dim Values((Row.Table.Columns.Count - 1)) As String
 
-            ' CStr of a DBNull cell throws InvalidCastException; the DataRowView overload sends
-            ' each cell through IfNull first.
+            ' Each cell goes through IfNull first, as in the DataRowView overload, so a DBNull
+            ' cell becomes an empty field.
             For I = 0 To (Row.Table.Columns.Count - 1)
-                Values(I) = CStr(Row.Item(I))
+                Values(I) = CStr(IfNull(Row.Item(I), "", Nothing))
             Next
 
             Return JoinDataRow(Values, ",", """", False)
@@ -612,7 +612,12 @@ Namespace ACCTivateApp.ACCTivate
             End If
             If Stream.CanSeek Then Stream.Seek(0, IO.SeekOrigin.Begin)
             Dim Result(CInt(Stream.Length - 1)) As Byte
-            Stream.Read(Result, 0, CInt(Stream.Length))
+            Dim Offset As Integer = 0
+            Do While Offset < Result.Length
+                Dim Count As Integer = Stream.Read(Result, Offset, Result.Length - Offset)
+                If Count = 0 Then Exit Do
+                Offset += Count
+            Loop
             If Stream.CanSeek Then Stream.Seek(0, IO.SeekOrigin.Begin)
             Return Result
         End Function
