@@ -202,7 +202,7 @@ Partial Public Class Common
     ''' Alternatives are tried left to right, so the first one that matches at a position decides
     ''' the token.
     ''' </summary>
-    Public Shared SQLTokens As New Regex("\s+|[-][-].*([\r][\n]?|[\r]?[\n])|[+]|[-]|[*]|[/]|[?]|,|[%]|[(]|[)]|<=|>=|<|>|=|<>|[:]|[{]|[}]|[[][^[]*]|'(''|[^'])*'|""(""""|[^""])*""|\d+[.]\d*|[.]\d+|\d+|[.]|[@]?\w+")
+    Public Shared SQLTokens As New Regex("\s+|[-][-].*([\r][\n]?|[\r]?[\n])|[+]|[-]|[*]|[/]|[?]|,|[%]|[(]|[)]|<=|>=|<>|<|>|=|[:]|[{]|[}]|[[][^[]*]|'(''|[^'])*'|""(""""|[^""])*""|\d+[.]\d*|[.]\d+|\d+|[.]|[@]?\w+")
     Public Shared JsonTokens As New Regex("\s+|[[]|]|[{]|[}]|[:]|[,]|""(\\""|[^""])*""|true|false|null|[-]?[0-9]+([.][0-9]*)?|[-]?[.][0-9]+")
 
     Public Const ACCTIVATE_KEY As String = "REPLACE_WITH_ACCTIVATE_KEY"
