@@ -24,7 +24,9 @@ Namespace ACCTivateApp.ACCTivate
             m_Row = Row
             ' The display format is parsed once here. A blank CurrencyFormat column gets the
             ' "3,.2" default, and any other value not exactly 4 characters long throws.
-            m_Format = New CurFormatType(CStr2(Row.Value("CurrencyFormat")))
+            If Row IsNot Nothing Then
+                m_Format = New CurFormatType(CStr2(Row.Value("CurrencyFormat")))
+            End If
 
         End Sub
 
