@@ -212,7 +212,7 @@ Partial Public Class ConfigAddressPanel
     End Sub
 
     Private Sub CountryView_KeyDown(sender As Object, e As KeyEventArgs) Handles CountryView.KeyDown
-        If e.KeyCode = Keys.Delete Then
+        If e.KeyCode = Keys.Delete AndAlso CountryView.OptionsBehavior.AllowDeleteRows <> DevExpress.Utils.DefaultBoolean.False Then
             If MessageBox.Show("Delete row?", "Confirmation", MessageBoxButtons.YesNo) <> Windows.Forms.DialogResult.Yes Then
                 Exit Sub
             End If
