@@ -49,6 +49,7 @@ Public Class ConfigAvalara
             LicenseKeyText.Text = acctivateSession.Company.GetOptionStr("Avalara", "LicenseKey")
             URLText.Text = acctivateSession.Company.GetOptionStr("Avalara", "URL")
             CompanyCodeText.Text = acctivateSession.Company.GetOptionStr("Avalara", "CompanyCode")
+            SyncTaxAsLineCheck.Checked = (acctivateSession.Company.GetOptionStr("Avalara", "SyncTaxAsLine") = "1")
         End Using
     End Sub
 
