@@ -592,6 +592,8 @@ Partial Public Class ConfigEDI
                     ' hidden instead of filled.
                     If m_CurrentPartner.IsSystemPartner Then
                         .Visible = False
+                        m_dgvChangingCellType = False
+                        m_FillingOptionGrid = False
                         Exit Sub
                     End If
                     HT = m_CurrentPartner.Options
@@ -734,8 +736,7 @@ Partial Public Class ConfigEDI
         Dim Grid As DataGridView = sender
 
         Select Case True
-            ' Each grid maps to its own options table. dgv997 is not matched, so deleting a row
-            ' there changes no stored option.
+            ' Each grid maps to its own options table.
             Case sender Is dgvPartner
                 HT = m_CurrentPartner.Options
             Case sender Is dgv810
@@ -752,6 +753,8 @@ Partial Public Class ConfigEDI
                 HT = m_CurrentPartner.TransactionInfo.Item("940").Options
             Case sender Is dgv945
                 HT = m_CurrentPartner.TransactionInfo.Item("945").Options
+            Case sender Is dgv997
+                HT = m_CurrentPartner.TransactionInfo.Item("997").Options
         End Select
 
         If HT IsNot Nothing Then
