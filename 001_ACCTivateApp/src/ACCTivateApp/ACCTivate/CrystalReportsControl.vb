@@ -57,6 +57,7 @@ Public Class CrystalReportsControl
   Private m_Report As Report
   Private m_DisplayScrollbars As Boolean = True
   Private m_DisplayTabs As Boolean = True
+  Private m_TabItemSize As Size
   Private m_PageView As CrystalDecisions.Windows.Forms.PageView
   Private m_ViewerArgs As CrystalDecisions.Windows.Forms.PageMouseEventArgs = Nothing
   Dim m_NoErrorException As Exception
@@ -341,9 +342,10 @@ Public Class CrystalReportsControl
             For Each child2 As Control In crChild.Controls
               If TypeOf child2 Is TabControl Then
                 With CType(child2, TabControl)
-                  ' With a fixed size mode, the 0x1 item size hides the tab strip. Normal size
-                  ' mode sizes tabs to their text instead.
-                  .ItemSize = New Size(0, 1)
+                  ' With a fixed size mode, the 0x1 item size hides the tab strip. Showing it
+                  ' again puts back the item size it had before it was hidden.
+                  If Not m_DisplayTabs Then m_TabItemSize = .ItemSize
+                  .ItemSize = If(m_DisplayTabs, m_TabItemSize, New Size(0, 1))
                   .SizeMode = If(m_DisplayTabs, TabSizeMode.Normal, TabSizeMode.Fixed)
                   .Appearance = TabAppearance.Buttons
                   For Each page As TabPage In .TabPages
@@ -868,6 +870,7 @@ Public Class CrystalReportsControl
         With contextMenu1.Items
           .AddRange(New ToolStripItem() {E1, New ToolStripSeparator, E2})
         End With
+        AddHandler contextMenu1.Closed, Sub(s As Object, a As ToolStripDropDownClosedEventArgs) Me.BeginInvoke(New MethodInvoker(Sub() DirectCast(s, IDisposable).Dispose()))
         contextMenu1.Show(Loc)
         contextMenu1 = Nothing
       End If
