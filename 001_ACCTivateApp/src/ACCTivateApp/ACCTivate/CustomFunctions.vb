@@ -308,6 +308,7 @@ Namespace ACCTivateApp.ACCTivate
         ' Register and Unregister functions
 
         Public Shared Sub Register()
+            If Instance Is Nothing Then Instance = New StringParameterFunctions()
             If (Not CriteriaOperator.GetCustomFunctions().Contains(Instance)) Then
                 CriteriaOperator.RegisterCustomFunction(Instance)
             End If
