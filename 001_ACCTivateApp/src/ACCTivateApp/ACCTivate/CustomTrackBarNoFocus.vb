@@ -141,7 +141,7 @@ Public Class CustomTrackBarNoFocus
         MyBase.OnMouseDown(e)
         If Not Me.Enabled Then Exit Sub
         Dim X As Integer = e.X
-        If (e.X >= ThumbX - 2) AndAlso (e.X < ThumbX + ThumbWidth) Then
+        If (e.X >= ThumbX - 2) AndAlso (e.X < ThumbX - 2 + ThumbWidth) Then
             m_MouseDown = True
             ' This keeps the grab point under the pointer, so the thumb does not jump when a drag
             ' starts.
