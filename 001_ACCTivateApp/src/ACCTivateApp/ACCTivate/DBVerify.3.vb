@@ -38,6 +38,7 @@ Partial Public Class DBVerify
         If sNewId <> "" AndAlso sIdCol <> "" AndAlso Not sNewId.Equals(sIdCol, StringComparison.InvariantCultureIgnoreCase) Then
             SendStatus(ACCTivateAppInterfaces.DBVStatusTypes.TypeChanged, ACCTivateAppInterfaces.DBVObjectTypes.Column, sIdCol, "Autonumber column renamed to " & sNewId)
             m_oDB.ExecuteNonQuery(String.Format("sp_rename '{0}.{1}','{2}','COLUMN'", tblDB.Name, sIdCol, sNewId))
+            cls.Refresh()
         End If
 
         Dim lsDeletedCols As New List(Of String)
@@ -260,6 +261,8 @@ Partial Public Class DBVerify
                         ' Integer.Parse throw.
                         If aTypes.Length >= 2 Then iPrecision = Integer.Parse(aTypes(1))
                         If aTypes.Length >= 3 Then iScale = Integer.Parse(aTypes(2))
+                    ElseIf sColType = "identity" Then
+                        sSmoType = "int"
                     Else
                         sSmoType = sColType
                     End If
@@ -273,7 +276,7 @@ Partial Public Class DBVerify
                     Else
                         smoCol.DataType = New DataType(dts)
                     End If
-                    smoCol.RowGuidCol = sColName.Equals(sIDColName, StringComparison.InvariantCultureIgnoreCase)
+                    smoCol.RowGuidCol = dts = SqlDataType.UniqueIdentifier AndAlso sColName.Equals(sIDColName, StringComparison.InvariantCultureIgnoreCase)
                     smoCol.Nullable = CType(drColumn("AllowNulls"), Boolean)
                     smoCol.Alter()
 
