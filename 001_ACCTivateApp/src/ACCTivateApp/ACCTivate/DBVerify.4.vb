@@ -288,8 +288,11 @@ Partial Public Class DBVerify
             End If
         Next
         For Each DropName As String In aDrop
-            SendStatus(ACCTivateAppInterfaces.DBVStatusTypes.Removing, ACCTivateAppInterfaces.DBVObjectTypes.DBVIndex, DropName, "")
-            Indexes(DropName).Drop()
+            If Indexes.Contains(DropName) Then
+                SendStatus(ACCTivateAppInterfaces.DBVStatusTypes.Removing, ACCTivateAppInterfaces.DBVObjectTypes.DBVIndex, DropName, "")
+                Indexes(DropName).Drop()
+                Indexes.Refresh()
+            End If
         Next
 
         For Each drField As DataRow In m_dtViewIndexes.Select("ViewName='" & viewDB.Name & "'")
