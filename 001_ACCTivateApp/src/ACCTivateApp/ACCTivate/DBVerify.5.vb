@@ -561,14 +561,24 @@ Partial Public Class DBVerify
         ' Only views using custom-field placeholders or a wildcard select are dropped and
         ' recreated. All other views stay as they are.
         If strViewSQL.Contains("{{CustomFields_") OrElse SQLContainsWildcard(strViewSQL) Then
-          ' Try to drop it...
-          Using cmd As New SqlClient.SqlCommand("DROP VIEW [" & strViewName & "]", cn)
-            cmd.ExecuteNonQuery()
-          End Using
+          Dim strCreateSQL As String = "CREATE VIEW [" & strViewName & "] AS " & ExpandViewSQL(m_DBConnect, strViewName, strViewSQL)
+          Using tx As SqlClient.SqlTransaction = cn.BeginTransaction()
+            Try
+              ' Try to drop it...
+              Using cmd As New SqlClient.SqlCommand("IF OBJECT_ID(@ViewName, 'V') IS NOT NULL DROP VIEW [" & strViewName & "]", cn, tx)
+                cmd.Parameters.AddWithValue("@ViewName", "[" & strViewName & "]")
+                cmd.ExecuteNonQuery()
+              End Using
 
-          ' then recreate it.
-          Using cmd As New SqlClient.SqlCommand("CREATE VIEW [" & strViewName & "] AS " & ExpandViewSQL(m_DBConnect, strViewName, strViewSQL), cn)
-            cmd.ExecuteNonQuery()
+              ' then recreate it.
+              Using cmd As New SqlClient.SqlCommand(strCreateSQL, cn, tx)
+                cmd.ExecuteNonQuery()
+              End Using
+              tx.Commit()
+            Catch ex As SqlClient.SqlException
+              ' The uncommitted transaction is rolled back on dispose, keeping the existing view.
+              SendStatus(DBVStatusTypes.ErrorType, DBVObjectTypes.DBVView, strViewName, ex.Message)
+            End Try
           End Using
         End If
       Next
@@ -577,8 +587,8 @@ Partial Public Class DBVerify
 
   ''' <summary>
   '''   Finds Yes/No fields without a default value in particular tables and adds them and sets the existing values.
-  '''   It assumes there is also an Yes/No field in the underlying table which is sometimes not true for Custom
-  '''   Fields that stores its values in a association table instead.
+  '''   Custom Fields that store their values in an association table have no Yes/No field in the underlying
+  '''   table and are skipped.
   ''' </summary>
   Private Sub CheckCustomBitFieldDefaults()
     ' Check for possible Yes/No fields without a default value...  
@@ -594,7 +604,7 @@ Partial Public Class DBVerify
 
         Dim oTable As Table = m_oDB.Tables(CFTableName)
         Dim oColumn As Column = oTable.Columns(CFFieldName)
-        If oColumn.DefaultConstraint Is Nothing Then
+        If oColumn IsNot Nothing AndAlso oColumn.DefaultConstraint Is Nothing Then
           Try
             SendStatus(DBVStatusTypes.Creating, DBVObjectTypes.Column, FullCFTableName, "Default Value (0)")
             Dim dc As DefaultConstraint = oColumn.AddDefaultConstraint()
