@@ -355,7 +355,7 @@ Namespace ACCTivateApp.ACCTivate
             End Function
 
             Public Overrides Function GetHashCode(obj As Microsoft.SqlServer.Management.SqlParser.Parser.Token) As Integer
-                Return obj.GetHashCode()
+                Return obj.Type.GetHashCode() Xor StringComparer.InvariantCultureIgnoreCase.GetHashCode(obj.Text)
             End Function
         End Class
 
@@ -438,7 +438,7 @@ Namespace ACCTivateApp.ACCTivate
 
         Public Overridable ReadOnly Property SupportsChangeNotification As Boolean Implements IBindingList.SupportsChangeNotification
             Get
-                Return False
+                Return True
             End Get
         End Property
 
