@@ -371,11 +371,11 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
 
 					' Rechecks both flags after every wake, since Cancel and the completion
 					' handler both pulse.
-					Do While Not (Completed Or Canceled)
-						SyncLock MonitorObject
+					SyncLock MonitorObject
+						Do While Not (Completed Or Canceled)
 							Threading.Monitor.Wait(MonitorObject)
-						End SyncLock
-					Loop
+						Loop
+					End SyncLock
 					If Canceled Then
 						WebService.CancelAsync(Nothing)
 						Throw New ACCTivateCancelException("Operation was canceled by the user.")
