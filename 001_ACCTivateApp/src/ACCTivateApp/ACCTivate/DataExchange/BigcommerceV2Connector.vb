@@ -352,7 +352,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
                 DateParms &= "max_date_created=" & HttpUtility.UrlEncode(FormatDate(EndOrderDate))
             End If
 
-            DownloadOrders(Uri("v2/orders.xml" & DateParms), OutBasename)
+            DownloadOrders(Uri("v2/orders.xml" & If(DateParms <> "", DateParms, "?")), OutBasename)
 
         End Sub
 
@@ -746,6 +746,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
                             Buf.Append("<order>" &
                                             "<status_id>" & ShippedStatusID & "</status_id>" &
                                         "</order>")
+                            ShipmentCount = ShipmentCount + 1
                             Dim UpdateStatusCode As Integer = 0
                             ResponseText = PutRequestReturnString(Uri("v2/orders/" &
                                                                 HttpUtility.UrlEncode(CStr(PackageRow("WebOrderNumber"))) &
