@@ -90,6 +90,20 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
 			Return New ACCTivateApp.ACCTivate.ChannelAdvisorShipping.ShippingServiceSoapClient(m_Binding, New EndpointAddress(New Uri(New Uri(Template.Url), "ShippingService.asmx")))
 		End Function
 
+		Private Sub CloseClient(Client As ICommunicationObject)
+			If Client.State = CommunicationState.Faulted Then
+				Client.Abort()
+				Exit Sub
+			End If
+			Try
+				Client.Close()
+			Catch ex As CommunicationException
+				Client.Abort()
+			Catch ex As TimeoutException
+				Client.Abort()
+			End Try
+		End Sub
+
 #End Region 'Properties
 
 #Region " Authorization "
@@ -318,6 +332,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
 			credentials.Password = Me.DeveloperPassword
 
 			Dim authClient As InventoryServiceSoapClient = NewInventoryServiceSoapClient()
+			Try
 
 			Dim distributionCenterCode As String = ""
 
@@ -393,6 +408,9 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
 					inventoryResponseSerializer.Serialize(responseWriter, result)
 				End Using
 			End While
+			Finally
+				CloseClient(authClient)
+			End Try
 		End Sub
 
 #End Region 'Inventory Uploading
@@ -409,6 +427,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
 			Dim credentials As New ChannelAdvisorShipping.APICredentials()
 
 			Dim shippingClient As ShippingServiceSoapClient = NewShippingServiceSoapClient()
+			Try
 
 			' Sorted by GUIDShipmentPack so FindRows can fetch each package's item rows by that
 			' key.
@@ -449,6 +468,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
 						With shipment.PartialShipment
 							ReDim Preserve .LineItemList( _
 							  UBound(packageItems))
+							FillNew(.LineItemList)
 						End With
 
 						For itemIndex = 0 To UBound(packageItems)
@@ -478,6 +498,15 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
 					shipmentResponseSerializer.Serialize(responseWriter, result)
 				End Using
 			End While
+			Finally
+				CloseClient(shippingClient)
+			End Try
+		End Sub
+
+		Private Sub FillNew(Of T As New)(Items() As T)
+			For itemIndex As Integer = 0 To UBound(Items)
+				Items(itemIndex) = New T()
+			Next
 		End Sub
 
 #End Region 'Shipment Uploading
