@@ -276,7 +276,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
             ' store are skipped without an error.
             AvailabilityBySKU = New DataView(ProductAvailability, _
              "NOT CoreCommerceProductID IS NULL", "SKU", DataViewRowState.CurrentRows)
-            UpdateRequestPreamble("ACTION_TYPE_PRODUCT_LIST", AvailabilityBySKU.Count, Request)
+            UpdateRequestPreamble("ACTION_TYPE_PRODUCT_EDIT", AvailabilityBySKU.Count, Request)
             For Each Availability As DataRowView In AvailabilityBySKU
                 Request.Append("<Product id=""")
                 Request.Append(EscapeHTML(Availability("CoreCommerceProductID")))
