@@ -36,7 +36,7 @@ Public Class CustomXPathFunctions
             Return Name + " (" + Left(Email, 41 - Len(Name) - 6) + "...)"
         Else
             'Name ...
-            Return Name
+            Return Left(Name, 41)
         End If
     End Function
 
@@ -143,10 +143,12 @@ Public Class CustomXPathFunctions
     Public Function [Split](ByVal Value As String, ByVal Delimiter As String) As XPathNodeIterator
         Dim sb As New System.Text.StringBuilder
         sb.Append("<Value>")
+        Dim isFirst As Boolean = True
         For Each s As String In Strings.Split(Value, Delimiter)
-            If sb.Length > Len("<Value>") Then
+            If Not isFirst Then
                 sb.Append("</Value><Value>")
             End If
+            isFirst = False
             ' Each piece is escaped so markup characters in the data stay text inside its Value
             ' element.
             sb.Append(Common.EscapeHTML(s, False))
