@@ -274,7 +274,7 @@ Public Class EbayConnector
                 m_State.Template.Url, Request, m_State, Name, "text/xml", Headers)
             ' A throttled result comes back with Ack forced to "Warning", so CheckResult does not
             ' throw for it. The loop below then resends the same request.
-            Result = CheckResult(Response, True, Log.EntryType.ErrorNote, AdditionalInformation)
+            Result = CheckResult(Response, ThrowException, NoteType, AdditionalInformation)
             If Result.Throttled Then
                 System.Threading.Thread.Sleep(10000)
             End If
