@@ -89,6 +89,7 @@ Public MustInherit Class FilterOperator
                 If Tokens(TokenIndex) <> "," Then
                     If Tokens(TokenIndex) <> "-" Then Throw New ACCTivateException("Expected range seperator")
                     TokenIndex = TokenIndex + 1
+                    EndRange = ""
 
                     'Possibly end range
                     If TokenIndex < Tokens.Count Then
@@ -188,7 +189,7 @@ Public MustInherit Class FilterOperator
                 If Result Is Nothing Then
                     'First filter
                     Result = NewFilter
-                ElseIf TypeOf Result Is ComparisonOperator Then
+                ElseIf TypeOf Result Is ComparisonOperator OrElse (TypeOf Result Is LogicalOperator AndAlso Not DirectCast(Result, LogicalOperator).IsOr) Then
                     'Second filter : Create Or Filter
                     Dim Ops As New List(Of FilterOperator)
                     Ops.Add(Result)
