@@ -140,7 +140,7 @@ Public Class ImpExpColumns
 		For I = 0 To Columns.Count - 1
 			Column = Columns.Item(I)
 			If Column.SubdocumentID = SubdocumentID And Column.InternalColumnName = InternalColumnName Then
-				Return I - 1
+				Return I
 			End If
 		Next
 	End Function
