@@ -404,12 +404,12 @@ Public MustInherit Class ImportInventory : Inherits Import
           If DocumentID = "receipt" Then
             ImportState.SetProperty(InventoryDetail, m_Converter, "tbINVTransactionDetail", "Unit", Row("tbINVTransactionDetail|Unit"), "DisplayUnit", False)
             ' Unit is set first so that DisplayUnitFactor belongs to the row's unit. The cost is
-            ' then brought to a per-base-unit figure, with a zero factor treated as 1, and scaled
-            ' by the exchange rate. For example, 24.00 per unit of factor 12 at rate 1.1 gives
-            ' 2.00 * 1.1 = 2.20.
+            ' then brought to a per-base-unit figure, with a zero factor treated as 1, and divided
+            ' by the exchange rate. For example, 26.40 per unit of factor 12 at rate 1.1 gives
+            ' 2.20 / 1.1 = 2.00.
             If ImportState.SetProperty(InventoryDetail, m_Converter, "tbINVTransactionDetail", "UnitCost", Row("tbINVTransactionDetail|UnitCost"), "", False) Then
               InventoryDetail.UnitCost /= DefaultIfNull(NullIf(InventoryDetail.DisplayUnitFactor, 0D), 1D)
-              InventoryDetail.UnitCost *= InventoryTransaction.ExchangeRate
+              InventoryDetail.UnitCost /= InventoryTransaction.ExchangeRate
             End If
             ' A blank quantity defaults to 1.
             ImportState.SetProperty(InventoryDetail, m_Converter, "tbINVTransactionDetail", "Quantity", If(Row("tbINVTransactionDetail|Quantity") = "", "1", Row("tbINVTransactionDetail|Quantity")), "DisplayQuantity", False)
