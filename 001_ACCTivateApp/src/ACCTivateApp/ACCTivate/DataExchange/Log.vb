@@ -299,14 +299,16 @@ Public Class Log
                         Dim Line As String
                         ' Each piece is at most 80 characters. If a piece is over 60 characters
                         ' and more text follows, it is cut back to the last '.', ',', ':' or
-                        ' space. For example, a 100-character line with its last space at index 72
+                        ' space found after its first character; otherwise it stays whole.
+                        ' For example, a 100-character line with its last space at index 72
                         ' gives a 72-character row. The remaining 28 characters start at that
                         ' space, which is then trimmed. A cut at '.', ',' or ':' leaves that
                         ' character at the start of the next piece, because Trim only removes
                         ' spaces.
                         Line = LineMsg.Substring(0, If(LineMsg.Length >= 80, 80, LineMsg.Length))
                         If Line.Length > 60 AndAlso Line <> LineMsg Then
-                            Line = Line.Substring(0, Line.LastIndexOfAny(New Char() {"."c, ","c, ":"c, " "c}))
+                            Dim Cut As Integer = Line.LastIndexOfAny(New Char() {"."c, ","c, ":"c, " "c})
+                            If Cut > 0 Then Line = Line.Substring(0, Cut)
                         End If
                         LineMsg = LineMsg.Remove(0, Line.Length).Trim()
                         ' Only the first row gets the exception object, so the stack trace is
@@ -331,8 +333,8 @@ Public Class Log
     End Sub
 
     Private Function AddLogRow(ByVal Message As String, ByVal NoteTypeValue As EntryType, Optional ByVal NoDuplicates As Boolean = False, Optional ByVal Ex As Exception = Nothing, Optional ByVal PopUp As Boolean = False) As DataRow
-        ' The row is built and checked outside the lock, and only adding it to the table is
-        ' locked. Time, Note and Type are always written, so any table passed to the constructor
+        ' The row is built outside the lock, and the duplicate check and adding it to the table
+        ' are locked. Time, Note and Type are always written, so any table passed to the constructor
         ' must have those columns. The other columns are optional.
         Dim LogRow As DataRow = Log.NewRow
         Context.CopyToRow(LogRow, Translations)
@@ -347,12 +349,12 @@ Public Class Log
         ' The duplicate check compares the full Note, context suffix included. The same message
         ' logged at a different line or column is therefore not a duplicate. A duplicate row is
         ' dropped and Nothing is returned.
-        If NoDuplicates Then
-            If (LogByNote.Find(LogRow("Note")) >= 0) Then
-                Return Nothing
-            End If
-        End If
         SyncLock Log
+            If NoDuplicates Then
+                If (LogByNote.Find(LogRow("Note")) >= 0) Then
+                    Return Nothing
+                End If
+            End If
             Log.Rows.Add(LogRow)
         End SyncLock
 
@@ -582,8 +584,8 @@ Public Class Log
             ByVal InSubdocumentID As String, _
             ByVal InTable As String, _
             ByVal InColumn As String, _
-            ByVal OutDocumentID As String, _
-            ByVal OutSubdocumentID As String, _
+            ByRef OutDocumentID As String, _
+            ByRef OutSubdocumentID As String, _
             ByRef OutTable As String, _
             ByRef OutColumn As String)
             Dim RowIndex As Integer
