@@ -411,7 +411,12 @@ Public Class MagentoConnector
                             Dim WebOrderNumber As String = Batch(index)(1)(0)
                             Dim rows As DataRowView() = PackagesByOrderNumber2.FindRows(WebOrderNumber)
                             If rows IsNot Nothing AndAlso UBound(rows) >= 0 Then
-                                rows(0)("WebPackageID") = ShipmentNumber
+                                For Each prow2 As DataRowView In rows
+                                    If prow2.Row("WebPackageID") & "" = "" Then
+                                        prow2.Row("WebPackageID") = ShipmentNumber
+                                        Exit For
+                                    End If
+                                Next
                             End If
                         End If
                         index += 1
