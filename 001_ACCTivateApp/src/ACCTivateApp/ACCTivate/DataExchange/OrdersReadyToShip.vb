@@ -135,6 +135,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
                 ' Keys are sent as NVarChar and a Nothing key as DBNull. A null never matches IN.
                 cmm.Parameters.Add(lstParamNames(i), SqlDbType.NVarChar).Value = If(CObj(OrderPKs(i)), DBNull.Value)
             Next
+            Dim dtReadStart As Date = Now
             ' The names map the three result sets in the order they are selected.
             ds = Session.Connections.ReturnDataSet(cmm, {"Orders", "OrderDetail", "OrderDetailLot"}, False)
 
@@ -150,9 +151,11 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
             ' column it is searched on.
             m_DetailsByGUIDOrder = New DataView(m_Details, "", "GUIDOrder", DataViewRowState.CurrentRows)
             m_LotsByGUIDOrderDetail = New DataView(m_Lots, "", "GUIDOrderDetail", DataViewRowState.CurrentRows)
-            ' Records the time of this read for the next unfiltered load. It is set even when keys
+            ' Records the time of this read for the next unfiltered load. It is set only when no keys
             ' were given.
-            Template.SetOption("Orders", "LastReadyToShipUpdatedDate", ShoppingCartTemplate.FormatOptionDate(Now))
+            If sbXtraWhere.Length = 0 Then
+                Template.SetOption("Orders", "LastReadyToShipUpdatedDate", ShoppingCartTemplate.FormatOptionDate(dtReadStart))
+            End If
         End Sub
 
         ReadOnly Property Orders As DataTable
