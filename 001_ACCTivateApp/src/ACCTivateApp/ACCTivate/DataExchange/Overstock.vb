@@ -289,7 +289,6 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
                 While optionIter.MoveNext
                     overstockID = Common.GetXPathValue(optionIter.Current, "o:OptionSku", responseParser.Namespaces)
                     acctivateID = Common.GetXPathValue(optionIter.Current, "o:VendorSku", responseParser.Namespaces)
-                    overstockID = acctivateID
                     If overstockID <> "" AndAlso acctivateID <> "" Then
                         Dim skuRow As DataRow = ToOverstockID.NewRow
                         skuRow("ACCTivateID") = acctivateID
