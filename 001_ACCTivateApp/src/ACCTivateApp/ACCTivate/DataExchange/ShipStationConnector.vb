@@ -76,7 +76,10 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
 
         Protected Function GetResponseHeaderValue(ResponseHeaders As System.Net.WebHeaderCollection, ValueName As String) As String
             If ResponseHeaders IsNot Nothing Then
-                Return ResponseHeaders.GetValues(ValueName)(0)
+                Dim Values As String() = ResponseHeaders.GetValues(ValueName)
+                If Values IsNot Nothing AndAlso Values.Length > 0 Then
+                    Return Values(0)
+                End If
             End If
             Return Nothing
         End Function
@@ -430,9 +433,11 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
                     m_State.WriteFile("export_ready_to_ship_orders_" & page & "_response.xml", Parser.PrettyPrint)
                     For chunkIndex As Integer = 0 To chunkSize - 1
                         Dim DataRow As DataRow = Orders(chunkStart + chunkIndex)
-                        ' A row is stamped exported only when its GUID string is not among the
-                        ' error keys returned for this batch. Rows that failed stay unexported.
-                        If Not ShipStationErrorLookup.ContainsKey(Common.ToStringGuid(DataRow("GUIDOrder"))) Then
+                        ' A row is stamped exported only when its order key, built as in
+                        ' AppendOrder, is not among the error keys returned for this batch. Rows
+                        ' that failed stay unexported.
+                        Dim PackageCount As Integer = Common.CInt2(DataRow("PackageCount"))
+                        If Not ShipStationErrorLookup.ContainsKey(Common.CStr2(DataRow("GUIDOrder")) & If(PackageCount > 0, "-" & Common.CStr2(PackageCount), "")) Then
                             DataRow("ShipWorkstationExportDate") = Now
                             DataRow("Exported") = True
                         End If
