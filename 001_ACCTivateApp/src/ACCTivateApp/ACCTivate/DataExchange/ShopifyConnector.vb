@@ -146,6 +146,9 @@ Public Class ShopifyConnector
           Dim doc As New System.Xml.XPath.XPathDocument(reader)
           Dim nav As System.Xml.XPath.XPathNavigator = doc.CreateNavigator()
           Dim Token As String = GetXPathValue(nav, "/root/access_token", Nothing)
+          If (Token = "") Then
+            Return False
+          End If
           ' Clearing Username sends the next run down the token branch instead of repeating the
           ' code exchange.
           m_State.Template.ImportSourceFileTable.DefaultView(0).Item("Username") = ""
