@@ -20,6 +20,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
         Public ImportDocumentOptionsByFiletypeOptionGroupOption As DataView
 
         Sub New(ByVal Session As Session, ByVal DocumentID As String)
+            Me.DocumentID = DocumentID
             ImpExpDocumentType = Session.Connections.ReturnDataTable("SELECT * FROM tbImpExpDocumentType WHERE DocumentID = '" & PrepLIKEString(DocumentID) & "'", "tbImpExpDocumentType", False)
             ImpExpSubdocument = Session.Connections.ReturnDataTable("SELECT * FROM tbImpExpSubdocument WHERE DocumentID = '" & PrepLIKEString(DocumentID) & "'", "tbImpExpSubdocument", False)
             ImpExpDocumentTable = Session.Connections.ReturnDataTable("SELECT * FROM tbImpExpDocumentTable WHERE DocumentID = '" & PrepLIKEString(DocumentID) & "'", "tbImpExpDocumentTable", False)
@@ -57,7 +58,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
             Log.Translations.AddTableAlias("web", "order", "SalesOrderXML", "tbOrders")
             Log.Translations.AddTableAlias("web", "order", "SalesOrder", "tbOrders")
             Log.Translations.AddTableAlias("web", "order", "SalesOrderDetail", "tbOrderDetail")
-            Log.Translations.AddTableAlias("web", "order", "SalesOrderDetailXML", "tbOrders")
+            Log.Translations.AddTableAlias("web", "order", "SalesOrderDetailXML", "tbOrderDetail")
             Log.Translations.AddTableAlias("web", "order", "Customer", "tbCustomer")
             Log.Translations.AddTableAlias("web", "order", "CustomerContact", "tbCustomerContact")
             Log.Translations.AddTableAlias("web", "order", "CustomerShipTo", "tbCustomerShip")
