@@ -340,7 +340,7 @@ Retry:
             Loop
             PartialBaseName = OutBasename & "-partial-" & n
             Dim Parser As JsonParser
-            Parser = PerformRequest(Uri("/api/v1/customers?expand=addresses,custom_fields,reward_points&page=" & n & "&id=" & FilterString.ToString()), "GET", "", PartialBaseName, "customers")
+            Parser = PerformRequest(Uri("/api/v1/customers?expand=addresses,custom_fields,reward_points&page=1&id=" & FilterString.ToString()), "GET", "", PartialBaseName, "customers")
 
             m_State.WriteFile(PartialBaseName & ".xml", Parser.PrettyPrint())
 
@@ -434,7 +434,7 @@ Retry:
 
             ' ignore empty shipment methods
             ' only process each method once
-            Dim Method As String = CStr(Row("CarrierService"))
+            Dim Method As String = CStr2(Row("CarrierService"))
             ' Each distinct, non-empty carrier service is looked up once, however many packages
             ' use it.
             If Method <> "" AndAlso Not Methods.Contains(Method) Then Methods.Add(Method)
