@@ -152,7 +152,7 @@ Public Class ThreeDCartConnector
 
     Dim Request As String = "<?xml version=""1.0"" encoding=""utf-8""?>" _
       & "<soap:Envelope xmlns:xsi=""http://www.w3.o" _
-      & "+rg/2001/XMLSchema-instance"" xmlns:xsd=" _
+      & "rg/2001/XMLSchema-instance"" xmlns:xsd=" _
       & """http://www.w3.org/2001/XMLSchema"" xml" _
       & "ns:soap=""http://schemas.xmlsoap.org/soap/e" _
       & "nvelope/""><soap:Body><getOrder xmlns=""ht" _
