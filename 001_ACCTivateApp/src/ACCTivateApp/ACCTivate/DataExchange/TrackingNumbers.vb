@@ -53,7 +53,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
             Dim strSelect1 As String = _
                 "SELECT ord.GUIDOrder, ord.WebOrderNumber, ord.WebOrderID, ship.ShipmentNumber, pack.GUIDShipmentPack, orddetail.GUIDOrderDetail, orddetail.LineNumber, orddetail.WebOrderLineID, orddetail.ProductID, orddetail.Description, " & _
                     "COALESCE(" & If(GetInvoiced, "invdetail.QtyInvoiced", If(GetScheduled, "orddetail.QtyScheduled", "orddetail.QtyOrdered")) & ", 0)" & If(GetScheduled, "", " - " & _
-                    "(SELECT COALESCE(SUM(QtyShipped), 0) AS QtyShipped FROM tbShipmentItem item WHERE item.GUIDShipmentPack IN (SELECT GUIDShipmentPack FROM tbShipmentPack pack WHERE Voided = 0 AND GUIDShipment IN (SELECT GUIDShipment FROM tbShipment ship2 WHERE ship2.GUIDInvoice = ship.GUIDInvoice)))") & " AS Quantity, " & _
+                    "(SELECT COALESCE(SUM(QtyShipped), 0) AS QtyShipped FROM tbShipmentItem item WHERE item.GUIDOrderDetail = orddetail.GUIDOrderDetail AND item.GUIDShipmentPack IN (SELECT GUIDShipmentPack FROM tbShipmentPack pack WHERE Voided = 0 AND GUIDShipment IN (SELECT GUIDShipment FROM tbShipment ship2 WHERE ship2.GUIDInvoice = ship.GUIDInvoice)))") & " AS Quantity, " & _
                     "ord.Completed, " & _
                     "NULL AS GUIDShipmentItem, " & If(GetInvoiced, "invdetail.GUIDInvoiceDetail, ", "NULL AS GUIDInvoiceDetail, ") & If(
                     ExportByAlternateProductID, "p.AlternateProductID", "CASE WHEN orddetail.GUIDSubstituteForProduct IS NULL THEN orddetail.ProductID ELSE p.ProductID END") & " AS SKU " & _
