@@ -283,7 +283,7 @@ L0:
         ' Each SELECT in this batch uses LEFT JOIN with IS NULL to list default rows for the
         ' document and file type that have no matching row in the template, meaning defaults the
         ' template removed.
-        CommandText = "SELECT imp.TemplateID, doc.* FROM tbImport imp INNER JOIN tbImportSourceFile src ON src.TemplateID = imp.TemplateID INNER JOIN tbImportDocumentOptions doc ON doc.DocumentID = imp.DocumentID AND doc.FileType = src.FileType LEFT OUTER JOIN tbImportDefaultOptions dft ON dft.DocumentID = doc.DocumentID AND dft.FileType = src.FileType AND dft.[Option] = doc.[Option] AND dft.[OptionGroup] = dft.[OptionGroup] LEFT OUTER JOIN tbImportTemplateOptions opt ON opt.TemplateID = imp.TemplateID AND opt.[OptionGroup] = doc.[OptionGroup] AND opt.[Option] = doc.[Option] WHERE imp.TemplateID = @TemplateID AND opt.TemplateID IS NULL"
+        CommandText = "SELECT imp.TemplateID, doc.* FROM tbImport imp INNER JOIN tbImportSourceFile src ON src.TemplateID = imp.TemplateID INNER JOIN tbImportDocumentOptions doc ON doc.DocumentID = imp.DocumentID AND doc.FileType = src.FileType LEFT OUTER JOIN tbImportDefaultOptions dft ON dft.DocumentID = doc.DocumentID AND dft.FileType = src.FileType AND dft.[Option] = doc.[Option] AND dft.[OptionGroup] = doc.[OptionGroup] LEFT OUTER JOIN tbImportTemplateOptions opt ON opt.TemplateID = imp.TemplateID AND opt.[OptionGroup] = doc.[OptionGroup] AND opt.[Option] = doc.[Option] WHERE imp.TemplateID = @TemplateID AND opt.TemplateID IS NULL"
         CommandText &= " SELECT imp.TemplateID, dft.* FROM tbImportDefaultNamespace dft INNER JOIN tbImport imp ON imp.DocumentID = dft.DocumentID INNER JOIN tbImportSourceFile src ON src.TemplateID = imp.TemplateID AND src.FileType = dft.FileType LEFT OUTER JOIN tbImportNamespace ns ON ns.TemplateID = imp.TemplateID AND ns.SubdocumentID = dft.SubdocumentID AND ns.Prefix = dft.Prefix WHERE imp.TemplateID = @TemplateID AND ns.TemplateID IS NULL"
         CommandText &= " SELECT imp.TemplateID, dft.* FROM tbImportDefaultTable dft INNER JOIN tbImport imp ON imp.DocumentID = dft.DocumentID INNER JOIN tbImportSourceFile src ON src.TemplateID = imp.TemplateID AND src.FileType = dft.FileType LEFT OUTER JOIN tbImportTable tbl ON tbl.TemplateID = imp.TemplateID AND tbl.SubdocumentID = dft.SubdocumentID AND tbl.Source = src.Source AND tbl.TableName = dft.TableName WHERE imp.TemplateID = @TemplateID AND tbl.TemplateID IS NULL"
         CommandText &= " SELECT imp.TemplateID, dft.* FROM tbImportDefaultSourceFields dft INNER JOIN tbImport imp ON imp.DocumentID = dft.DocumentID INNER JOIN tbImportSourceFile src ON src.TemplateID = imp.TemplateID AND src.FileType = dft.FileType LEFT OUTER JOIN tbImportSourceFields fld ON fld.TemplateID = imp.TemplateID AND fld.SubdocumentID = dft.SubdocumentID AND fld.Source = src.Source AND fld.Name = dft.Name AND fld.Match = dft.Match AND fld.[Select] = dft.[Select] WHERE imp.TemplateID = @TemplateID AND fld.TemplateID IS NULL"
@@ -343,7 +343,7 @@ L0:
 					If I <> 0 Then OutStream.Write(" ")
 					Dim Value As String = Table.Columns(I).ColumnName
 					Dim Width As Integer = ColumnWidth(I)
-					If (System.Type.GetTypeCode(Table.Columns(I).DataType) And TypeCode.UInt64) = TypeCode.UInt64 Then
+					If System.Type.GetTypeCode(Table.Columns(I).DataType) >= TypeCode.SByte AndAlso System.Type.GetTypeCode(Table.Columns(I).DataType) <= TypeCode.Decimal Then
 						OutStream.Write(Value.PadLeft(Width))
 					Else
 						OutStream.Write(Value.PadRight(Width))
@@ -365,7 +365,7 @@ L0:
 						If I <> 0 Then OutStream.Write(" ")
 						Dim Value As String = CStr2(Row.Item(I))
 						Dim Width As Integer = ColumnWidth(I)
-						If (System.Type.GetTypeCode(Table.Columns(I).DataType) And TypeCode.UInt64) = TypeCode.UInt64 Then
+						If System.Type.GetTypeCode(Table.Columns(I).DataType) >= TypeCode.SByte AndAlso System.Type.GetTypeCode(Table.Columns(I).DataType) <= TypeCode.Decimal Then
 							OutStream.Write(Value.PadLeft(Width))
 						Else
 							OutStream.Write(Value.PadRight(Width))
