@@ -131,6 +131,8 @@ Public Class WebShoppingCartSync
                         m_Filters.Add(FilterOperator.ParseOrderIDs(Ranges(i)))
                     ElseIf Fields(i) = "OrderNumber" Then
                         m_Filters.Add(FilterOperator.ParseOrderNumberRanges(Ranges(i)))
+                    Else
+                        m_Filters.Add(Nothing)
                     End If
                 End If
             Next i
@@ -278,8 +280,9 @@ Public Class WebShoppingCartSync
         Command.CommandText = _
             "DECLARE @Logon AS VARCHAR(MAX) " & _
             "DECLARE @Time AS VARCHAR(MAX) " & _
-            "SELECT @Logon = (SELECT [Value] FROM tbSystemOption WHERE [OptionGroup] = 'Lock' AND [Option] = 'WebShopLogon')" & _
-            ", @Time = (SELECT [Value] FROM tbSystemOption WHERE [OptionGroup] = 'Lock' AND [Option] = 'WebShopTime') " & _
+            "BEGIN TRAN " & _
+            "SELECT @Logon = (SELECT [Value] FROM tbSystemOption WITH (UPDLOCK, HOLDLOCK) WHERE [OptionGroup] = 'Lock' AND [Option] = 'WebShopLogon')" & _
+            ", @Time = (SELECT [Value] FROM tbSystemOption WITH (UPDLOCK, HOLDLOCK) WHERE [OptionGroup] = 'Lock' AND [Option] = 'WebShopTime') " & _
             "IF COALESCE(@Logon, '') = '' AND COALESCE(@Time, '') = '' BEGIN " & _
             "  IF NOT EXISTS(SELECT * FROM tbSystemOption WHERE [OptionGroup] = 'Lock' AND [Option] = 'WebShopLogon') " & _
             "  INSERT INTO tbSystemOption ([OptionGroup], [Option], [Value]) VALUES ('Lock', 'WebShopLogon', @CurrentLogon) " & _
@@ -288,6 +291,7 @@ Public Class WebShoppingCartSync
             "  INSERT INTO tbSystemOption ([OptionGroup], [Option], [Value]) VALUES ('Lock', 'WebShopTime', @CurrentTime) " & _
             "  UPDATE tbSystemOption SET [Value] = @CurrentTime WHERE [OptionGroup] = 'Lock' AND [Option] = 'WebShopTime' " & _
             "END " & _
+            "COMMIT TRAN " & _
             "SELECT @Logon AS [Logon], @Time AS [Time]"
         Command.Parameters.Add("CurrentLogon", SqlDbType.VarChar).Value = User.LogonID
         ' The time is stored as current-culture text and is not parsed back anywhere here.
@@ -497,7 +501,7 @@ Public Class WebShoppingCartSync
                                 ' m_Filters is read by the same position as DownloadTemplateIDs.
                                 ' An explicit filter fully replaces the automatic since-last-order
                                 ' and skipped-order filters.
-                                If Not m_Filters Is Nothing AndAlso Not m_Filters(i) Is Nothing Then
+                                If Not m_Filters Is Nothing AndAlso i < m_Filters.Count AndAlso Not m_Filters(i) Is Nothing Then
                                     Filter = m_Filters(i)
                                     Log.LogNote("* Downloading orders where " & Filter.ToString & If(ImportCustomers, " and associated customers", "") & " from Web Store '" & Template.TemplateID & "'", Log.EntryType.InformationNote, False, Nothing, False)
                                 Else
@@ -1110,7 +1114,7 @@ Public Class WebShoppingCartSync
             ProgressTracker.SetProgress("Download Complete", 1, 1, Nothing)
         Finally
             ' Delete the files in the temp directory.
-            If m_Connector.State.TempDirectoryExists Then
+            If Not m_Connector Is Nothing AndAlso m_Connector.State.TempDirectoryExists Then
                 If m_Connector.State.Template.WriteLog Then
                     If LogDirectory <> "" AndAlso DirExists(LogDirectory) Then
                         CopyFiles(SessionDirectory, LogDirectory, True, False)
@@ -1270,7 +1274,7 @@ Public Class WebShoppingCartSync
 
         ' Step 1. Find all of the orders that were updated since the last synchronization.
         If ConnectorImplementsInterface(GetType(IDownloadOrdersByFilter)) Then
-            ProgressTracker.SetProgress("Downloading Orders " & Filter.ToString, -1, 1, Nothing)
+            ProgressTracker.SetProgress("Downloading Orders" & If(Filter Is Nothing, "", " " & Filter.ToString), -1, 1, Nothing)
             ' "orders-1" is the first name the aggregation walk with base "orders" looks for. The
             ' merged result is orders-acctivate.xml, which is the file DownloadTemplate reads.
             DirectCast(m_Connector, IDownloadOrdersByFilter).DownloadOrders(Filter, "orders-1")
@@ -1437,6 +1441,7 @@ Public Class WebShoppingCartSync
                                         LoopValue += Direction
                                         NextRequestNumber += 1
                                     Else
+                                        If LastOrderFound Then NextRequestNumber += 1
                                         Exit Do
                                     End If
                                 Loop
