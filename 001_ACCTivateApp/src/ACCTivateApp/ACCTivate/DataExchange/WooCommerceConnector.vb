@@ -591,7 +591,7 @@ Public Class WooCommerceConnector : Inherits ShoppingCartConnector : Implements 
   Public Function WooVersionPieces() As String()
     Dim Pieces() As String
 
-    Pieces = Split(WooVersion, " ")
+    Pieces = Split(WooVersion, ".")
     ' Always leaves three elements. Extra pieces are dropped and missing ones are Nothing.
     ReDim Preserve Pieces(2)
 
