@@ -30,7 +30,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
         Private m_AccountService As ACCTivate.ZnodeAccount.AccountClient
         Private m_CatalogService As ACCTivate.ZnodeCatalog.CatalogClient
 
-        Private MonitorObject As String = ""
+        Private MonitorObject As String = New String(" "c, 1)
 
         Public Sub New(ByVal State As ConnectorState)
 
@@ -58,6 +58,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
                 Try
                     m_OrderService.Close()
                 Catch ex As Exception
+                    m_OrderService.Abort()
                 Finally
                     m_OrderService = Nothing
                 End Try
@@ -67,6 +68,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
                 Try
                     m_AccountService.Close()
                 Catch ex As Exception
+                    m_AccountService.Abort()
                 Finally
                     m_AccountService = Nothing
                 End Try
@@ -76,6 +78,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
                 Try
                     m_InventoryService.Close()
                 Catch ex As Exception
+                    m_InventoryService.Abort()
                 Finally
                     m_InventoryService = Nothing
                 End Try
@@ -85,6 +88,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
                 Try
                     m_CatalogService.Close()
                 Catch ex As Exception
+                    m_CatalogService.Abort()
                 Finally
                     m_CatalogService = Nothing
                 End Try
@@ -247,11 +251,13 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
         End Sub
 
         Public Overrides Sub Close()
-            ' Cancel runs before CloseConnections so that connections are closed only after the
-            ' lock is free.
+            ' Cancel runs before CloseConnections so that any running work finishes first; the
+            ' connections are then closed while holding the lock.
             MyBase.Close()
             Cancel()
-            CloseConnections()
+            SyncLock (Me.MonitorObject)
+                CloseConnections()
+            End SyncLock
         End Sub
 
         Public Overrides ReadOnly Property WebStoreType As String
