@@ -24,7 +24,7 @@ Public Class ZnodeConnector
     ''' <summary>
     ''' Lock object shared by all operations and Cancel.
     ''' </summary>
-    Private MonitorObject As New String("")
+    Private MonitorObject As New String(" "c, 1)
     Private m_Binding As WSHttpBinding
     Private m_Cancel As Boolean
     Private m_OrderService As ZnodeOrder.OrderClient
