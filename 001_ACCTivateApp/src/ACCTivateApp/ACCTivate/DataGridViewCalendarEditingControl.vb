@@ -42,7 +42,10 @@ Public Class DataGridViewCalendarEditingControl
     Public Property EditingControlFormattedValue() As Object _
         Implements IDataGridViewEditingControl.EditingControlFormattedValue
         Get
-            ' Returned as a short date string even when the picker is unchecked.
+            ' Returned as a short date string, or as blank text when the picker is unchecked.
+            If Not Me.Checked Then
+                Return ""
+            End If
             Return Me.Value.ToString("d")
         End Get
         Set(value As Object)
@@ -138,6 +141,8 @@ Public Class DataGridViewCalendarEditingControl
         ' Notify the DataGridView that the contents of the cell 
         ' have changed.
         m_Dirty = True
+        ' Without a check box to tick, a date that is picked counts as set.
+        If Not Me.ShowCheckBox Then Me.Checked = True
         EditingControlDataGridView.NotifyCurrentCellDirty(True)
         MyBase.OnValueChanged(eventargs)
 
