@@ -49,14 +49,14 @@ Public Class DataGridViewTextBoxWithButtonCell
 
         ' Selected cells draw their text in the selection colors.
         Dim CellForeColor As Color = If((cellState And DataGridViewElementStates.Selected) <> Nothing, cellStyle.SelectionForeColor, cellStyle.ForeColor)
-        If paintParts And DataGridViewPaintParts.Background <> Nothing Then
+        If (paintParts And DataGridViewPaintParts.Background) <> Nothing Then
             ' Draw the background of the cell.
             Using BackColorBrush As New SolidBrush(If((cellState And DataGridViewElementStates.Selected) <> Nothing, cellStyle.SelectionBackColor, cellStyle.BackColor))
                 graphics.FillRectangle(BackColorBrush, cellBounds)
             End Using
         End If
 
-        If paintParts And DataGridViewPaintParts.Border <> Nothing Then
+        If (paintParts And DataGridViewPaintParts.Border) <> Nothing Then
             ' Draw the cell borders.
             PaintBorder(graphics, clipBounds, cellBounds, cellStyle, advancedBorderStyle)
         End If
