@@ -20,6 +20,7 @@ Namespace ACCTivateApp.ACCTivate.DataPresentation
 			Dim PriceDecimalPlaces As Integer = m_User.Company.GetCalculatedPriceDecimalPlaces
 			' One session serves the cost lookups for every row and is closed after the loop.
 			Dim Session As Session = m_User.OpenSession(15)
+			Try
 			For Each row As DataRow In Table.Rows
 				Select Case row.Field(Of String)("ListPriceType")
 					' In VB, a null string equals "", so rows with no ListPriceType also take the
@@ -43,7 +44,9 @@ Namespace ACCTivateApp.ACCTivate.DataPresentation
 						row("ComputedListPrice") = Product.RoundPrice(GetStdCost(Session, row) + row.Field(Of Decimal?)("UpperRight").GetValueOrDefault, PriceDecimalPlaces)
 				End Select
 			Next row
-			Session.Close()
+			Finally
+				Session.Close()
+			End Try
 
 			' Replace UpperRight with ComputedListPrice
 			Table.Columns.Remove("UpperRight")
