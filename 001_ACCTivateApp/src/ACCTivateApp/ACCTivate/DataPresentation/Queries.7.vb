@@ -193,18 +193,6 @@ Partial Public Class Queries
                 Dim intMax As Integer = dt.Rows.Count
                 ' This writes one row per day from the period start up to and including today.
                 While dtDay < dtPeriodEnd
-                    ' Put day's results in new row.
-                    Dim drNew As DataRow = dtInventory.NewRow
-                    With drNew
-                        .Item("Date") = dtDay
-                        .Item("Quantity") = decQuantity
-                        .Item("Value") = decTotalValue
-                    End With
-                    dtInventory.Rows.Add(drNew)
-
-                    ' Mean running total = mean + (input - mean)/n
-                    decMean += (decTotalValue - decMean) / (intCount + 1)
-
                     ' Are there transactions for the day?
                     If i < intMax Then
                         Dim dr As DataRow = dt.Rows(i)
@@ -219,6 +207,18 @@ Partial Public Class Queries
                             i += 1
                         End If
                     End If
+
+                    ' Put day's results in new row.
+                    Dim drNew As DataRow = dtInventory.NewRow
+                    With drNew
+                        .Item("Date") = dtDay
+                        .Item("Quantity") = decQuantity
+                        .Item("Value") = decTotalValue
+                    End With
+                    dtInventory.Rows.Add(drNew)
+
+                    ' Mean running total = mean + (input - mean)/n
+                    decMean += (decTotalValue - decMean) / (intCount + 1)
 
                     ' Increment for next iteration through loop.
                     dtDay = dtDay.AddDays(1)
