@@ -276,6 +276,7 @@ Partial Public Class Queries
         Dim FilterJoin As String = ""
         Dim FilterParameters As List(Of IDbDataParameter) = Nothing
         Dim PostProcessor As ListPostProcessor = Nothing
+        Dim PanelColumns As String() = CType(CustomerPanelColumns.Clone(), String())
 
         If m_User.RestrictBySalesperson Then
             FilterJoin = String.Format("{0}=@SalespersonPK", "GUIDSalesperson")
@@ -289,14 +290,14 @@ Partial Public Class Queries
         If m_User.GetAccessPermission("CustomerInfo", "CreditInfo") = Common.AccessPermissionType.NoPermission Then
             ' Blanks the third panel column for users with no credit-info permission, so that slot
             ' comes back as NULL. This branch also skips the multicurrency post processor, so no
-            ' balance text is built for these users. The change is written into the Shared array
-            ' itself, not into a per-call copy.
-            CustomerPanelColumns(2) = "NULL"
+            ' balance text is built for these users. The change is written into a per-call copy,
+            ' not into the Shared array itself.
+            PanelColumns(2) = "NULL"
         ElseIf m_User.Company.IsMulticurrencyEnabled Then
             PostProcessor = AddressOf CustomerListPostProcessor
         End If
 
-        Return GetListAsync(Start, Count, SortAscending, SearchTerms, FilterExpression, CustomerSearchColumns, CustomerSortColumn, CustomerPanelColumns, CustomerAdditionalColumns, "", FilterJoin, FilterParameters, CustomerTableName, False, Common.IsVELVATRA(), PostProcessor, CancellationToken)
+        Return GetListAsync(Start, Count, SortAscending, SearchTerms, FilterExpression, CustomerSearchColumns, CustomerSortColumn, PanelColumns, CustomerAdditionalColumns, "", FilterJoin, FilterParameters, CustomerTableName, False, Common.IsVELVATRA(), PostProcessor, CancellationToken)
     End Function
 
     ''' <summary>
