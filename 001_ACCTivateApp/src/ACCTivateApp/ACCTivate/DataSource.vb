@@ -39,14 +39,14 @@ Namespace ACCTivateApp.ACCTivate
     Public Function GetConnectionStringADODB(ByVal Database As String,
                                              ByVal ConnectionPooling As Boolean
                                             ) As String
-      ' Only ProviderName goes through {0}, as the provider that MSDataShape wraps. An empty or
+      ' ProviderName is sent as Data Provider, the provider that MSDataShape wraps. An empty or
       ' Nothing user ID gives Windows sign-in; otherwise uid and pwd are sent. With pooling off,
       ' OLE DB Services=-2 is appended; with pooling on, nothing is added.
-      Return String.Format("Provider=MSDataShape;Data Provider={0};Data Source=" & DatabaseServer & ";Initial Catalog=" & Database & ";" &
+      Return "Provider=MSDataShape;Data Provider=" & m_ProviderName & ";Data Source=" & DatabaseServer & ";Initial Catalog=" & Database & ";" &
                            If(DatabaseUserID = "",
                               "Trusted_Connection=yes",
                               "uid=" & DatabaseUserID & ";pwd=" & DatabasePassword) &
-                           If(ConnectionPooling, "", ";OLE DB Services=-2"), m_ProviderName)
+                           If(ConnectionPooling, "", ";OLE DB Services=-2")
     End Function
 
     Public Function GetConnectionStringADODotNet(ByVal Database As String,
