@@ -43,7 +43,7 @@ Namespace ACCTivateApp.ACCTivate
 
         Public Shared Sub Register()
             For Each Relation As String In New String() {REL_BT, REL_TW, REL_TM, REL_TQ, REL_TY, _
-                REL_LM, REL_LQ, REL_LY, _
+                REL_LW, REL_LM, REL_LQ, REL_LY, _
                 REL_SW, REL_SM, REL_SQ, REL_SY, _
                 REL_WTD, REL_MTD, REL_YTD, REL_LYTD, REL_LYMTD
             }
@@ -424,26 +424,26 @@ Namespace ACCTivateApp.ACCTivate
                 Case REL_WTD
                     'Week to date
                     Return Expression & " >= '" & Timestamp.Date.AddDays(-Timestamp.DayOfWeek).ToString("s") & "' AND " & _
-                            Expression & " <= '" & Timestamp.Date.ToString("s") & "'"
+                            Expression & " < '" & Timestamp.Date.AddDays(1).ToString("s") & "'"
 
                 Case REL_MTD
                     ' Month to date
                     Return "YEAR(" & Expression & ") = " & Timestamp.Year & " AND MONTH(" & Expression & ") = " & Timestamp.Month & " AND " & _
-                            Expression & " <= '" & Timestamp.Date.ToString("s") & "'"
+                            Expression & " < '" & Timestamp.Date.AddDays(1).ToString("s") & "'"
 
                 Case REL_YTD
                     'Year to date
                     Return "YEAR(" & Expression & ") = " & Timestamp.Year & " AND " & _
-                        Expression & " <= '" & Timestamp.Date.ToString("s") & "'"
+                        Expression & " < '" & Timestamp.Date.AddDays(1).ToString("s") & "'"
                 Case REL_LYTD
                     'Last year to date
                     Return "YEAR(" & Expression & ") = " & (Timestamp.Year - 1) & " AND " & _
-                        Expression & " <= '" & Timestamp.Date.AddYears(-1).ToString("s") & "'"
+                        Expression & " < '" & Timestamp.Date.AddYears(-1).AddDays(1).ToString("s") & "'"
                 Case REL_LYMTD
                     'Last year month to date
                     Return "YEAR(" & Expression & ") = " & (Timestamp.Year - 1) & " AND " & _
                             "MONTH(" & Expression & ") = " & Timestamp.Month & " AND " & _
-                            Expression & " <= '" & Timestamp.Date.AddYears(-1).ToString("s") & "'"
+                            Expression & " < '" & Timestamp.Date.AddYears(-1).AddDays(1).ToString("s") & "'"
 
             End Select
             ' An unknown relation produces a condition that is always true, so in SQL it filters
