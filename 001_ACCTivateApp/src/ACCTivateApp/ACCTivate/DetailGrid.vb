@@ -499,6 +499,7 @@ Public Class DetailGrid
             ' collections, so the view does not sort the page itself. Header clicks then edit that
             ' local list and raise SortChanged. Any other source moves them back into the view.
             m_GroupSortInfo.Bound = (TypeOf (Value) Is PagingResults)
+            m_DataSource = Value
             Grid.DataSource = Value
 
             UpdatePrimaryKeyView()
@@ -1179,6 +1180,7 @@ Public Class DetailGrid
 
             '// Clear the grid completely.  Otherwise columns won't be appropriately removed.
             ResetGrid(ClearCheckedRows:=False, UpdateViews:=False)
+            m_DataSource = DataSource
             Grid.DataSource = DataSource
 
             GridView1.PopulateColumns()
@@ -1407,20 +1409,20 @@ Public Class DetailGrid
 
         If Not SaveColumnAndSortOrderOnly Then
             For Each Summary In m_GroupSortInfo.GroupSummary
-                Writer.WriteStartElement("GridSummaryItem")
                 If Summary.FieldName.StartsWith("field,") Then
                     ' this is just dummy data and we shouldn't save it
                 Else
+                    Writer.WriteStartElement("GridSummaryItem")
                     Writer.WriteStartElement("SummaryType")
                     Writer.WriteString(Summary.SummaryType.ToString())
                     Writer.WriteEndElement()
-                End If
-                If Summary.FieldName <> "" Then
-                    Writer.WriteStartElement("FieldName")
-                    Writer.WriteString(Summary.FieldName)
+                    If Summary.FieldName <> "" Then
+                        Writer.WriteStartElement("FieldName")
+                        Writer.WriteString(Summary.FieldName)
+                        Writer.WriteEndElement()
+                    End If
                     Writer.WriteEndElement()
                 End If
-                Writer.WriteEndElement()
             Next
 
             For Each SortInfo As DevExpress.XtraGrid.Columns.GroupSummarySortInfo In m_GroupSortInfo.GroupSummarySortInfo
@@ -1607,7 +1609,7 @@ Public Class DetailGrid
 
         If Not RestoreColumnAndSortOrderOnly Then
 
-            Me.GridView1.GroupSummary.Clear()
+            m_GroupSortInfo.GroupSummary.Clear()
 
             Summaries = Nav.Select("Grid/GridSummaryItem")
             While Summaries.MoveNext()
@@ -2376,10 +2378,10 @@ Public Class DetailGrid
     End Function
 
     ''' <summary>
-    ''' This interface member returns the keys of the selected rows.
+    ''' This interface member returns the keys of the checked rows.
     ''' </summary>
     Private Function GetCheckedPrimaryKeyValues2() As Object() Implements IDetailGrid.GetCheckedPrimaryKeyValues
-        Return GetSelectedPrimaryKeyValues()
+        Return GetCheckedPrimaryKeyValues()
     End Function
 
     Public Function GetSelectedPrimaryKeyStringValues() As String()
