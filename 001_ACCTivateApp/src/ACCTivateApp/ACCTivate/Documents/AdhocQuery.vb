@@ -416,9 +416,9 @@ Namespace ACCTivateApp.ACCTivate.Documents
             End If
 
             ' Runs on the session's connection and transaction, so it sees work already done in
-            ' that transaction. The lookup uses the current ReportID, not the original one.
+            ' that transaction. The lookup uses the stored ReportID, not an unsaved edit of it.
             GetPermissionCommand = New SqlClient.SqlCommand("SELECT [AccessPermission] FROM ReportAccessPermission WHERE ReportID = @ReportID AND LogonID = @LogonID", m_Session.Connections.ConnectionADODotNet, m_Session.Connections.TransactionADODotNet)
-            GetPermissionCommand.Parameters.Add("@ReportID", SqlDbType.VarChar).Value = Me.ReportID
+            GetPermissionCommand.Parameters.Add("@ReportID", SqlDbType.VarChar).Value = Me.OriginalReportID
             GetPermissionCommand.Parameters.Add("@LogonID", SqlDbType.VarChar).Value = LogonID
 
             ' A logon with no matching row gets "N".
