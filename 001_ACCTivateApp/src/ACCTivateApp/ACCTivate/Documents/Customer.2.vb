@@ -1254,8 +1254,8 @@ Public Class Customer
                 Else
                     Return ""
                 End If
-                ' The stored GUID string is passed directly as the parameter value.
-                selectCommand.Parameters.Add("GUID", SqlDbType.UniqueIdentifier).Value = m_CustomerInfoRow.GUIDReferredBy
+                ' The stored GUID string is converted to a database GUID for the parameter value.
+                selectCommand.Parameters.Add("GUID", SqlDbType.UniqueIdentifier).Value = StringToDBGUID(m_CustomerInfoRow.GUIDReferredBy)
                 Return DefaultIfNull(Session.Connections.ReturnValue(selectCommand, "Name"), "")
             Finally
                 If selectCommand IsNot Nothing Then selectCommand.Dispose()
@@ -1467,7 +1467,7 @@ Public Class Customer
             If FullCustomerID.Contains(":") Then 'query parent combinations
                 selectCommand.CommandText = "Select GUIDCustomer, CustId From Customer Where FullName=@CustomerID"
             Else 'query non parents only to ensure not unique child for wrong parent
-                selectCommand.CommandText = "Select GUIDCustomer, CustId From tbCustomer cust Where CustId = @CustomerID AND (SELECT Count(*) FROM tbCustomer Where GUIDCustomer = cust.GUIDCustomer) = 1"
+                selectCommand.CommandText = "Select GUIDCustomer, CustId From tbCustomer cust Where CustId = @CustomerID AND (SELECT Count(*) FROM tbCustomer Where CustId = cust.CustId) = 1"
             End If
             ' The full ID, colons included, is the parameter value in both branches. Concatenating
             ' with "" turns Nothing into an empty string.
