@@ -355,6 +355,9 @@ Namespace ACCTivateApp.ACCTivate.Documents
             For Each CS In m_CustomerShipTos
                 CS.Delete()
             Next
+            For Each CC In m_CustomerContacts
+                CC.Delete()
+            Next
         End Sub
 
         ''' <summary>
@@ -1495,7 +1498,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
                 Else
                     Return ""
                 End If
-                Cmd.Parameters.Add("GUID", SqlDbType.UniqueIdentifier).Value = m_CustomerInfoRow.GUIDReferredBy
+                Cmd.Parameters.Add("GUID", SqlDbType.UniqueIdentifier).Value = StringToDBGUID(m_CustomerInfoRow.GUIDReferredBy)
                 Return "" & Me.Session.Connections.ReturnValue(Cmd, "Name")
             End Get
             Set(ByVal Value As String)
@@ -1506,7 +1509,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
                     If ReferredByType = "C" Then
                         Cmd.CommandText = "SELECT GUIDCustomer AS GUID FROM CustomerFullName WHERE FullName = @Name"
                     ElseIf ReferredByType = "V" Then
-                        Cmd.CommandText = "SELECT GUIDVendor AS GUID FROM tbVendor WHERE Name = @Name"
+                        Cmd.CommandText = "SELECT GUIDVendor AS GUID FROM tbVendor WHERE VendorID = @Name"
                     ElseIf ReferredByType = "O" Then
                         Cmd.CommandText = "SELECT GUIDOtherName AS GUID FROM tbOtherName WHERE Name = @Name"
                     Else
@@ -1663,7 +1666,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
             If FullCustomerID.Contains(":") Then
                 Cmd.CommandText = "Select GUIDCustomer, CustId From Customer Where FullName=@CustomerID"
             Else
-                Cmd.CommandText = "Select GUIDCustomer, CustId From tbCustomer cust Where CustId = @CustomerID AND (SELECT Count(*) FROM tbCustomer Where GUIDCustomer = cust.GUIDCustomer) = 1"
+                Cmd.CommandText = "Select GUIDCustomer, CustId From tbCustomer cust Where CustId = @CustomerID AND (SELECT Count(*) FROM tbCustomer Where CustId = cust.CustId) = 1"
             End If
             Cmd.Parameters.Add("@CustomerID", SqlDbType.VarChar).Value = "" & FullCustomerID
             ' Runs on the session's ADO.NET connection and current transaction, so it sees rows
