@@ -260,10 +260,9 @@ Namespace ACCTivateApp.ACCTivate.Documents
             Dim CustomerInfoRow As Tables.tbCustomerInfoDataRow
             Dim newRow As DataRow
 
-            ' Each stored CustId is compared with the argument cut to that row's own data length.
-            ' For example, a stored "ACME" matches the argument "ACME-WEST", because LEFT takes 4
-            ' characters. Only the first returned row is used when more than one row matches.
-            Dim CustomerCommand As New SqlClient.SqlCommand("SELECT * FROM Ar_Customer WHERE CustId = LEFT(@CustomerID, DATALENGTH(CustId))")
+            ' The stored CustId must equal the argument. Only the first returned row is used when
+            ' more than one row matches.
+            Dim CustomerCommand As New SqlClient.SqlCommand("SELECT * FROM Ar_Customer WHERE CustId = @CustomerID")
             ' Concatenating with "" turns Nothing into an empty string, so the parameter is never
             ' null.
             CustomerCommand.Parameters.Add("@CustomerID", SqlDbType.VarChar).Value = "" & CustomerID
@@ -1713,7 +1712,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
         Public Shared Function GetGUIDLocationFromCustomerIDAndLocationID(ByVal Session As Session, ByVal CustomerID As String, ByVal LocationID As String) As Object
             Dim Command As New SqlClient.SqlCommand
-            Command.CommandText = "Select GUIDLocation From tbCustomerShipToInfo Where CustId=@CustomerID And LocationID=@LocationID"
+            Command.CommandText = "Select GUIDLocation From tbCustomerShipToInfo Where CustomerId=@CustomerID And LocationID=@LocationID"
             Command.Parameters.Add("@CustomerID", SqlDbType.VarChar).Value = CustomerID
             Command.Parameters.Add("@LocationID", SqlDbType.VarChar).Value = LocationID
             Command.Connection = Session.Connections.ConnectionADODotNet
@@ -1728,7 +1727,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
         Public Shared Function GetLocationIDFromGUIDCustomerAndGUIDLocation(ByVal Session As Session, ByVal GUIDCustomer As Object, ByVal GUIDLocation As Object) As String
             Dim Command As New SqlClient.SqlCommand
             Command.CommandText = "Select LocationID From tbCustomerShip Where CustomerID=@CustomerID And GUIDLocation=@GUIDLocation"
-            Command.Parameters.Add("@CustomerID", SqlDbType.UniqueIdentifier).Value = GetCustomerIDFromGUIDCustomer(Session, GUIDCustomer)
+            Command.Parameters.Add("@CustomerID", SqlDbType.VarChar).Value = GetCustomerIDFromGUIDCustomer(Session, GUIDCustomer)
             Command.Parameters.Add("@GUIDLocation", SqlDbType.UniqueIdentifier).Value = GUIDLocation
             Command.Connection = Session.Connections.ConnectionADODotNet
             Command.Transaction = Session.Connections.TransactionADODotNet
