@@ -409,7 +409,11 @@ Namespace ACCTivateApp.ACCTivate.Documents
         Else
           Dim rs As ADODB.Recordset = Common.GetTaxCategory(m_Customer.Session, False, m_CustomerShipTo.GUIDTaxCategory, "", "")
           Try
-            TaxCategoryID = Common.DefaultIfNull(rs.Fields("TaxCatId").Value, "")
+            If Not rs.EOF Then
+              TaxCategoryID = Common.DefaultIfNull(rs.Fields("TaxCatId").Value, "")
+            Else
+              TaxCategoryID = ""
+            End If
           Finally
             ' The recordset is closed even if reading the field throws.
             rs.Close()
