@@ -701,15 +701,15 @@ Namespace ACCTivateApp.ACCTivate.Documents
         End Property
 
         ''' <summary>
-        ''' Each read runs a query against tbRoute. The result is returned as is, without the &amp;
-        ''' "" used by DistributionCenter.
+        ''' Each read runs a query against tbRoute. As in DistributionCenter, appending "" returns
+        ''' an empty string when the result is DBNull.
         ''' </summary>
         Public Property Route() As System.String
             Get
                 Dim cmd As New SqlClient.SqlCommand("SELECT Route FROM tbRoute WHERE GUIDRoute = @GUIDRoute")
 
                 cmd.Parameters.Add("GUIDRoute", SqlDbType.UniqueIdentifier).Value = StringToDBGUID(m_CustomerShipToInfo.GUIDRoute)
-                Return m_Customer.Session.Connections.ReturnValue(cmd, "Route")
+                Return m_Customer.Session.Connections.ReturnValue(cmd, "Route") & ""
             End Get
             Set(ByVal Value As System.String)
                 ' There is no shortcut for an empty value and no check for an unmatched route. The
