@@ -240,7 +240,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
                     End If
 
                     ' Caching the control type here spares InventoryControlType its own query.
-                    m_InventoryControlType = ProductRow("InventoryControlType") & ""
+                    m_InventoryControlType = Common.DefaultIfNull(Common.NullIf(ProductRow("InventoryControlType") & "", ""), "S")
                     m_InvDetailRow.GUIDProduct = Common.DBGUIDToString(ProductRow("GUIDProduct")) & ""
                     m_InvDetailRow.ProductID = ProductRow("ProductID") & ""
                     m_InvDetailRow.Description = ProductRow("Description") & ""
@@ -462,7 +462,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
             Get
                 If m_InvDetailRow.GUIDINVLotSerial = "" Then Throw New ACCTivateException("Lot/serial # not set")
                 Dim lsr As InventoryLotSerial = LotSerialRecord
-                If m_InvDetailRow.GUIDINVLotSerial = "" Then Throw New ACCTivateException("Lot/serial # not found")
+                If lsr Is Nothing Then Throw New ACCTivateException("Lot/serial # not found")
                 Return lsr
             End Get
         End Property
@@ -727,6 +727,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
         Public Property ExpirationDate() As Object
             Get
+                If m_InvDetailRow.GUIDINVLotSerial = "" Then Return DBNull.Value
                 Return LotSerialRecordSafe.ExpirationDate
             End Get
             Set(ByVal value As Object)
