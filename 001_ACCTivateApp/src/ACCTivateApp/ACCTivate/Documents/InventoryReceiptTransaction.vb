@@ -158,7 +158,7 @@ Public Class InventoryReceiptTransaction
         Dim GUIDPO As Guid
         Dim Row As DataRow
         Dim PODetail As InventoryReceiptDetail
-        Dim PartialSerialOrLot As Boolean
+        Dim PartialSerialOrLot As Boolean = True
 
         If Value <> "" AndAlso Value <> PONumber Then
 
