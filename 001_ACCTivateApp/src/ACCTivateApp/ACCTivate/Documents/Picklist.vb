@@ -560,9 +560,10 @@ Public Class Picklist
                 PicklistDetail.GUIDOrder = ToStringGuid(PickRow("GUIDOrder"))
                 PicklistDetail.GUIDOrderDetail = ToStringGuid(PickRow("GUIDOrderDetail"))
                 PicklistDetail.GUIDWHLocation = ToStringGuid(LocationQty.GUIDWHLocation)
-                PicklistDetail.Weight = ZeroIfNull(PickRow("Weight"))
+                Dim WeightShare As Decimal = If(CDec2(PickRow("QtyScheduled")) = 0D, 1D, CDec2(LocationQty.QtyToPick) / CDec2(PickRow("QtyScheduled")))
+                PicklistDetail.Weight = CDec2(PickRow("Weight")) * WeightShare
                 PicklistDetail.Length = ZeroIfNull(PickRow("Length"))
-                Picklist.Weight += ZeroIfNull(PickRow("Weight"))
+                Picklist.Weight += CDec2(PickRow("Weight")) * WeightShare
                 For Each rowOrderDetailLot In LocationQty.OrderDetailLots
                     Dim OrderDetailLot As New Tables.tbOrderDetailLotDataRow(rowOrderDetailLot)
                     Dim PicklistDetailLot As New Tables.tbPicklistDetailLotDataRow(PicklistDetailLotTable)
@@ -1921,7 +1922,7 @@ Public Class Picklist
                         ByVal QtyPicked As Nullable(Of Decimal), _
                         ByVal QtyToPick As Nullable(Of Decimal), _
                         ByVal OrderDetailLot As DataRow)
-            If OrderDetailLot IsNot Nothing Then
+            If OrderDetailLot IsNot Nothing AndAlso Not QtyPicked.HasValue Then
                 Dim OrderDetailLot0 As New Tables.tbOrderDetailLotDataRow(OrderDetailLot)
                 If OrderDetailLot0.Quantity IsNot Nothing Then
                     QtyPicked = (If(QtyPicked.HasValue, QtyPicked.Value, 0D)) + CDec(OrderDetailLot0.Quantity)
