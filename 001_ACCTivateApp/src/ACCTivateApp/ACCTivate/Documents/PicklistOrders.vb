@@ -64,6 +64,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
 				m_MarkedForDeletion.Add(Item)
 			End If
 			If Item.MarkedAsDeleted = False Then
+				m_OrdersByGUIDOrder.Remove(Common.ToGuid(Item.GUIDOrder))
 				Item.DataRow.MarkAsDeleted()
 			End If
 		End Sub
