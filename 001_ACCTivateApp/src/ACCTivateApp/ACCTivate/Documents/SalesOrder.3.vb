@@ -271,7 +271,8 @@ Namespace ACCTivateApp.ACCTivate.Documents
             End Set
         End Property
         Friend Sub SetTaxableWithoutResettingTaxCodesOnDetails()
-            Taxable = True
+            OrderedAmountsInvalidated = True
+            mg.GUIDTaxCode = If(IsEmpty(DefaultTaxableTaxCode), DefaultTaxableTaxCode, TaxCodeItem_FromGUIDTaxCode(DefaultTaxableTaxCode).GUIDTaxCode)
         End Sub
 
         Friend Function TaxCodeItem_FromGUIDTaxCode(ByVal GUIDTaxCode As String) As Tables.tbTaxCodeDataRow
@@ -784,7 +785,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
                     ' MethodOfPayment stay in effect.
                     If IsGUID(Value) Then
                         findPaymentMethodInTablePaymentMethod = New SqlCommand("SELECT GUIDPaymentMethod FROM tbPaymentMethod WHERE GUIDPaymentMethod = @GUIDPaymentMethod")
-                        findPaymentMethodInTablePaymentMethod.Parameters.Add("GUIDPaymentMethod", SqlDbType.UniqueIdentifier).Value = Value
+                        findPaymentMethodInTablePaymentMethod.Parameters.Add("GUIDPaymentMethod", SqlDbType.UniqueIdentifier).Value = Common.StringToDBGUID(Value)
                     Else
                         findPaymentMethodInTablePaymentMethod = New SqlCommand("SELECT GUIDPaymentMethod FROM tbPaymentMethod WHERE Name = @Name")
                         findPaymentMethodInTablePaymentMethod.Parameters.Add("Name", SqlDbType.VarChar).Value = Value
