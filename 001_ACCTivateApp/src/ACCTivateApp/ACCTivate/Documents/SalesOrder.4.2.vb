@@ -111,7 +111,10 @@ Namespace ACCTivateApp.ACCTivate.Documents
         ''' </summary>
         Public Property CreditCardNumber As String Implements ISalesOrder.CreditCardNumber
             Get
-                Return Session.Company.DecryptCreditCardNumber(dl.CCNumber)
+                If PaymentCategory = ACCTivateApp.ACCTivateAppInterfaces.PayCategory.CreditCard Then
+                    Return Session.Company.DecryptCreditCardNumber(dl.CCNumber)
+                End If
+                Return dl.CheckNo
             End Get
             Set(ByVal Value As String)
                 ' The branch depends on PaymentCategory, which is read from GUIDPaymentMethod. The
@@ -549,6 +552,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
                 If rs.BOF And rs.EOF And Not dr Is Nothing Then
                     DeleteDataTableSubrecords(odGuid)
                     dr.Delete()
+                    rs.Close()
                     Exit Sub
                 End If
                 DetailBridge.SyncRecord(rs, dr)
@@ -577,6 +581,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
                     Next
                 End If
 
+                rs.Close()
             End If
             If Not LotBridge Is Nothing Then
                 rsLot = LotBridge.Recordset.Clone(ADODB.LockTypeEnum.adLockUnspecified)
@@ -601,6 +606,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
                         rsLot.MoveNext()
                     Loop
                 End If
+                rsLot.Close()
             End If
         End Sub
 
