@@ -691,7 +691,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
                 rs.rsCustomerNotes = Session.Connections.ReturnRS(sqlShip, ADODB.CursorTypeEnum.adOpenStatic, ADODB.CursorLocationEnum.adUseClient, ADODB.LockTypeEnum.adLockOptimistic, ADODB.CommandTypeEnum.adCmdText, True)
 
                 sqlShip = "SELECT Comment, PopupNotes FROM tbCustomerShip WHERE GUIDLocation = " &
-                    DBQuote(If(ShipToPK = "", "{00000000-0000-0000-0000-000000000000}", ShipToPK), False)
+                    DBQuote(If(Not rs.rsShip.EOF, CStr2(rs.rsShip.Fields("GUIDLocation").Value), If(ShipToPK = "", "{00000000-0000-0000-0000-000000000000}", ShipToPK)), False)
 
                 rs.rsShipToNotes = Session.Connections.ReturnRS(sqlShip, ADODB.CursorTypeEnum.adOpenStatic, ADODB.CursorLocationEnum.adUseClient, ADODB.LockTypeEnum.adLockOptimistic, ADODB.CommandTypeEnum.adCmdText, True)
 
@@ -768,15 +768,19 @@ Namespace ACCTivateApp.ACCTivate.Documents
                 ' Clone gives an independent cursor, so Find below does not move the position of
                 ' the shared ContactRS.
                 ContactCopy = ContactRS.Clone(ADODB.LockTypeEnum.adLockUnspecified)
-                If HasRecords(ContactCopy, True, True) Then
-                    ' When several contacts share the same name, the first match in ContactID
-                    ' order wins.
-                    ContactCopy.Find("ContactName = " & DBQuote(ContactName, True), , ADODB.SearchDirectionEnum.adSearchForward)
-                    If Not ContactCopy.EOF Then
-                        Return CStr2(ContactCopy.Fields("GUID").Value)
+                Try
+                    If HasRecords(ContactCopy, True, True) Then
+                        ' When several contacts share the same name, the first match in ContactID
+                        ' order wins.
+                        ContactCopy.Find("ContactName = " & DBQuote(ContactName, True), , ADODB.SearchDirectionEnum.adSearchForward)
+                        If Not ContactCopy.EOF Then
+                            Return CStr2(ContactCopy.Fields("GUID").Value)
+                        End If
                     End If
-                End If
-                Return ""
+                    Return ""
+                Finally
+                    ContactCopy.Close()
+                End Try
             End Get
         End Property
 
