@@ -340,8 +340,8 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
             Table.Columns.Add(IndexColumn, GetType(Integer))
             For Each row As DataRow In Table.Rows
-                ' IIf evaluates both branches, so the lookup runs even when the key is absent.
-                row(IndexColumn) = IIf(indexes.ContainsKey(CType(row(KeyColumn), T)), indexes(CType(row(KeyColumn), T)), DBNull.Value)
+                ' If evaluates only the chosen branch, so the lookup runs only when the key is present.
+                row(IndexColumn) = If(indexes.ContainsKey(CType(row(KeyColumn), T)), CObj(indexes(CType(row(KeyColumn), T))), DBNull.Value)
             Next
         End Sub
 
