@@ -501,8 +501,8 @@ Namespace ACCTivateApp.ACCTivate.Documents
             Table.Columns.Add(IndexColumn, GetType(Integer))
 
             For Each row As DataRow In Table.Rows
-                row(IndexColumn) = IIf(ValueIndexTable.ContainsKey(CType(row(KeyColumn), T)),
-                                       ValueIndexTable.Item(CType(row(KeyColumn), T)),
+                row(IndexColumn) = If(ValueIndexTable.ContainsKey(CType(row(KeyColumn), T)),
+                                       CObj(ValueIndexTable.Item(CType(row(KeyColumn), T))),
                                        DBNull.Value)
             Next
 
