@@ -151,9 +151,19 @@ Namespace ACCTivateApp.ACCTivate.Documents
                                     LotsMarkedForDeletion.Add(DetailLot)
                                 End If
                             End If
+                            ' Found by value: a deleted lot's row can no longer be read for its GUID.
+                            For Each Pair In m_LotsByGUIDOrderDetailLot.Where(Function(p) p.Value Is DetailLot).ToList
+                                m_LotsByGUIDOrderDetailLot.Remove(Pair.Key)
+                            Next
                             ' A removal through the list also deletes the lot, unless it is
                             ' already marked as deleted.
                             If Not DetailLot.MarkedAsDeleted Then DetailLot.Delete()
+                        Next
+                    End If
+                    If e.Action = Collections.Specialized.NotifyCollectionChangedAction.Reset Then
+                        m_LotsByGUIDOrderDetailLot.Clear()
+                        For Each DetailLot As SalesOrderDetailLot In Me
+                            m_LotsByGUIDOrderDetailLot.Add(Common.ToGuid(DetailLot.GUIDOrderDetailLot), DetailLot)
                         Next
                     End If
             End Select
