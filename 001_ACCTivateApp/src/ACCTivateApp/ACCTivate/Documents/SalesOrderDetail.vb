@@ -1820,7 +1820,7 @@ Partial Public Class SalesOrderDetail : Implements IBusinessLogicObject, ACCTiva
                 ' Quantities are written straight to the component rows, so no events, repricing
                 ' or scheduling run on the components. Components of any assembly type recurse
                 ' into their own parts.
-                If Parent.AssemblyType.IsIn({"K", "B", "S"}) Then
+                If Parent.AssemblyType.IsIn({"K", "B"}) Then
                     With SalesOrderDetail.m_row
                         ' Example: component quantity 3 with parent ordered 4, scheduled 3 and
                         ' shipped 1 gives 12, 9 and 3, backordered 0.
