@@ -164,7 +164,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
     Private Function LotSerialRecord(ByVal CreateForInvoicedOrDropShipIfNotFound As Boolean) As InventoryLotSerial
       Dim LotSerials As InventoryLotSerials = pSalesOrderDetail.SalesOrder.INVLotSerials
 
-      If CreateForInvoicedOrDropShipIfNotFound AndAlso (pSalesOrderDetail.InventoryControlType = "N" Or String.Compare(pSalesOrderDetail.LineType, "D") = 0) AndAlso Row.GUIDINVLotSerial = "" Then
+      If CreateForInvoicedOrDropShipIfNotFound AndAlso (pSalesOrderDetail.InventoryControlType = "N" Or String.Compare(pSalesOrderDetail.LineType, "D", True) = 0) AndAlso Row.GUIDINVLotSerial = "" Then
 
         Dim INVLotSerial As InventoryLotSerial = LotSerials.CreateRecord(Common.ToNullableGuid(GUIDProduct).Value)
         Row.GUIDINVLotSerial = INVLotSerial.GUIDINVLotSerial
