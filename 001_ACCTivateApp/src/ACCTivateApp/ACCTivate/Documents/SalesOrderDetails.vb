@@ -121,6 +121,10 @@ Partial Public Class SalesOrderDetails
                 ' A Reset may carry no old items, and then nothing is queued.
                 If e.OldItems Is Nothing Then Exit Sub
                 For Each ThisDetail In e.OldItems
+                    ' Found by value: a deleted detail's row can no longer be read for its GUID.
+                    For Each Pair In m_DetailsByGUIDOrderDetail.Where(Function(p) p.Value Is ThisDetail).ToList
+                        m_DetailsByGUIDOrderDetail.Remove(Pair.Key)
+                    Next
                     ' Only details already in the database are queued for deletion, and Contains
                     ' keeps one from being queued twice.
                     If ThisDetail.InDatabase Then
