@@ -434,7 +434,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
         ''' m_MarkedForDeletion.
         ''' </summary>
         Public Sub New(Parent As ShipmentOrder)
-            Dim Rows = Parent.Parent.Data.ShipmentOrderByGUIDShipment.FindDataRows(Common.ToGuid(Parent.GUIDShipmentOrder))
+            Dim Rows = Parent.Parent.Data.ShipmentOrderDetailByGUIDShipmentOrder.FindDataRows(Common.ToGuid(Parent.GUIDShipmentOrder))
 
             For Each ChildRow In Rows
                 Dim ChildObject = New ShipmentOrderDetail(Parent, ChildRow)
