@@ -86,6 +86,7 @@ Namespace ACCTivateApp.ACCTivate.EDI
       ' The file is written under a ".wrk" name and only renamed to ExportPath at the end, so a
       ' half-written export never appears under the final name.
       X.OpenX12File(ExportPath & ".wrk", False, "*", "~")
+      Try
 
       X.StartGroup("IN")
 
@@ -145,8 +146,10 @@ Namespace ACCTivateApp.ACCTivate.EDI
         RaiseLogEvent(String.Empty, Log.EntryType.InformationNote)
       Loop
 
-      X.EndGroup()
-      X.CloseX12File()
+        X.EndGroup()
+      Finally
+        X.CloseX12File()
+      End Try
       Try
         ' Any existing file at ExportPath is deleted first so the rename does not collide; a
         ' failed delete, such as when no file exists, is ignored.
