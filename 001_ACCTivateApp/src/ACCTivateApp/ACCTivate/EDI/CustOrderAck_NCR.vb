@@ -164,9 +164,9 @@ Namespace ACCTivateApp.ACCTivate.EDI
       Dim rs As New ADODB.Recordset
       Dim cmd As New ADODB.Command
       With cmd
-        ' The WHERE on t3 drops EDI lines with no live order line. Both product "Now" columns come
-        ' from t2.ProductID.
-        .CommandText = "SELECT t1.LineNumber,t1.QtyOrdered,t1.Unit,t1.Price,t1.BuyerProductID,t1.VendorProductID,t3.RequestedShipDate,t4.SpecialInstructions,[QtyOrderedNow]=t2.QtyOrdered,[PriceNow]=t2.Price,[VendorProductIDNow]=t2.ProductID,[BuyerProductIDNow]=t2.ProductID,[RequestedShipDateNow]=t4.RequestedShipDate,t4.OrderStatus FROM tbEDIOrderDetailEx t1 LEFT OUTER JOIN tbOrderDetail t2 ON t2.GUIDOrderDetail=t1.GUIDOrderDetail LEFT OUTER JOIN tbEDIOrdersEx t3 ON t3.GUIDOrder=t2.GUIDOrder LEFT OUTER JOIN tbOrders t4 ON t4.GUIDOrder=t2.GUIDOrder WHERE t3.GUIDOrder=? ORDER BY t1.LineNumber"
+        ' The WHERE on t3 drops EDI lines with no live order line. The vendor product "Now" column
+        ' comes from t2.ProductID and the buyer one from t1.BuyerProductID.
+        .CommandText = "SELECT t1.LineNumber,t1.QtyOrdered,t1.Unit,t1.Price,t1.BuyerProductID,t1.VendorProductID,t3.RequestedShipDate,t4.SpecialInstructions,[QtyOrderedNow]=t2.QtyOrdered,[PriceNow]=t2.Price,[VendorProductIDNow]=t2.ProductID,[BuyerProductIDNow]=t1.BuyerProductID,[RequestedShipDateNow]=t4.RequestedShipDate,t4.OrderStatus FROM tbEDIOrderDetailEx t1 LEFT OUTER JOIN tbOrderDetail t2 ON t2.GUIDOrderDetail=t1.GUIDOrderDetail LEFT OUTER JOIN tbEDIOrdersEx t3 ON t3.GUIDOrder=t2.GUIDOrder LEFT OUTER JOIN tbOrders t4 ON t4.GUIDOrder=t2.GUIDOrder WHERE t3.GUIDOrder=? ORDER BY t1.LineNumber"
         .CommandType = CommandTypeEnum.adCmdText
         .AppendParameter("GUIDOrder", DataTypeEnum.adGUID, ParameterDirectionEnum.adParamInput, 0, m_rsPOHeader!GUIDOrder.Value, Nothing, Nothing)
         .ActiveConnection = m_Session.Connections.ConnectionADODB
