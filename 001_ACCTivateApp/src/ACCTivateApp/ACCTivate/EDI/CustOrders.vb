@@ -137,6 +137,7 @@ Public Class CustOrders
             '***
             ' Pull in the partner information
             '***
+            mt = Nothing
             m_Partner = m_EDI.Partner(PartnerID)
             If m_Partner Is Nothing Then
                 Throw New ACCTivateException("Partner " & PartnerID.QuotedText & " not found.")
@@ -227,8 +228,9 @@ Public Class CustOrders
                                    "SELECT GUIDLocation FROM tbCustomerShip AS cs" &
                                             " INNER JOIN tbCustomerInfo AS ci ON cs.GUIDCustomer=ci.GUIDCustomer" &
                                             " WHERE ci.AlternateCustomerID=@LocationID" &
+                                                  " AND ci.GUIDPartner=@GUIDPartner" &
                                                   " AND cs.[Default]=1",
-                                   {New SqlParameter("@LocationID", SqlDbType.VarChar, 41) With {.Value = LocationID}},
+                                   {New SqlParameter("@LocationID", SqlDbType.VarChar, 41) With {.Value = LocationID}, New SqlParameter("@GUIDPartner", m_Partner.GUIDPartner)},
                                    False)
                 Dim CustomerShipTable As DataTable = Connections.ReturnDataTable(CustShipCommand, "CustomerShip", False)
                 If CustomerShipTable.Rows.Count > 0 Then
