@@ -174,7 +174,7 @@ Friend Class CustReceivingAdvice
 
     ''' <summary>
     ''' Returns one row per order detail line of each issue. Issues whose _Exported861 flag is set
-    ''' are excluded in every selection mode, resubmits included.
+    ''' are excluded when submitting, but not when resubmitting.
     ''' </summary>
     Private Shared Function NoticeSQL(SelectType As SelectionType, Optional OrderBy As String = "i.[DateOpened]") As String
         Const SQLTEXT As String = "SELECT i.[GUIDIssue],i.[IssueID],i.[DateOpened],i.[DateClosed],i.[StatusChangedDate],i.[_TRACK],i.[_BRA01],i.[_RZ],i.[_PN],i.[_TD505],i.[_IL],i.[_TD503],i.[_VR],i.[_ZZ],p.[ProductID],[ProductDescription]=COALESCE(p.[Description],i.[_PN]),[SerialNumber]=d.[Reference],d.[QtyOrdered]" &
@@ -184,15 +184,15 @@ Friend Class CustReceivingAdvice
                                 " LEFT JOIN [dbo].[tbOrderDetail] d ON d.[GUIDIssue]=i.[GUIDIssue]" &
                                 " LEFT JOIN [dbo].[tbProduct] p ON p.[GUIDProduct]=d.[GUIDProduct]" &
                                 " LEFT JOIN [dbo].[tbIssueResolutionCode] r ON r.[GUIDResolutionCode]=i.[GUIDResolutionCode]" &
-                                " WHERE x.[XrefType]={0} AND i.[GUIDIssueType]=@IssueType AND c.[GUIDPartner]=@GUIDPartner AND COALESCE([_Exported861],0)=0 {1}" &
+                                " WHERE x.[XrefType]={0} AND i.[GUIDIssueType]=@IssueType AND c.[GUIDPartner]=@GUIDPartner {1}" &
                                 " ORDER BY {2},i.[IssueID],d.[Linenumber]"
 
         Dim DateCriteria As String = ""
         Select Case SelectType
             ' Style 120 cuts the datetime to yyyy-mm-dd, so the time of day is ignored when
             ' matching a date. BETWEEN includes both ends.
-            Case SelectionType.NotSubmitted : DateCriteria = "AND i.[GUIDStatusCode]=@StatusCode AND i.[DateClosed] IS NULL"
-            Case SelectionType.SubmitDate : DateCriteria = "AND i.[GUIDStatusCode]=@StatusCode AND CAST(CONVERT(VARCHAR(10),i.[DateOpened],120) AS DATETIME)=@NoticeDate"
+            Case SelectionType.NotSubmitted : DateCriteria = "AND COALESCE([_Exported861],0)=0 AND i.[GUIDStatusCode]=@StatusCode AND i.[DateClosed] IS NULL"
+            Case SelectionType.SubmitDate : DateCriteria = "AND COALESCE([_Exported861],0)=0 AND i.[GUIDStatusCode]=@StatusCode AND CAST(CONVERT(VARCHAR(10),i.[DateOpened],120) AS DATETIME)=@NoticeDate"
             Case SelectionType.ReSubmitByDate : DateCriteria = "AND CAST(CONVERT(VARCHAR(10),i.[DateClosed],120) AS DATETIME)=@SubmittedDate"
             Case SelectionType.ReSubmitByNumber : DateCriteria = "AND (i.[IssueID] BETWEEN @BeginNumber AND @EndNumber)"
         End Select
