@@ -107,6 +107,7 @@ Friend Class CustReceivingAdvice_NCR
             End Using
 
         Catch ex As Exception
+            WasSuccessful = False
             Throw
 
         Finally
