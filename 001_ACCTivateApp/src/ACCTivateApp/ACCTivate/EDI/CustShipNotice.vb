@@ -176,7 +176,7 @@ Namespace ACCTivateApp.ACCTivate.EDI
   "INNER JOIN [tbShipmentPack] sp ON s.[GUIDShipment]=sp.[GUIDShipment] " +
   "INNER JOIN [tbShipmentItem] si ON sp.[GUIDShipmentPack]=si.[GUIDShipmentPack] " +
   "WHERE s.[GUIDShipment]=@GUIDShipment",
-                                              {New SqlClient.SqlParameter("@GUIDShipment", m_rsShipmentHeader!GUIDShipment.Value)},
+                                              {New SqlClient.SqlParameter("@GUIDShipment", GUIDShipment)},
                                               False)
 
         Return CInt2(m_Session.Connections.ReturnValue(cmd, Nothing))
