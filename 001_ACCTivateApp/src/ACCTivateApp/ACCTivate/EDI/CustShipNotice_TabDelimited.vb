@@ -309,7 +309,7 @@ Namespace ACCTivateApp.ACCTivate.EDI
                            If(IgnoreItems, ",[PackagingCode]=(SELECT TOP 1 [PackagingCode] FROM [tbShipmentPack] AS sp WHERE sp.[GUIDShipment]=so.[GUIDShipment] AND sp.[Voided]=0)," +
                                "[StoreLocation]=(SELECT TOP 1 [StoreLocation] FROM [tbShipmentPack] AS sp WHERE sp.[GUIDShipment]=so.[GUIDShipment] AND sp.[Voided]=0)," +
                                "[OrderWeight]=(SELECT SUM([Weight]) FROM [tbShipmentPack] AS sp WHERE sp.[GUIDShipment]=so.[GUIDShipment] AND sp.[Voided]=0)," +
-                               "[NumberOfPacks]=(SELECT COUNT(*) FROM [tbShipmentPack] AS sp INNER JOIN [tbShipmentItem] AS si ON si.[GUIDShipmentPack]=sp.[GUIDShipmentPack] WHERE si.[GUIDShipmentOrder]=so.[GUIDShipmentOrder] AND sp.[Voided]=0)",
+                               "[NumberOfPacks]=(SELECT COUNT(*) FROM [tbShipmentPack] AS sp WHERE sp.[GUIDShipment]=so.[GUIDShipment] AND sp.[Voided]=0)",
                                ",[PackagingCode]=(SELECT TOP 1 [PackagingCode] FROM [tbShipmentPack] AS sp INNER JOIN [tbShipmentItem] AS si ON si.[GUIDShipmentPack]=sp.[GUIDShipmentPack] WHERE si.[GUIDShipmentOrder]=so.[GUIDShipmentOrder] AND sp.[Voided]=0)," +
                                "[StoreLocation]=(SELECT TOP 1 [StoreLocation] FROM [tbShipmentPack] AS sp INNER JOIN [tbShipmentItem] AS si ON si.[GUIDShipmentPack]=sp.[GUIDShipmentPack] WHERE si.[GUIDShipmentOrder]=so.[GUIDShipmentOrder] AND sp.[Voided]=0)," +
                                "[NumberOfPacks]=wp.[NumberOfPacks]," +
@@ -600,7 +600,7 @@ Namespace ACCTivateApp.ACCTivate.EDI
                     Using t As Transaction = m_Session.Connections.BeginTransaction()
                         ' The export loop left the header recordset at EOF, so it must be rewound
                         ' before flagging.
-                        m_rsShipmentHeader.MoveFirst()
+                        If Not (m_rsShipmentHeader.BOF AndAlso m_rsShipmentHeader.EOF) Then m_rsShipmentHeader.MoveFirst()
                         While m_rsShipmentHeader.EOF.IsFalse()
                             ' 129 is adCmdText plus adExecuteNoRecords. The single positional
                             ' value fills the one prepared GUIDShipment parameter for each row.
