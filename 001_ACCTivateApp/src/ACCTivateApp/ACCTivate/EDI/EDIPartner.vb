@@ -256,8 +256,9 @@ Namespace ACCTivateApp.ACCTivate.EDI
         End Property
 
         Function MailBoxInExpanded(ByVal EDIObj As EDIShared, Optional sys As EDIPartner = Nothing) As String
-            ' The fallback arguments are read from sys before IfEmpty runs, so sys must be
-            ' non-null. Each blank partner value takes the system partner's value.
+            ' The fallback arguments are read from sys before IfEmpty runs, so a missing sys is
+            ' first taken from EDIObj. Each blank partner value takes the system partner's value.
+            If sys Is Nothing Then sys = EDIObj.PartnerRecord_System()
             Return EDIObj.Mailbox_ExpandIn(MailBoxInPath.IfEmpty(sys.MailBoxInPath), MailBoxInFileMask.IfEmpty(sys.MailBoxInFileMask), MailBoxInFileExt.IfEmpty(sys.MailBoxInFileExt), PartnerID, "000", sys)
         End Function
 
@@ -289,6 +290,7 @@ Namespace ACCTivateApp.ACCTivate.EDI
         End Property
 
         Function MailBoxOutExpanded(ByVal EDIObj As EDIShared, Optional ByVal FileStamp As String = "", Optional sys As EDIPartner = Nothing) As String
+            If sys Is Nothing Then sys = EDIObj.PartnerRecord_System()
             Return EDIObj.Mailbox_ExpandOut(MailBoxOutPath.IfEmpty(sys.MailBoxOutPath), MailBoxOutFileMask.IfEmpty(sys.MailBoxOutFileMask), MailBoxOutFileExt.IfEmpty(sys.MailBoxOutFileExt), PartnerID, "000", FileStamp, sys)
         End Function
 
