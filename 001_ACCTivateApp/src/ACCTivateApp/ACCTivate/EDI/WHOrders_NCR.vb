@@ -28,7 +28,7 @@ Namespace ACCTivateApp.ACCTivate.EDI
             MyBase.ProcessFile(FileName, Totals)
             RaiseFoundEvent()
 
-            m_Totals.ItemCount = 0
+            If m_Totals IsNot Nothing Then m_Totals.ItemCount = 0
 
             RaiseLogEvent("NCR X12 940 processing has not been implemented.", ACCTivateApp.ACCTivate.DataExchange.Log.EntryType.ErrorNote)
 
