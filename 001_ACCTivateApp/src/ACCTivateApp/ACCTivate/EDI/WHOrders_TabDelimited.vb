@@ -35,10 +35,12 @@ Namespace ACCTivateApp.ACCTivate.EDI
         RaiseFoundEvent()
         Dim Message As String = ""
         Dim ExportStatus As Boolean = Export940(m_User, m_EDI.Partner(m_Totals.Box.PartnerID).GUIDPartner, Message, m_Totals.Box.FullPath(False), m_Totals.WriteToDatabase)
-        ' Export940 catches its own errors and returns them in Message, so this branch only logs
-        ' them.
+        ' Export940 catches its own errors and returns them in Message, so this branch logs them
+        ' and reports the failure.
         If ExportStatus = False Then
           RaiseLogEvent(Message, DE.Log.EntryType.ErrorNote)
+          RaiseLogEvent("failure", DE.Log.EntryType.InformationNote)
+          Return False
         Else
 
         End If
@@ -430,8 +432,11 @@ Namespace ACCTivateApp.ACCTivate.EDI
                   If(WriteToDatabase = True, " into " & FileList.Count & " files", "") & "."
         Return True
       Catch ex As Exception
-        ' Cleanup receives the last assigned file name.
-        EDIShared.EDIFile_Cleanup(FileName, Message, True)
+        ' Cleanup receives every file name of the run, or the default name if none was set.
+        If FileList.Count = 0 Then EDIShared.EDIFile_Cleanup(FileName, Message, True)
+        For Each FileKey As String In FileList.Keys
+          EDIShared.EDIFile_Cleanup(FileKey, Message, True)
+        Next
         Message = (If(Message.IsEmpty, "", Message & Environment.NewLine)) & ex.Message & Environment.NewLine & "No orders written."
         Return False
       End Try
