@@ -155,6 +155,7 @@ Namespace ACCTivateApp.ACCTivate.EDI
             ' The whole file is read into memory and trimmed, so leading whitespace does not hide
             ' the ISA tag.
             m_theFile = InputString(m_FileNo, m_FileLen).Trim
+            m_FileLen = Len(m_theFile)
             FileClose(m_FileNo)
             ' The file is already closed here, so CloseX12File does nothing after a read.
             m_FileNo = 0
@@ -332,7 +333,8 @@ Namespace ACCTivateApp.ACCTivate.EDI
                 Else
                     ' Separator characters are removed from the data so a value cannot split an
                     ' element or a segment.
-                    Line(i) = Line(i).Replace(m_ElementSeparator, "").Replace(m_SegmentTerminator, "").Replace(m_RepetitionSeparator, "").Replace(m_ComponentSeparator, "")
+                    Line(i) = Line(i).Replace(m_ElementSeparator, "").Replace(m_SegmentTerminator, "").Replace(m_ComponentSeparator, "")
+                    If Integer.Parse(m_InterchangeControlVersion) > 401 Then Line(i) = Line(i).Replace(m_RepetitionSeparator, "")
                     If Line(i) <> "" Then
                         bstartFound = True
                     Else
@@ -508,6 +510,7 @@ Namespace ACCTivateApp.ACCTivate.EDI
             WriteLine({"GE",
                           CStr(m_TransactionNumber - 1),
                           CStr(m_GroupNumber)})
+            m_GroupNumber += 1
         End Sub
 
         Public Sub StartTransaction(IdentifierCode As String)
