@@ -24,6 +24,7 @@ Public Class EmailControl
     Private m_Locked As Boolean
     Private m_SentDate As Date?
     Private m_SentDateVisible As Boolean
+    Private m_SubjectBoldFont As Font
 #End Region
 #Region "General Properties"
     Public Property User() As User
@@ -193,7 +194,10 @@ Public Class EmailControl
         CcPanel.Height() = HeaderRowHeight
         BccPanel.Height() = HeaderRowHeight
         SubjectPanel.Height() = HeaderRowHeight
-        SubjectText.Font() = If(m_Locked, New Font(Me.Font, FontStyle.Bold), Me.Font)
+        Dim OldSubjectFont As Font = m_SubjectBoldFont
+        m_SubjectBoldFont = If(m_Locked, New Font(Me.Font, FontStyle.Bold), Nothing)
+        SubjectText.Font() = If(m_Locked, m_SubjectBoldFont, Me.Font)
+        If OldSubjectFont IsNot Nothing Then OldSubjectFont.Dispose()
         ' Rows are stacked from the user row down. Hidden Cc and Bcc rows are skipped, so no gap
         ' is left.
         Y = UserPanel.Top() + UserPanel.Height()
@@ -238,6 +242,13 @@ Public Class EmailControl
     Private Sub AttachList_OpenDocument(ByVal GUIDDocument As System.Guid) _
             Handles AttachList.OpenDocument
         RaiseEvent OpenDocument(GUIDDocument)
+    End Sub
+    Private Sub EmailControl_Disposed(ByVal sender As Object, _
+            ByVal e As System.EventArgs) Handles Me.Disposed
+        If m_SubjectBoldFont IsNot Nothing Then
+            m_SubjectBoldFont.Dispose()
+            m_SubjectBoldFont = Nothing
+        End If
     End Sub
     Protected Overrides Sub OnPaint(ByVal e As System.Windows.Forms.PaintEventArgs)
         MyBase.OnPaint(e)
