@@ -436,6 +436,7 @@ Public Class EmailGrid
 
         If NewGrid IsNot Grid Then
             Grid = NewGrid
+            If Grid IsNot Nothing Then Grid.Size = SplitContainer.Panel1.ClientSize
 
             For Each Control As Control In SplitContainer.Panel1.Controls
                 Control.Visible = (Control Is Grid)
@@ -717,6 +718,8 @@ Public Class EmailGrid
                 ErrorLog.MsgLog(m_User, "Could not create Outlook Message object.", ex, "")
             End Try
         Next
+
+        PopupTimer.Enabled = True
     End Sub
 
     Private Sub AddEmailsFileGroupDescriptor(Data As IDataObject, GUIDNotes As List(Of String), Unicode As Boolean)
@@ -905,7 +908,7 @@ Public Class EmailGrid
             Dim TempFile As String = MakeTempFileName()
             If IO.File.Exists(TempFile) Then Kill(TempFile)
 
-            Using Stream As IO.MemoryStream = DirectCast(Data.GetData(fmtFileGroupDescriptor), IO.MemoryStream)
+            Using Stream As IO.MemoryStream = DirectCast(Data.GetData(fmtInternetMessage), IO.MemoryStream)
                 Using FileStream As New IO.FileStream(TempFile, IO.FileMode.Create)
                     Dim Bytes() As Byte = ReadAllBytes(Stream)
                     FileStream.Write(Bytes, 0, Bytes.Length)
@@ -1157,7 +1160,9 @@ Public Class EmailGrid
 
     Private Sub SetPanel1MinSize(ByVal Value As Integer)
         ' Scales a 96 DPI pixel value to the screen. For example, 350 becomes 525 at 144 DPI.
-        Value = (Value * CreateGraphics.DpiX) \ 96
+        Using g As Graphics = CreateGraphics()
+            Value = (Value * g.DpiX) \ 96
+        End Using
         ' The splitter is moved first so that it never sits below the new minimum.
         If SplitContainer.SplitterDistance < Value Then
             SplitContainer.SplitterDistance = Value
@@ -1168,7 +1173,9 @@ Public Class EmailGrid
     Private Sub EmailGrid_Resize(sender As Object, e As EventArgs) Handles Me.Resize
         SetPanel1MinSize(350)
         ' The Sent column is rescaled on every resize. For example, 70 becomes 105 at 144 DPI.
-        SentColumn.Width = (70 * CreateGraphics.DpiX) \ 96
+        Using g As Graphics = CreateGraphics()
+            SentColumn.Width = (70 * g.DpiX) \ 96
+        End Using
 
         SplitContainer.Width = Width
         ' When the header is shown, the split area sits below the toolbar and loses its height.
@@ -1181,7 +1188,7 @@ Public Class EmailGrid
 
     Private Sub Grid_MouseUp(sender As Object, e As MouseEventArgs) Handles Grid.MouseUp
         If e.Button = Windows.Forms.MouseButtons.Right Then
-            GridMenu.Show(PointToScreen(e.Location))
+            GridMenu.Show(Grid.PointToScreen(e.Location))
         End If
     End Sub
 
@@ -1277,8 +1284,8 @@ Public Class EmailGrid
 
     Private Sub SplitContainer_Resize(sender As Object, e As EventArgs) Handles SplitContainer.Resize
         If Grid IsNot Nothing Then
-            ' Only the grid in use is resized; hidden grids are resized again by the constructor's
-            ' layout, not here.
+            ' Only the grid in use is resized; hidden grids are resized when UpdateGridUI shows
+            ' them, not here.
             Grid.Size = SplitContainer.Panel1.ClientSize
         End If
     End Sub
