@@ -490,7 +490,7 @@ Namespace ACCTivateApp.ACCTivate
             Dim MsgAttachment As ACCTivateAppInterfaces.IMessageAttachment
             Dim MsgRecipient As ACCTivateAppInterfaces.IMessageRecipient
             Dim system_net_mail_mailaddress As MailAddress
-            Dim system_net_mail_mailmessage As New MailMessage()
+            Using system_net_mail_mailmessage As New MailMessage()
             With system_net_mail_mailmessage
                 .From = New MailAddress(Message.FromAddress)
 
@@ -536,6 +536,7 @@ Namespace ACCTivateApp.ACCTivate
             ' Send blocks until the server accepts the message. SMTP failures propagate to the
             ' caller.
             m_Client.Send(system_net_mail_mailmessage)
+            End Using
         End Sub
 
         ''' <summary>
