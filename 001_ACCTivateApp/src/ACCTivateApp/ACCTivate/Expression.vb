@@ -108,7 +108,7 @@ Namespace ACCTivateApp.ACCTivate
                         ' 100 - 10% gives 100 * (2 - 1.1) = 90.
                         Result.Value *= (2D - Right.AdditivePercent)
                     ElseIf Result.Percent And Right.Percent Then
-                        Result.Value += Right.Value
+                        Result.Value -= Right.Value
                         ' 10% - 5% gives the factor 1.1 - 1.05 + 1 = 1.05.
                         Result.AdditivePercent = Result.AdditivePercent - Right.AdditivePercent + 1D
                     Else
@@ -206,6 +206,9 @@ Namespace ACCTivateApp.ACCTivate
                 Result = ParseValue()
 
                 Result.Value = -Result.Value
+                If Result.Percent Then
+                    Result.AdditivePercent = 2D - Result.AdditivePercent
+                End If
             ElseIf Me.Token.Type = TokenType.Variable Then
                 ' The name is lower-cased before lookup, so keys must be lower case unless the
                 ' dictionary ignores case. A Nothing dictionary makes every name unknown.
