@@ -163,6 +163,9 @@ Public Class FriendlyExpressionCreator
                     ret = ret & (If(Negated, "is not", "is"))
                 Case BinaryOperatorType.NotEqual
                     ret = ret & (If(Negated, "is", "is not"))
+                Case Else
+                    '' generate sql for criteria operator; the negation is left for ProcessNot
+                    Return CriteriaToWhereClauseHelper.GetMsSqlWhere(Criteria)
             End Select
             ' The comparison wording has consumed the negation. Both operands are processed
             ' un-negated so it is not applied twice.
