@@ -155,7 +155,7 @@ Public Class GLBatch
     Default Public ReadOnly Property TransactionLine(ByVal LineNumber As Integer) As GLTransactionLine
         Get
             If TransactionCount < LineNumber Then Return Nothing
-            Return m_GLTransactionLine(LineNumber)
+            Return m_GLTransactionLine(LineNumber - 1)
         End Get
     End Property
 
@@ -206,37 +206,37 @@ Public Class GLBatch
         intRetVal = glJournal.ConnectExisting(long_STid)    'connect journal to the batch
         If intRetVal < 0 Then
             MsgBox("Unable to open journal, error " & glJournal.ErrorNo, 48)
-            Exit Function
+            GoTo PostToVelvatraGLExit
         End If
         intRetVal = glJournal.Open(False, False, False)    'open journal
         If intRetVal < 0 Then
             MsgBox("Unable to open journal, error " & glJournal.ErrorNo, 48)
-            Exit Function
+            GoTo PostToVelvatraGLExit
         End If
         glJournal.JournalID = m_JournalID
         ' Only 0 counts as found. Any other result rejects the journal.
         intRetVal = glJournal.Find(0)   'get journal defaults
         If intRetVal <> 0 Then
             MsgBox("Journal '" & m_JournalID & "' is not available for posting.", 48)
-            Exit Function
+            GoTo PostToVelvatraGLExit
         End If
 
         intRetVal = objGLBatch.Open(False, False, False)
         If intRetVal < 0 Then
             MsgBox("Unable to open batch, error " & objGLBatch.ErrorNo, 48)
-            Exit Function
+            GoTo PostToVelvatraGLExit
         End If
 
         intRetVal = glPeriod.ConnectExisting(long_STid)     'connect period to the batch
         If intRetVal < 0 Then
             MsgBox("Unable to open period, error " & glPeriod.ErrorNo, 48)
-            Exit Function
+            GoTo PostToVelvatraGLExit
         End If
 
         intRetVal = glPeriod.Open(False, False, False)          'open period
         If intRetVal < 0 Then
             MsgBox("Unable to open period, error " & glPeriod.ErrorNo, 48)
-            Exit Function
+            GoTo PostToVelvatraGLExit
         End If
 
         m_Period = glPeriod.FindPeriodForDate(m_TransactionDate)
@@ -284,6 +284,9 @@ Public Class GLBatch
         Do Until intCount = m_TransactionCount
             If objGLBatch.LnAmount(intCount) = 0 Then
                 objGLBatch.LineDelete(intCount)
+                For intLineID = intCount To m_TransactionCount - 2
+                    m_GLTransactionLine(intLineID) = m_GLTransactionLine(intLineID + 1)
+                Next
                 m_TransactionCount = m_TransactionCount - 1
                 intCount = intCount - 1
             End If
