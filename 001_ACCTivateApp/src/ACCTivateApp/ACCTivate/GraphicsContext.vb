@@ -20,7 +20,7 @@ Public Class GraphicsContext
 
     Public ReadOnly Property ShowPoints() As Boolean
         Get
-            Return Me.m_ShowPointsOnPath Or True
+            Return Me.m_ShowPointsOnPath
         End Get
     End Property
 
