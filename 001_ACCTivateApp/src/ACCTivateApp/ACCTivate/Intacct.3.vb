@@ -345,6 +345,7 @@ Partial Public Class Intacct
             da.Update(dt)
         End Using
 
+        Return True
     End Function
 
 #End Region
