@@ -14,20 +14,23 @@ Namespace ACCTivateApp.ACCTivate
             Private Structure UpdaterInfo
                 Public User As User
                 Public TableName As String
+                Public Token As Guid
             End Structure
             Public Function Start(Timeout As Integer) As Boolean
                 Dim u = m_ui.User
                 Dim Token = Guid.NewGuid
                 Using cn = m_ui.User.OpenDBConnectionADODotNet
                     ' HOLDLOCK and UPDLOCK keep the row, or the key range when no row exists,
-                    ' locked until the statement ends. Two callers therefore cannot both see no
+                    ' locked until the transaction commits. Two callers therefore cannot both see no
                     ' row and both insert, or both take the same marker. The UPDATE changes
                     ' nothing while another token is set and fresh, so a zero row count means
                     ' another sync holds the table.
-                    Using cm As New SqlClient.SqlCommand("IF EXISTS(SELECT * FROM tbSyncTime WITH (HOLDLOCK, UPDLOCK, ROWLOCK) WHERE TableName=@TableName) " &
+                    Using cm As New SqlClient.SqlCommand("BEGIN TRAN " &
+                                                         "IF EXISTS(SELECT * FROM tbSyncTime WITH (HOLDLOCK, UPDLOCK, ROWLOCK) WHERE TableName=@TableName) " &
                                                          "UPDATE tbSyncTime SET @StalePeriod=DATEDIFF(s,InProgressDate,GETUTCDATE()),InProgressUser=@GUIDAccess,InProgressDate=GETUTCDATE(),InProgressToken=@Token WHERE TableName=@TableName AND (InProgressToken IS NULL OR DATEDIFF(s,InProgressDate,GETUTCDATE())>@Expiration) " &
                                                          "ELSE " &
-                                                         "INSERT INTO tbSyncTime (TableName,SyncTime,InProgressUser,InProgressDate,InProgressToken) VALUES(@TableName,'1900-01-01',@GUIDAccess,GETUTCDATE(),@Token)", cn)
+                                                         "INSERT INTO tbSyncTime (TableName,SyncTime,InProgressUser,InProgressDate,InProgressToken) VALUES(@TableName,'1900-01-01',@GUIDAccess,GETUTCDATE(),@Token) " &
+                                                         "COMMIT TRAN", cn)
                         With cm.Parameters
                             With .Add("@StalePeriod", SqlDbType.Int)
                                 .Direction = ParameterDirection.Output
@@ -65,8 +68,10 @@ Namespace ACCTivateApp.ACCTivate
                     End Using
                     m_CutoffDate = GetSyncTime(cn, m_ui.TableName)
 
+                    Dim uiCopy = m_ui
+                    uiCopy.Token = Token
                     ' m_ui is a Structure, so the thread receives its own boxed copy.
-                    m_Thread.Start(m_ui)
+                    m_Thread.Start(uiCopy)
                     m_bStarted = True
                 End Using
                 Return True
@@ -89,10 +94,12 @@ Namespace ACCTivateApp.ACCTivate
                 Dim ui = DirectCast(data, UpdaterInfo)
                 Dim u = ui.User
                 Using cn = u.OpenDBConnectionADODotNet
-                    Using cm As New SqlClient.SqlCommand("UPDATE tbSyncTime SET InProgressDate=GETUTCDATE() WHERE TableName=@TableName", cn)
-                        Using cmDone As New SqlClient.SqlCommand("UPDATE tbSyncTime SET InProgressUser=NULL,InProgressDate=NULL,InProgressToken=NULL WHERE TableName=@TableName", cn)
+                    Using cm As New SqlClient.SqlCommand("UPDATE tbSyncTime SET InProgressDate=GETUTCDATE() WHERE TableName=@TableName AND InProgressToken=@Token", cn)
+                        Using cmDone As New SqlClient.SqlCommand("UPDATE tbSyncTime SET InProgressUser=NULL,InProgressDate=NULL,InProgressToken=NULL WHERE TableName=@TableName AND InProgressToken=@Token", cn)
                             cm.Parameters.AddWithValue("@TableName", ui.TableName)
                             cmDone.Parameters.AddWithValue("@TableName", ui.TableName)
+                            cm.Parameters.Add("@Token", SqlDbType.UniqueIdentifier).Value = ui.Token
+                            cmDone.Parameters.Add("@Token", SqlDbType.UniqueIdentifier).Value = ui.Token
 
                             ' This loop ends only through an exception, either the
                             ' ThreadAbortException from Dispose or a database error. Both clear
