@@ -51,7 +51,7 @@ Partial Public Class Intacct
 				cmd.Parameters.AddWithValue("@TxnID", Info.IntacctKey)
 				obj = cmd.ExecuteScalar
 			End If
-			If obj IsNot Nothing Then Info.OwnedByACCT = CBool(obj)
+			If obj IsNot Nothing Then Info.OwnedByACCT = Not CBool(obj)
 		End If
 		If Info.OwnedByACCT Then
 			' For a locally owned invoice, a local insert or a remote delete both recreate the
@@ -212,10 +212,10 @@ Partial Public Class Intacct
 
 		result = req.Submit(False)
 		If result.status <> "success" Then
-			LogSyncWarning($"Error creating invoice {inv.invoiceno}: {IntacctException.GetIntacctErrorText(result.errormessage(0))}")
+			LogSyncWarning($"Error creating invoice {inv.invoiceno}: {If(result.errormessage Is Nothing, String.Empty, IntacctException.GetIntacctErrorText(result.errormessage(0)))}")
 			' A duplicate invoice number is marked synced so it is not retried. Any other failure
 			' stays pending.
-			If result.errormessage(0).error(0).errorno = "PL01000127" Then
+			If result.errormessage IsNot Nothing AndAlso result.errormessage(0).error(0).errorno = "PL01000127" Then
 				' Duplicate invoice number in Intacct
 				MarkAsSynced(RecordNo, ACCTLog)
 			End If
@@ -328,7 +328,7 @@ Partial Public Class Intacct
 		cmdHeader.Parameters("@InvoiceNumber").Value = intacctInvoice.invoiceno
 		cmdHeader.Parameters("@CustomerID").Value = intacctInvoice.customerid
 		Dim GUIDCustomer As Guid
-		If GetCustomerByID(intacctInvoice.customerid, GUIDCustomer) Then cmdHeader.Parameters("@GUIDCustomer").Value = GUIDCustomer
+		If GetCustomerByID(intacctInvoice.customerid, GUIDCustomer) Then cmdHeader.Parameters("@GUIDCustomer").Value = GUIDCustomer Else cmdHeader.Parameters("@GUIDCustomer").Value = DBNull.Value
 		cmdHeader.Parameters("@InvoiceDate").Value = ToDateParam(intacctInvoice.datecreated)
 		cmdHeader.Parameters("@DatePosted").Value = ToDateParam(intacctInvoice.dateposted)
 		cmdHeader.Parameters("@DueDate").Value = ToDateParam(intacctInvoice.datedue)
@@ -383,7 +383,7 @@ Partial Public Class Intacct
 					cmdDetail.Parameters("@ProductID").Value = _ProductID
 					cmdDetail.Parameters("@Description").Value = Description
 					cmdDetail.Parameters("@Unit").Value = Unit
-					cmdDetail.Parameters("@GUIDTaxCode").Value = GUIDTaxCode
+					cmdDetail.Parameters("@GUIDTaxCode").Value = If(GUIDTaxCode.HasValue, CObj(GUIDTaxCode.GetValueOrDefault), DBNull.Value)
 				Else
 					cmdDetail.Parameters("@ProductID").Value = .glaccountno
 					cmdDetail.Parameters("@Description").Value = ""
