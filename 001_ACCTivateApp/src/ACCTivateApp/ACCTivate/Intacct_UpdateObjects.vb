@@ -483,14 +483,14 @@ Namespace ACCTivateApp.ACCTivate
                         cmd.Parameters("@TypeOfDueDays").Value = Terms.ENTermsType.ttNextDate
                 End Select
                 ' The discount defaults to NULL. Only a non-empty daysforward discount overwrites
-                ' it, and here the percent is taken from Items(1).
+                ' it, and the percent is taken from the percent amount item, else 0.
                 cmd.Parameters("@DiscountDays").Value = DBNull.Value
                 cmd.Parameters("@DiscountPct").Value = DBNull.Value
                 Select Case Term.discount.ItemsElementName(0)
                     Case Response.ItemsChoiceType1.daysforward
                         If Term.discount.Items(0) <> "" Then
                             cmd.Parameters("@DiscountDays").Value = CInt(Val(Term.discount.Items(0)))
-                            cmd.Parameters("@DiscountPct").Value = Val(Term.discount.Items(1))
+                            cmd.Parameters("@DiscountPct").Value = If(Term.discount.ItemElementName = Response.ItemChoiceType.percentamount, Val(Term.discount.Item), 0)
                         End If
                 End Select
                 cmd.Parameters("@Status").Value = CBool(If(Term.status = "active", True, False))
