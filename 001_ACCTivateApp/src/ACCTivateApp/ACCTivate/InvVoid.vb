@@ -267,9 +267,8 @@ Public Class InvVoid
     End Sub
 
     Private Sub DisplaySession(SessionNumber As Integer)
-        m_CurSession = SessionNumber
         ' The box is rewritten from the parsed number, so "007" is shown as "7".
-        txtSession.Text = CStr(m_CurSession.Value)
+        txtSession.Text = CStr(SessionNumber)
         Using Session As Session = m_User.OpenSession(Global.Framework.Common.Base.License.LicensedProducts.Inventory)
             ' Unposted rows and type 'Z' are left out. Within one date, the CASE ranks sort
             ' descending: 'M' comes first (2147483647 is Int32.MaxValue), then
@@ -297,6 +296,7 @@ Public Class InvVoid
                 LayoutGrid()
             End Using
         End Using
+        m_CurSession = SessionNumber
         SetToolbar(True)
     End Sub
 
@@ -463,7 +463,11 @@ Public Class InvVoid
             Exit Sub
         End Try
         If RegNumber.HasValue Then
-            DisplaySession(RegNumber.Value)
+            Try
+                DisplaySession(RegNumber.Value)
+            Catch ex As Exception
+                RaiseEvent Exception(New ComInteropException(ex))
+            End Try
         Else
             MsgBox("Could not find session number for GUIDINVTransaction " & GUIDINVTransaction, MsgBoxStyle.Critical, Common.ProductName)
         End If
