@@ -341,6 +341,8 @@ Partial Public Class Inventory
 				rsInvReg.Update()
 
 			Finally ' Get rid of COM components regardless of source of exception
+				CloseRecordset(rsProduct)
+				CloseRecordset(rsLoc)
 				CloseRecordset(rsInvTrxDet)
 				CloseRecordset(rsInvReg)
 				CloseRecordset(rsInvTrx)
