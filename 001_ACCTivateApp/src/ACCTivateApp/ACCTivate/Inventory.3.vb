@@ -43,8 +43,8 @@ Partial Public Class Inventory
 
                 ' Check warehouse
                 drWarehouse = Session.Company.GetWarehouseRowFromGUIDWarehouse(rsT.Fields("GUIDWarehouse").Value)
-                ' The warehouse is read from the first transaction only, and its inventory account
-                ' is stamped on every transaction of the register.
+                ' The warehouse is checked here for the first transaction and again for each
+                ' transaction, whose own inventory account is stamped on it.
                 If drWarehouse Is Nothing Then
                     Throw New ACCTivateException("Warehouse is invalid--cannot post.")
                 End If
@@ -53,6 +53,8 @@ Partial Public Class Inventory
                 ' per detail line.
                 If Not ProgressTracker Is Nothing Then ProgressTracker.SetProgress("Posting Issues", 0, rsT.RecordCount)
                 Do While Not rsT.EOF
+                    drWarehouse = Session.Company.GetWarehouseRowFromGUIDWarehouse(rsT.Fields("GUIDWarehouse").Value)
+                    If drWarehouse Is Nothing Then Throw New ACCTivateException("Warehouse is invalid--cannot post.")
                     ' Need to update COGS,PostedToINV,PostedToGL
                     rsT.Fields("PostedToINV").Value = True
 
