@@ -253,9 +253,11 @@ Namespace ACCTivateApp.ACCTivate
                                 cmd.ActiveConnection = Session.Connections.ConnectionADODB
                                 cmd.Execute(, , ADODB.CommandTypeEnum.adCmdText Or ADODB.ExecuteOptionEnum.adExecuteNoRecords)
 
+                                Common.CloseRecordset(rsForCount)
                                 rsForCount = Session.Connections.ReturnRS(SQL)
                                 If rsForCount.EOF Then Throw New ACCTivateException("Product """ & rsTransfer.Fields("ProductID").Value & """ could not be added to warehouse """ & Session.Company.GetWarehouseIDFromGUIDWarehouse(rsTransFrom.Fields("GUIDToWarehouse").Value) & """")
                             End If
+                            Common.CloseRecordset(rsForCount)
 
                             'Transfer Inventory Transaction Detail
                             SQL = "SELECT * FROM tbINVTransactionDetail WHERE COALESCE(GUIDLayerBatch,GUIDINVTransactionDetail)='" & PreviousGUIDDetail & "'"
@@ -340,6 +342,7 @@ Namespace ACCTivateApp.ACCTivate
                     ' The register is saved once, after all of its transactions are processed.
                     rsInvReg.Update()
                 Finally
+                    Common.CloseRecordset(rsForCount)
                     Common.CloseRecordset(rsTransFromCopy)
                     Common.CloseRecordset(rsTransfer)
                     Common.CloseRecordset(rsInvReg)
