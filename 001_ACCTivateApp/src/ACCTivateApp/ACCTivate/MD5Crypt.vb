@@ -8,8 +8,9 @@ Public Class MD5Crypt
     Dim SaltBytes(7) As Byte
     Dim IVBytes() As Byte
 
-    Dim rng As New RNGCryptoServiceProvider
-    rng.GetBytes(SaltBytes)
+    Using rng As New RNGCryptoServiceProvider
+      rng.GetBytes(SaltBytes)
+    End Using
 
     ReDim IVBytes(UBound(SaltBytes) + UBound(KeyBytes) + 1)
     Array.Copy(SaltBytes, IVBytes, 8)
@@ -57,7 +58,7 @@ Public Class MD5Crypt
     Dim temp(15) As Byte
     Dim tempkey() As Byte
     Dim result() As Byte
-    Dim md5 As New MD5CryptoServiceProvider
+    Using md5 As New MD5CryptoServiceProvider
 
     If UBound(Data) = -1 Then Return Data
     ReDim tempkey(UBound(key) + 4)
@@ -84,6 +85,7 @@ Public Class MD5Crypt
       i += 1
     Loop Until remaining <= 0
     Return result
+    End Using
 
   End Function
 
