@@ -19,7 +19,7 @@ Public Class MimeMessage : Implements ACCTivateAppInterfaces.IReadonlyEmailMessa
         Implements ACCTivateAppInterfaces.IReadonlyEmailMessage.Importance
         Get
             Dim Priority As Integer = 0
-            If m_Headers.ContainsKey("X-Priority:") Then Integer.TryParse(m_Headers("X-Priority:"), Priority)
+            If m_Headers.ContainsKey("X-Priority:") Then Priority = CInt(Val(m_Headers("X-Priority:")))
             Select Case Priority
                 Case 1, 2 : Return 2
                 Case 3, 4 : Return 1
@@ -143,6 +143,7 @@ Public Class MimeMessage : Implements ACCTivateAppInterfaces.IReadonlyEmailMessa
                                     End If
                                 Else
                                     ContentType = CStr(ContentParts(0))
+                                    If Common.String_Contains(GetHeaderValue("Content-Transfer-Encoding:"), "base64", CompareMethod.Text) Then Base64Encoded = True
                                 End If
                             Else
                                 ContentType = "text/plain"
@@ -152,7 +153,7 @@ Public Class MimeMessage : Implements ACCTivateAppInterfaces.IReadonlyEmailMessa
                         If ContentType = "text/plain" Then
                             If BoundaryValue <> "" And Common.String_BeginsWith(HeaderLine, BoundaryValue, CompareMethod.Text) Then Exit While
                             If Base64Encoded = True And HeaderLine <> "" Then
-                                Body.Append(System.Text.Encoding.UTF8.GetString(Convert.FromBase64String(HeaderLine)))
+                                Body.Append(HeaderLine)
                             Else
                                 Body.AppendLine(HeaderLine)
                             End If
@@ -161,7 +162,11 @@ Public Class MimeMessage : Implements ACCTivateAppInterfaces.IReadonlyEmailMessa
             End While
         End Using
 
-        m_Body = Body.ToString
+        If Base64Encoded = True Then
+            m_Body = System.Text.Encoding.UTF8.GetString(Convert.FromBase64String(Body.ToString))
+        Else
+            m_Body = Body.ToString
+        End If
 
     End Sub
 
