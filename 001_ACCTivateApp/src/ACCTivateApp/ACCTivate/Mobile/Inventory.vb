@@ -237,9 +237,8 @@ Public Class Inventory
 			Using Reader As SqlDataReader = PO.FindPODetailByGUIDPODetail(Session, ToAdoDotNetGuid(GUIDPODetail))
 				If Reader.Read Then
 					' With a PO, cost is the PO price times the rate passed in. For example, 2.50
-					' × 1.35 = 3.375. The zero-to-one default for the rate applies only to the
-					' header row.
-					NewUnitCost = ZeroIfNull(Reader("PriceRequested")) * ExchangeRate
+					' × 1.35 = 3.375. A rate of 0 is taken as 1, as on the header row.
+					NewUnitCost = ZeroIfNull(Reader("PriceRequested")) * If(ExchangeRate = 0, 1, ExchangeRate)
 					VendorProductID = Reader("SupplierProductID")
 				End If
 			End Using
@@ -627,7 +626,7 @@ Public Class Inventory
 
       ' Products with control type '#' or 'L' are merged only when a lot number was scanned. Other
       ' products are always merged.
-      If (P("InventoryControlType") & "" <> "#" And P("InventoryControlType") & "" <> "L") Or ("" & Row("LotNumber") <> "") Then
+      If P Is Nothing OrElse ((P("InventoryControlType") & "" <> "#" And P("InventoryControlType") & "" <> "L") Or ("" & Row("LotNumber") <> "")) Then
         If MultipleBinLocations Then
           DestinationRows = DestinationDetailBycountID.FindRows(New Object() {Row("Location"), Row("ProductID"), Row("LotNumber")})
         Else
