@@ -60,7 +60,7 @@ Namespace ACCTivateApp.ACCTivate.Mobile
 			Dim OrderDataSet As DataSet = GetOrderDataSet(Session, OrderDetailColumns, OrderDetailLotColumns, False, WarehouseID, GetGUIDOrderFromOrderNumber(Session, OrderNumber))
 
 			If Session.User.RestrictBySalesperson Then
-				If DBGUIDToString(OrderDataSet.Tables("Orders").Rows(0)("GUIDSalesperson")) & "" <> Session.User.SalespersonPK Then
+				If OrderDataSet.Tables("Orders").Rows.Count = 0 OrElse DBGUIDToString(OrderDataSet.Tables("Orders").Rows(0)("GUIDSalesperson")) & "" <> Session.User.SalespersonPK Then
 					Throw New ACCTivateException("Order '" & OrderNumber & "' not found.")
 				End If
 			End If
@@ -514,7 +514,7 @@ Namespace ACCTivateApp.ACCTivate.Mobile
 					Session.User,
 					GUIDOrder,
 					GUIDBranch,
-					Nothing,
+					GUIDRoute,
 					RequestedShipDate,
 					WorkflowStatusCodes,
 					IncludePickedByAnyone,
@@ -992,13 +992,19 @@ Namespace ACCTivateApp.ACCTivate.Mobile
 					If OrderRow.RowState() = DataRowState.Modified Then
 						OrderGUID = OrderRow("GUIDOrder")
 
-						OldOrderWorkFlowStatusGUID = OrderRow("GUIDOrderWorkFlowStatus")
+						If IsDBNull(OrderRow("GUIDOrderWorkFlowStatus")) Then
+							OldOrderWorkFlowStatusString = ""
+						Else
+							OldOrderWorkFlowStatusGUID = OrderRow("GUIDOrderWorkFlowStatus")
 
-						OldOrderWorkFlowStatusString = GetOrderWorkFlowStatus(Session, OldOrderWorkFlowStatusGUID)
+							OldOrderWorkFlowStatusString = GetOrderWorkFlowStatus(Session, OldOrderWorkFlowStatusGUID)
+						End If
 
 						Order = New SalesOrder(Session, "" & DBGUIDToString(OrderGUID), True)
 
-						Order.GUIDOrderWorkFlowStatus = DBGUIDToString(OldOrderWorkFlowStatusGUID)
+						If Not IsDBNull(OrderRow("GUIDOrderWorkFlowStatus")) Then
+							Order.GUIDOrderWorkFlowStatus = DBGUIDToString(OldOrderWorkFlowStatusGUID)
+						End If
 
 						Order.WorkFlowStatusChangedBy = "" & OrderRow("WorkFlowStatusChangedBy")
 						Order.WorkFlowStatusDate = OrderRow("WorkFlowStatusDate")
@@ -1592,7 +1598,7 @@ Namespace ACCTivateApp.ACCTivate.Mobile
 
 			DeleteCommand.ExecuteNonQuery()
 
-			DeleteCommand = New SqlClient.SqlCommand("Delete from tbOrderDetail Where GUIDOrder = @GUIDOrder")
+			DeleteCommand = New SqlClient.SqlCommand("Delete from tbOrderDetailLot Where tbOrderDetailLot.GUIDOrderDetail IN (Select GUIDOrderDetail from tbOrderDetail Where GUIDOrder = @GUIDOrder)")
 
 			DeleteCommand.Connection = Session.Connections.ConnectionADODotNet
 			DeleteCommand.Transaction = Session.Connections.TransactionADODotNet
@@ -1603,7 +1609,7 @@ Namespace ACCTivateApp.ACCTivate.Mobile
 
 			DeleteCommand =
 			  New SqlClient.SqlCommand(
-				"Delete from tbOrderDetailLot Where tbOrderDetailLot.GUIDOrderDetail = (Select GUIDOrderDetail from tbOrderDetail Where GUIDOrder = @GUIDOrder)")
+				"Delete from tbOrderDetail Where GUIDOrder = @GUIDOrder")
 
 			DeleteCommand.Connection = Session.Connections.ConnectionADODotNet
 			DeleteCommand.Transaction = Session.Connections.TransactionADODotNet
