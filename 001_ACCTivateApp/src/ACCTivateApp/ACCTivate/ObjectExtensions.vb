@@ -57,7 +57,7 @@ Public Module ObjectExtensions
         'of different dimesions and maps them to a single (T3) dimension
         'returns an array of (whatever "Func" is) 
         'input to func 2 objects (x,y), returns 1 object (T) (changing their dimension to T2)
-        Dim Ub As Integer = Math.Max(This1.Length, This2.Length)
+        Dim Ub As Integer = Math.Min(This1.Length, This2.Length)
         Dim Ret(Ub - 1) As T3
 
         For I As Integer = 0 To Ret.Length - 1
@@ -308,7 +308,7 @@ Public Module ObjectExtensions
     ''' <remarks></remarks>
     <Extension()>
     Public Function AsHTMLColor(This As System.Drawing.Color) As String
-        Return "#" & This.AsHexColor
+        Return "#" & This.R.ToString("X2") & This.G.ToString("X2") & This.B.ToString("X2")
     End Function
 
     ''' <summary>
@@ -471,7 +471,7 @@ Public Module ObjectExtensions
         ' EM_GETCUEBANNER takes the buffer in wParam and its length in lParam. That is why this
         ' call uses the second overload, with the string first. The buffer allows 256 characters.
         Dim sText As New String(" "c, 256)
-        Return If(SendMessage(This.Handle, EM_GETCUEBANNER, sText, sText.Length) <> IntPtr.Zero, sText, String.Empty)
+        Return If(SendMessage(This.Handle, EM_GETCUEBANNER, sText, sText.Length) <> IntPtr.Zero, sText.Split(ChrW(0))(0), String.Empty)
     End Function
 
 #End Region
@@ -560,7 +560,7 @@ Public Module ObjectExtensions
     <Extension()>
     Public Function ToSQLDateTime(This As Date) As String
         'Returns This.ToString("yyyy-MM-ddTHH:mm:ss") for use in SQL Statements
-        Return This.ToString("yyyy-MM-ddTHH:mm:ss")
+        Return This.ToString("yyyy-MM-ddTHH:mm:ss", CultureInfo.InvariantCulture)
     End Function
 
     ''' <summary>
@@ -686,7 +686,7 @@ Public Module ObjectExtensions
     ''' <remarks></remarks>
     <Extension()>
     Public Function ContainsThis(This As String(), SearchString As String, Optional IgnoreCase As Boolean = True) As Boolean
-        Return Array.Exists(This, Function(Item As String) String.Compare(SearchString, Item, True) = 0)
+        Return Array.Exists(This, Function(Item As String) String.Compare(SearchString, Item, IgnoreCase) = 0)
     End Function
 
     ''' <summary>
@@ -749,9 +749,10 @@ Public Module ObjectExtensions
     <Extension()>
     Public Function FitsMask(This As String, FileMask As String) As Boolean
         'Returns True if this string matches a filemask.
-        Dim Exp As New Regex(FileMask.ToLower.Replace(".", "[.]").Replace("*", ".*").Replace("?", "."))
-        ' The pattern is not anchored, so a mask can match any part of the name: "*.txt" matches
-        ' "a.txt.bak". Both sides are lowered first, so the match ignores case.
+        Dim Exp As New Regex("^" & Regex.Escape(FileMask.IfEmpty("*").ToLower).Replace("\*", ".*").Replace("\?", ".") & "$")
+        ' The pattern is anchored, so a mask must match the whole name: "*.txt" does not match
+        ' "a.txt.bak". An empty mask fits every name. Both sides are lowered first, so the match
+        ' ignores case.
         Return Exp.IsMatch(This.ToLower)
     End Function
 
@@ -816,8 +817,9 @@ Public Module ObjectExtensions
 
             ' The format is cut to the combined length: 8 gives yyyyMMdd, 12 gives yyyyMMddHHmm,
             ' and 14 gives yyyyMMddHHmmss. Text of the right length that is not a valid date
-            ' raises FormatException from ParseExact instead of returning DefaultDate.
-            Dim Ret As Date = Date.ParseExact(DateValue, "yyyyMMddHHmmss".Substring(0, DateValue.Length), Nothing)
+            ' also returns DefaultDate.
+            Dim Ret As Date
+            If Not Date.TryParseExact(DateValue, "yyyyMMddHHmmss".Substring(0, DateValue.Length), Nothing, DateTimeStyles.None, Ret) Then Return DefaultDate
             ' A parsed date outside the range from 100 years before today to 100 years after it
             ' also falls back to DefaultDate.
             Return If(Ret.IsValidDate, Ret, DefaultDate)
@@ -942,7 +944,7 @@ Public Module ObjectExtensions
     ''' <remarks></remarks>
     <Extension()>
     Public Function IsNotEqual(This As String, CompareValue As String, Optional IgnoreCase As Boolean = True) As Boolean
-        Return Not This.IsEqual(CompareValue)
+        Return Not This.IsEqual(CompareValue, IgnoreCase)
     End Function
 
     ''' <summary>
@@ -1863,6 +1865,7 @@ Public Module ObjectExtensions
             If IsFalse(RemoveFilter) Then R.Filter = .Filter
 
             If R.HasRecords(MoveFirst, RemoveFilter) Then
+                If CurrentRecordOnly AndAlso Not MoveFirst AndAlso Not (.BOF OrElse .EOF) Then R.Bookmark = .Bookmark
                 'GET TAB SEPARATED LIST OF FIELD NAMES
                 Labels = ""
                 ' For the current record only, each selected field prints on its own line as name,
@@ -2356,7 +2359,7 @@ Public Module ObjectExtensions
                 If P.Contains(Delimiter) Then
                     ' "a=b" gives the key "a" and the value "b". An item without the delimiter is
                     ' used as both key and value, so "x" gives ("x", "x").
-                    .Add(P.Split(Delimiter))
+                    .Add(P.Split({Delimiter}, 2))
                 Else
                     .Add(P, P)
                 End If
@@ -2751,7 +2754,7 @@ Public Module ObjectExtensions
         'Modified = testsqlequals (original, current)
         Return (This.RowState = DataRowState.Modified AndAlso Not TableRow.SQLEquals(This(Column, DataRowVersion.Current), This(Column, DataRowVersion.Original))) _
     OrElse
-    (This.RowState = DataRowState.Added And Not TableRow.SQLEquals(This(Column, DataRowVersion.Current), Column.DefaultValue))
+    (This.RowState = DataRowState.Added AndAlso Not TableRow.SQLEquals(This(Column, DataRowVersion.Current), Column.DefaultValue))
     End Function
 
     ''' <summary>
