@@ -31,8 +31,6 @@ Public Class ATSPOneTree
 
         'Count the number of children.
         For I = 0 To UBound(Parent)
-            ' Each vertex counts itself once, so every entry is at least 1.
-            ChildCount(I) += 1
             If Parent(I) >= 0 Then ChildCount(Parent(I)) += 1
         Next
 
