@@ -177,7 +177,7 @@ Public Class FibonacciHeap(Of T, T2)
 			If B Is Start Then Exit Do
 			If B Is Nothing Then
 				A(Start.Degree) = Start
-				B = Start
+				Start = Start.NextSibling
 			Else
 				A(Start.Degree) = Nothing
 				' The smaller key stays a root as B. The other node is unlinked into a one-node
@@ -186,18 +186,20 @@ Public Class FibonacciHeap(Of T, T2)
 					Dim tmp As Node = B
 					B = Start
 					Start = tmp
+				Else
+					' B moves into the position being visited, so the walk goes on from there.
+					B.PrevSibling.NextSibling = B.NextSibling
+					B.NextSibling.PrevSibling = B.PrevSibling
+					InsertNodeBefore(Start, B)
 				End If
 				Start.PrevSibling.NextSibling = Start.NextSibling
 				Start.NextSibling.PrevSibling = Start.PrevSibling
 				Start.PrevSibling = Start
 				Start.NextSibling = Start
 				MakeChild(B, Start)
-				Do While A.Count <= B.Degree
-					A.Add(Nothing)
-				Loop
-				A(B.Degree) = B
+				' The winner is examined again at its new degree.
+				Start = B
 			End If
-			Start = B.NextSibling
 		Loop
 
 		' Linking reshapes the root ring, so the minimum is found by a fresh scan.
