@@ -13,7 +13,7 @@ Public Structure FloatBits
 
 	Public Sub New(ByVal Value As Single)
 		Dim FloatBits As UInt32 = GetBits(Value)
-		Mantissa = CInt(&H1000000 Or (FloatBits And &H7FFFFF))
+		Mantissa = CInt(&H1000000 Or ((FloatBits And &H7FFFFF) << 1))
 		Exponent = CInt(((FloatBits >> 23) And &HFF) - &H7F)
 		Negative = (FloatBits And &HFFFFFFFF80000000UL) <> 0
 	End Sub
@@ -40,14 +40,14 @@ Public Structure FloatBits
 				Exponent = &H80
 				Mantissa = &H1000000
 			End If
-			Return BitConverter.ToSingle(BitConverter.GetBytes(Mantissa And &H7FFFFF Or (Exponent + &H7F) << 23 Or (If(Negative, SignBit, 0))), 0)
+			Return BitConverter.ToSingle(BitConverter.GetBytes((Mantissa >> 1 And &H7FFFFF) Or (Exponent + &H7F) << 23 Or (If(Negative, SignBit, 0))), 0)
 		End Get
 	End Property
 
 	Public Shared Function IsNearEqualSlow(ByVal Value1 As Single, ByVal Value2 As Single) As Boolean
 		Dim A As New FloatBits(Value1), B As New FloatBits(Value2)
 		If Math.Abs(A.Exponent - B.Exponent) > 1 Then Return False
-		If A.Exponent = -127 AndAlso B.Exponent = -127 AndAlso A.Mantissa = 0 AndAlso B.Mantissa = 0 Then Return True
+		If A.Exponent = -127 AndAlso B.Exponent = -127 AndAlso A.Mantissa = &H1000000 AndAlso B.Mantissa = &H1000000 Then Return True
 		If A.Negative <> B.Negative Then Return False
 		If A.Exponent < B.Exponent Then
 			A.Exponent += 1
