@@ -43,13 +43,16 @@ Public Class FlowGraph
 		Dim Lift As Action(Of Integer) =
 			Sub(ByVal I As Integer)
 				' A vertex with no residual edge ends at height VertexCount + 2.
-				Dim MinHeight As Integer = VertexCount + 1
+				Dim MinHeight As Integer = Integer.MaxValue
 				For n As Integer = 0 To Edges(I).Count - 1
 					Dim J As Integer = Edges(I)(n)
 					If ResidualCapacity(I, J) > 0 AndAlso Heights(J) < MinHeight Then
 						MinHeight = Heights(J)
 					End If
 				Next
+				If MinHeight = Integer.MaxValue Then
+					MinHeight = VertexCount + 1
+				End If
 				Heights(I) = 1 + MinHeight
 			End Sub
 
