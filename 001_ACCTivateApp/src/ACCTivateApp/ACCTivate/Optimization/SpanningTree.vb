@@ -33,6 +33,7 @@ Namespace ACCTivateApp.ACCTivate.Optimization
             While PQ.Count > 0
                 Dim KVP As KeyValuePair(Of Single, Integer) = PQ.RemoveMin()
                 Dim U As Integer = KVP.Value
+                If KVP.Key = Single.MaxValue Then Exit While
 
                 For V As Integer = 0 To Graph.VertexCount - 1
                     Dim W As Single = Graph.Weight(U, V)
