@@ -223,7 +223,7 @@ Namespace ACCTivateApp.ACCTivate
                                     "SchedAmount" & If(m_SalesOrder IsNot Nothing AndAlso m_SalesOrder.TaxIncluded, " + SchedLineTaxAmount", ""),
                                      "DisplayAmount"
                                     ) & ")" &
-                                If(Not ForeignAmount, " * " & CStr(If(m_SalesOrder Is Nothing, 1D, m_SalesOrder.ExchangeRate)), "")
+                                If(Not ForeignAmount, " * " & Convert.ToString(If(m_SalesOrder Is Nothing, 1D, m_SalesOrder.ExchangeRate), System.Globalization.CultureInfo.InvariantCulture), "")
 
         End Sub
 
