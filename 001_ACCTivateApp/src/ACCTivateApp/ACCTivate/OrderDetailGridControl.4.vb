@@ -335,7 +335,7 @@ Partial Public Class OrderDetailGridControl
       If Not m_IgnoreEvents Then RaiseEvent LayoutChangedByUser(Me)
   End Sub
   Private Sub View_ColumnWidthChanged(sender As Object, e As ColumnEventArgs) Handles View.ColumnWidthChanged
-      RaiseEvent LayoutChangedByUser(Me)
+      If Not m_IgnoreEvents Then RaiseEvent LayoutChangedByUser(Me)
   End Sub
 
   Private Sub View_CustomColumnDisplayText(sender As Object, e As CustomColumnDisplayTextEventArgs) Handles View.CustomColumnDisplayText
@@ -347,7 +347,7 @@ Partial Public Class OrderDetailGridControl
 
   Private Sub View_CustomRowFilter(sender As Object, e As RowFilterEventArgs) Handles View.CustomRowFilter
     Try
-      Dim OrderDetail As SalesOrderDetail = DirectCast(View.GetRow(e.ListSourceRow), SalesOrderDetail)
+      Dim OrderDetail As SalesOrderDetail = If(Grid.DataSource Is Nothing, Nothing, CType(Grid.DataSource, SalesOrderDetails)(e.ListSourceRow))
       e.Visible = Not m_HideCompletedDetails OrElse OrderDetail Is Nothing OrElse Not OrderDetail.Completed
       ' Only hidden rows are marked handled. Visible ones still pass through the grid's normal
       ' filter.
