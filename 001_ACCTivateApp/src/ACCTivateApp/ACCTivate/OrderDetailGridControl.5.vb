@@ -229,6 +229,7 @@ Partial Public Class OrderDetailGridControl
         ElseIf SenderView.FocusedColumn Is UnitColumn AndAlso
                 TypeOf (SenderView.ActiveEditor) Is DevExpress.XtraEditors.LookUpEdit Then
             Dim UnitEdit As DevExpress.XtraEditors.LookUpEdit = DirectCast(SenderView.ActiveEditor, DevExpress.XtraEditors.LookUpEdit)
+            RemoveHandler DirectCast(UnitEdit.Properties, DevExpress.XtraEditors.Repository.RepositoryItemPopupBase).BeforePopup, AddressOf BeforePopup
             AddHandler DirectCast(UnitEdit.Properties, DevExpress.XtraEditors.Repository.RepositoryItemPopupBase).BeforePopup, AddressOf BeforePopup
             m_DropdownData.UnitData.Refresh(detail)
             'This is the only one like this.  All other columns are data filtered by a columns to the left, not
@@ -255,6 +256,7 @@ Partial Public Class OrderDetailGridControl
                 TypeOf (SenderView.ActiveEditor) Is DevExpress.XtraEditors.GridLookUpEdit Then
             Dim LocationEdit As GridLookUpEdit = DirectCast(SenderView.ActiveEditor, GridLookUpEdit)
             'Force resizing when called
+            RemoveHandler DirectCast(DirectCast(LocationEdit.Properties, RepositoryItemGridLookUpEditBase).View, GridView).RowCountChanged, AddressOf OnRowCountChanged
             AddHandler DirectCast(DirectCast(LocationEdit.Properties, RepositoryItemGridLookUpEditBase).View, GridView).RowCountChanged, AddressOf OnRowCountChanged
             m_DropdownData.LocationData.Refresh(detail)
             If m_DropdownData.LocationData.View IsNot Nothing Then
@@ -264,6 +266,7 @@ Partial Public Class OrderDetailGridControl
                 TypeOf (SenderView.ActiveEditor) Is DevExpress.XtraEditors.GridLookUpEdit Then
             Dim WarehouseEdit As GridLookUpEdit = DirectCast(SenderView.ActiveEditor, GridLookUpEdit)
             'Force resizing when called
+            RemoveHandler DirectCast(DirectCast(WarehouseEdit.Properties, RepositoryItemGridLookUpEditBase).View, GridView).RowCountChanged, AddressOf OnRowCountChanged
             AddHandler DirectCast(DirectCast(WarehouseEdit.Properties, RepositoryItemGridLookUpEditBase).View, GridView).RowCountChanged, AddressOf OnRowCountChanged
             m_DropdownData.ProductWarehouseData.Refresh(detail)
             If m_DropdownData.ProductWarehouseData.View IsNot Nothing Then
