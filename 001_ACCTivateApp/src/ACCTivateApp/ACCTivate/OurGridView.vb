@@ -335,6 +335,24 @@ Public Class OurGridView
 					sWhereClause = sWhereClause & "="
 				Case BinaryOperatorType.NotEqual
 					sWhereClause = sWhereClause & "<>"
+				Case BinaryOperatorType.Like
+					sWhereClause = sWhereClause & "LIKE"
+				Case BinaryOperatorType.Plus
+					sWhereClause = sWhereClause & "+"
+				Case BinaryOperatorType.Minus
+					sWhereClause = sWhereClause & "-"
+				Case BinaryOperatorType.Multiply
+					sWhereClause = sWhereClause & "*"
+				Case BinaryOperatorType.Divide
+					sWhereClause = sWhereClause & "/"
+				Case BinaryOperatorType.Modulo
+					sWhereClause = sWhereClause & "%"
+				Case BinaryOperatorType.BitwiseAnd
+					sWhereClause = sWhereClause & "&"
+				Case BinaryOperatorType.BitwiseOr
+					sWhereClause = sWhereClause & "|"
+				Case BinaryOperatorType.BitwiseXor
+					sWhereClause = sWhereClause & "^"
 			End Select
 			sWhereClause = sWhereClause & " " & ToWhereClause(opBinary.RightOperand, PivotFields, Schema)
 		ElseIf TypeOf Criteria Is FunctionOperator Then
@@ -488,8 +506,8 @@ Public Class OurGridView
 			Dim handler As GridHandler = DirectCast(piHandler.GetValue(View), GridHandler)
 
 			If View.IsNewItemRow(handler.DownPointHitInfo.RowHandle) Then
-				' The handle is computed from the row count taken before the commit.
-				handler.DownPointHitInfo.RowHandle = nRowCount - 1
+				' The handle is computed from the row count taken after the commit.
+				handler.DownPointHitInfo.RowHandle = View.RowCount - 1
 			End If
 		End If
 	End Sub
