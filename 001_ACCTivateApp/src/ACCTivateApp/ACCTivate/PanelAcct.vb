@@ -30,13 +30,22 @@ Public Class PanelAcct
     ' rectangle at Point.Empty with Ctrl.Size lands on the outer edge.
     Dim hdc As IntPtr = GetDCEx(Ctrl.Handle, IntPtr.Zero, flags)
 
-    Using g As Graphics = Graphics.FromHdc(hdc)
-      System.Windows.Forms.ControlPaint.DrawBorder(g, New Rectangle(Point.Empty, Ctrl.Size), borderColor, borderLineStyle)
-    End Using
+    Try
+      Using g As Graphics = Graphics.FromHdc(hdc)
+        System.Windows.Forms.ControlPaint.DrawBorder(g, New Rectangle(Point.Empty, Ctrl.Size), borderColor, borderLineStyle)
+      End Using
+    Finally
+      ReleaseDC(Ctrl.Handle, hdc)
+    End Try
   End Sub
 
   <DllImport("User32.dll")>
   Private Shared Function GetDCEx(Handle As IntPtr, Region As IntPtr, flags As Integer) As IntPtr
+
+  End Function
+
+  <DllImport("User32.dll")>
+  Private Shared Function ReleaseDC(Handle As IntPtr, hdc As IntPtr) As Integer
 
   End Function
 
