@@ -60,8 +60,9 @@ Public Class PicklistDetailControl
     ''' </summary>
     Protected Sub StartPictureThread()
         StopPictureThread()
-        m_PictureThreadQueue = New ThreadCommandQueue
-        m_PictureThread = New Threading.Thread(Sub() DisplayPictureThread(m_PictureThreadQueue))
+        Dim Queue As New ThreadCommandQueue
+        m_PictureThreadQueue = Queue
+        m_PictureThread = New Threading.Thread(Sub() DisplayPictureThread(Queue))
         m_PictureThread.Start()
     End Sub
     Protected Sub StopPictureThread()
@@ -117,7 +118,11 @@ Public Class PicklistDetailControl
             Invoke(New SetPictureDelegate(AddressOf SetPicture), GUIDProduct, Image)
             Return
         End If
+        Dim OldImage As Image = ProductPicture.Image
         ProductPicture.Image = Image
+        If OldImage IsNot Nothing AndAlso OldImage IsNot Image Then
+            OldImage.Dispose()
+        End If
         ' Recorded only once the image is applied, so DisplayPicture skips reloading the same
         ' product.
         m_DisplayedGUIDProduct = GUIDProduct
