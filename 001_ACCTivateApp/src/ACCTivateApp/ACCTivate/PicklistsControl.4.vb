@@ -222,7 +222,7 @@ Partial Public Class PicklistsControl
 	' Reposition popup
 	Private Sub OnRowCountChanged(Sender As Object, e As EventArgs)
 		Dim View As GridView = CType(Sender, GridView)
-		Dim Edit As GridLookUpEdit = View.ActiveEditor
+		Dim Edit As GridLookUpEdit = TryCast(DetailView.ActiveEditor, GridLookUpEdit)
 		UpdatePopupFormSize(Edit)
 	End Sub
 	' Adjust the grid look up edit's popup form size to more precisely show its content
@@ -416,7 +416,7 @@ Partial Public Class PicklistsControl
 	''' Otherwise nothing happens.
 	''' </summary>
 	Public Sub DeleteDetail(ByVal Sibling As PicklistDetail)
-		If PicklistDetail Is Nothing Then Return
+		If PicklistDetail Is Nothing OrElse Sibling Is Nothing Then Return
 		If ((PicklistDetail Is Sibling) OrElse Not Sibling.GUIDOrderDetail = PicklistDetail.GUIDOrderDetail) Then Return
 		If Not Sibling.Parent Is Picklist Then Return
 
