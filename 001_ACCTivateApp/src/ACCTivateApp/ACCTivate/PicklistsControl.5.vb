@@ -75,11 +75,13 @@ Partial Public Class PicklistsControl
     End Sub
 
     Private Sub LotView_HiddenEditor(ByVal sender As Object, ByVal e As EventArgs) Handles LotView.HiddenEditor
-        If PicklistDetailLot IsNot Nothing Then
+        If m_DropdownData IsNot Nothing Then
             ' This must mirror the ShownEditor adjustment exactly, or lot availability drifts by
             ' the picked qty each time the editor opens.
             m_DropdownData.AdjustAvailability(ShownEditorAdjustmentGUIDINVLotSerial, -ShownEditorAdjustmentQtyPicked)
         End If
+        ShownEditorAdjustmentGUIDINVLotSerial = Nothing
+        ShownEditorAdjustmentQtyPicked = Nothing
     End Sub
 
     Private Sub LotGridLookupEdit_CustomDisplayText(ByVal sender As Object, ByVal e As CustomDisplayTextEventArgs) Handles LotGridLookupEdit.CustomDisplayText
