@@ -40,6 +40,7 @@ Public Class RoundedLabel
     Set(value As Integer)
       m_BorderRadius = value
       ' The cached outline depends on radius and size, so it is dropped here and on resize.
+      If m_Path IsNot Nothing Then m_Path.Dispose()
       m_Path = Nothing
       MyBase.Refresh()
     End Set
@@ -75,12 +76,22 @@ Public Class RoundedLabel
     Flags = Flags Or TextFormatFlags.NoClipping
     ' The whole area is filled with BackColor first, so the corners outside the outline show the
     ' label's background.
-    e.Graphics.FillRectangle(New SolidBrush(MyBase.BackColor), MyBase.DisplayRectangle)
+    Using BackBrush As New SolidBrush(MyBase.BackColor)
+      e.Graphics.FillRectangle(BackBrush, MyBase.DisplayRectangle)
+    End Using
     e.Graphics.SmoothingMode = SmoothingMode.AntiAlias
-    ' Unlike RoundedPanel, there is no zero-radius case here; the path is always built from arcs.
+    ' A radius of zero or less gives a plain rectangle; otherwise the path is built from arcs.
+    If m_Path Is Nothing AndAlso BorderRadius <= 0 Then
+      m_Path = New GraphicsPath()
+      m_Path.AddPolygon(New Point() {New Point(DisplayRectangle.X, DisplayRectangle.Y), New Point(DisplayRectangle.X + DisplayRectangle.Width - 1, DisplayRectangle.Y), New Point(DisplayRectangle.X + DisplayRectangle.Width - 1, DisplayRectangle.Y + DisplayRectangle.Height - 1), New Point(DisplayRectangle.X, DisplayRectangle.Y + DisplayRectangle.Height - 1)})
+    End If
     If m_Path Is Nothing Then m_Path = RoundedRectangle(DisplayRectangle, BorderRadius)
-    e.Graphics.FillPath(New SolidBrush(BorderBackColor), m_Path)
-    e.Graphics.DrawPath(New Pen(BorderColor), m_Path)
+    Using FillBrush As New SolidBrush(BorderBackColor)
+      e.Graphics.FillPath(FillBrush, m_Path)
+    End Using
+    Using BorderPen As New Pen(BorderColor)
+      e.Graphics.DrawPath(BorderPen, m_Path)
+    End Using
     ' The text box is the control area less Padding. Its background is BorderBackColor, so it
     ' matches the fill.
     TextRenderer.DrawText(e.Graphics, Text, Font, New Rectangle(DisplayRectangle.X + Padding.Left, DisplayRectangle.Y + Padding.Top, DisplayRectangle.Width - Padding.Left - Padding.Right, DisplayRectangle.Height - Padding.Top - Padding.Bottom), ForeColor, BorderBackColor, Flags)
@@ -105,6 +116,7 @@ Public Class RoundedLabel
   End Function
 
   Protected Overrides Sub OnResize(e As EventArgs)
+    If m_Path IsNot Nothing Then m_Path.Dispose()
     m_Path = Nothing
     MyBase.OnResize(e)
   End Sub
