@@ -41,6 +41,7 @@ Public Class RoundedPanel
       m_BorderRadius = value
       ' The cached outline depends on radius and size, so it is dropped here and on resize. The
       ' colour setters keep it.
+      If m_Path IsNot Nothing Then m_Path.Dispose()
       m_Path = Nothing
       MyBase.Refresh()
     End Set
@@ -48,16 +49,22 @@ Public Class RoundedPanel
 
   Protected Overrides Sub OnPaint(e As PaintEventArgs)
     If m_BorderRadius = 0 Then
-      e.Graphics.FillRectangle(New SolidBrush(BorderBackColor), Rectangle.Inflate(DisplayRectangle, -1, -1))
-      e.Graphics.DrawRectangle(New Pen(BorderColor), DisplayRectangle)
+      Using b As New SolidBrush(BorderBackColor), p As New Pen(BorderColor)
+        e.Graphics.FillRectangle(b, Rectangle.Inflate(DisplayRectangle, -1, -1))
+        e.Graphics.DrawRectangle(p, New Rectangle(DisplayRectangle.X, DisplayRectangle.Y, DisplayRectangle.Width - 1, DisplayRectangle.Height - 1))
+      End Using
     Else
       ' The full area is painted with BackColor first, so the corners outside the curve show the
       ' panel's background.
-      e.Graphics.FillRectangle(New SolidBrush(MyBase.BackColor), DisplayRectangle)
+      Using bg As New SolidBrush(MyBase.BackColor)
+        e.Graphics.FillRectangle(bg, DisplayRectangle)
+      End Using
       e.Graphics.SmoothingMode = SmoothingMode.AntiAlias
       If m_Path Is Nothing Then m_Path = RoundedRectangle(DisplayRectangle, BorderRadius)
-      e.Graphics.FillPath(New SolidBrush(BorderBackColor), m_Path)
-      e.Graphics.DrawPath(New Pen(BorderColor), m_Path)
+      Using b As New SolidBrush(BorderBackColor), p As New Pen(BorderColor)
+        e.Graphics.FillPath(b, m_Path)
+        e.Graphics.DrawPath(p, m_Path)
+      End Using
     End If
   End Sub
 
@@ -81,6 +88,7 @@ Public Class RoundedPanel
   End Function
 
   Protected Overrides Sub OnResize(e As EventArgs)
+    If m_Path IsNot Nothing Then m_Path.Dispose()
     m_Path = Nothing
     MyBase.OnResize(e)
   End Sub
