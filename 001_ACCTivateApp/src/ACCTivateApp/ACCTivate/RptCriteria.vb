@@ -161,7 +161,7 @@ Namespace ACCTivateApp.ACCTivate
                 Dim attr = CType(GetValue(Table.LogOnInfo, "QE_LogonProperties"), CrystalDecisions.Shared.DbConnectionAttributes)
                 If attr IsNot Nothing Then
                     Dim prov As String = CStr(GetValue(attr.Collection, "Provider"))
-                    If prov.Equals("SQLOLEDB", StringComparison.InvariantCultureIgnoreCase) Then
+                    If prov IsNot Nothing AndAlso prov.Equals("SQLOLEDB", StringComparison.InvariantCultureIgnoreCase) Then
                         SetValue(attr.Collection, "Provider", "MSOLEDBSQL")
                     End If
                 End If
