@@ -43,6 +43,14 @@ Public Class ScaleEditWindow
     End Property
 
     Private Sub OKButton_Click(sender As Object, e As EventArgs) Handles OKButton.Click
+        Try
+            Dim checkDistance As Single = Distance
+            Dim checkSnap As Single = SnapSize
+        Catch ex As InvalidCastException
+            Return
+        Catch ex As OverflowException
+            Return
+        End Try
         m_Result = True
         Close()
     End Sub
