@@ -296,8 +296,8 @@ Public Class SearchTerm
                         ' G29 drops trailing zeros and group separators, so 1,000.50 becomes
                         ' 1000.5 in an en-US culture. The result maps to the whole original run.
                         tempstr = tempdecimal.ToString("G29")
-                        If tempstr.StartsWith("0") Then
-                            tempstr = Right(tempstr, Len(s2) - 1)
+                        If tempstr.StartsWith("0") AndAlso Len(tempstr) > 1 Then
+                            tempstr = Right(tempstr, Len(tempstr) - 1)
                         End If
                         NewString.Append(tempstr, Value.ToMinIndex(c_begin), Value.ToMaxIndex(c - 1))
                     Else
