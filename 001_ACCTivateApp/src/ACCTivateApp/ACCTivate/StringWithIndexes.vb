@@ -45,7 +45,7 @@ Public Class StringWithIndexes
         End Get
     End Property
 
-    Public Function ToString() As String
+    Public Overrides Function ToString() As String
         Return m_Text
     End Function
 
