@@ -470,7 +470,7 @@ Public Class SummaryGrid
                                 Else
                                     ' Other bounds are converted to the field's data type; a value
                                     ' that does not convert throws and aborts the load.
-                                    PivotField.SummaryFilter.StartValue = Convert.ChangeType(SummaryFilterStartValueString, FieldType)
+                                    PivotField.SummaryFilter.StartValue = Convert.ChangeType(SummaryFilterStartValueString, FieldType, System.Globalization.CultureInfo.InvariantCulture)
                                 End If
                             End If
                             SummaryFilterStartValueString = GetXPathValue(Columns.Current, "SummaryFilter/EndValue", Nothing)
@@ -482,7 +482,7 @@ Public Class SummaryGrid
                                         PivotField.SummaryFilter.EndValue = Dt
                                     End If
                                 Else
-                                    PivotField.SummaryFilter.EndValue = Convert.ChangeType(SummaryFilterStartValueString, FieldType)
+                                    PivotField.SummaryFilter.EndValue = Convert.ChangeType(SummaryFilterStartValueString, FieldType, System.Globalization.CultureInfo.InvariantCulture)
                                 End If
                             End If
                         End If
@@ -1173,8 +1173,8 @@ Public Class SummaryGrid
                 ' that same part in DateAdd from day 0, SQL Server's base date in year 1900. SQL
                 ' Server accepts this because it is an expression over a grouped expression.
                 Case PivotGroupInterval.Date
-                    SqlFieldName = "DAY(" & SqlFieldName & ")"
-                    If ToOriginalType Then SqlFieldName = "DateAdd(DAY, " & SqlFieldName & " - 1, 0)"
+                    SqlFieldName = "DATEDIFF(DAY, 0, " & SqlFieldName & ")"
+                    If ToOriginalType Then SqlFieldName = "DateAdd(DAY, " & SqlFieldName & ", 0)"
                 Case PivotGroupInterval.DateMonth
                     SqlFieldName = "MONTH(" & SqlFieldName & ")"
                     ' Month 5 becomes DateAdd(MONTH, 4, 0), the first day of the fifth month.
@@ -1414,7 +1414,7 @@ Public Class SummaryGrid
                     End If
                 Next
                 Dim TempDS As New List(Of PivotGridField)
-                For Each Column As PivotGridField In TempDS
+                For Each Column As PivotGridField In GetFieldsByArea(PivotArea.DataArea)
                     If Column.UnboundType <> DevExpress.Data.UnboundColumnType.Bound And Column.Visible Then
                         AddFieldsFromExpression(Column.UnboundExpression, TempDS)
                     End If
