@@ -173,9 +173,15 @@ Public Class TabControlAcct
       sf.LineAlignment = StringAlignment.Center
       sf.Alignment = StringAlignment.Center
       g.DrawString(itemText, If(itemIsSelected, boldFont, normalFont), Brushes.DimGray, ItemRect, sf)
+      sf.Dispose()
     Next
 
-    e.Graphics.DrawImage(CType(bufferImage.Clone, Image), 0, 0)
+    e.Graphics.DrawImage(bufferImage, 0, 0)
+    boldFont.Dispose()
+    BorderPen.Dispose()
+    WindowBrush.Dispose()
+    WindowPen.Dispose()
+    ButtonFaceBrush.Dispose()
     g.Dispose()
     bufferImage.Dispose()
 
