@@ -42,9 +42,10 @@ Namespace ACCTivateApp.ACCTivate.Tables
             With Results
                 .Columns.Add("GUIDCustomerContact", GetType(System.Guid))
                 ' The default is a single Guid fixed when this table is built, not one per row.
-                ' Every row added to this table gets that same value unless GUIDCustomerContact is
-                ' set explicitly. Update statements are keyed on that column, so rows left with
-                ' the shared default all match the same key.
+                ' Rows made with NewRow get their own Guid from OnNewContactRow below; rows added
+                ' another way keep that default unless GUIDCustomerContact is set explicitly.
+                ' Update statements are keyed on that column, so rows left with the shared
+                ' default all match the same key.
                 .Columns("GUIDCustomerContact").DefaultValue = System.Guid.NewGuid
                 .Columns.Add("GUIDCustomer", GetType(System.Guid))
                 .Columns("GUIDCustomer").DefaultValue = System.Guid.Empty
@@ -73,8 +74,14 @@ Namespace ACCTivateApp.ACCTivate.Tables
                 .Columns.Add("UpdatedDate", GetType(System.DateTime))
             End With
 
+            AddHandler Results.TableNewRow, AddressOf OnNewContactRow
+
             Return Results
         End Function
+
+        Private Shared Sub OnNewContactRow(ByVal sender As Object, ByVal e As System.Data.DataTableNewRowEventArgs)
+            e.Row("GUIDCustomerContact") = System.Guid.NewGuid
+        End Sub
 
         ''' <summary>
         ''' Creates an in-memory DataTable object with the same column attributes
