@@ -29,10 +29,10 @@ Namespace ACCTivateApp.ACCTivate.Tables
 
             Table.Columns.Add("PKIDINVTransaction", GetType(Int32))
             Table.Columns.Add("GUIDINVTransaction", GetType(Guid))
-            ' Guid.NewGuid runs once, when the table is built. Every row added to this table takes
-            ' that same GUID unless GUIDINVTransaction is set. For example, two rows made with
-            ' New(Table) on one table get equal GUIDs.
+            ' Each new row made from this table gets its own fresh GUID from the TableNewRow
+            ' handler, unless GUIDINVTransaction is set afterwards.
             Table.Columns("GUIDINVTransaction").DefaultValue = Guid.NewGuid
+            AddHandler Table.TableNewRow, Sub(sender As Object, e As DataTableNewRowEventArgs) e.Row("GUIDINVTransaction") = Guid.NewGuid
             Table.Columns.Add("RegNumber", GetType(Int32))
             Table.Columns.Add("TransactionNumber", GetType(Int32))
             Table.Columns.Add("GUIDWarehouse", GetType(Guid))
@@ -96,8 +96,7 @@ Namespace ACCTivateApp.ACCTivate.Tables
         End Sub
 
         ''' <summary>
-        ''' The new row is added to the given table at once. It takes that table's column defaults,
-        ''' including its single shared GUID default.
+        ''' The new row is added to the given table at once. It takes that table's column defaults.
         ''' </summary>
         Public Sub New(ByVal Table As DataTable)
             m__Row = Table.NewRow
