@@ -42,7 +42,7 @@ Public Class tbNotesDataRow
 		ReturnValue.Columns.Add("EmailCc", GetType(System.String))
 		ReturnValue.Columns.Add("EmailBcc", GetType(System.String))
 		ReturnValue.Columns.Add("DocType", GetType(System.String))
-		ReturnValue.Columns("DocType").DefaultValue = "'N'"
+		ReturnValue.Columns("DocType").DefaultValue = "N"
  
 		Return ReturnValue
 	End Function
