@@ -35,7 +35,7 @@ Public Class InvoiceTaxDetail
 
     Public ReadOnly Property GUIDProductClass As String Implements ITaxableDetail.GUIDProductClass
         Get
-            Return CStr(m_Row("GUIDProductClass"))
+            Return CStr2(m_Row("GUIDProductClass"))
         End Get
     End Property
 
