@@ -549,6 +549,7 @@ Partial Public Class TrackAndTrace
         ' width is taken off. The scroll bar width is scaled by DPIPanel.Width / DpiX and rounded
         ' up. For example, 17 * 144 / 96 = 25.5 gives 26.
         If H > ParameterPanel.Height Then W = CInt(W - CLng(SystemInformation.VerticalScrollBarWidth * DPIPanel.Width + (G.DpiX - 1)) \ CLng(G.DpiX))
+        G.Dispose()
         W = Math.Max(W, ParameterInnerPanel.MinimumSize.Width)
         ParameterInnerPanel.Size = New Size(W, H)
     End Sub
