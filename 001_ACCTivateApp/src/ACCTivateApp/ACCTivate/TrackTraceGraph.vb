@@ -82,8 +82,12 @@ Public Class NodeControl
     ' The outline is built on the first Draw from the location and size at that moment, and reused
     ' afterwards. Both have to be final before the node is first drawn.
     If m_Path Is Nothing Then m_Path = RoundedPanel.RoundedRectangle(DisplayRectangle, m_BorderRadius)
-    G.FillPath(New SolidBrush(m_BorderBackColor), m_Path)
-    G.DrawPath(New Pen(m_BorderColor), m_Path)
+    Using B As New SolidBrush(m_BorderBackColor)
+      G.FillPath(B, m_Path)
+    End Using
+    Using P As New Pen(m_BorderColor)
+      G.DrawPath(P, m_Path)
+    End Using
     ' The text box is the node rectangle less its padding, centred both ways. Its background
     ' matches the fill.
     TextRenderer.DrawText(G, m_Text, m_Font, New Rectangle(DisplayRectangle.X + m_Padding.Left, DisplayRectangle.Y + m_Padding.Top, DisplayRectangle.Width - m_Padding.Left - m_Padding.Right, DisplayRectangle.Height - m_Padding.Top - m_Padding.Bottom), m_ForeColor, m_BorderBackColor, Flags)
@@ -157,7 +161,9 @@ Public Class EdgeControl
     ' Both ends sit at the vertical middle of their nodes. The -1 keeps the start on the From
     ' box's last pixel column. Example: a From node at (10, 20) sized 66 x 19 starts the line at
     ' (75, 29).
-    G.DrawLine(New Pen(ForeColor), New Point(FromControl.Location.X + FromControl.Size.Width - 1, FromControl.Location.Y + FromControl.Size.Height \ 2), New Point(ToControl.Location.X, ToControl.Location.Y + ToControl.Size.Height \ 2))
+    Using P As New Pen(ForeColor)
+      G.DrawLine(P, New Point(FromControl.Location.X + FromControl.Size.Width - 1, FromControl.Location.Y + FromControl.Size.Height \ 2), New Point(ToControl.Location.X, ToControl.Location.Y + ToControl.Size.Height \ 2))
+    End Using
   End Sub
 
 End Class
@@ -289,7 +295,7 @@ Public Class ProductComponentTrackTraceSource
 
     m_Edges = New DataTable
     m_Edges.Columns.Add("GUIDProduct", GetType(Guid))
-    m_Edges.Columns.Add("ComponentGUIDProduct", GetType(String))
+    m_Edges.Columns.Add("ComponentGUIDProduct", GetType(Guid))
     ' Three views over the edges: by both IDs for duplicate checks, by component for forward
     ' lookups, and by parent product for backward lookups.
     m_EdgeView = New DataView(m_Edges, "", "GUIDProduct, ComponentGUIDProduct", DataViewRowState.CurrentRows)
