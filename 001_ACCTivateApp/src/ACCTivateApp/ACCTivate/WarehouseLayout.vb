@@ -461,11 +461,13 @@ Public Class WarehouseLayout
                             ' Each other arrow is cut where this arrow begins or ends. The other
                             ' arrow is shortened in place, and the returned piece covers the rest.
                             Dim NewArrow As LineCanvasItem = SplitLineItem(Arrow, MyArrow.BeginPoint)
+                            Dim FirstPiece As LineCanvasItem = NewArrow
                             If Not NewArrow Is Nothing Then
                                 NewItems.Add(NewArrow)
                             End If
 
                             NewArrow = SplitLineItem(Arrow, MyArrow.EndPoint)
+                            If NewArrow Is Nothing AndAlso Not FirstPiece Is Nothing Then NewArrow = SplitLineItem(FirstPiece, MyArrow.EndPoint)
                             If Not NewArrow Is Nothing Then
                                 NewItems.Add(NewArrow)
                             End If
@@ -483,11 +485,13 @@ Public Class WarehouseLayout
                     For Each Boundary As BoundaryCanvasItem In Boundaries
                         If Not Boundary Is MyBoundary Then
                             Dim NewBoundary As LineCanvasItem = SplitLineItem(Boundary, MyBoundary.BeginPoint)
+                            Dim FirstPiece As LineCanvasItem = NewBoundary
                             If Not NewBoundary Is Nothing Then
                                 NewItems.Add(NewBoundary)
                             End If
 
                             NewBoundary = SplitLineItem(Boundary, MyBoundary.EndPoint)
+                            If NewBoundary Is Nothing AndAlso Not FirstPiece Is Nothing Then NewBoundary = SplitLineItem(FirstPiece, MyBoundary.EndPoint)
                             If Not NewBoundary Is Nothing Then
                                 NewItems.Add(NewBoundary)
                             End If
