@@ -178,11 +178,11 @@ Namespace ACCTivateApp.ACCTivate
 
             ' A horizontal snap takes precedence over a vertical one when both are requested.
             If SnapToHoriz Then
-                If FindPointClosestTo(Line, [Point], 1, 0, ConstrainToSegment, T, Result) Then
+                If FindPointClosestTo(Line, [Point], [Point].X - Line.Point1.X, 0, ConstrainToSegment, T, Result) Then
                     Return Result
                 End If
             ElseIf SnapToVert Then
-                If FindPointClosestTo(Line, [Point], 0, 1, ConstrainToSegment, T, Result) Then
+                If FindPointClosestTo(Line, [Point], 0, [Point].Y - Line.Point1.Y, ConstrainToSegment, T, Result) Then
                     Return Result
                 End If
             End If
@@ -209,12 +209,12 @@ Namespace ACCTivateApp.ACCTivate
                     T = 0
                     Result = Line.Point1
 
-                    Return T = 0
+                    Return False
                 ElseIf T >= 1 Then
                     T = 1
                     Result = Line.Point2
 
-                    Return T = 1
+                    Return False
                 End If
             End If
 
