@@ -482,8 +482,7 @@ Public Class WarehouseLayoutPanel
         If Path IsNot Nothing Then
             ' The wide white line is drawn first and the narrow orange line on top of it, which
             ' gives an outlined stroke. Swapping the order would hide the orange line.
-            Dim PicklistPen As New Pen(Color.White, 5)
-            Dim OutlinePen As New Pen(Color.Orange, 2)
+            Using PicklistPen As New Pen(Color.White, 5), OutlinePen As New Pen(Color.Orange, 2)
             For i As Integer = 0 To m_PathPt.Count - 1
                 Dim PtA As PointF = WHLayout.Transform.TransformPoint(m_PathPt(i))
                 ' Mod joins the last point back to the first, so the route draws as a closed loop.
@@ -493,6 +492,7 @@ Public Class WarehouseLayoutPanel
                 Context.Graphics.DrawLine(PicklistPen, PtA, PtB)
                 Context.Graphics.DrawLine(OutlinePen, PtA, PtB)
             Next
+            End Using
         End If
         ' Route stops are drawn after the lines so the lines do not cover them. Other locations
         ' are drawn before the lines.
@@ -562,7 +562,7 @@ Public Class WarehouseLayoutPanel
         Else
             m_HeatData = Nothing
             m_HeatTimer.Enabled = False
-            Me.BackgroundImage = Nothing
+            ReplaceBackgroundImage(Nothing)
         End If
     End Sub
 
@@ -573,7 +573,7 @@ Public Class WarehouseLayoutPanel
             ' triggers only one recalculation. The old image is removed so a stale map is not
             ' stretched over the moved layout.
             m_HeatTimer.Enabled = True
-            Me.BackgroundImage = Nothing
+            ReplaceBackgroundImage(Nothing)
         End If
     End Sub
 
@@ -583,7 +583,15 @@ Public Class WarehouseLayoutPanel
             Me.BackgroundImageLayout = ImageLayout.Stretch
             ' The map is built at a quarter of the panel size and stretched to fit. For example,
             ' 800x600 gives 200x150.
-            Me.BackgroundImage = m_HeatData.ToBitmap(Me.Width \ 4, Me.Height \ 4, Me.Width, Me.Height)
+            ReplaceBackgroundImage(m_HeatData.ToBitmap(Me.Width \ 4, Me.Height \ 4, Me.Width, Me.Height))
+        End If
+    End Sub
+
+    Private Sub ReplaceBackgroundImage(NewImage As Image)
+        Dim OldImage As Image = Me.BackgroundImage
+        Me.BackgroundImage = NewImage
+        If OldImage IsNot Nothing AndAlso OldImage IsNot NewImage Then
+            OldImage.Dispose()
         End If
     End Sub
 
