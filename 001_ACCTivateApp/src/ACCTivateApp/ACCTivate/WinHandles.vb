@@ -81,11 +81,12 @@ Namespace ACCTivateApp.ACCTivate
     End Function
 
     Public Shared Function ModuleFileNameOf(ByVal hWnd As IntPtr) As String
-      Dim process = ProcessFromWindow(hWnd)
+      Using process = ProcessFromWindow(hWnd)
 
-      ' MainModule throws when the process cannot be opened, so the exception reaches
-      ' FindWindowsByClassAndEXE's caller.
-      Return process.MainModule.FileName
+        ' MainModule throws when the process cannot be opened, so the exception reaches
+        ' FindWindowsByClassAndEXE's caller.
+        Return process.MainModule.FileName
+      End Using
     End Function
   End Class
 End Namespace
