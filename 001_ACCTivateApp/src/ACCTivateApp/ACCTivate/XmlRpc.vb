@@ -63,7 +63,7 @@ Public Class XmlRpc
 
     Private Shared Function ParseArray(ByVal Navigator As XPathNavigator) As Object()
         Dim Result As New ArrayList
-        Dim Members As XPathNodeIterator = Navigator.Select("value")
+        Dim Members As XPathNodeIterator = Navigator.Select("data/value")
         While Members.MoveNext
             Result.Add(ParseValue(Members.Current))
         End While
@@ -105,14 +105,14 @@ Public Class XmlRpc
         Result.Append("<value>")
         ' The branch order matters. Hashtable and DBNull must be tested before the general Object
         ' branch, which matches every non-Nothing value.
-        If TypeOf (Value) Is Integer Then
+        If TypeOf (Value) Is Integer OrElse TypeOf (Value) Is Short OrElse TypeOf (Value) Is Byte OrElse TypeOf (Value) Is Long Then
             Result.Append("<int>" & CStr(Value) & "</int>")
         ElseIf TypeOf (Value) Is Boolean Then
             Result.Append("<boolean>" & IIf(CBool(Value), "1", "0") & "</boolean>")
         ElseIf TypeOf (Value) Is String Then
             Result.Append("<string>" & WebserviceUtilities.EscapeHTML(CStr(Value)) & "</string>")
-        ElseIf TypeOf (Value) Is Double OrElse TypeOf (Value) Is Decimal Then
-            Result.Append("<double>" & Value & "</double>")
+        ElseIf TypeOf (Value) Is Double OrElse TypeOf (Value) Is Decimal OrElse TypeOf (Value) Is Single Then
+            Result.Append("<double>" & Convert.ToString(Value, CultureInfo.InvariantCulture) & "</double>")
         ElseIf TypeOf (Value) Is Array Then
             Result.Append("<array><data>")
             ' LBound and UBound keep arrays with a non-zero lower bound working.
@@ -150,7 +150,7 @@ Public Class XmlRpc
             Next Fi
             Result.Append("</struct>")
         Else
-            Throw New ACCTivateException("Cannot serialize datatype '" & Value.GetType.Name & "' to XML-RPC")
+            Throw New ACCTivateException("Cannot serialize datatype '" & TypeName(Value) & "' to XML-RPC")
         End If
         Result.Append("</value>")
     End Sub
@@ -175,6 +175,10 @@ Public Class XmlRpc
         Result.Append("</methodCall>")
         Return Result.ToString
     End Function
+
+    Private Shared Sub RequestTimeout(ByVal State As Object, ByVal TimedOut As Boolean)
+        If TimedOut Then CType(State, WebRequest).Abort()
+    End Sub
 
     Private Sub AsyncComplete(ByVal Result As IAsyncResult)
         SyncLock MonObject
@@ -265,6 +269,7 @@ Public Class XmlRpc
             If ContentType1 <> "" Then
                 Completed = False
                 AsynchResult = HttpRequest.BeginGetRequestStream(AddressOf AsyncComplete, Nothing)
+                ThreadPool.RegisterWaitForSingleObject(AsynchResult.AsyncWaitHandle, AddressOf RequestTimeout, HttpRequest, HttpRequest.Timeout, True)
                 ' The waiting thread holds MonObject from the IsCompleted check until Monitor.Wait
                 ' releases it, and AsyncComplete and Cancel must take the same lock to pulse. So a
                 ' completion or cancel cannot slip in between the check and the wait and be
@@ -288,6 +293,7 @@ Public Class XmlRpc
 
             Completed = False
             AsynchResult = HttpRequest.BeginGetResponse(AddressOf AsyncComplete, Nothing)
+            ThreadPool.RegisterWaitForSingleObject(AsynchResult.AsyncWaitHandle, AddressOf RequestTimeout, HttpRequest, HttpRequest.Timeout, True)
             SyncLock MonObject
                 While Not AsynchResult.IsCompleted And Not Canceled
                     Monitor.Wait(MonObject)
