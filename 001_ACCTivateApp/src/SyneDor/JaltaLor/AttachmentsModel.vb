@@ -235,7 +235,13 @@ Public Class AttachmentsModel
                 ' Each service chooses which ID it needs. A service whose chosen ID is empty is
                 ' skipped, not queried.
                 If DocumentID <> "" Then
-                    NewAttachmentList = Service.ListAttachments(Location.DocumentType, DocumentID)
+                    Try
+                        NewAttachmentList = Service.ListAttachments(Location.DocumentType, DocumentID)
+                    Catch ex As ThreadAbortException
+                        Throw
+                    Catch ex As Exception
+                        AddWarning(ex.Message)
+                    End Try
                 End If
                 If NewAttachmentList IsNot Nothing Then
                     AttachmentList.AddRange(NewAttachmentList)
@@ -527,7 +533,7 @@ Public Class SmartVaultService
             Message.SetRecordTypeWithId(Relationship(1), Relationship(2))
             Message.Commit()
             Doc = Context.ContextState.GetDocuments.TryGetById(Relationship(0))
-        Catch ex As Exception
+        Finally
             Context.Close()
         End Try
         If ExceptionIfNotFound And Doc Is Nothing Then Throw New ACCTivateException("Attachment not found")
