@@ -830,7 +830,7 @@ Public Class CommandBarUtilities
             End Using
             ' Releases the COM wrapper only after the bitmap copy is made; releasing it earlier
             ' would leave FromHandle working on a handle that may already be gone.
-            Marshal.ReleaseComObject(std)
+            If std IsNot m_DefaultPic Then Marshal.ReleaseComObject(std)
         Catch ex As Exception
             ErrorLog.MsgLog("CommandBarUtilities.GetImage failed for ID:{0}, Width:{1}, Msg:{2}.".FormatWith(ID, Width, ex.Message))
         End Try
@@ -934,7 +934,9 @@ Public Class CommandBarUtilities
     Private Shared Function DefaultImage(Width As Integer) As Image
         Dim i As Image = Nothing
         Try
-            Return New Bitmap(DefaultIcon.ToBitmap, Width, Width)
+            Using b As Bitmap = DefaultIcon.ToBitmap
+                Return New Bitmap(b, Width, Width)
+            End Using
         Catch ex As Exception
         End Try
         If i Is Nothing Then i = BlankImage(Width)
