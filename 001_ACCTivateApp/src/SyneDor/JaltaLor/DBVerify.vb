@@ -391,7 +391,7 @@ Partial Public Class DBVerify
             If Not colName.StartsWith("_") Then
                 ' m_dtTables holds one row per column, with Name, ColumnName and ColumnType.
                 Dim MyRows() As DataRow = m_dtTables.Select(String.Format("Name='{0}' AND ColumnName='{1}'", TableName, colName))
-                If MyRows.Length = 0 Then Return
+                If MyRows.Length = 0 Then Continue For
                 Dim MyRow = MyRows(0)
                 If CStr(MyRow.Item("ColumnType")) <> "identity" Then
                     sbColList.AppendFormat(",[{0}]", colName)
@@ -575,9 +575,9 @@ Partial Public Class DBVerify
             Dim dataSource As String = m_DBConnect.SplitAt("Data Source=").RightHalf.SplitAt(";").LeftHalf.SplitAt("\").LeftHalf
             Dim isLocal As Boolean = dataSource.IsIn(My.Computer.Name, "(local)", "localhost", ".")
             If Not BackupFile.Contains(IO.Path.DirectorySeparatorChar) Then
-                ' This joins with the standard backup folder, not BackupDir; the later
+                ' This joins with BackupDir; the later
                 ' Path.Combine returns an already rooted BackupFile unchanged.
-                BackupFile = IO.Path.Combine(GetStandardBackupDir, BackupFile)
+                BackupFile = IO.Path.Combine(BackupDir, BackupFile)
             End If
             ' For a remote server a local file check says nothing, so the set count is read
             ' regardless.
