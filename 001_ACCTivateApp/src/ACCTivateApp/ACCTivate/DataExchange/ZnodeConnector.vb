@@ -43,8 +43,8 @@ Public Class ZnodeConnector
 
 
     ''' <summary>
-    ''' WCF's Close throws on a faulted channel. The errors are swallowed and each field is always
-    ''' set to Nothing, so a reset can go on after a failed call.
+    ''' WCF's Close throws on a faulted channel. Such a client is aborted instead, and each field is
+    ''' always set to Nothing, so a reset can go on after a failed call.
     ''' </summary>
     Private Sub CloseConnections()
 
@@ -52,6 +52,7 @@ Public Class ZnodeConnector
             Try
                 m_OrderService.Close()
             Catch ex As Exception
+                m_OrderService.Abort()
             Finally
                 m_OrderService = Nothing
             End Try
@@ -61,6 +62,7 @@ Public Class ZnodeConnector
             Try
                 m_AccountService.Close()
             Catch ex As Exception
+                m_AccountService.Abort()
             Finally
                 m_AccountService = Nothing
             End Try
@@ -70,6 +72,7 @@ Public Class ZnodeConnector
             Try
                 m_InventoryService.Close()
             Catch ex As Exception
+                m_InventoryService.Abort()
             Finally
                 m_InventoryService = Nothing
             End Try
@@ -79,6 +82,7 @@ Public Class ZnodeConnector
             Try
                 m_CatalogService.Close()
             Catch ex As Exception
+                m_CatalogService.Abort()
             Finally
                 m_CatalogService = Nothing
             End Try
@@ -430,12 +434,14 @@ Public Class ZnodeConnector
 
     ''' <summary>
     ''' Order matters here. Cancel waits for any running operation before the clients are closed
-    ''' underneath it.
+    ''' underneath it, and they are closed under the lock, so no waiting call runs on them.
     ''' </summary>
     Public Overrides Sub Close()
         MyBase.Close()
         Cancel()
-        CloseConnections()
+        SyncLock MonitorObject
+            CloseConnections()
+        End SyncLock
     End Sub
 
     Public Overrides ReadOnly Property WebStoreType As String
