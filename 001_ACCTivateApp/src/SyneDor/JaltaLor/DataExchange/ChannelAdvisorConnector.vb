@@ -67,6 +67,23 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
             Return New ShippingServiceSoapClient(m_Binding, New EndpointAddress(New Uri(New Uri(Template.Url), "ShippingService.asmx")))
         End Function
 
+        ''' <summary>
+        ''' Closes a client, or aborts it when it is faulted or its Close fails.
+        ''' </summary>
+        Private Sub CloseClient(Client As ICommunicationObject)
+            If Client.State = CommunicationState.Faulted Then
+                Client.Abort()
+                Exit Sub
+            End If
+            Try
+                Client.Close()
+            Catch ex As CommunicationException
+                Client.Abort()
+            Catch ex As TimeoutException
+                Client.Abort()
+            End Try
+        End Sub
+
         Private Sub RequestAccess()
             ' If this call returns successfully, then the manageability developer program has been updated to indicate a 
             ' third-party developer has requested access to a specified application.  At that point it is up to the 
@@ -308,6 +325,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
             objCredentials.DeveloperKey = DeveloperKey
             objCredentials.Password = DeveloperPassword
             objInventoryServiceSoapClient = NewInventoryServiceSoapClient()
+            Try
 
             Dim strDistributionCenterCode As String = ""
             Dim objGetDistributionCenterListRequest As New GetDistributionCenterListRequest(objCredentials, Template.Password)
@@ -372,6 +390,9 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
                     serializerResults.Serialize(srwWriter, objResults)
                 End Using
             End While
+            Finally
+                CloseClient(objInventoryServiceSoapClient)
+            End Try
         End Sub
 
         Public Sub UploadShipments(TrackingNumbers As TrackingNumbers) Implements IUploadShipments.UploadShipments
@@ -385,6 +406,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
             Dim serializerResults As New Xml.Serialization.XmlSerializer(GetType(APIResultOfArrayOfShipmentResponse))
             Dim objCredentials As New ChannelAdvisorShipping.APICredentials
             objShippingServiceSoapClient = NewShippingServiceSoapClient()
+            Try
             ' FindRows needs the view sorted on the key it searches, so the sort must stay
             ' GUIDShipmentPack.
             Dim objView As New DataView(TrackingNumbers.Items, "", "GUIDShipmentPack", DataViewRowState.CurrentRows)
@@ -444,6 +466,9 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
                     serializerResults.Serialize(srwWriter, objResults)
                 End Using
             End While
+            Finally
+                CloseClient(objShippingServiceSoapClient)
+            End Try
         End Sub
 
         Public Overrides Sub Cancel()
