@@ -186,7 +186,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
       ' with line feeds), we are using HtmlEncode instead of SecurityElement, which
       ' does not take them into account.
       Dim Body As String = "<?xml version=""1.0"" encoding=""utf-8""?>" &
-                           "<soap:Envelope xmlns:xsi=""http://www.w3.o+rg/2001/XMLSchema-instance"" xmlns:xsd=""http://www.w3.org/2001/XMLSchema"" xmlns:soap=""http://schemas.xmlsoap.org/soap/envelope/"">" &
+                           "<soap:Envelope xmlns:xsi=""http://www.w3.org/2001/XMLSchema-instance"" xmlns:xsd=""http://www.w3.org/2001/XMLSchema"" xmlns:soap=""http://schemas.xmlsoap.org/soap/envelope/"">" &
                              "<soap:Body>" &
                                "<getOrder xmlns=""http://3dcart.com/"">" &
                                  "<storeUrl>" & HttpUtility.HtmlEncode(StoreURL) & "</storeUrl>" &
