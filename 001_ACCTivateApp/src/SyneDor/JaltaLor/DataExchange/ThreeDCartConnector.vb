@@ -131,7 +131,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
             ' password sent as userKey.
             Dim PostBody As String = _
                 "<?xml version=""1.0"" encoding=""utf-8""?>" & _
-                "<soap:Envelope xmlns:xsi=""http://www.w3.o+rg/2001/XMLSchema-instance"" xmlns:xsd=""http://www.w3.org/2001/XMLSchema"" xmlns:soap=""http://schemas.xmlsoap.org/soap/envelope/""><soap:Body><getOrder xmlns=""http://3dcart.com/""><storeUrl>" & HtmlEncode(StoreURL) & "</storeUrl><userKey>" & HtmlEncode(m_State.Template.Password) & "</userKey><batchSize>1</batchSize><startNum>1</startNum><startFrom>false</startFrom><invoiceNum>" & HtmlEncode(OrderNumber) & "</invoiceNum><callBackURL></callBackURL></getOrder></soap:Body></soap:Envelope>"
+                "<soap:Envelope xmlns:xsi=""http://www.w3.org/2001/XMLSchema-instance"" xmlns:xsd=""http://www.w3.org/2001/XMLSchema"" xmlns:soap=""http://schemas.xmlsoap.org/soap/envelope/""><soap:Body><getOrder xmlns=""http://3dcart.com/""><storeUrl>" & HtmlEncode(StoreURL) & "</storeUrl><userKey>" & HtmlEncode(m_State.Template.Password) & "</userKey><batchSize>1</batchSize><startNum>1</startNum><startFrom>false</startFrom><invoiceNum>" & HtmlEncode(OrderNumber) & "</invoiceNum><callBackURL></callBackURL></getOrder></soap:Body></soap:Envelope>"
 
             Dim Response As String = m_XmlRpc.PostRequestReturnString( _
             "https://api.3dcart.com/cart.asmx", _
