@@ -993,7 +993,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
             MyBase.New(State)
             ' All throttling waits and Cancel lock this one object, so it must be set before any
             ' download or cancel runs.
-            MonitorObject = New String("")
+            MonitorObject = New String(" "c, 1)
         End Sub
 
 #Region " Connector Implementation "
