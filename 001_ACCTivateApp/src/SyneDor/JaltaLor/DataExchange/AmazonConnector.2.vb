@@ -30,7 +30,7 @@ Partial Public Class AmazonConnector
   ''' Lock and wait object shared by both download methods and Cancel. Monitor.Wait inside SyncLock
   ''' releases it, so Cancel can take it and Pulse to end a throttle wait early.
   ''' </summary>
-  Private MonitorObject As String = New String("")
+  Private MonitorObject As String = New String(" "c, 1)
 
   Public Sub New(State As ACCTivate.DataExchange.ConnectorState)
     Me.Session = State.Session
