@@ -44,7 +44,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
 
 		Public Sub New(ByVal State As ConnectorState)
 			MyBase.New(State)
-			MonitorObject = New String("")
+			MonitorObject = New String(" "c, 1)
 		End Sub
 
 		''' <summary>
