@@ -134,7 +134,7 @@ Public Class ConnectorXmlTests
         Dim Notes = Sync("Overstock", "overstock/", StorePassword, Since, ByOrderedLines)
         AssertSynced(Notes, "overstock")
         StringAssert.Contains("<ProcessingOrders><InvoiceLineId>", Uploaded("overstock"), String.Join(vbLf, Notes))
-        StringAssert.Contains("<OptionSku>GADGET-2-BLUE</OptionSku>", Uploaded("overstock"), String.Join(vbLf, Notes))
+        StringAssert.Contains("<OptionSku>8841002-1</OptionSku>", Uploaded("overstock"), String.Join(vbLf, Notes))
         Notes = ShipFirstOrder("overstock")
         StringAssert.Contains("1Z999", Uploaded("overstock"), String.Join(vbLf, Notes))
     End Sub
