@@ -40,6 +40,15 @@ Public Class ConnectorJobTests
         Assert.AreEqual(1, Store.SyncedOrders("BIGCOMMERCEV2"), String.Join(vbLf, Notes))
     End Sub
 
+    ''' <summary>Several ranges bring in each range's orders: an open range, or a closed one, followed by another.</summary>
+    <TestCase("100-,50")>
+    <TestCase("100-101,300")>
+    Public Sub BigCommerceDownloadsOrdersByNumberRanges(Ranges As String)
+        Store.MakeTemplate("BigcommerceV2", "bigcommerce/", "api", "secret", "")
+        Dim Notes = Store.Sync("BIGCOMMERCEV2", Ranges, "OrderNumber")
+        Assert.AreEqual(2, Store.SyncedOrders("BIGCOMMERCEV2"), String.Join(vbLf, Notes))
+    End Sub
+
     ''' <summary>The store's two carriers and three services are recorded once, and the template then holds its codes as imported.</summary>
     <Test>
     Public Sub ShipStationCarrierAndServiceCodesComeDown()
@@ -93,6 +102,20 @@ Public Class ConnectorJobTests
             Notes = XmlStore.RunSync("EBAY")
             Assert.AreEqual(2, XmlStore.OrderCount("ebay"), String.Join(vbLf, Notes))
             Assert.AreEqual(1, Store.Count("SELECT COUNT(*) FROM tbImportTemplateOptions WHERE TemplateID = 'EBAY' AND [Option] = 'Token' AND [Value] = 'secret'"))
+        Finally
+            XmlStore.CloseApplication()
+        End Try
+    End Sub
+
+    ''' <summary>Synced again before the user signs in, eBay opens a new session and logs its sign-in URL again.</summary>
+    <Test>
+    Public Sub EbaySyncedBeforeTheSignInAsksForItAgain()
+        Dim XmlStore As New ConnectorXmlTests
+        XmlStore.MakeCompany()
+        Try
+            XmlStore.Sync("Ebay", "ebay/", "secret", "Source|LastOrderTimestamp|2026-11-01 00:00:00Z")
+            Dim Notes = XmlStore.RunSync("EBAY")
+            Assert.IsTrue(Notes.Any(Function(N) N.Contains("SessID=")), String.Join(vbLf, Notes))
         Finally
             XmlStore.CloseApplication()
         End Try
