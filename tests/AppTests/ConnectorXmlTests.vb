@@ -59,15 +59,18 @@ Public Class ConnectorXmlTests
     End Function
 
     ''' <summary>
-    ''' Ships and completes the store's first order (one package, tracking number 1Z999) and syncs
-    ''' again, so the shipment and the status change go up; returns the log of that sync.
+    ''' Ships and completes the store's first order (one package, tracking number 1Z999, or one
+    ''' package per tracking number given) and syncs again, so the shipment and the status change go
+    ''' up; returns the log of that sync.
     ''' </summary>
-    Private Function ShipFirstOrder(Store As String) As List(Of String)
+    Private Function ShipFirstOrder(Store As String, ParamArray Tracking() As String) As List(Of String)
         Using Cn = Connectors.App.OpenCompanyConnectionInformation(ConnectorTests.CompanyID).OpenDBConnectionADODotNet()
             Dim GUIDShipment = Guid.NewGuid()
             Exec(Cn, "INSERT INTO tbShipment (GUIDShipment, ShipmentNumber, ShipmentStatus, ShipmentDate, Carrier) VALUES (@p0, 1, 'S', GETDATE(), 'UPS')", GUIDShipment)
             Exec(Cn, "INSERT INTO tbShipmentOrder (GUIDShipmentOrder, GUIDShipment, GUIDOrder) SELECT TOP 1 NEWID(), @p0, o.GUIDOrder FROM tbOrders o INNER JOIN tbImport i ON i.GUIDTemplate = o.GUIDTemplate WHERE i.TemplateID = @p1 ORDER BY o.WebOrderNumber", GUIDShipment, UCase(Left(Store, 15)))
-            Exec(Cn, "INSERT INTO tbShipmentPack (GUIDShipmentPack, GUIDShipment, PackNumber, PackageID, CarrierPackageID, Voided) VALUES (NEWID(), @p0, 1, '1', '1Z999', 0)", GUIDShipment)
+            For Each Number In If(Tracking.Length = 0, {"1Z999"}, Tracking)
+                Exec(Cn, "INSERT INTO tbShipmentPack (GUIDShipmentPack, GUIDShipment, PackNumber, PackageID, CarrierPackageID, Voided) VALUES (NEWID(), @p0, 1, '1', @p1, 0)", GUIDShipment, Number)
+            Next
             Exec(Cn, "UPDATE tbOrders SET Completed = 1, UpdatedDate = GETDATE() WHERE GUIDOrder IN (SELECT GUIDOrder FROM tbShipmentOrder WHERE GUIDShipment = @p0)", GUIDShipment)
         End Using
         Dim Notes = RunSync(UCase(Left(Store, 15)))
@@ -174,6 +177,16 @@ Public Class ConnectorXmlTests
         Notes = ShipFirstOrder("magento")
         StringAssert.Contains("1Z999", Uploaded("magento"), String.Join(vbLf, Notes))
         StringAssert.Contains("sales_order.addComment", Uploaded("magento"), String.Join(vbLf, Notes))
+    End Sub
+
+    ' Each package of an order shipped in two becomes a shipment of its own, with its tracking number.
+    <Test>
+    Public Sub MagentoUploadsTheTrackingOfEachPackage()
+        Dim Notes = Sync("Magento", "magento/", StorePassword)
+        AssertSynced(Notes, "magento")
+        Notes = ShipFirstOrder("magento", "1Z997", "1Z998")
+        StringAssert.Contains("1Z997", Uploaded("magento"), String.Join(vbLf, Notes))
+        StringAssert.Contains("1Z998", Uploaded("magento"), String.Join(vbLf, Notes))
     End Sub
 
     <Test>
