@@ -49,6 +49,14 @@ Public Class ConnectorJobTests
         Assert.AreEqual(2, Store.SyncedOrders("BIGCOMMERCEV2"), String.Join(vbLf, Notes))
     End Sub
 
+    ''' <summary>A store that sends one order at a time keeps the last order of a range when another range follows.</summary>
+    <Test>
+    Public Sub VolusionDownloadsOrdersByNumberRanges()
+        Store.MakeTemplate("Volusion", "volusion/", "api", "secret", "")
+        Dim Notes = Store.Sync("VOLUSION", "5001-5002,4000", "OrderNumber")
+        Assert.AreEqual(2, Store.Count("SELECT COUNT(*) FROM tbOrders WHERE WebOrderNumber IN ('5001', '5002') AND " & ConnectorTests.TemplateOrders, "VOLUSION"), String.Join(vbLf, Notes))
+    End Sub
+
     ''' <summary>The store's two carriers and three services are recorded once, and the template then holds its codes as imported.</summary>
     <Test>
     Public Sub ShipStationCarrierAndServiceCodesComeDown()
