@@ -335,13 +335,16 @@ Namespace ACCTivateApp.ACCTivate.Documents
     End Property
 
     ''' <summary>
-    ''' This marks the customer, its info row and every ship-to. Nothing is written until the update
-    ''' statements run.
+    ''' This marks the customer, its info row, every ship-to and every contact. Nothing is written
+    ''' until the update statements run.
     ''' </summary>
     Public Sub Delete() Implements IBusinessLogicObject.Delete
       m_CustomerRow.MarkAsDeleted()
       m_CustomerInfoRow.MarkAsDeleted()
       For Each Row As CustomerShipTo In m_CustomerShipTos
+        Row.Delete()
+      Next
+      For Each Row As CustomerContact In m_CustomerContacts
         Row.Delete()
       Next
     End Sub
