@@ -1717,7 +1717,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
         Customer.SplitCustomerID(FullCustomerID, ParentID, ChildID)
         ' A colon means a full parent:child name, matched against FullName in the Customer view. A
-        ' plain ID is matched against CustId in tbCustomer.
+        ' plain ID is matched against CustId in tbCustomer, and only when no other customer shares it.
         If FullCustomerID.Contains(":") Then
           cmd.CommandText = "Select GUIDCustomer, CustId " &
             "From Customer " &
@@ -1725,7 +1725,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
         Else
           cmd.CommandText = "Select GUIDCustomer, CustId " &
             "From tbCustomer cust " &
-            "Where CustId = @CustomerID AND (SELECT Count(*) FROM tbCustomer Where GUIDCustomer = cust.GUIDCustomer) = 1"
+            "Where CustId = @CustomerID AND (SELECT Count(*) FROM tbCustomer Where CustId = cust.CustId) = 1"
         End If
         cmd.Parameters.Add("@CustomerID", SqlDbType.VarChar).Value = If(FullCustomerID, "")
         cmd.Connection = Session.Connections.ConnectionADODotNet
