@@ -1268,7 +1268,7 @@ Public Class Customer
                     If ReferredByType = "C" Then
                         selectCommand.CommandText = "SELECT GUIDCustomer AS GUID FROM CustomerFullName WHERE FullName = @Name"
                     ElseIf ReferredByType = "V" Then
-                        selectCommand.CommandText = "SELECT GUIDVendor AS GUID FROM tbVendor WHERE Name = @Name"
+                        selectCommand.CommandText = "SELECT GUIDVendor AS GUID FROM tbVendor WHERE VendorID = @Name"
                     ElseIf ReferredByType = "O" Then
                         selectCommand.CommandText = "SELECT GUIDOtherName AS GUID FROM tbOtherName WHERE Name = @Name"
                     Else
