@@ -1411,7 +1411,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
                 Else
                     Return ""
                 End If
-                Command.Parameters.Add("GUID", SqlDbType.UniqueIdentifier).Value = m_CustomerInfoRow.GUIDReferredBy
+                Command.Parameters.Add("GUID", SqlDbType.UniqueIdentifier).Value = Common.StringToDBGUID(m_CustomerInfoRow.GUIDReferredBy)
                 Return Session.Connections.ReturnValue(Command, "Name") & ""
             End Get
             Set(ByVal Value As String)
@@ -1422,7 +1422,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
                     If ReferredByType = "C" Then
                         Command.CommandText = "SELECT GUIDCustomer AS GUID FROM CustomerFullName WHERE FullName = @Name"
                     ElseIf ReferredByType = "V" Then
-                        Command.CommandText = "SELECT GUIDVendor AS GUID FROM tbVendor WHERE Name = @Name"
+                        Command.CommandText = "SELECT GUIDVendor AS GUID FROM tbVendor WHERE VendorID = @Name"
                     ElseIf ReferredByType = "O" Then
                         Command.CommandText = "SELECT GUIDOtherName AS GUID FROM tbOtherName WHERE Name = @Name"
                     Else
