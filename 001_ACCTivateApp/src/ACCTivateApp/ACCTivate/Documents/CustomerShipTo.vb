@@ -452,6 +452,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
           Recordset = GetTaxCategory(m_Customer.Session, False, m_CustomerShipTo.GUIDTaxCategory, "", "")
           Try
+            If Recordset.EOF Then Return ""
             Return DefaultIfNull(Of String)(Recordset.Fields("TaxCatId").Value, "")
           Finally
             Recordset.Close()
