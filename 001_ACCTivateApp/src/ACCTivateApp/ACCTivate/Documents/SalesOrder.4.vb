@@ -18,8 +18,12 @@ Namespace ACCTivateApp.ACCTivate.Documents
         ' ************************************************************************
         Public Property CreditCardNumber() As String Implements ACCTivateAppInterfaces.ISalesOrder.CreditCardNumber
             Get
-                ' The card number is kept encrypted in the record and decrypted on each read.
-                Return Session.Company.DecryptCreditCardNumber(mg.CCNumber)
+                ' The card number is kept encrypted in the record and decrypted on each read. Any
+                ' other payment category keeps its number (a check number) in CheckNo.
+                If PaymentCategory = PayCategory.tbiCreditCard Then
+                    Return Session.Company.DecryptCreditCardNumber(mg.CCNumber)
+                End If
+                Return mg.CheckNo
             End Get
             Set(ByVal Value As String)
                 ' Concatenating with "" turns Nothing into "", so the code below always works on a
