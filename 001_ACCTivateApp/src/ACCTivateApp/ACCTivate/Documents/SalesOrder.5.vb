@@ -120,6 +120,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
                     'record deleted
                     DeleteDataTableSubrecords(clGUIDOrderDetail)
                     dr.Delete()
+                    rsLookFor.Close()
                     Exit Sub
                 End If
 
@@ -144,6 +145,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
                         End If
                     Next
                 End If
+                rsLookFor.Close()
             End If
 
             ' Lot rows gone from the recordset are deleted first. Each remaining recordset lot is
@@ -178,6 +180,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
                         rsLookFor.MoveNext()
                     Loop
                 End If
+                rsLookFor.Close()
             End If
         End Sub
 #End Region
