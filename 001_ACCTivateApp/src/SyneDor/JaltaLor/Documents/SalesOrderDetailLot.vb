@@ -168,7 +168,7 @@ Public Class SalesOrderDetailLot
         Dim oSerials As InventoryLotSerials = pSalesOrderDetail.SalesOrder.INVLotSerials
         Dim oSerialRow As InventoryLotSerial
         If CreateForInvoicedOrDropShipIfNotFound AndAlso _
-         (pSalesOrderDetail.InventoryControlType = "N" Or String.Compare(pSalesOrderDetail.LineType, "D") = 0) _
+         (pSalesOrderDetail.InventoryControlType = "N" Or String.Compare(pSalesOrderDetail.LineType, "D", True) = 0) _
          AndAlso dp.GUIDINVLotSerial = "" Then
             oSerialRow = oSerials.CreateRecord(ToNullableGuid(GUIDProduct).Value)
             ' Storing the new GUID makes later calls find this record instead of creating another.
