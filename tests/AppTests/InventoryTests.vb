@@ -280,6 +280,17 @@ Public Class InventoryTests
         Assert.AreEqual(0D, CDec(Line("QuantityOutstanding")))
     End Sub
 
+    ' A serialized PO line of 3 outstanding is received as three lines of one unit each.
+    <Test>
+    Public Sub SerializedPurchaseOrderLineIsReceivedOneUnitALine()
+        Dim Product = NewProduct("#")
+        Dim PONumber = "PO" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        NewPurchaseOrder(PONumber, Product, 3D, 4D)
+        Dim Transaction = New InventoryReceiptSession(Session).CreateTransaction()
+        Transaction.PONumber = PONumber
+        Assert.AreEqual({1D, 1D, 1D}, Transaction.Details.Select(Function(d) CDec(d.Quantity)).ToArray())
+    End Sub
+
     <Test>
     Public Sub PurchaseOrderTotalsAreCheckedAndCorrected()
         Dim GUIDPO = NewPurchaseOrder("PO" & Guid.NewGuid().ToString("N").Substring(0, 8), NewProduct(), 2D, 25D)
