@@ -108,6 +108,17 @@ Public Class DocumentTests
         Assert.Throws(Of ACCTivateException)(Sub() Customer.LoadByCustomerID(Session, ""))
     End Sub
 
+    ' A child ID that customers under two parents share finds neither of them; a parent's own ID is found.
+    <Test>
+    Public Sub ChildIDSharedUnderTwoParentsFindsNoCustomer()
+        Dim ID = "DS" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        For Each Parent In {"P1", "P2"}
+            Exec(Session.Connections.ConnectionADODotNet, "INSERT INTO tbCustomer (GUIDCustomer, CustId) VALUES (@p0, @p1); INSERT INTO tbCustomer (GUIDCustomer, CustId, GUIDParent) VALUES (NEWID(), @p2, @p0)", Guid.NewGuid(), Parent & ID, ID)
+        Next
+        Assert.IsNull(Customer.GetGUIDCustomerFromCustomerID(Session, ID))
+        Assert.IsNotNull(Customer.GetGUIDCustomerFromCustomerID(Session, "P1" & ID))
+    End Sub
+
     ' A customer referred by another name (ReferredByType O) reads the name back when loaded.
     <Test>
     Public Sub CustomerReferredByAnotherNameReadsItBack()
@@ -181,6 +192,20 @@ Public Class DocumentTests
         Assert.AreEqual("Document Tests", Loaded.Name)
         Assert.AreEqual("Springfield", Loaded.FindShipTo("Dock").City)
         Assert.AreEqual("Pat Buyer", Loaded.CustomerContacts.Single().Name)
+    End Sub
+
+    ' Deleting a customer deletes its contact with it.
+    <Test>
+    Public Sub CustomerIsDeletedWithItsContact()
+        Dim ID = "DD" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim Customer = CType(Interop.NewCustomer(Session), Customer)
+        Customer.CustId = ID
+        Customer.CreateCustomerContact().Name = "Pat Buyer"
+        Customer.Update()
+        Dim Loaded = Customer.LoadByCustomerID(Session, ID)
+        Loaded.Delete()
+        Loaded.Update()
+        Assert.AreEqual(0, CInt(Scalar(Session.Connections.ConnectionADODotNet, "SELECT COUNT(*) FROM tbCustomerContact WHERE GUIDCustomer = @p0", Guid.Parse(Customer.GUIDCustomer))))
     End Sub
 
 End Class
