@@ -97,6 +97,15 @@ Public Class OrderTests
         Assert.IsNull(SalesOrder.LoadOrder(Session, Order.GUIDOrder))
     End Sub
 
+    ' A deleted line is no longer found by its GUID.
+    <Test>
+    Public Sub DeletedOrderLineIsNoLongerFoundByItsGUID()
+        Dim Order = NewOrder(2D)
+        Dim Line = Order.SalesOrderDetails(0), GUIDOrderDetail = Guid.Parse(Line.GUIDOrderDetail)
+        Line.Delete()
+        Assert.IsNull(Order.SalesOrderDetails.FindByGUIDOrderDetail(GUIDOrderDetail))
+    End Sub
+
     ' With class tracking on, an order takes a class by its name and reads it back when loaded; an unknown name is refused.
     ' The Orders view gives each order its class's full name, and the Sales Orders bar filtered on one class counts its order.
     <Test>
