@@ -168,6 +168,35 @@ Public Class OrderTests
         Assert.AreEqual(0D, NewOrder(3D, LotProductID).SalesOrderDetails(0).QtyScheduled)
     End Sub
 
+    ' A line of 3 with 2 of a lot selected: the lot is counted once, so the picklist picks 2 and allocates all 3.
+    <Test>
+    Public Sub SelectedLotIsCountedOnceOnThePicklist()
+        Dim GUIDProduct = Guid.NewGuid(), LotProductID = "OTK" & GUIDProduct.ToString("N").Substring(0, 8)
+        Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
+            Exec(Cn, "INSERT INTO tbProduct (GUIDProduct, ProductID, Description, MaintainInventoryType, InventoryControlType, Unit, ListPrice, Status) VALUES (@p0, @p1, 'Lot widget', 1, 'L', 'EA', 2.5, 1);" &
+                 "INSERT INTO tbProductWarehouse (GUIDProduct, GUIDWarehouse, Deleted) VALUES (@p0, @p2, 0);" &
+                 "INSERT INTO tbINVLotSerial (GUIDINVLotSerial, GUIDProduct, Number) VALUES (@p3, @p0, 'LOT-1');" &
+                 "INSERT INTO tbINVTransactionDetail (GUIDINVTransactionDetail, TransactionType, GUIDProduct, ProductID, GUIDWarehouse, GUIDINVLotSerial, Quantity, PostedToINV) VALUES (NEWID(), 'R', @p0, @p1, @p2, @p3, 5, 1)", GUIDProduct, LotProductID, GUIDWarehouse, Guid.NewGuid())
+        End Using
+        Dim Order = CType(Interop.NewSalesOrder(Session), SalesOrder)
+        Order.CustomerID = CustID
+        Order.GUIDBranch = GUIDBranch.ToString("B").ToUpper()
+        Dim Line = Order.CreateSalesOrderDetail()
+        Line.ProductID = LotProductID
+        Line.QtyOrdered = 3D
+        Dim Lot = Line.CreateSalesOrderDetailLot()
+        Lot.LotNumber = "LOT-1"
+        Lot.Quantity = 2D
+        Order.Reprice()
+        Order.Schedule()
+        Order.Recompute()
+        Order.Update()
+        Dim Made = Picklist.CreateAndUpdatePicklists(Session, {Guid.Parse(Order.GUIDOrder)}, "", False)
+        Dim Detail = CType(Interop.NewPicklist(Session, Made(0).GUIDPicklist.ToString()), Picklist).Details(0)
+        Assert.AreEqual(3D, Detail.QtyToPick)
+        Assert.AreEqual(2D, Detail.QtyPicked)
+    End Sub
+
     <Test>
     Public Sub OrderManagementBarsCountAScheduledUnprintedOrder()
         Dim Order = NewOrder(2D)
