@@ -165,7 +165,7 @@ Friend Class CustReceivingAdvice_NCR
     End Function
 
     ''' <summary>
-    ''' Setting _Exported861 to 1 removes the issue from every later NoticeSQL selection.
+    ''' Setting _Exported861 to 1 removes the issue from every later submit selection of NoticeSQL.
     ''' </summary>
     Private Function GetExportedCMD() As SqlCommand
         Dim objSQLCmd As SqlCommand =
