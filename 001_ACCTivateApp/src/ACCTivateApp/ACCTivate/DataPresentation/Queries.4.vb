@@ -356,15 +356,16 @@ Namespace ACCTivateApp.ACCTivate.DataPresentation
 
 		Public Function GetVendorListAsync(Start As Integer, Count As Integer, SortAscending As Boolean, SearchTerms As String, FilterExpression As ACCTivateAppInterfaces.IAdhocFilter, CancellationToken As CancellationToken) As Task(Of List(Of ListItem))
 			Dim PostProcessor As ListPostProcessor = Nothing
-			' Without VendorBalance permission, the panel column at index 3 becomes SQL NULL, so
-			' no balance is returned. The currency post-processor runs only for users who may see
-			' balances and only when multicurrency is on.
+			Dim PanelColumns As String() = CType(VendorPanelColumns.Clone(), String())
+			' Without VendorBalance permission, the panel column at index 3 of a per-call copy becomes
+			' SQL NULL, so no balance is returned. The currency post-processor runs only for users who
+			' may see balances and only when multicurrency is on.
 			If m_User.GetAccessPermission("Purchasing", "VendorBalance") = AccessPermissionType.NoPermission Then
-				VendorPanelColumns(3) = "NULL"
+				PanelColumns(3) = "NULL"
 			ElseIf m_User.Company.IsMulticurrencyEnabled Then
 				PostProcessor = AddressOf VendorListPostProcessor
 			End If
-			Return GetListAsync(Start, Count, SortAscending, SearchTerms, FilterExpression, VendorSearchColumns, "VendorID", VendorPanelColumns, VendorAdditionalColumns, "", "", Nothing, VendorTableName, False, IsVELVATRA, PostProcessor, CancellationToken)
+			Return GetListAsync(Start, Count, SortAscending, SearchTerms, FilterExpression, VendorSearchColumns, "VendorID", PanelColumns, VendorAdditionalColumns, "", "", Nothing, VendorTableName, False, IsVELVATRA, PostProcessor, CancellationToken)
 		End Function
 
 		Private Sub VendorListPostProcessor(ByVal Table As DataTable)
