@@ -109,6 +109,36 @@ Public Class HandheldTests
     End Sub
 
     <Test>
+    Public Sub OrderWithoutWorkflowStatusIsPickedAndSubmitted()
+        Dim Order = NewOrder(2D)
+        Dim GUIDOrder = Guid.Parse(Order.GUIDOrder)
+        Exec(Session.Connections.ConnectionADODotNet, "UPDATE tbOrders SET GUIDOrderWorkFlowStatus = NULL WHERE GUIDOrder = @p0", GUIDOrder)
+        Dim Picking = Mobile.Order.GetOrdersToPick(Session, False, GUIDOrder, Nothing, Nothing, Today, "R", True, True, "", "", 0, 10)
+        Picking.Tables("OrderDetail").Rows(0)("QtyPicked") = 2D
+        Picking.Tables("Orders").Rows(0)("SpecialInstructions") = "Picked by handheld"
+        Mobile.Order.SubmitOrderPickingDataset(Session, Picking)
+        Assert.AreEqual(2D, CDec(Session.Connections.ReturnValue("SELECT QtyPicked FROM tbOrderDetail WHERE GUIDOrder = '" & Order.GUIDOrder & "'", Nothing)))
+    End Sub
+
+    <Test>
+    Public Sub OrdersToPickAreListedForTheGivenRouteOnly()
+        Dim Order = NewOrder(1D)
+        Dim GUIDOrder = Guid.Parse(Order.GUIDOrder), Route = Guid.NewGuid()
+        Exec(Session.Connections.ConnectionADODotNet, "UPDATE tbOrders SET GUIDRoute = @p0 WHERE GUIDOrder = @p1", Route, GUIDOrder)
+        Assert.AreEqual(1, Mobile.Order.GetOrdersToPick(Session, True, GUIDOrder, Nothing, Route, Today, "R", True, True, "", "", 0, 10).Tables("Orders").Rows.Count)
+        Assert.AreEqual(0, Mobile.Order.GetOrdersToPick(Session, True, GUIDOrder, Nothing, Guid.NewGuid(), Today, "R", True, True, "", "", 0, 10).Tables("Orders").Rows.Count)
+    End Sub
+
+    <Test>
+    Public Sub RemovedOrderLeavesNoLotsOfItsLines()
+        Dim Order = NewOrder(2D)
+        Dim Line = CType(Session.Connections.ReturnValue("SELECT GUIDOrderDetail FROM tbOrderDetail WHERE GUIDOrder = '" & Order.GUIDOrder & "'", Nothing), Guid)
+        Exec(Session.Connections.ConnectionADODotNet, "INSERT INTO tbOrderDetailLot (GUIDOrderDetailLot, GUIDOrderDetail, Quantity) VALUES (NEWID(), @p0, 2)", Line)
+        Mobile.Order.RemoveOrder(Session, Guid.Parse(Order.GUIDOrder))
+        Assert.AreEqual(0, CInt(Session.Connections.ReturnValue("SELECT COUNT(*) FROM tbOrderDetailLot WHERE GUIDOrderDetail = '" & Line.ToString() & "'", Nothing)))
+    End Sub
+
+    <Test>
     Public Sub PicklistIsReadByItsIDPickedAndSubmitted()
         Dim Order = NewOrder(3D)
         Dim Made = Picklist.CreateAndUpdatePicklists(Session, {Guid.Parse(Order.GUIDOrder)}, "", False)
