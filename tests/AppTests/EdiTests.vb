@@ -171,6 +171,33 @@ Public Class EdiTests
     End Sub
 
     <Test>
+    Public Sub X12FileEndingWithALineBreakReadsNoEmptySegment()
+        Dim InFile = Path.Combine(Folder, "in850crlf.x12")
+        File.WriteAllText(InFile, Envelope & "GS*PO*BUYER*SELLER*20240101*1200*7*X*004010~ST*850*0001~SE*2*0001~GE*1*7~IEA*1*000000007~" & vbCrLf)
+        Assert.AreEqual({"GS", "ST", "SE", "GE", "IEA"}, ReadSegments(InFile).Select(Function(S) S(0)).ToArray())
+    End Sub
+
+    <Test>
+    Public Sub X12WriterNumbersEachGroupAndKeepsAColonOfVersion00401()
+        Dim OutFile = Path.Combine(Folder, "out2groups.x12")
+        Dim Writer As New X12("SELLER", "BUYER") With {.SenderIIDQualifier = "ZZ", .SenderID = "SELLER", .ReceiverIIDQualifier = "ZZ", .ReceiverID = "BUYER", .InterchangeControlNumber = 9}
+        Writer.OpenX12File(OutFile, False)
+        For Each Code In {"PR", "SH"}
+            Writer.StartGroup(Code)
+            Writer.StartTransaction("855")
+            Writer.WriteLine("N1", "ST", "Dock 2: rear")
+            Writer.EndTransaction()
+            Writer.EndGroup()
+        Next
+        Writer.CloseX12File()
+
+        Dim Back = ReadSegments(OutFile)
+        Assert.AreEqual({"9", "10"}, Back.Where(Function(S) S(0) = "GS").Select(Function(S) S(6)).ToArray())
+        Assert.AreEqual({"9", "10"}, Back.Where(Function(S) S(0) = "GE").Select(Function(S) S(2)).ToArray())
+        Assert.AreEqual("Dock 2: rear", Back.First(Function(S) S(0) = "N1")(2))
+    End Sub
+
+    <Test>
     Public Sub FileWithoutInterchangeEnvelopeIsRefused()
         Dim InFile = Path.Combine(Folder, "broken850.x12")
         File.WriteAllText(InFile, "GS*PO*BUYER*SELLER*20240101*1200*7*X*004010~ST*850*0001~SE*2*0001~")
@@ -305,6 +332,28 @@ Public Class EdiTests
         Assert.IsTrue(Segments.Any(Function(S) S(0) = "BRA" AndAlso S(1) = "RA-" & ID))
         Assert.IsTrue(Segments.Any(Function(S) S(0) = "LIN" AndAlso S.Contains("PN-1")))
         Assert.IsTrue(CBool(Value("SELECT _Exported861 FROM tbIssue WHERE GUIDIssue=@p0", Issue)))
+    End Sub
+
+    <Test>
+    Public Sub ReceivingAdvice861IsResubmittedByNumberAfterItsExport()
+        Dim ID = "S861"
+        AddPartner(ID, True, "C", "861")
+        Dim IssueType = Guid.NewGuid(), Before = Guid.NewGuid(), Issue = Guid.NewGuid()
+        For Each O In {"IssueType", "IssueStatusCodeBefore"}
+            Run("INSERT INTO tbEDIPartnerTransactionOption (GUIDPartnerTransactionOption, GUIDPartnerTransaction, OptionLabel, OptionValue) SELECT NEWID(), t.GUIDPartnerTransaction, @p1, @p2 FROM tbEDIPartnerTransaction t INNER JOIN tbEDIPartner p ON p.GUIDPartner=t.GUIDPartner WHERE p.PartnerID=@p0",
+                ID, O, If(O = "IssueType", IssueType, Before).ToString("B").ToUpper())
+        Next
+        EDI.Partners_RefreshList("PartnerID")
+        Run("INSERT INTO tbIssue (GUIDIssue, IssueID, GUIDIssueType, GUIDStatusCode, DateOpened, StatusChangedDate, _BRA01, _PN, _Exported861) VALUES (@p0, @p1, @p2, @p3, GETDATE(), GETDATE(), @p1, 'PN-1', 1)", Issue, "RA-" & ID, IssueType, Before)
+        Run("INSERT INTO tbIssueXref (GUIDIssue, GUIDLink, XrefType) VALUES (@p0, @p1, 'C')", Issue, Customer)
+
+        Dim Box = EDIShared.MailBoxList(User, "861")(ID & "861")
+        Box.ResubmitFrom = "RA-" & ID
+        Box.ResubmitTo = "RA-" & ID
+        EDI.ProcessMailBox(Box)
+
+        Dim Segments = ReadSegments(Directory.GetFiles(Path.Combine(Folder, ID, "out")).Single())
+        Assert.IsTrue(Segments.Any(Function(S) S(0) = "BRA" AndAlso S(1) = "RA-" & ID))
     End Sub
 
     <Test>
