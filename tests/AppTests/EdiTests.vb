@@ -314,6 +314,18 @@ Public Class EdiTests
     End Sub
 
     <Test>
+    Public Sub TabDelimitedShipNotice856CountsThePacksOfAShipmentWithoutItems()
+        Dim ID = "N856"
+        AddPartner(ID, False, "C", "856")
+        AddShipment(ID, AddOrder("PO-" & ID))
+
+        RunMailBox(ID, "856")
+
+        Dim Lines = File.ReadAllLines(Directory.GetFiles(Path.Combine(Folder, ID, "out")).Single()).Select(Function(L) L.Split(CChar(vbTab))).ToList()
+        Assert.AreEqual("1", Lines.First(Function(L) L(0) = "O")(12))
+    End Sub
+
+    <Test>
     Public Sub ReceivingAdvice861IsWrittenForAnOpenIssueOfThePartnersCustomer()
         Dim ID = "R861"
         AddPartner(ID, True, "C", "861")
