@@ -66,6 +66,7 @@ Namespace ACCTivateApp.ACCTivate.EDI
       ' The file is built under a .wrk name. ExportPath itself is handed to EDIFile_Cleanup only
       ' after the group and file are closed.
       X12.OpenX12File(ExportPath & ".wrk", False, "*", "~")
+      Try
       X12.StartGroup("PR")
       m_Totals.ItemCount = 0
       m_Totals.LineCount = 0
@@ -92,8 +93,10 @@ Namespace ACCTivateApp.ACCTivate.EDI
         RaiseLogEvent("", Log.EntryType.InformationNote)
       End While
 
-      X12.EndGroup()
-      X12.CloseX12File()
+        X12.EndGroup()
+      Finally
+        X12.CloseX12File()
+      End Try
       EDIShared.EDIFile_Cleanup(ExportPath, "", True)
       Return True
     End Function
