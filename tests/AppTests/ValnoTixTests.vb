@@ -245,6 +245,34 @@ Public Class ValnoTixTests
         OtherApp.Close()
     End Sub
 
+    <Test>
+    Public Sub BalancesHiddenFromAUserWithoutPermissionStayShownToOthers()
+        Dim GUIDPO, GUIDProduct As Guid, None = Threading.CancellationToken.None
+        Dim GUIDVendor = MakeVendor(GUIDPO, GUIDProduct), Search = "Paper Mill V" & GUIDVendor.ToString("N").Substring(0, 8)
+        Dim GUIDCustomer = Guid.NewGuid(), Shop = "Balance Shop " & GUIDCustomer.ToString("N").Substring(0, 8)
+        Exec(Session.Connections.ConnectionADODotNet, "INSERT INTO tbCustomer (GUIDCustomer, CustId, CompanyName, Status) VALUES (@p0, @p1, @p2, 1);" &
+             "INSERT INTO tbInvoice (GUIDInvoice, GUIDCustomer, InvoiceNumber, InvoiceDate, Type, TotalAmount, AmtPaid) VALUES (NEWID(), @p0, @p1, @p3, 'O', 95, 0)", GUIDCustomer, "S" & GUIDCustomer.ToString("N").Substring(0, 8), Shop, Today)
+        AddUser(App, CompanyID, "NVB", "pw")
+        Dim OtherApp = OpenApplication(New ComInterop, MakeInstallationFolder("ValnoTixNoBalance", CompanyID))
+        Using Other = OpenUser(OtherApp, CompanyID, "NVB", "pw")
+            Assert.IsTrue(IsDBNull(New Queries(Other).GetVendorListAsync(0, 50, True, Search, Nothing, None).Result.First().LowerLeft))
+            Assert.IsTrue(IsDBNull(New Queries(Other).GetCustomerListAsync(0, 50, True, Shop, Nothing, None).Result.First().UpperRight))
+        End Using
+        OtherApp.Close()
+        Assert.AreEqual(125.5D, CDec(New Queries(User).GetVendorListAsync(0, 50, True, Search, Nothing, None).Result.First().LowerLeft))
+        Assert.AreEqual(95D, CDec(New Queries(User).GetCustomerListAsync(0, 50, True, Shop, Nothing, None).Result.First().UpperRight))
+    End Sub
+
+    <Test>
+    Public Sub ProductAnalysisCountsTodaysReceiptOnTodaysRow()
+        Dim GUIDProduct = Guid.NewGuid()
+        Exec(Session.Connections.ConnectionADODotNet, "INSERT INTO tbProduct (GUIDProduct, ProductID, Description, Unit, Status) VALUES (@p0, @p1, 'Analysed', 'EA', 1);" &
+             "INSERT INTO tbINVTransactionDetail (GUIDINVTransactionDetail, TransactionType, GUIDProduct, Quantity, Amount, TransactionDate, PostedToINV) VALUES (NEWID(), 'R', @p0, 20, 62, @p2, 1)", GUIDProduct, "A" & GUIDProduct.ToString("N").Substring(0, 8), Today)
+        Dim Days = New Queries(User).GetProductAnalysisAsync(GUIDProduct, Nothing, 1, True).Result.Tables("DailyValues")
+        Dim Last = Days.Rows(Days.Rows.Count - 1)
+        Assert.AreEqual({Today, 20D, 62D}, {Last("Date"), Last("Quantity"), Last("Value")})
+    End Sub
+
     ''' <summary>How many rows a query's result holds (a task's, once it has run).</summary>
     Private Shared Function Size(Result As Object) As Integer
         If TypeOf Result Is Threading.Tasks.Task Then Result = Result.Result
