@@ -427,15 +427,13 @@ L5:
             End If
         End If
         Dim JetConnStr As String = _
-          String.Format("Provider=MSDataShape;Data Provider={0};Data Source=" & ServerName & ";Initial Catalog=" & DBName & ";" & _
+          "Provider=MSDataShape;Data Provider=" & ACCTivateConfig.OLEDBProviderName & ";Data Source=" & ServerName & ";Initial Catalog=" & DBName & ";" & _
            If(TrustConn, "Trusted_Connection=yes", "uid=" & DBLogin & ";pwd=" & DBPWD) & _
-           If(ACCTivateConfig.EnableConnectionPooling, "", ";OLE DB Services=-2") _
-          , ACCTivateConfig.OLEDBProviderName)
+           If(ACCTivateConfig.EnableConnectionPooling, "", ";OLE DB Services=-2")
         Dim AdoConnStr As String = _
-          String.Format("Provider={0};Persist Security Info=False;Data Source=" & ServerName & ";Initial Catalog=" & DBName & ";" & _
+          "Provider=" & ACCTivateConfig.OLEDBProviderName & ";Persist Security Info=False;Data Source=" & ServerName & ";Initial Catalog=" & DBName & ";" & _
            If(TrustConn, "Trusted_Connection=yes", "uid=" & DBLogin & ";pwd=" & DBPWD) & _
-           If(ACCTivateConfig.EnableConnectionPooling, "", ";OLE DB Services=-2") _
-          , ACCTivateConfig.OLEDBProviderName)
+           If(ACCTivateConfig.EnableConnectionPooling, "", ";OLE DB Services=-2")
         Dim ADODotNetConnStr As String = _
           "Data Source=" & ServerName & ";Initial Catalog=" & DBName & ";" & _
            If(TrustConn, "Trusted_Connection=yes", "uid=" & DBLogin & ";pwd=" & DBPWD) & _
