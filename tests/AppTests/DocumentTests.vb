@@ -57,6 +57,13 @@ Public Class DocumentTests
         Assert.AreEqual("Unexpected number at character 3", Message)
     End Sub
 
+    ' A paged lookup with its row count and no sort order still gives its rows.
+    <Test>
+    Public Sub PagedLookupWithoutASortGivesItsRows()
+        Dim Sql = Interop.NewCommon().Lookup_GetDataSql("SELECT ID FROM tbAccess", "ID", "ID='" & Logon & "'", "", 0, 10, True)
+        Assert.AreEqual(Logon, Session.Connections.ReturnDataTable(Sql, "Lookup").Rows(0)("ID"))
+    End Sub
+
     ' The message goes to an SMTP listener of the test's own on this machine, which answers every
     ' command and keeps the lines it is sent.
     <Test>

@@ -261,6 +261,19 @@ Public Class ScreenTests
         Assert.AreEqual("buyer@example.com", Message.FromLine)
         Assert.AreEqual("Ten boxes, please.", Message.Body)
     End Sub
+
+    ' A single-part base64 message, wrapped so that "ü" is split across two lines, marked high
+    ' priority as mail programs write it.
+    <Test>
+    Public Sub SinglePartBase64MessageIsReadWithItsPriority()
+        Dim Path = IO.Path.GetTempFileName()
+        Dim Encoded = Convert.ToBase64String(Text.Encoding.UTF8.GetBytes("Grüße, ten boxes."))
+        IO.File.WriteAllText(Path, "From: buyer@example.com" & vbCrLf & "Subject: Order " & Tag & vbCrLf & "X-Priority: 1 (Highest)" & vbCrLf &
+            "Content-Type: text/plain; charset=utf-8" & vbCrLf & "Content-Transfer-Encoding: base64" & vbCrLf & vbCrLf & Encoded.Substring(0, 4) & vbCrLf & Encoded.Substring(4) & vbCrLf)
+        Dim Message As New MimeMessage(Path)
+        Assert.AreEqual("Grüße, ten boxes.", Message.Body)
+        Assert.AreEqual(2, Message.Importance)
+    End Sub
 #End Region
 
 #Region "Attachments"

@@ -41,6 +41,22 @@ Public Class StartTests
         Assert.Throws(Of ACCTivateAuthenticationException)(Sub() App.OpenUser(CompanyID, Logon, Password & "x", Environment.MachineName, False))
     End Sub
 
+    ' The database password in acct.ini may hold a curly brace.
+    <Test>
+    Public Sub DatabasePasswordWithABraceOpensTheCompany()
+        Dim Folder = MakeInstallationFolder("StartTests", CompanyID)
+        Dim Ini = IO.Path.Combine(Folder, "acct.ini")
+        IO.File.WriteAllText(Ini, IO.File.ReadAllText(Ini).Replace("Password=sa", "Password=s{a}"))
+        Dim BraceApp = OpenApplication(Interop, Folder)
+        Try
+            Using Conn = BraceApp.OpenCompanyConnectionInformation(CompanyID).OpenConnections()
+                Assert.AreEqual(Data.ConnectionState.Open, Conn.ConnectionADODotNet.State)
+            End Using
+        Finally
+            BraceApp.Close()
+        End Try
+    End Sub
+
     <Test>
     Public Sub UpgradeHashesAPlainPasswordOnce()
         Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
@@ -87,6 +103,17 @@ Public Class StartTests
             Editable.Fields("Name").Value = "Renamed"
             Editable.Update()
             Assert.AreEqual("Renamed", Conn.ReturnDataTable("SELECT Name FROM tbAccess WHERE ID='" & Logon & "'", "tbAccess").Rows(0)("Name"))
+        End Using
+    End Sub
+
+    ' A statement that returns no row set runs once through ReturnRS.
+    <Test>
+    Public Sub ActionStatementThroughReturnRSRunsOnce()
+        Dim Info = App.OpenCompanyConnectionInformation(CompanyID)
+        Using Conn = Info.OpenConnections()
+            Exec(Conn.ConnectionADODotNet, "DELETE FROM tbNumbers WHERE NumberType=@p0; INSERT INTO tbNumbers (NumberType, Prefix, NextNumber, LowNumber, HighNumber, NoWrap) VALUES (@p0, 'T', 7, 1, 999, 0)", "StartTestsRS")
+            Assert.IsTrue(Threading.Tasks.Task.Run(Sub() Conn.ReturnRS("UPDATE tbNumbers SET NextNumber = NextNumber + 1 WHERE NumberType='StartTestsRS'")).Wait(60000))
+            Assert.AreEqual(8, CInt(Scalar(Conn.ConnectionADODotNet, "SELECT NextNumber FROM tbNumbers WHERE NumberType=@p0", "StartTestsRS")))
         End Using
     End Sub
 
