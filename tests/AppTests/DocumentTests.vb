@@ -64,6 +64,14 @@ Public Class DocumentTests
         Assert.AreEqual(Logon, Session.Connections.ReturnDataTable(Sql, "Lookup").Rows(0)("ID"))
     End Sub
 
+    <Test>
+    Public Sub PercentagesAreSubtractedAndANegatedOneTakesOff()
+        Dim Message As String = Nothing
+        Assert.AreEqual(0.05D, Interop.NewCommon().EvaluateExpression("10%-5%", Message))
+        Assert.AreEqual(90D, Interop.NewCommon().EvaluateExpression("100+-10%", Message))
+        Assert.AreEqual("", Message)
+    End Sub
+
     ' The message goes to an SMTP listener of the test's own on this machine, which answers every
     ' command and keeps the lines it is sent.
     <Test>
