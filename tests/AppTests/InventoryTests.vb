@@ -178,6 +178,20 @@ Public Class InventoryTests
         Assert.AreEqual(6D, OnHand(Product))
     End Sub
 
+    ' Each transaction of an issue takes the inventory account of its own warehouse.
+    <Test>
+    Public Sub IssueFromTwoWarehousesTakesEachWarehousesInventoryAccount()
+        Dim Product = NewProduct(), Account = Guid.NewGuid(), ToAccount = Guid.NewGuid()
+        Exec(Session.Connections.ConnectionADODotNet, "UPDATE tbWarehouse SET GUIDInventoryAccount = @p0 WHERE GUIDWarehouse = @p1; UPDATE tbWarehouse SET GUIDInventoryAccount = @p2 WHERE GUIDWarehouse = @p3", Account, Warehouse, ToAccount, ToWarehouse)
+        Session.Company.RefreshInPlace()
+        Receive(Product, 10D, 2D)
+        Dim RegNumber = StoredSession("I", Product, "Quantity", 1D)
+        Exec(Session.Connections.ConnectionADODotNet, "INSERT INTO tbINVTransaction (GUIDINVTransaction, RegNumber, TransactionNumber, GUIDWarehouse, DocumentType) VALUES (NEWID(), @p0, 2, @p1, 'I')", RegNumber, ToWarehouse)
+        Inventory.PostInventoryTransaction(Session, RegNumber, Nothing)
+        Assert.AreEqual(ToAccount, Common.ToGuid(Session.Connections.ReturnValue("SELECT GUIDGLInventoryAccount FROM tbINVTransaction WHERE TransactionNumber = 2 AND RegNumber = " & RegNumber, Nothing)))
+        Assert.AreEqual(Account, Common.ToGuid(Session.Connections.ReturnValue("SELECT GUIDGLInventoryAccount FROM tbINVTransaction WHERE TransactionNumber = 1 AND RegNumber = " & RegNumber, Nothing)))
+    End Sub
+
     <Test>
     Public Sub BackgroundPostPostsTheSession()
         Dim Product = NewProduct()
