@@ -18,4 +18,22 @@ Public Class RouteOptimizationTests
         Assert.AreEqual(2, Tours.Count)
         Assert.AreEqual({0, 1, 2, 3}, Tours.SelectMany(Function(T) T).OrderBy(Function(V) V).ToArray())
     End Sub
+
+    ' Source 0 sends 3 into the dead-end chain 2 -> 3 -> 4, all of which has to flow back.
+    <Test, Timeout(20000)>
+    Public Sub MaximumFlowSendsTheExcessOfADeadEndChainBack()
+        Dim Capacities(4, 4) As Single
+        Capacities(0, 1) = 1 : Capacities(0, 2) = 3 : Capacities(2, 3) = 2 : Capacities(3, 4) = 1
+        Dim Flows(4, 4) As Single
+        FlowGraph.CalculateMaximumFlow(5, Function(I, J) Capacities(I, J), 0, 1, Flows)
+        Assert.AreEqual(1.0F, Flows(0, 1))
+        Assert.AreEqual(0.0F, Flows(0, 2))
+    End Sub
+
+    <Test>
+    Public Sub SpanningTreeLeavesAnUnreachablePairWithoutParents()
+        Dim N = Single.MaxValue
+        Dim Graph As New UndirectedGraph(4, {{N, 1, N, N}, {1, N, N, N}, {N, N, N, 1}, {N, N, 1, N}})
+        Assert.AreEqual({-1, 0, -1, -1}, SpanningTree.Prim(Graph, 0))
+    End Sub
 End Class
