@@ -165,6 +165,14 @@ Public Class ScreenTests
         Assert.AreEqual(True, View.GetRowCellValue(Row, "CanView"))
         Assert.AreEqual("M", View.GetRowCellValue(Row, "Option"))
     End Sub
+
+    <Test>
+    Public Sub FriendlyFilterKeepsAnArithmeticOperator()
+        Dim Table As New DataTable
+        Table.Columns.Add("Qty", GetType(Decimal))
+        Table.Columns.Add("Price", GetType(Decimal))
+        StringAssert.Contains("*", New FriendlyExpressionCreator(Table, "[Qty] * [Price] > 10").Result)
+    End Sub
 #End Region
 
 #Region "Lookup list paging"
