@@ -223,6 +223,15 @@ Public Class ScreenTests
         Assert.AreEqual("Ship by noon " & Tag, CType(Find(Of Windows.Forms.DataGridView)(Notes, "NoteGridView").DataSource, DataTable).Rows.Cast(Of DataRow).Single()("Note"))
     End Sub
 
+    <Test>
+    Public Sub FollowupDateEditorGivesAnEmptyDateBackUntilADateIsPicked()
+        Dim Editor As New DataGridViewCalendarEditingControl With {.EditingControlDataGridView = New Windows.Forms.DataGridView}
+        Editor.EditingControlFormattedValue = DBNull.Value
+        Assert.AreEqual("", Editor.GetEditingControlFormattedValue(Windows.Forms.DataGridViewDataErrorContexts.Commit))
+        Editor.Value = #3/14/2030#
+        Assert.AreEqual(#3/14/2030#.ToString("d"), Editor.GetEditingControlFormattedValue(Windows.Forms.DataGridViewDataErrorContexts.Commit))
+    End Sub
+
     Private Function AddNote(ByVal Link As Guid, ByVal DocType As String, ByVal Text As String, ByVal Subject As String, ByVal Completed As Integer) As DataRow
         Dim GUIDNotes = Guid.NewGuid()
         Session.Connections.ExecuteADODotNetCommand("INSERT INTO tbNotes (GUIDNotes, GUIDLink, NoteType, DocType, DateAdded, AddedBy, AssignedTo, Note, EmailSubject, EmailFrom, Completed) VALUES ('" &
