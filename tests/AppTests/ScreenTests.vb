@@ -146,6 +146,17 @@ Public Class ScreenTests
     End Sub
 
     <Test>
+    Public Sub DetailGridGivesTheHostTheCheckedRowsKeys()
+        AddCustomers(0, 1, 0)
+        Dim Grid = Shown(New DetailGrid With {.User = User})
+        Grid.SetDataSource(Session.Connections.ReturnDataTable("SELECT CustId, Name FROM tbCustomer WHERE CustId LIKE '" & Tag & "%' ORDER BY CustId", "tbCustomer"), False)
+        Grid.PopulateColumns()
+        Grid.PrimaryKey = "CustId"
+        Grid.CheckByPrimaryKeyStrings({Tag & "0", Tag & "2"})
+        CollectionAssert.AreEquivalent({Tag & "0", Tag & "2"}, CType(Grid, IDetailGrid).GetCheckedPrimaryKeyValues())
+    End Sub
+
+    <Test>
     Public Sub PermissionGridGivesAUserMaintainWithView()
         Dim Other = "Q" & Tag.Substring(1, 2)
         AddUser(App, CompanyID, Other, "pw")
