@@ -148,6 +148,18 @@ Public Class ScreenTests2
     End Sub
 
     <Test>
+    Public Sub ConfigAvalaraKeepsTheSyncTaxAsLineOptionWhenSavedAgain()
+        Session.Company.SetOption("Avalara", "SyncTaxAsLine", "1")
+        Dim Config As New ConfigAvalara
+        Config.User = User
+        Show(Config)
+        Config.EditButton = True
+        Config.SaveButton = True
+        Assert.AreEqual("1", App.OpenCompanyConnectionInformation(CompanyID).GetOption("Avalara", "SyncTaxAsLine"))
+        Session.Company.SetOption("Avalara", "SyncTaxAsLine", "0")
+    End Sub
+
+    <Test>
     Public Sub ConfigAddressPanelShowsAndSavesTheCountryMethods()
         Session.Company.SetOption("CustomerInfo", "AddressValidation", "US," & vbCrLf & "CA," & vbCrLf)
         Dim Panel As New ConfigAddressPanel
@@ -171,6 +183,18 @@ Public Class ScreenTests2
         Bar.DataSource = Bars.LoadSystemBar(New Guid(OrderManagementBars.GUIDDOCUMENTMGMTBAR_WORKFLOW_STATUSES))
         Assert.AreEqual(Bar.DataSource.Count, Bar.ButtonCount)
         Assert.That(Enumerable.Range(0, Bar.ButtonCount).Select(Function(I) CType(Bar.Buttons(I), ButtonBarItemControl).Caption), Has.Member(Status))
+    End Sub
+
+    <Test>
+    Public Sub ButtonBarFollowsAButtonMovedInItsBar()
+        Dim Status = "ST" & Guid.NewGuid().ToString("N").Substring(0, 6)
+        Exec(Session.Connections.ConnectionADODotNet, "INSERT INTO tbWorkFlowStatus (WorkFlowStatus, SortOrder) SELECT 'A', 1 WHERE NOT EXISTS (SELECT * FROM tbWorkFlowStatus WHERE WorkFlowStatus = 'A');" &
+                "INSERT INTO tbOrderWorkFlowStatus (GUIDOrderWorkFlowStatus, Description, WorkFlowStatus) VALUES (NEWID(), @p0, 'A'), (NEWID(), @p1, 'A')", Status, Status & "B")
+        Dim Bars = CType(Interop.NewOrderManagementBars(Session), OrderManagementBars)
+        Dim Bar = Show(New ButtonBarControl)
+        Bar.DataSource = Bars.LoadSystemBar(New Guid(OrderManagementBars.GUIDDOCUMENTMGMTBAR_WORKFLOW_STATUSES))
+        Bar.DataSource.ButtonSetIndexOf(Bar.DataSource(Bar.DataSource.Count - 1), 0)
+        Assert.AreEqual(Bar.DataSource(0).Description, CType(Bar.Buttons(0), ButtonBarItemControl).Caption)
     End Sub
 
     <Test>
