@@ -269,6 +269,21 @@ Public Class ScreenTests
     End Sub
 
     <Test>
+    Public Sub EmailGridStoresADroppedInternetMessage()
+        Dim Link = Guid.NewGuid()
+        Dim Emails = Shown(New EmailGridInterop)
+        Emails.InstantiateGrid()
+        Emails.Locked = False
+        Emails.LoadGrid(User, "C", Link.ToString(), "E")
+        ' what a mail program offers when one of its messages is dragged
+        Dim Data As New Windows.Forms.DataObject("Internet Message (rfc822/rfc1522)", New IO.MemoryStream(Text.Encoding.ASCII.GetBytes(
+            "From: buyer@example.com" & vbCrLf & "To: sales@example.com" & vbCrLf & "Subject: Order " & Tag & vbCrLf & vbCrLf & "Ten boxes, please." & vbCrLf)))
+        Dim Grid = Emails.Controls.OfType(Of EmailGrid)().Single()
+        GetType(Windows.Forms.Control).GetMethod("OnDragDrop", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Grid, {New Windows.Forms.DragEventArgs(Data, 0, 0, 0, Windows.Forms.DragDropEffects.Copy, Windows.Forms.DragDropEffects.Copy)})
+        Assert.AreEqual("Order " & Tag, Session.Connections.ReturnDataTable("SELECT EmailSubject FROM tbNotes WHERE GUIDLink = '" & Link.ToString() & "'", "tbNotes").Rows.Cast(Of DataRow).Single()("EmailSubject"))
+    End Sub
+
+    <Test>
     Public Sub NoteControlPreviewsACompletedNote()
         Dim Note = AddNote(Guid.NewGuid(), "N", "Sent the price list " & Tag, "", 1)
         Dim Preview = Shown(New NoteControl)
