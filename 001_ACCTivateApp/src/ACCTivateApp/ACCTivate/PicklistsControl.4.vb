@@ -206,6 +206,7 @@ Partial Public Class PicklistsControl
 			Dim Edit As GridLookUpEdit = View.ActiveEditor
 
 			' Reposition popup after rows are added
+			RemoveHandler Edit.Properties.View.RowCountChanged, AddressOf OnRowCountChanged
 			AddHandler Edit.Properties.View.RowCountChanged, AddressOf OnRowCountChanged
 
 			' Get the valid locations for selected product
