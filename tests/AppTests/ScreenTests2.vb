@@ -255,6 +255,23 @@ Public Class ScreenTests2
     End Sub
 
     <Test>
+    Public Sub OrderDetailGridKeepsACompletedLineHiddenOnRefresh()
+        Dim First = "OC" & Guid.NewGuid().ToString("N").Substring(0, 8), Second = "OD" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim Order = CType(Interop.NewSalesOrder3(Session, NewOrder(First, 1D, Second, 2D).GUIDOrder), SalesOrder)
+        Order.SalesOrderDetails.Cast(Of SalesOrderDetail)().Single(Function(D) D.ProductID = First).Completed = True
+        Dim Grid As New OrderDetailGridComInterop
+        Grid.User = User
+        Show(Grid)
+        Grid.SalesOrder = Order
+        Grid.HideCompletedDetails = True
+        Grid.RefreshData()
+        Grid.SalesOrderDetail = Order.SalesOrderDetails.Cast(Of SalesOrderDetail)().Single(Function(D) D.ProductID = Second)
+        ' the open line is the only one listed
+        Assert.IsTrue(Grid.IsFirstDetail)
+        Assert.IsTrue(Grid.IsLastDetail)
+    End Sub
+
+    <Test>
     Public Sub PicklistShowsItsLineAndSavesThePickedQuantity()
         Dim ProductID = "PK" & Guid.NewGuid().ToString("N").Substring(0, 8)
         Dim Order = NewOrder(ProductID, 4D)
