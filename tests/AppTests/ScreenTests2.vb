@@ -338,6 +338,32 @@ Public Class ScreenTests2
     End Sub
 
     <Test>
+    Public Sub ScaleEditorStaysOpenOnAClearedDistance()
+        Dim Editor As New WarehouseLayoutControl
+        Editor.Company = Session.Company
+        Show(Editor)
+        Editor.GUIDWarehouse = WarehouseWithLayout()
+        Dim Scale = Child(Of WarehouseLayoutPanel)(Editor, "WorkPanel").WHLayout.ScaleValue
+        ' OK with the distance cleared, then Cancel if the window is still open
+        Using Timer As New Timer With {.Interval = 300}
+            AddHandler Timer.Tick, Sub()
+                                       For Each Window In System.Windows.Forms.Application.OpenForms.OfType(Of ScaleEditWindow)().ToList()
+                                           If Window.Tag Is Nothing Then
+                                               Window.Tag = "OK"
+                                               Child(Of TextBox)(Window, "DistanceText").Text = ""
+                                               Child(Of Button)(Window, "OKButton").PerformClick()
+                                           Else
+                                               Child(Of Button)(Window, "CancelButtonObj").PerformClick()
+                                           End If
+                                       Next
+                                   End Sub
+            Timer.Start()
+            Editor.ShowEditScaleWindow()
+        End Using
+        Assert.AreEqual(Scale, Child(Of WarehouseLayoutPanel)(Editor, "WorkPanel").WHLayout.ScaleValue)
+    End Sub
+
+    <Test>
     Public Sub WarehouseLayoutEditorSavesTheEditedLayout()
         Dim Warehouse = WarehouseWithLayout()
         Dim Editor As New WarehouseLayoutControl
