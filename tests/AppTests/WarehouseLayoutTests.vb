@@ -59,4 +59,29 @@ Public Class WarehouseLayoutTests
         Assert.AreEqual(0, Route.Count)
         Assert.AreEqual(0D, Length)
     End Sub
+
+    ' Ends of each line of the layout after a line is drawn over the middle of (0,0)-(100,0), as
+    ' the editor checks a drawn line.
+    Private Function LinesAfterDrawingOver(Of T As LineCanvasItem)(ByVal Make As Func(Of WarehouseLayout, T), ByVal Lines As Func(Of WarehouseLayout, IEnumerable(Of T))) As String()
+        Dim Layout As New WarehouseLayout
+        Dim Existing = Make(Layout), Drawn = Make(Layout)
+        Existing.BeginPoint = New PointF(0, 0)
+        Existing.EndPoint = New PointF(100, 0)
+        Layout.Add(Existing)
+        Drawn.BeginPoint = New PointF(20, 0)
+        Drawn.EndPoint = New PointF(60, 0)
+        Layout.Add(Drawn)
+        Layout.ValidateItem(Drawn)
+        Return Lines(Layout).Select(Function(L) L.BeginPoint.X & "-" & L.EndPoint.X).OrderBy(Function(S) S).ToArray()
+    End Function
+
+    <Test>
+    Public Sub ArrowDrawnOverPartOfAnotherCutsItWithoutOverlap()
+        Assert.AreEqual({"0-20", "20-60", "60-100"}, LinesAfterDrawingOver(Function(L) New ArrowCanvasItem(L), Function(L) L.Arrows))
+    End Sub
+
+    <Test>
+    Public Sub BoundaryDrawnOverPartOfAnotherCutsItWithoutOverlap()
+        Assert.AreEqual({"0-20", "20-60", "60-100"}, LinesAfterDrawingOver(Function(L) New BoundaryCanvasItem(L), Function(L) L.Boundaries))
+    End Sub
 End Class
