@@ -104,6 +104,16 @@ Public Class ScreenTests
     End Sub
 
     <Test>
+    Public Sub AdhocQueryFiltersWithAPattern()
+        AddCustomers(0, 1, 0)
+        Dim Query = AdhocQuery()
+        WaitForData(Query, Sub() Query.NewQuery("Grid", "CustomerCreditStatus"))
+        WaitForData(Query, Sub() Query.ActiveFilterString = "[CustId] Like '" & Tag & "2%'")
+        Assert.AreEqual(1, Query.RowCount)
+        Assert.AreEqual(Tag & "2", CType(Query.DataSource, DataTable).Rows(0)("CustId"))
+    End Sub
+
+    <Test>
     Public Sub AdhocQuerySummarisesAViewAsAPivot()
         AddCustomers(0, 1, 0)
         Dim Query = AdhocQuery()
