@@ -129,6 +129,21 @@ Public Class ScreenTests
     End Sub
 
     <Test>
+    Public Sub AdhocQueryPivotLoadsTheFieldsOfAUserColumn()
+        AddCustomers(0, 1, 0)
+        Dim Query = AdhocQuery()
+        ' a user column over the row count, which is not shown itself
+        WaitForData(Query, Sub() Query.ReportDefinition = "<Query><View>Pivot</View><DataSet>CustomerCreditStatus</DataSet><Pivot>" &
+            "<Field><FieldName>CreditStatus</FieldName><SummaryType>Custom</SummaryType><Width>100</Width><Area>RowArea</Area><AreaIndex>0</AreaIndex></Field>" &
+            "<Field><FieldName>CustId</FieldName><SummaryType>Custom</SummaryType><Width>100</Width><Area>ColumnArea</Area><AreaIndex>0</AreaIndex></Field>" &
+            "<Field><FieldName>Twice</FieldName><Name>Twice</Name><Caption>Twice</Caption><UnboundType>Decimal</UnboundType><UnboundExpression>[__RowCount,Sum] * 2</UnboundExpression><Width>100</Width><Area>DataArea</Area><AreaIndex>0</AreaIndex></Field>" &
+            "<CriteriaString>StartsWith([field,CustId,Custom], '" & Tag & "')</CriteriaString></Pivot></Query>")
+        Dim Counts = CType(Query.DataSource, DataTable).Rows.Cast(Of DataRow).GroupBy(Function(R) CStr(R("CreditStatus,Custom"))).ToDictionary(Function(G) G.Key, Function(G) G.Sum(Function(R) CInt(R("__RowCount,Sum"))))
+        Assert.AreEqual(2, Counts(""))
+        Assert.AreEqual(1, Counts("Credit Hold"))
+    End Sub
+
+    <Test>
     Public Sub AdhocQueryIsSavedWithWhoMaySeeItAndLoadedBack()
         Dim Query = AdhocQuery()
         WaitForData(Query, Sub() Query.NewQuery("Grid", "CustomerCreditStatus"))
