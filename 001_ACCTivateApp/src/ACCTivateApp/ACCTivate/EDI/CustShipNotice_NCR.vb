@@ -73,6 +73,7 @@ Namespace ACCTivateApp.ACCTivate.EDI
             m_Totals.TotalLines = m_rsShipmentHeader.RecordCount
             '
             'now process one shipment at a time
+            Try
             While m_rsShipmentHeader.EOF = False
                 Try
                     m_rsShipmentDetail = ShipmentDetailsRS(m_rsShipmentHeader.Fields("GUIDShipment").AsGUIDString)
@@ -121,6 +122,11 @@ Namespace ACCTivateApp.ACCTivate.EDI
                 m_Totals.LineCount += 1
                 RaiseLogEvent("", EntryType.InformationNote)
             End While
+            Catch
+                ' A write that throws leaves the work file closed.
+                xx.CloseX12File()
+                Throw
+            End Try
             If SomethingWritten Then
                 xx.EndGroup()
                 xx.CloseX12File()
