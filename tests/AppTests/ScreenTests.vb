@@ -104,6 +104,16 @@ Public Class ScreenTests
     End Sub
 
     <Test>
+    Public Sub AdhocQueryFiltersWithAPattern()
+        AddCustomers(0, 1, 0)
+        Dim Query = AdhocQuery()
+        WaitForData(Query, Sub() Query.NewQuery("Grid", "CustomerCreditStatus"))
+        WaitForData(Query, Sub() Query.ActiveFilterString = "[CustId] Like '" & Tag & "2%'")
+        Assert.AreEqual(1, Query.RowCount)
+        Assert.AreEqual(Tag & "2", CType(Query.DataSource, DataTable).Rows(0)("CustId"))
+    End Sub
+
+    <Test>
     Public Sub AdhocQuerySummarisesAViewAsAPivot()
         AddCustomers(0, 1, 0)
         Dim Query = AdhocQuery()
@@ -113,6 +123,21 @@ Public Class ScreenTests
             "<Field><FieldName>__RowCount</FieldName><SummaryType>Sum</SummaryType><Width>100</Width><Area>DataArea</Area><AreaIndex>0</AreaIndex></Field>" &
             "<CriteriaString>StartsWith([field,CustId,Custom], '" & Tag & "')</CriteriaString></Pivot></Query>")
         ' grouped by status and customer, filtered to this test's customers
+        Dim Counts = CType(Query.DataSource, DataTable).Rows.Cast(Of DataRow).GroupBy(Function(R) CStr(R("CreditStatus,Custom"))).ToDictionary(Function(G) G.Key, Function(G) G.Sum(Function(R) CInt(R("__RowCount,Sum"))))
+        Assert.AreEqual(2, Counts(""))
+        Assert.AreEqual(1, Counts("Credit Hold"))
+    End Sub
+
+    <Test>
+    Public Sub AdhocQueryPivotLoadsTheFieldsOfAUserColumn()
+        AddCustomers(0, 1, 0)
+        Dim Query = AdhocQuery()
+        ' a user column over the row count, which is not shown itself
+        WaitForData(Query, Sub() Query.ReportDefinition = "<Query><View>Pivot</View><DataSet>CustomerCreditStatus</DataSet><Pivot>" &
+            "<Field><FieldName>CreditStatus</FieldName><SummaryType>Custom</SummaryType><Width>100</Width><Area>RowArea</Area><AreaIndex>0</AreaIndex></Field>" &
+            "<Field><FieldName>CustId</FieldName><SummaryType>Custom</SummaryType><Width>100</Width><Area>ColumnArea</Area><AreaIndex>0</AreaIndex></Field>" &
+            "<Field><FieldName>Twice</FieldName><Name>Twice</Name><Caption>Twice</Caption><UnboundType>Decimal</UnboundType><UnboundExpression>[__RowCount,Sum] * 2</UnboundExpression><Width>100</Width><Area>DataArea</Area><AreaIndex>0</AreaIndex></Field>" &
+            "<CriteriaString>StartsWith([field,CustId,Custom], '" & Tag & "')</CriteriaString></Pivot></Query>")
         Dim Counts = CType(Query.DataSource, DataTable).Rows.Cast(Of DataRow).GroupBy(Function(R) CStr(R("CreditStatus,Custom"))).ToDictionary(Function(G) G.Key, Function(G) G.Sum(Function(R) CInt(R("__RowCount,Sum"))))
         Assert.AreEqual(2, Counts(""))
         Assert.AreEqual(1, Counts("Credit Hold"))
@@ -146,6 +171,17 @@ Public Class ScreenTests
     End Sub
 
     <Test>
+    Public Sub DetailGridGivesTheHostTheCheckedRowsKeys()
+        AddCustomers(0, 1, 0)
+        Dim Grid = Shown(New DetailGrid With {.User = User})
+        Grid.SetDataSource(Session.Connections.ReturnDataTable("SELECT CustId, Name FROM tbCustomer WHERE CustId LIKE '" & Tag & "%' ORDER BY CustId", "tbCustomer"), False)
+        Grid.PopulateColumns()
+        Grid.PrimaryKey = "CustId"
+        Grid.CheckByPrimaryKeyStrings({Tag & "0", Tag & "2"})
+        CollectionAssert.AreEquivalent({Tag & "0", Tag & "2"}, CType(Grid, IDetailGrid).GetCheckedPrimaryKeyValues())
+    End Sub
+
+    <Test>
     Public Sub PermissionGridGivesAUserMaintainWithView()
         Dim Other = "Q" & Tag.Substring(1, 2)
         AddUser(App, CompanyID, Other, "pw")
@@ -164,6 +200,14 @@ Public Class ScreenTests
         GetType(Windows.Forms.DataGridView).GetMethod("OnCellContentClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Table, {New Windows.Forms.DataGridViewCellEventArgs(Cell.ColumnIndex, Row)})
         Assert.AreEqual(True, View.GetRowCellValue(Row, "CanView"))
         Assert.AreEqual("M", View.GetRowCellValue(Row, "Option"))
+    End Sub
+
+    <Test>
+    Public Sub FriendlyFilterKeepsAnArithmeticOperator()
+        Dim Table As New DataTable
+        Table.Columns.Add("Qty", GetType(Decimal))
+        Table.Columns.Add("Price", GetType(Decimal))
+        StringAssert.Contains("*", New FriendlyExpressionCreator(Table, "[Qty] * [Price] > 10").Result)
     End Sub
 #End Region
 
@@ -215,6 +259,15 @@ Public Class ScreenTests
         Assert.AreEqual("Ship by noon " & Tag, CType(Find(Of Windows.Forms.DataGridView)(Notes, "NoteGridView").DataSource, DataTable).Rows.Cast(Of DataRow).Single()("Note"))
     End Sub
 
+    <Test>
+    Public Sub FollowupDateEditorGivesAnEmptyDateBackUntilADateIsPicked()
+        Dim Editor As New DataGridViewCalendarEditingControl With {.EditingControlDataGridView = New Windows.Forms.DataGridView}
+        Editor.EditingControlFormattedValue = DBNull.Value
+        Assert.AreEqual("", Editor.GetEditingControlFormattedValue(Windows.Forms.DataGridViewDataErrorContexts.Commit))
+        Editor.Value = #3/14/2030#
+        Assert.AreEqual(#3/14/2030#.ToString("d"), Editor.GetEditingControlFormattedValue(Windows.Forms.DataGridViewDataErrorContexts.Commit))
+    End Sub
+
     Private Function AddNote(ByVal Link As Guid, ByVal DocType As String, ByVal Text As String, ByVal Subject As String, ByVal Completed As Integer) As DataRow
         Dim GUIDNotes = Guid.NewGuid()
         Session.Connections.ExecuteADODotNetCommand("INSERT INTO tbNotes (GUIDNotes, GUIDLink, NoteType, DocType, DateAdded, AddedBy, AssignedTo, Note, EmailSubject, EmailFrom, Completed) VALUES ('" &
@@ -241,6 +294,21 @@ Public Class ScreenTests
     End Sub
 
     <Test>
+    Public Sub EmailGridStoresADroppedInternetMessage()
+        Dim Link = Guid.NewGuid()
+        Dim Emails = Shown(New EmailGridInterop)
+        Emails.InstantiateGrid()
+        Emails.Locked = False
+        Emails.LoadGrid(User, "C", Link.ToString(), "E")
+        ' what a mail program offers when one of its messages is dragged
+        Dim Data As New Windows.Forms.DataObject("Internet Message (rfc822/rfc1522)", New IO.MemoryStream(Text.Encoding.ASCII.GetBytes(
+            "From: buyer@example.com" & vbCrLf & "To: sales@example.com" & vbCrLf & "Subject: Order " & Tag & vbCrLf & vbCrLf & "Ten boxes, please." & vbCrLf)))
+        Dim Grid = Emails.Controls.OfType(Of EmailGrid)().Single()
+        GetType(Windows.Forms.Control).GetMethod("OnDragDrop", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Grid, {New Windows.Forms.DragEventArgs(Data, 0, 0, 0, Windows.Forms.DragDropEffects.Copy, Windows.Forms.DragDropEffects.Copy)})
+        Assert.AreEqual("Order " & Tag, Session.Connections.ReturnDataTable("SELECT EmailSubject FROM tbNotes WHERE GUIDLink = '" & Link.ToString() & "'", "tbNotes").Rows.Cast(Of DataRow).Single()("EmailSubject"))
+    End Sub
+
+    <Test>
     Public Sub NoteControlPreviewsACompletedNote()
         Dim Note = AddNote(Guid.NewGuid(), "N", "Sent the price list " & Tag, "", 1)
         Dim Preview = Shown(New NoteControl)
@@ -260,6 +328,19 @@ Public Class ScreenTests
         Assert.AreEqual("Order " & Tag, Message.Subject)
         Assert.AreEqual("buyer@example.com", Message.FromLine)
         Assert.AreEqual("Ten boxes, please.", Message.Body)
+    End Sub
+
+    ' A single-part base64 message, wrapped so that "ü" is split across two lines, marked high
+    ' priority as mail programs write it.
+    <Test>
+    Public Sub SinglePartBase64MessageIsReadWithItsPriority()
+        Dim Path = IO.Path.GetTempFileName()
+        Dim Encoded = Convert.ToBase64String(Text.Encoding.UTF8.GetBytes("Grüße, ten boxes."))
+        IO.File.WriteAllText(Path, "From: buyer@example.com" & vbCrLf & "Subject: Order " & Tag & vbCrLf & "X-Priority: 1 (Highest)" & vbCrLf &
+            "Content-Type: text/plain; charset=utf-8" & vbCrLf & "Content-Transfer-Encoding: base64" & vbCrLf & vbCrLf & Encoded.Substring(0, 4) & vbCrLf & Encoded.Substring(4) & vbCrLf)
+        Dim Message As New MimeMessage(Path)
+        Assert.AreEqual("Grüße, ten boxes.", Message.Body)
+        Assert.AreEqual(2, Message.Importance)
     End Sub
 #End Region
 

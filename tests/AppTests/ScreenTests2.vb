@@ -148,6 +148,18 @@ Public Class ScreenTests2
     End Sub
 
     <Test>
+    Public Sub ConfigAvalaraKeepsTheSyncTaxAsLineOptionWhenSavedAgain()
+        Session.Company.SetOption("Avalara", "SyncTaxAsLine", "1")
+        Dim Config As New ConfigAvalara
+        Config.User = User
+        Show(Config)
+        Config.EditButton = True
+        Config.SaveButton = True
+        Assert.AreEqual("1", App.OpenCompanyConnectionInformation(CompanyID).GetOption("Avalara", "SyncTaxAsLine"))
+        Session.Company.SetOption("Avalara", "SyncTaxAsLine", "0")
+    End Sub
+
+    <Test>
     Public Sub ConfigAddressPanelShowsAndSavesTheCountryMethods()
         Session.Company.SetOption("CustomerInfo", "AddressValidation", "US," & vbCrLf & "CA," & vbCrLf)
         Dim Panel As New ConfigAddressPanel
@@ -171,6 +183,18 @@ Public Class ScreenTests2
         Bar.DataSource = Bars.LoadSystemBar(New Guid(OrderManagementBars.GUIDDOCUMENTMGMTBAR_WORKFLOW_STATUSES))
         Assert.AreEqual(Bar.DataSource.Count, Bar.ButtonCount)
         Assert.That(Enumerable.Range(0, Bar.ButtonCount).Select(Function(I) CType(Bar.Buttons(I), ButtonBarItemControl).Caption), Has.Member(Status))
+    End Sub
+
+    <Test>
+    Public Sub ButtonBarFollowsAButtonMovedInItsBar()
+        Dim Status = "ST" & Guid.NewGuid().ToString("N").Substring(0, 6)
+        Exec(Session.Connections.ConnectionADODotNet, "INSERT INTO tbWorkFlowStatus (WorkFlowStatus, SortOrder) SELECT 'A', 1 WHERE NOT EXISTS (SELECT * FROM tbWorkFlowStatus WHERE WorkFlowStatus = 'A');" &
+                "INSERT INTO tbOrderWorkFlowStatus (GUIDOrderWorkFlowStatus, Description, WorkFlowStatus) VALUES (NEWID(), @p0, 'A'), (NEWID(), @p1, 'A')", Status, Status & "B")
+        Dim Bars = CType(Interop.NewOrderManagementBars(Session), OrderManagementBars)
+        Dim Bar = Show(New ButtonBarControl)
+        Bar.DataSource = Bars.LoadSystemBar(New Guid(OrderManagementBars.GUIDDOCUMENTMGMTBAR_WORKFLOW_STATUSES))
+        Bar.DataSource.ButtonSetIndexOf(Bar.DataSource(Bar.DataSource.Count - 1), 0)
+        Assert.AreEqual(Bar.DataSource(0).Description, CType(Bar.Buttons(0), ButtonBarItemControl).Caption)
     End Sub
 
     <Test>
@@ -228,6 +252,23 @@ Public Class ScreenTests2
         Order.Update()
         Dim Loaded = CType(Interop.NewSalesOrder3(Session, Order.GUIDOrder), SalesOrder)
         Assert.AreEqual({Second, First}, Loaded.SalesOrderDetails.Cast(Of SalesOrderDetail)().OrderBy(Function(D) D.LineNumber).Select(Function(D) D.ProductID).ToArray())
+    End Sub
+
+    <Test>
+    Public Sub OrderDetailGridKeepsACompletedLineHiddenOnRefresh()
+        Dim First = "OC" & Guid.NewGuid().ToString("N").Substring(0, 8), Second = "OD" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim Order = CType(Interop.NewSalesOrder3(Session, NewOrder(First, 1D, Second, 2D).GUIDOrder), SalesOrder)
+        Order.SalesOrderDetails.Cast(Of SalesOrderDetail)().Single(Function(D) D.ProductID = First).Completed = True
+        Dim Grid As New OrderDetailGridComInterop
+        Grid.User = User
+        Show(Grid)
+        Grid.SalesOrder = Order
+        Grid.HideCompletedDetails = True
+        Grid.RefreshData()
+        Grid.SalesOrderDetail = Order.SalesOrderDetails.Cast(Of SalesOrderDetail)().Single(Function(D) D.ProductID = Second)
+        ' the open line is the only one listed
+        Assert.IsTrue(Grid.IsFirstDetail)
+        Assert.IsTrue(Grid.IsLastDetail)
     End Sub
 
     <Test>
@@ -294,6 +335,32 @@ Public Class ScreenTests2
             Editor.ShowEditScaleWindow()
         End Using
         Assert.AreEqual("m", Child(Of WarehouseLayoutPanel)(Editor, "WorkPanel").WHLayout.ScaleUnit)
+    End Sub
+
+    <Test>
+    Public Sub ScaleEditorStaysOpenOnAClearedDistance()
+        Dim Editor As New WarehouseLayoutControl
+        Editor.Company = Session.Company
+        Show(Editor)
+        Editor.GUIDWarehouse = WarehouseWithLayout()
+        Dim Scale = Child(Of WarehouseLayoutPanel)(Editor, "WorkPanel").WHLayout.ScaleValue
+        ' OK with the distance cleared, then Cancel if the window is still open
+        Using Timer As New Timer With {.Interval = 300}
+            AddHandler Timer.Tick, Sub()
+                                       For Each Window In System.Windows.Forms.Application.OpenForms.OfType(Of ScaleEditWindow)().ToList()
+                                           If Window.Tag Is Nothing Then
+                                               Window.Tag = "OK"
+                                               Child(Of TextBox)(Window, "DistanceText").Text = ""
+                                               Child(Of Button)(Window, "OKButton").PerformClick()
+                                           Else
+                                               Child(Of Button)(Window, "CancelButtonObj").PerformClick()
+                                           End If
+                                       Next
+                                   End Sub
+            Timer.Start()
+            Editor.ShowEditScaleWindow()
+        End Using
+        Assert.AreEqual(Scale, Child(Of WarehouseLayoutPanel)(Editor, "WorkPanel").WHLayout.ScaleValue)
     End Sub
 
     <Test>
