@@ -325,9 +325,10 @@ Public Class EdiTests
         Assert.AreEqual("1", Lines.First(Function(L) L(0) = "O")(12))
     End Sub
 
-    <Test>
-    Public Sub ReceivingAdvice861IsWrittenForAnOpenIssueOfThePartnersCustomer()
-        Dim ID = "R861"
+    ' A partner that sends 861s for an issue type and status, and an open issue of that type and
+    ' status for the partner's customer (RA-<ID>, part PN-1), exported already or not. ID gets the
+    ' partner's suffix, as in AddPartner.
+    Private Function AddIssue861(ByRef ID As String, Exported As Boolean) As Guid
         AddPartner(ID, True, "C", "861")
         Dim IssueType = Guid.NewGuid(), Before = Guid.NewGuid(), Issue = Guid.NewGuid()
         For Each O In {"IssueType", "IssueStatusCodeBefore"}
@@ -335,8 +336,15 @@ Public Class EdiTests
                 ID, O, If(O = "IssueType", IssueType, Before).ToString("B").ToUpper())
         Next
         EDI.Partners_RefreshList("PartnerID")
-        Run("INSERT INTO tbIssue (GUIDIssue, IssueID, GUIDIssueType, GUIDStatusCode, DateOpened, StatusChangedDate, _BRA01, _PN) VALUES (@p0, @p1, @p2, @p3, GETDATE(), GETDATE(), @p1, 'PN-1')", Issue, "RA-" & ID, IssueType, Before)
+        Run("INSERT INTO tbIssue (GUIDIssue, IssueID, GUIDIssueType, GUIDStatusCode, DateOpened, StatusChangedDate, _BRA01, _PN, _Exported861) VALUES (@p0, @p1, @p2, @p3, GETDATE(), GETDATE(), @p1, 'PN-1', @p4)", Issue, "RA-" & ID, IssueType, Before, Exported)
         Run("INSERT INTO tbIssueXref (GUIDIssue, GUIDLink, XrefType) VALUES (@p0, @p1, 'C')", Issue, Customer)
+        Return Issue
+    End Function
+
+    <Test>
+    Public Sub ReceivingAdvice861IsWrittenForAnOpenIssueOfThePartnersCustomer()
+        Dim ID = "R861"
+        Dim Issue = AddIssue861(ID, False)
 
         RunMailBox(ID, "861")
 
@@ -349,15 +357,7 @@ Public Class EdiTests
     <Test>
     Public Sub ReceivingAdvice861IsResubmittedByNumberAfterItsExport()
         Dim ID = "S861"
-        AddPartner(ID, True, "C", "861")
-        Dim IssueType = Guid.NewGuid(), Before = Guid.NewGuid(), Issue = Guid.NewGuid()
-        For Each O In {"IssueType", "IssueStatusCodeBefore"}
-            Run("INSERT INTO tbEDIPartnerTransactionOption (GUIDPartnerTransactionOption, GUIDPartnerTransaction, OptionLabel, OptionValue) SELECT NEWID(), t.GUIDPartnerTransaction, @p1, @p2 FROM tbEDIPartnerTransaction t INNER JOIN tbEDIPartner p ON p.GUIDPartner=t.GUIDPartner WHERE p.PartnerID=@p0",
-                ID, O, If(O = "IssueType", IssueType, Before).ToString("B").ToUpper())
-        Next
-        EDI.Partners_RefreshList("PartnerID")
-        Run("INSERT INTO tbIssue (GUIDIssue, IssueID, GUIDIssueType, GUIDStatusCode, DateOpened, StatusChangedDate, _BRA01, _PN, _Exported861) VALUES (@p0, @p1, @p2, @p3, GETDATE(), GETDATE(), @p1, 'PN-1', 1)", Issue, "RA-" & ID, IssueType, Before)
-        Run("INSERT INTO tbIssueXref (GUIDIssue, GUIDLink, XrefType) VALUES (@p0, @p1, 'C')", Issue, Customer)
+        AddIssue861(ID, True)
 
         Dim Box = EDIShared.MailBoxList(User, "861")(ID & "861")
         Box.ResubmitFrom = "RA-" & ID
