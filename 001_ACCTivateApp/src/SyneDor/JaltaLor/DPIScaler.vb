@@ -130,9 +130,9 @@ Namespace ACCTivateApp.ACCTivate
                 ' 0.
                 If ThisControl.FixedPanel = FixedPanel.Panel2 Then
                     Dim Value As Integer = If(ThisControl.Orientation = Orientation.Vertical, ThisControl.Width, ThisControl.Height)
-                    ThisControl.SplitterDistance = Math.Max(Value - Scale(G, (Value - ThisControl.SplitterDistance), Vertical), 0)
+                    ThisControl.SplitterDistance = Math.Max(Value - Scale(G, (Value - ThisControl.SplitterDistance), Not Vertical), 0)
                 Else
-                    ThisControl.SplitterDistance = Scale(G, ThisControl.SplitterDistance, Vertical)
+                    ThisControl.SplitterDistance = Scale(G, ThisControl.SplitterDistance, Not Vertical)
                 End If
             End If
         End Sub
