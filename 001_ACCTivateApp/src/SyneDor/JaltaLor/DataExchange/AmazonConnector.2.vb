@@ -454,9 +454,9 @@ Partial Public Class AmazonConnector
           If Session.Company.CountryEdition <> "US" OrElse ExportQuantity Then
             Xml.WriteStartElement("Quantity")
             Xml.WriteValue(CStr(CInt(Quantity)))
+            Xml.WriteEndElement()
             Xml.WriteStartElement("FulfillmentLatency")
             Xml.WriteValue(Common.CInt2(Row("FulfillmentLatency"), 0))
-            Xml.WriteEndElement()
             Xml.WriteEndElement()
           Else
             Xml.WriteStartElement("Available")
@@ -660,11 +660,12 @@ Partial Public Class AmazonConnector
       Dim EncodedValue As New List(Of Byte)
       Dim Bytes As Byte() = Encoding.UTF8.GetBytes(Value)
       For Each B As Byte In Bytes
-        ' Keeps ASCII letters, digits, '-', '_' and '~'. Every other byte of the UTF-8 form,
-        ' including space and '.', becomes %XX in uppercase hex: "a b" becomes "a%20b" and "é"
+        ' Keeps ASCII letters, digits, '-', '_', '.' and '~'. Every other byte of the UTF-8 form,
+        ' including space, becomes %XX in uppercase hex: "a b" becomes "a%20b" and "é"
         ' becomes "%C3%A9".
         If (B >= 97 AndAlso B <= 122) OrElse (B >= 65 AndAlso B <= 90) Then 'English lower case or upper case characters
         ElseIf (B >= 48 AndAlso B <= 57) Then 'Digits
+        ElseIf B = 46 Then '.
         ElseIf B = 45 OrElse B = 95 OrElse B = 126 Then '-, _ or ~ 
         Else
           Dim H As String = Hex(B)
@@ -687,7 +688,7 @@ Partial Public Class AmazonConnector
 
       Public Function Compare(x As Parameter, y As Parameter) As Integer Implements _
         IComparer(Of Parameter).Compare
-        Return String.Compare(x.Name, y.Name)
+        Return String.Compare(x.Name, y.Name, StringComparison.Ordinal)
       End Function
     End Class
   End Class
@@ -733,8 +734,8 @@ Partial Public Class AmazonConnector
   End Function
 
   Private Shared Function GenerateSignature(Key As String, StringToSign As String) As String
-    ' The key must be Base64 text, or Convert.FromBase64String throws.
-    Return Convert.ToBase64String(ComputeHmacSHA256(Convert.FromBase64String(Key),
+    ' The key is used as its UTF-8 bytes.
+    Return Convert.ToBase64String(ComputeHmacSHA256(Encoding.UTF8.GetBytes(Key),
                                                     Encoding.ASCII.GetBytes(StringToSign)))
   End Function
 
@@ -746,7 +747,7 @@ Partial Public Class AmazonConnector
 
     ' The "u" pattern separates date and time with a space; replacing it with 'T' gives the ISO
     ' 8601 form.
-    Parameters.SetValue("Timestamp", Common.FormatDate(Now, "u", Globalization.CultureInfo.InvariantCulture).Replace(" "c, "T"c))
+    Parameters.SetValue("Timestamp", Common.FormatDate(Date.UtcNow, "u", Globalization.CultureInfo.InvariantCulture).Replace(" "c, "T"c))
     Parameters.SetValue("SignatureMethod", "HmacSHA256")
     Parameters.SetValue("SignatureVersion", "2")
     Parameters.SetValue("Version", "2011-01-01")
