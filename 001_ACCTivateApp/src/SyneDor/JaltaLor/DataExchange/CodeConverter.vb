@@ -55,8 +55,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
     End Sub
 
     Public Sub AddTemplate(TemplateID As String, GUIDTemplate As Guid, ByVal CodeConversionTable As DataTable)
-      ' The shown AddIDs returns True in both branches, so rows are appended even for a known
-      ' template. Adding one twice leaves duplicate rows, and lookups take the first match.
+      ' AddIDs returns False for a known template, so its rows are appended only once.
       If (AddIDs(TemplateID, GUIDTemplate)) Then
         LoadConversions(CodeConversionTable)
       End If
@@ -71,12 +70,12 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
         m_GUIDTemplates.Add(LCase(TemplateID), GUIDTemplate)
         Return True
       Else
-        Return True
+        Return False
       End If
     End Function
 
     Protected Function AddIDs(ByVal Row As DataRow) As Boolean
-      AddIDs(Row("TemplateID"), If(Row("GUIDTemplate") Is Nothing, New Guid(), Row("GUIDTemplate")))
+      AddIDs(Row("TemplateID"), If(IsDBNull(Row("GUIDTemplate")), New Guid(), Row("GUIDTemplate")))
     End Function
 
     Private Sub LoadConversions(ByVal Conversions As DataTable)
