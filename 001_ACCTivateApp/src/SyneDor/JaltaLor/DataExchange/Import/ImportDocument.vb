@@ -332,6 +332,7 @@ Public Class ImportDocument
             ' Longer messages are cut, so a 300-character message keeps its first 250 characters.
             ErrorsRs.Fields("Error").Value = Microsoft.VisualBasic.Left(ErrorMsg, 250)
             ErrorsRs.Update()
+            ErrorsRs.Close()
 
             Return GUID
 
@@ -749,8 +750,8 @@ Public Class ImportDocument
 
         Dim LogCount As Integer = Log.Errors.Count
 
-        ' A really cheap way of getting a new log quick
-        Log.Clear()
+        ' Only warnings logged after this point belong to this field
+        Dim WarningCount As Integer = Log.Warnings.Count
 
         ' Set the warnings (truncation) string to nothing
         Warnings = ""
@@ -764,6 +765,8 @@ Public Class ImportDocument
         ' Collect the warnings
         Dim Warning As Data.DataRowView
         For Each Warning In Log.Warnings
+            WarningCount -= 1
+            If WarningCount >= 0 Then Continue For
             ' One message box is shown per warning, blocking until it is dismissed.
             If PromptToTruncate Then MsgBox(DisplayName & ": " & Warning("Note"))
             ' Warnings are joined with CR LF.
