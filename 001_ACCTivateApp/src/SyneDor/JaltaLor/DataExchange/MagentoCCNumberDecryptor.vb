@@ -49,7 +49,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
       ElseIf (UBound(Parts) = 3) Then
         ' Key and IV are ASCII text, and their lengths set KeySize and BlockSize. Each must be 16,
         ' 24 or 32 characters for Rijndael.
-        Dim Key() As Byte = Encoding.ASCII.GetBytes(EncryptionKey)
+        Dim Key() As Byte = Encoding.ASCII.GetBytes(If(m_EncryptionKey, EncryptionKey))
         Dim Vector() As Byte = Encoding.ASCII.GetBytes(Parts(2))
         Dim Buffer() As Byte = Convert.FromBase64String(Parts(3))
 
