@@ -156,9 +156,9 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
 
 									Url1 = $"{Url}{If(Right(Url, 1) <> "/", "/", "")}rest/V1/shipment/track"
 									Response = m_XmlRpc.PostRequestReturnString(Url1, Body.ToString, m_State, $"export-shipments-add-tracking-number-{TrackingNumberLine}", "application/json", AdditionalHeaders, Username, Password, False, 0)
-									Parser = New JsonParser(Response)
-									CheckForErrors(Parser)
-									m_State.WriteFile($"export-shipments-add-tracking-number-{TrackingNumberLine}.xml", Parser.PrettyPrint)
+									Dim ReplyParser As JsonParser = New JsonParser(Response)
+									CheckForErrors(ReplyParser)
+									m_State.WriteFile($"export-shipments-add-tracking-number-{TrackingNumberLine}.xml", ReplyParser.PrettyPrint)
 									TrackingNumberLine = TrackingNumberLine + 1
 								End If
 							Else
@@ -199,18 +199,18 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
 
 								Url1 = $"{Url}{If(Right(Url, 1) <> "/", "/", "")}rest/V1/order/{ShipmentID}/ship"
 								Response = m_XmlRpc.PostRequestReturnString(Url1, Body.ToString, m_State, $"export-shipments-create-shipment-{PackageLine}", "application/json", AdditionalHeaders, Username, Password, True, 0)
-								Parser = New JsonParser(Response)
+								Dim ReplyParser As JsonParser = New JsonParser(Response)
 								' Errors here are logged rather than thrown, so the remaining
 								' packages and orders still run.
-								Dim HasErrors As Boolean = CheckForErrors(Parser, False)
+								Dim HasErrors As Boolean = CheckForErrors(ReplyParser, False)
 
-								m_State.WriteFile($"export-shipments-create-shipment-{PackageLine}.xml", Parser.PrettyPrint)
+								m_State.WriteFile($"export-shipments-create-shipment-{PackageLine}.xml", ReplyParser.PrettyPrint)
 								PackageLine = PackageLine + 1
 								If Not HasErrors Then
 									' The response root is the new shipment's id. Saving it lets a
 									' later run match the package by entity_id and add only
 									' tracks.
-									WebPackageID = Parser.GetValue("/root")
+									WebPackageID = ReplyParser.GetValue("/root")
 									If WebPackageID <> "" Then
 										'Update the tracking number package with the WebPackageID.
 										SetWebPackageID(GUIDShipmentPack, WebPackageID)
