@@ -213,13 +213,13 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
 
         ' IndexList works as a mixed-radix counter with the rightmost position moving fastest. The
         ' result is returned once every position has rolled over. Each position runs from 0 up to
-        ' its CountList value, and GetGrandchild returns Nothing past the end.
+        ' one below its CountList value, so GetGrandchild always finds a member.
         Dim Position As Integer = CountList.Count - 1
         Do
           If (Position < 0) Then
             Return New LogicalOperator(TopOp, Groups)
           End If
-          If (IndexList(Position) < CountList(Position)) Then
+          If (IndexList(Position) + 1 < CountList(Position)) Then
             IndexList(Position) += 1
             Exit Do
           Else
