@@ -200,6 +200,8 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
             Me.CodeConversionTable = ds.Tables("tbImportCodeConversion")
             Me.SkuTable = ds.Tables("tbImportSku")
             Me.ImpExpFileTypeTable = ds.Tables("tbImpExpFileType")
+            Me.m_ConversionsByFromValue = Nothing
+            Me.m_CodeConversionsByWebID = Nothing
             Me.BuildViews()
         End Sub
 
@@ -753,6 +755,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
             Me.ImportSourceFieldsTable.AcceptChanges()
             Me.ImportMapTable.AcceptChanges()
             Me.ImportConversionTable.AcceptChanges()
+            Me.TableMapTable.AcceptChanges()
         End Sub
 
         Private Sub Update(ByVal Session As ACCTivateAppInterfaces.ISession) Implements IShoppingCartTemplate.Update
