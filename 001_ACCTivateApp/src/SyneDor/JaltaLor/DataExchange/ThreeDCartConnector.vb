@@ -166,12 +166,11 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
             Do
 
                 ' startNum is 1-based, so page 1 starts at 1 and page 3 at (3 - 1) * 100 + 1 =
-                ' 201. A missing date is sent as an empty element. In a custom format "/" is the
-                ' culture's date separator, so a culture using "." yields 03.15.2024 instead of
-                ' 03/15/2024.
+                ' 201. A missing date is sent as an empty element. Dates are formatted with the
+                ' invariant culture, so the separator is always "/", e.g. 03/15/2024.
                 Dim PostBody As String = _
                 "<?xml version=""1.0"" encoding=""utf-8""?>" & _
-                "<soap:Envelope xmlns:xsi=""http://www.w3.org/2001/XMLSchema-instance"" xmlns:xsd=""http://www.w3.org/2001/XMLSchema"" xmlns:soap=""http://schemas.xmlsoap.org/soap/envelope/""><soap:Body><getOrder xmlns=""http://3dcart.com/""><storeUrl>" & HtmlEncode(StoreURL) & "</storeUrl><userKey>" & HtmlEncode(m_State.Template.Password) & "</userKey><batchSize>" & 100 & "</batchSize><startNum>" & (PageNumber - 1) * 100 + 1 & "</startNum><startFrom>true</startFrom><dateFrom>" & If(StartOrderDate.HasValue, StartOrderDate.Value.ToString("MM/dd/yyyy"), "") & "</dateFrom><dateTo>" & If(EndOrderDate.HasValue, EndOrderDate.Value.ToString("MM/dd/yyyy"), "") & "</dateTo><callBackURL></callBackURL></getOrder></soap:Body></soap:Envelope>"
+                "<soap:Envelope xmlns:xsi=""http://www.w3.org/2001/XMLSchema-instance"" xmlns:xsd=""http://www.w3.org/2001/XMLSchema"" xmlns:soap=""http://schemas.xmlsoap.org/soap/envelope/""><soap:Body><getOrder xmlns=""http://3dcart.com/""><storeUrl>" & HtmlEncode(StoreURL) & "</storeUrl><userKey>" & HtmlEncode(m_State.Template.Password) & "</userKey><batchSize>" & 100 & "</batchSize><startNum>" & (PageNumber - 1) * 100 + 1 & "</startNum><startFrom>true</startFrom><dateFrom>" & If(StartOrderDate.HasValue, StartOrderDate.Value.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture), "") & "</dateFrom><dateTo>" & If(EndOrderDate.HasValue, EndOrderDate.Value.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture), "") & "</dateTo><callBackURL></callBackURL></getOrder></soap:Body></soap:Envelope>"
 
                 Dim Response As String = m_XmlRpc.PostRequestReturnString( _
                 "https://api.3dcart.com/cart.asmx", _
@@ -266,11 +265,11 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
             For Each dr As DataRow In TrackingNumbers.Orders.Rows
 
                 ' Appending "" turns a DBNull tracking number into an empty string. A null
-                ' ShipmentDate sends an empty element, and the date format has the same culture
-                ' separator rule as the order query.
+                ' ShipmentDate sends an empty element, and the date is formatted with the
+                ' invariant culture as in the order query.
                 Dim PostBody As String = _
                 "<?xml version=""1.0"" encoding=""utf-8""?>" & _
-                "<soap:Envelope xmlns:xsi=""http://www.w3.org/2001/XMLSchema-instance"" xmlns:xsd=""http://www.w3.org/2001/XMLSchema"" xmlns:soap=""http://schemas.xmlsoap.org/soap/envelope/""><soap:Body><updateOrderShipment xmlns=""http://3dcart.com/""><storeUrl>" & HtmlEncode(StoreURL) & "</storeUrl><userKey>" & HtmlEncode(m_State.Template.Password) & "</userKey><invoiceNum>" & HtmlEncode(dr("WebOrderNumber")) & "</invoiceNum><shipmentID></shipmentID><tracking>" & HtmlEncode(dr("TrackingNumber") & "") & "</tracking><shipmentDate>" & If(Not IsDBNull(dr("ShipmentDate")), HtmlEncode(CDate(dr("ShipmentDate")).ToString("MM/dd/yyyy")), "") & "</shipmentDate><callBackURL></callBackURL></updateOrderShipment></soap:Body></soap:Envelope>"
+                "<soap:Envelope xmlns:xsi=""http://www.w3.org/2001/XMLSchema-instance"" xmlns:xsd=""http://www.w3.org/2001/XMLSchema"" xmlns:soap=""http://schemas.xmlsoap.org/soap/envelope/""><soap:Body><updateOrderShipment xmlns=""http://3dcart.com/""><storeUrl>" & HtmlEncode(StoreURL) & "</storeUrl><userKey>" & HtmlEncode(m_State.Template.Password) & "</userKey><invoiceNum>" & HtmlEncode(dr("WebOrderNumber")) & "</invoiceNum><shipmentID></shipmentID><tracking>" & HtmlEncode(dr("TrackingNumber") & "") & "</tracking><shipmentDate>" & If(Not IsDBNull(dr("ShipmentDate")), HtmlEncode(CDate(dr("ShipmentDate")).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture)), "") & "</shipmentDate><callBackURL></callBackURL></updateOrderShipment></soap:Body></soap:Envelope>"
 
                 Dim Response As String = m_XmlRpc.PostRequestReturnString( _
                 "https://api.3dcart.com/cart.asmx", _
