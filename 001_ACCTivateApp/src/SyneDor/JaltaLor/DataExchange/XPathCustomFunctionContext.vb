@@ -239,7 +239,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
                 ArgType = GetXPathType(Args(i).GetType)
                 ParamType = Me.m_ArgTypes(i)
 
-                If ArgType = ParamType Then
+                If ArgType = ParamType AndAlso Not TypeOf (Args(i)) Is XPathNavigator Then
                     'Do nothing
                 ElseIf ArgType = XPathResultType.String AndAlso TypeOf (Args(i)) Is XPathNavigator Then 'If string and navigator, Value it
                     If ParamType <> XPathResultType.String Then
@@ -259,6 +259,8 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
                         Case XPathResultType.Boolean
                             ' A node set is true when it holds at least one node.
                             Args(i) = NodesetIterator.Count > 0
+                        Case XPathResultType.Number
+                            Args(i) = CDbl2(If(NodesetIterator.MoveNext, NodesetIterator.Current.Value, ""))
                     End Select
                 ElseIf ParamType = XPathResultType.String Then 'Converting to string
                     Args(i) = CStr2(Args(i))
@@ -280,8 +282,8 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
                 End If
             Next
 
-            ' XPath numbers arrive as Double. Integer and Long parameters need explicit narrowing,
-            ' or Invoke would reject the argument type.
+            ' XPath numbers arrive as Double. Integer, Long, Single and Decimal parameters need
+            ' explicit narrowing, or Invoke would reject the argument type.
             For j As Integer = 0 To Args.Length - 1
                 Dim ArgObj As Object = Args(j)
                 Dim ParamObj As Type = If(j <= pi.GetUpperBound(0), pi(j).ParameterType, Nothing)
@@ -290,6 +292,10 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
                     If (TypeOf (ArgObj) Is Double OrElse TypeOf (ArgObj) Is String) Then Args(j) = CInt2(ArgObj)
                 ElseIf (ParamObj Is GetType(Long)) Then
                     If (TypeOf (ArgObj) Is Double OrElse TypeOf (ArgObj) Is String) Then Args(j) = CLng2(ArgObj)
+                ElseIf (ParamObj Is GetType(Single)) Then
+                    If (TypeOf (ArgObj) Is Double) Then Args(j) = CSng(ArgObj)
+                ElseIf (ParamObj Is GetType(Decimal)) Then
+                    If (TypeOf (ArgObj) Is Double) Then Args(j) = CDec(ArgObj)
                 End If
             Next
 
