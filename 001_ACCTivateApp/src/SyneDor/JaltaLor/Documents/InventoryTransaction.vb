@@ -256,9 +256,9 @@ Namespace ACCTivateApp.ACCTivate.Documents
 			End Get
 			Set(ByVal Value As String)
 				' An unknown warehouse ID gives an empty GUID and leaves the warehouse unchanged.
-				' There is no check for existing details here.
+				' Changing it after details exist throws, as in GUIDWarehouse.
 				Dim GUIDWarehouse As String = Common.ToStringGuid(Session.Company.GetGUIDWarehouseFromWarehouseID(Value))
-				If GUIDWarehouse <> "" Then m_InvTransactionRow.GUIDWarehouse = GUIDWarehouse
+				If GUIDWarehouse <> "" Then Me.GUIDWarehouse = GUIDWarehouse
 			End Set
 		End Property
 
@@ -523,6 +523,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
 #Region "Private functions"
 		Private Sub Init(ByVal Session As Session, ByVal SessionRow As DataRow, ByVal TransactionTable As DataTable, ByVal DetailTable As DataTable, ByVal LotSerials As InventoryLotSerials)
 			m_Session = Session
+			m_MultipleBinLocations = Inventory.MultipleBinLocationsEnabled(m_Session)
 			m_InvSessionRow = New Tables.tbINVRegisterDataRow(SessionRow)
 			m_TransactionTable = TransactionTable
 			m_Transactions = New ObjectModel.ObservableCollection(Of InventoryTransaction)
