@@ -372,9 +372,9 @@ Namespace ACCTivateApp.ACCTivate.Documents
     ''' </summary>
     Protected Friend Sub Unlink()
       jb.GUIDOrder = ""
-      For Each SalesOrderDetailLot As SalesOrderDetailLot In SalesOrderDetailLots
-        SalesOrderDetailLot.Delete()
-      Next
+      While SalesOrderDetailLots.Count > 0
+        SalesOrderDetailLots(SalesOrderDetailLots.Count - 1).Delete()
+      End While
       For Each SubSalesOrderDetail As SalesOrderDetail In Subcomponents
         SubSalesOrderDetail.Unlink()
       Next
@@ -2821,7 +2821,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
             GUIDTaxCode = DefaultTaxCodeForLine(ProductRow)
           Case Else
             ' Type '*' falls through without a log entry or exception.
-            If LineType <> "*" Then
+            If _NewLineType <> "*" Then
               Dim ErrorMessage As String = "Unexpected/Invalid LineType while setting new product (SetNewProduct)."
               ErrorLog.MsgLog(SalesOrder.Session.User, ErrorMessage, Nothing, "")
               If ProductPKIsGUID Then
