@@ -145,7 +145,7 @@ Namespace ACCTivateApp.ACCTivate.EDI
 					Loop
 					Return True
 				Else
-					RaiseLogEvent("success", DataExchange.Log.EntryType.ErrorNote)
+					RaiseLogEvent("failure", DataExchange.Log.EntryType.ErrorNote)
 					RaiseLogEvent("Could not find directory: " & .MailBoxPath.QuotedText("""", False, False) & ".", DataExchange.Log.EntryType.ErrorNote)
 					Return False
 				End If
@@ -189,14 +189,14 @@ Namespace ACCTivateApp.ACCTivate.EDI
 					' rather than failing.
 					Select Case currentLines(0)
 						Case "H"
-							If currentLines(1).IsNotEqual("850", True) Then
+							If currentLines.GetUpperBound(0) < Hdr.MIN_NUM_COLUMNS Then
+								RaiseLogEvent("{0} in header record at line number {1}.".FormatWith("Data contains too few columns", m_Totals.LineNumber), DataExchange.Log.EntryType.WarningNote)
+								orderExists = False
+							ElseIf currentLines(1).IsNotEqual("850", True) Then
 								RaiseLogEvent("Non-matching transaction type ({0}) found at line number {1}.".FormatWith(currentLines(1).Trim, m_Totals.LineNumber), DataExchange.Log.EntryType.WarningNote)
 								' A rejected header does not drop the order already being built;
 								' it is still written at the next valid header or at end of file.
 								' Detail lines until then are logged as outside an order.
-								orderExists = False
-							ElseIf currentLines.GetUpperBound(0) < Hdr.MIN_NUM_COLUMNS Then
-								RaiseLogEvent("{0} in header record at line number {1}.".FormatWith("Data contains too few columns", m_Totals.LineNumber), DataExchange.Log.EntryType.WarningNote)
 								orderExists = False
 							ElseIf m_Totals.Box.PartnerID.IsNotEqual(currentLines(Hdr.AccountingID).Trim, True) Then
 								RaiseLogEvent("Non-matching Partner ({0}) found at line number {1}.".FormatWith(currentLines(Hdr.AccountingID).Trim, m_Totals.LineNumber), DataExchange.Log.EntryType.WarningNote)
@@ -673,7 +673,8 @@ Namespace ACCTivateApp.ACCTivate.EDI
 				result.POLineAllowanceAmount = CDec(Cols(Det.ItemAllowanceAmount))
 				' Price and quantity must already be set above. For example, allowance 5, price 10
 				' and quantity 2 give 5*100/(10*2) = 25 percent.
-				result.LineDiscountPct = (result.POLineAllowanceAmount * 100) / (CDec2(result.Price, 1) * CDec2(result.QtyOrdered, 1))
+				Dim lineExtension As Decimal = CDec2(result.Price, 1) * CDec2(result.QtyOrdered, 1)
+				If lineExtension <> 0 Then result.LineDiscountPct = (result.POLineAllowanceAmount * 100) / lineExtension
 			End If
 			If Item(Cols, Det.ItemAllowancePercent).IsNotEmpty Then
 				result.POLineAllowancePercent = CDec(Cols(Det.ItemAllowancePercent))
