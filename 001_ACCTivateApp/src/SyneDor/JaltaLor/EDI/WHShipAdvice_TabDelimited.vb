@@ -132,6 +132,7 @@ Namespace ACCTivateApp.ACCTivate.EDI
         ''' collected at a time in a process.
         ''' </summary>
         Private Shared m_Details As List(Of Details945)
+        Private Shared m_OrderShipments As New Dictionary(Of String, tbShipmentDataRow)(StringComparer.InvariantCultureIgnoreCase)
         Private Shared m_DebugMode As Boolean = False
 
         Private Shared m_ShipmentCount As Integer = 0
@@ -219,6 +220,7 @@ Namespace ACCTivateApp.ACCTivate.EDI
                     m_ShipmentPackCount = 0
                     m_ShipmentItemCount = 0
                     m_Details = New List(Of Details945)
+                    m_OrderShipments.Clear()
 
                     Dim Message As String = ""
                     Dim blnResult As Boolean = False
@@ -735,9 +737,9 @@ Namespace ACCTivateApp.ACCTivate.EDI
                                         ' compares against that running total, not against the
                                         ' single row.
                                         If FoundItem.LotDictionary.ContainsKey(strLotNumber) Then
-                                            FoundItem.LotDictionary(strLotNumber) += dblQuantity
+                                            FoundItem.LotDictionary(strLotNumber) += dblQuantity - QtyOver
                                         Else
-                                            FoundItem.LotDictionary.Add(strLotNumber, dblQuantity)
+                                            FoundItem.LotDictionary.Add(strLotNumber, dblQuantity - QtyOver)
                                         End If
 
                                         'Double-check that warehouse has enough lots to cover original file.
@@ -765,7 +767,7 @@ Namespace ACCTivateApp.ACCTivate.EDI
                     'Tally up the pack.
                     With Pack
                         .QtyShipped = CDec2(.QtyShipped) + CDec2(m_ShipmentItem.Item(m_ShipmentItem.Count - 1).QtyShipped)
-                        .Weight = CDec2(.Weight) + CDec2(Data(ItemColumn.Weight))
+                        If JustCreated Then .Weight = CDec2(.Weight) + CDec2(Data(ItemColumn.Weight))
                         .WeightUnit = Data(ItemColumn.UOM).IfEmpty(FoundItem.Unit)
                         .OuterPack = CDec2(.OuterPack) + FoundItem.OuterPackQty
                         .InnerPack = CDec2(.InnerPack) + FoundItem.InnerPackQty
@@ -816,7 +818,7 @@ Namespace ACCTivateApp.ACCTivate.EDI
             Catch ex As Exception
                 Message = ex.Message
             End Try
-            Return True
+            Return False
         End Function
 #End Region
 
@@ -902,6 +904,7 @@ Namespace ACCTivateApp.ACCTivate.EDI
                         If dtDetails Is Nothing Then Return False
 
                         m_MatchValue = m_Order.GUIDOrder.UnWrap()
+                        m_OrderShipments(m_Order.GUIDOrder.UnWrap()) = m_Shipment
                         ' Order details are loaded once per order for the whole file. A second
                         ' shipment for the same order reuses the same Details945 entries, so
                         ' QtyShipped, WasShipped and the lot totals accumulate across shipments.
@@ -1106,14 +1109,15 @@ Namespace ACCTivateApp.ACCTivate.EDI
                         'Don't do anything.
                     Else
                         Dim SO As New Documents.SalesOrder(Session, OrderGUID, True)
+                        Dim OrderShipment As tbShipmentDataRow = m_OrderShipments(OrderGUID)
                         With SO
                             .GUIDOrderWorkFlowStatus = OrderStatusGUID
                             .WorkFlowStatusChangedBy = UserName
                             .WorkFlowStatusDate = TodayDate
-                            .DeliveryDate = m_Shipment.ShipmentDate
-                            .LastShipmentDate = m_Shipment.ShipmentDate
+                            .DeliveryDate = OrderShipment.ShipmentDate
+                            .LastShipmentDate = OrderShipment.ShipmentDate
 
-                            .SchedShippingCharge = CDec2(m_Shipment.ShippingCharge)
+                            .SchedShippingCharge = CDec2(OrderShipment.ShippingCharge)
                         End With
 
                         Dim UpdParentGUIDs As New HashSet(Of String)
