@@ -1,5 +1,6 @@
 Imports System
 Imports System.Globalization
+Imports System.Text
 
 Namespace ACCTivateApp.ACCTivate
 	Public Class GraphQL
@@ -13,7 +14,7 @@ Namespace ACCTivateApp.ACCTivate
 			End If
 
 			If TypeOf Value Is String Then
-				Return """" & Strings.Replace(Strings.Replace(CStr(Value), "\", "\\"), """", "\""") & """"
+				Return """" & EscapeControlChars(Strings.Replace(Strings.Replace(CStr(Value), "\", "\\"), """", "\""")) & """"
 			End If
 			If TypeOf Value Is Integer Then
 				Return CInt(Value).ToString(CultureInfo.InvariantCulture)
@@ -35,6 +36,18 @@ Namespace ACCTivateApp.ACCTivate
 			End If
 			' Any other type, including Date and Guid, throws.
 			Throw New NotImplementedException("Converting value of type " & Value.GetType().Name & " to GraphQL is not implemented.")
+		End Function
+
+		Private Shared Function EscapeControlChars(Text As String) As String
+			Dim Builder As New StringBuilder(Text.Length)
+			For Each C As Char In Text
+				If AscW(C) < &H20 Then
+					Builder.Append("\u").Append(AscW(C).ToString("x4", CultureInfo.InvariantCulture))
+				Else
+					Builder.Append(C)
+				End If
+			Next
+			Return Builder.ToString()
 		End Function
 	End Class
 End Namespace
