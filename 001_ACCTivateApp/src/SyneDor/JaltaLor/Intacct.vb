@@ -131,7 +131,7 @@ Partial Public Class Intacct
 			ProductID = dr.GetString(1)
 			Description = dr.GetString(2)
 			SalesUnit = dr.GetString(3)
-			SalesGUIDTaxCode = CType(dr.GetValue(4), Guid?)
+			SalesGUIDTaxCode = If(dr.IsDBNull(4), Nothing, CType(dr.GetGuid(4), Guid?))
 		End Using
 		Return True
 	End Function
@@ -156,6 +156,7 @@ Partial Public Class Intacct
 		' Remove the old items
 		Dim cmd = New SqlClient.SqlCommand("DELETE FROM tbProduct DELETE FROM tbProductType", m_cn, Transaction)
 		cmd.ExecuteNonQuery()
+		m_ProductTypeDict = Nothing
 
 		' Get the new defaults
 		Dim objProductClass As Guid
@@ -446,7 +447,7 @@ Partial Public Class Intacct
 		For Each objPayment In m_objPaymentList
 			Dim dr = dt.NewRow()
 			With objPayment
-				dr("GUIDCustomer") = GetGUIDCustomer(.customerid)
+				dr("GUIDCustomer") = If(CType(GetGUIDCustomer(.customerid), Object), DBNull.Value)
 				dr("TxnID") = .key
 				dr("TotalAmount") = CDec(.paymentamount)
 				dr("TxnDate") = ToDate(.datereceived)
