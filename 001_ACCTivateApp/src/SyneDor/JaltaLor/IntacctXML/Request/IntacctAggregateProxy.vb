@@ -1822,7 +1822,7 @@ Namespace ACCTivateApp.ACCTivate.IntacctXML.Request
 
         Private stateField As String
 
-        Private timesheetitemsField()() As timesheetitem
+        Private timesheetitemsField() As timesheetitem
 
         Public Sub New()
             MyBase.New()
@@ -1865,11 +1865,11 @@ Namespace ACCTivateApp.ACCTivate.IntacctXML.Request
         End Property
 
         <System.Xml.Serialization.XmlArrayItemAttribute("timesheetitem", GetType(timesheetitem), IsNullable:=False)> _
-        Public Property timesheetitems() As timesheetitem()()
+        Public Property timesheetitems() As timesheetitem()
             Get
                 Return Me.timesheetitemsField
             End Get
-            Set(value As timesheetitem()())
+            Set(value As timesheetitem())
                 Me.timesheetitemsField = value
             End Set
         End Property
