@@ -85,7 +85,7 @@ Public Class create_project
 
     Private statusField As String
 
-    Private projectresourcesField As projectresource()()
+    Private projectresourcesField As projectresource()
 
     Private customfieldsField() As customfield
 
@@ -361,11 +361,11 @@ Public Class create_project
     End Property
 
     <System.Xml.Serialization.XmlArrayItemAttribute("projectresource", GetType(projectresource), IsNullable:=False)> _
-    Public Property projectresources() As projectresource()()
+    Public Property projectresources() As projectresource()
         Get
             Return Me.projectresourcesField
         End Get
-        Set(value As projectresource()())
+        Set(value As projectresource())
             Me.projectresourcesField = value
         End Set
     End Property
@@ -456,7 +456,7 @@ Public Class update_project
 
     Private statusField As String
 
-    Private projectresourcesField As projectresource()()
+    Private projectresourcesField As projectresource()
 
     Private customfieldsField() As customfield
 
@@ -741,11 +741,11 @@ Public Class update_project
     End Property
 
     <System.Xml.Serialization.XmlArrayItemAttribute("projectresource", GetType(projectresource), IsNullable:=False)> _
-    Public Property projectresources() As projectresource()()
+    Public Property projectresources() As projectresource()
         Get
             Return Me.projectresourcesField
         End Get
-        Set(value As projectresource()())
+        Set(value As projectresource())
             Me.projectresourcesField = value
         End Set
     End Property
