@@ -1177,9 +1177,9 @@ Namespace ACCTivateApp.ACCTivate.IntacctXML.Response
 
         Private visibility_typeField As String
 
-        Private restricted_locsField As String()()
+        Private restricted_locsField As String()
 
-        Private restricted_deptsField As String()()
+        Private restricted_deptsField As String()
 
         '''<remarks/>
         Public Property visibility_type() As String
@@ -1193,22 +1193,22 @@ Namespace ACCTivateApp.ACCTivate.IntacctXML.Response
 
         '''<remarks/>
         <System.Xml.Serialization.XmlArrayItemAttribute("locationid", GetType(String), IsNullable:=False)> _
-        Public Property restricted_locs() As String()()
+        Public Property restricted_locs() As String()
             Get
                 Return Me.restricted_locsField
             End Get
-            Set(ByVal value As String()())
+            Set(ByVal value As String())
                 Me.restricted_locsField = value
             End Set
         End Property
 
         '''<remarks/>
         <System.Xml.Serialization.XmlArrayItemAttribute("departmentid", GetType(String), IsNullable:=False)> _
-        Public Property restricted_depts() As String()()
+        Public Property restricted_depts() As String()
             Get
                 Return Me.restricted_deptsField
             End Get
-            Set(ByVal value As String()())
+            Set(ByVal value As String())
                 Me.restricted_deptsField = value
             End Set
         End Property
