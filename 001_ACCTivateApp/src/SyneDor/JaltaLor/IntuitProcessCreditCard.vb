@@ -157,8 +157,8 @@ Public Class IntuitProcessCreditCard
     End Function
 
     Public Function GetChargeResponse() As ICreditCardChargeResponse Implements IProcessCreditCard.GetChargeResponse
-        ' A charge counts as a success on any 2xx status. Authorize, capture and void accept only
-        ' 200.
+        ' A charge or authorization counts as a success on any 2xx status. Capture and void accept
+        ' only 200.
         Dim Resp As New IntuitCreditCardChargeResponse() With {.Success = (_State.LastHttpStatus >= 200 AndAlso _State.LastHttpStatus <= 299)}
         With Resp
             .StatusCode = If(.Success, "0", "10500")
@@ -189,6 +189,8 @@ Public Class IntuitProcessCreditCard
                     Case Else
                         .StatusMessage = "Status OK"
                 End Select
+                .StatusCode = If(.Success, "0", If(Status = "DECLINED", "10401", "10500"))
+                .StatusSeverity = If(.Success, "Info", "Error")
                 .PaymentGroupingCode = Parser.GetValue("/root/context/paymentGroupingCode")
                 ' A missing or non-numeric stamp leaves TxnAuthStamp at 0.
                 Integer.TryParse(Parser.GetValue("/root/context/txnAuthorizationStamp"), .TxnAuthStamp)
@@ -223,7 +225,7 @@ Public Class IntuitProcessCreditCard
 
     Public Function GetAuthorizeResponse() As ICreditCardAuthorizeResponse Implements IProcessCreditCard.GetAuthorizeResponse
         ' Authorize does not read created or context fields, unlike the charge response.
-        Dim Resp As New IntuitCreditCardAuthorizeResponse() With {.Success = (_State.LastHttpStatus = 200)}
+        Dim Resp As New IntuitCreditCardAuthorizeResponse() With {.Success = (_State.LastHttpStatus >= 200 AndAlso _State.LastHttpStatus <= 299)}
         With Resp
             .StatusCode = If(.Success, "0", "10500")
             .StatusSeverity = If(.Success, "Info", "Error")
