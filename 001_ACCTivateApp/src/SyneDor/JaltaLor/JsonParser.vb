@@ -96,8 +96,13 @@ Namespace ACCTivateApp.ACCTivate
 						If Out.Length > 1 Then
 							Out.Append(",")
 						End If
-						' Keys are converted with ToJson too, so only String keys come out quoted.
-						Out.Append(ToJson(Key))
+						' Keys are converted with ToJson too, and any result that is not already a
+						' JSON string is written as a quoted string.
+						Dim KeyJson As String = ToJson(Key)
+						If Not KeyJson.StartsWith("""", StringComparison.Ordinal) Then
+							KeyJson = ToJson(KeyJson)
+						End If
+						Out.Append(KeyJson)
 						Out.Append(":")
 						Out.Append(ToJson(CType(Value, IDictionary)(Key)))
 					Loop
