@@ -205,7 +205,6 @@ Namespace ACCTivateApp.ACCTivate
 					Else
 						Parent.CoordinatesMenuItem.Visible = False
 					End If
-					Parent.CoordinatesMenuItem.Visible = False
 					Parent.AboveLengthSeparator.Visible = True
 				Else
 					Parent.LengthMenuItem.Text = ""
