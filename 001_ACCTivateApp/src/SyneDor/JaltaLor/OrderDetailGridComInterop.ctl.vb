@@ -145,7 +145,7 @@ Public Class OrderDetailGridComInterop
         ' end for every message, including the ones acted on here.
         If m.Msg = &H7 Then
             OnEnter(New EventArgs())
-        ElseIf (m.Msg = &H208 _
+        ElseIf (m.Msg = &H210 _
             AndAlso (m.WParam.ToInt32 = &H201 OrElse m.WParam.ToInt32 = &H204)) Then
 
             ' A mouse message only raises Enter when focus is not already inside the control, so
