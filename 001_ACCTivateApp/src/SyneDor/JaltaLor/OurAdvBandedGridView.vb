@@ -23,6 +23,8 @@ Namespace ACCTivateApp.ACCTivate
 
     Protected m_MouseX As Integer
     Protected m_DeltaX As Integer
+    ' Set at mouse-up when a drag delta is waiting to be applied by View_ColumnWidthChanged.
+    Private m_DeltaPending As Boolean
 
     Public Sub New()
       MyBase.New()
@@ -120,11 +122,15 @@ Namespace ACCTivateApp.ACCTivate
         'the grid stops triggering the column width change when it's grows to the right of the current column.
         'So absorb the cost of the missing triggers.
         m_DeltaX = e.X - m_MouseX
+        m_DeltaPending = m_DeltaX <> 0
         m_BeginColumnSizing = False
       End If
     End Sub
 
     Protected Sub View_ColumnWidthChanged(Sender As Object, e As ColumnEventArgs) Handles MyBase.ColumnWidthChanged
+      ' Only the width change that follows a mouse drag is handled, and only once.
+      If Not m_DeltaPending Then Exit Sub
+      m_DeltaPending = False
       Dim col As BandedGridColumn = CType(e.Column, BandedGridColumn)
       Dim colnext As BandedGridColumn = CType(If(col.VisibleIndex + 1 < VisibleColumns.Count, VisibleColumns(col.VisibleIndex + 1), Nothing), BandedGridColumn)
       ' Only the next visible column in the same band gives or takes width. The last visible
@@ -164,13 +170,12 @@ Namespace ACCTivateApp.ACCTivate
       'in all grids. It'll have to be implemented twice, once in the 
       'simple grids and once in the banded grid.
 
-      xband = New XElement(XName.Get("Band"))
       'Add the default width scaler.
       'Used to convert widths from one dpi to another.
       If WidthScaler Is Nothing Then WidthScaler = Function(X) X
-      ' Every band writes its rows into the one Band element created above, so a saved layout
-      ' holds a single Band element.
+      ' Each band writes its rows into its own Band element.
       For Each band As GridBand In CType(View, BandedGridView).Bands
+        xband = New XElement(XName.Get("Band"))
         Dim bandColumns As IOrderedEnumerable(Of BandedGridColumn) = band.Columns.Cast(Of BandedGridColumn).OrderBy(Function(Column) Column.VisibleIndex)
         Dim rowIndex As Integer = 0
         Dim prevColumnWidth As Integer = 0
@@ -207,8 +212,8 @@ Namespace ACCTivateApp.ACCTivate
           xrow.Add(xcolumn)
         Next
         xband.Add(xrow)
+        xgrid.Add(xband)
       Next
-      xgrid.Add(xband)
 
       'Add the sort XML.
       xsort = New XElement(XName.Get("Sort"))
@@ -284,8 +289,8 @@ Namespace ACCTivateApp.ACCTivate
               Dim boolVisible As Boolean = Common.CBoolean(visible, False, False)
               If columnTable.ContainsKey(fieldName) Then
                 Dim col As BandedGridColumn = columnTable(fieldName)
-                ' Each Band element maps to the view band at the same index. Since ToXML writes
-                ' one Band element, every saved column loads into the first band.
+                ' Each Band element maps to the view band at the same index. ToXML writes
+                ' one Band element per view band.
                 col.OwnerBand = View.Bands(row)
                 If boolVisible Then
                   columns.Add(col)
@@ -362,9 +367,9 @@ Namespace ACCTivateApp.ACCTivate
         Dim PrevWidth As Integer = width
         width += newWidth
 
-        ' Only FixedWidth columns are given a width here. Scaling the running total keeps rounding
+        ' Every column is given a width here. Scaling the running total keeps rounding
         ' from accumulating, as in ToXML.
-        If column.OptionsColumn.FixedWidth Then column.Width = WidthScaler(width) - WidthScaler(PrevWidth)
+        column.Width = WidthScaler(width) - WidthScaler(PrevWidth)
         i += 1
       Next
     End Sub
