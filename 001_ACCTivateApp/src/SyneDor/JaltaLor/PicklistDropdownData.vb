@@ -6,7 +6,7 @@ Namespace ACCTivateApp.ACCTivate
 Public Class PicklistDropdownData
 
     ''' <summary>
-    ''' Cache keys for DetailChanged. Only m_GUIDProduct is written back after a rebuild.
+    ''' Cache keys for DetailChanged. m_GUIDProduct and m_GUIDWarehouse are written back after a rebuild.
     ''' </summary>
     Protected m_Session As Session
     Protected m_GUIDProduct As Guid?
@@ -48,6 +48,7 @@ Public Class PicklistDropdownData
             RecomputeAvailableAdjustment(PicklistDetail)
 
             m_GUIDProduct = GUIDProduct
+            m_GUIDWarehouse = GUIDWarehouse
         End If
     End Sub
 
