@@ -9,7 +9,7 @@ Namespace ACCTivateApp.ACCTivate
                 ' Alternatives are tried left to right, so each position takes the first one that
                 ' matches. A quoted literal with doubled quotes stays one token, so operator words
                 ' inside it are never read as operators.
-                Dim regex As New Regex("\s+|[(]|[)]|=|<>|<|>|<=|>=|'(''|[^'])*'|\w+")
+                Dim regex As New Regex("\s+|[(]|[)]|=|<>|<=|>=|<|>|'(''|[^'])*'|\w+")
                 Return ParseExpression(regex.Lex(Value), 0)
             End Function
 
@@ -54,7 +54,7 @@ Namespace ACCTivateApp.ACCTivate
                 ' Two "not"s in a row cancel in Complement.
                 If Index < Tokens.Count AndAlso String.Equals(Tokens(Index).Value, "not", StringComparison.CurrentCultureIgnoreCase) Then
                     Index += 1
-                    Return RecordsetFilterParser.Complement(ParseParens(Tokens, Index))
+                    Return RecordsetFilterParser.Complement(ParseComplement(Tokens, Index))
                 Else
                     Return ParseParens(Tokens, Index)
                 End If
@@ -500,6 +500,7 @@ Namespace ACCTivateApp.ACCTivate
 
         Public Shared Function ToOrsOfAnds(Value As String) As String
             Dim expression As FilterExpression = FilterExpression.Parse(Value)
+            If expression Is Nothing Then Return String.Empty
 
             expression = Simplify(expression)
 
