@@ -991,9 +991,14 @@ Namespace ACCTivateApp.ACCTivate
             If DirExists(ReportDirectory) Then
                 For Each File As FileInfo In (New DirectoryInfo(ReportDirectory)).GetFiles("*.rpt")
                     Dim CrystalRep As New ReportDocument
-                    CrystalRep.Load(File.FullName)
-                    SetTablesRecursive(Session, CrystalRep)
-                    CrystalRep.VerifyDatabase()
+                    Try
+                        CrystalRep.Load(File.FullName)
+                        SetTablesRecursive(Session, CrystalRep)
+                        CrystalRep.VerifyDatabase()
+                    Finally
+                        CrystalRep.Close()
+                        CrystalRep.Dispose()
+                    End Try
                 Next
             Else
                 ErrorLog.MsgLog(ReportDirectory.QuotedText("""", False, False) & " directory not found in Report_VerifyDatabase.", Nothing, "")
@@ -1107,6 +1112,8 @@ Namespace ACCTivateApp.ACCTivate
                             '   AND of each of them.
                             CriteriaSelectionText &= " and "
                             SelectionFormula &= " AND "
+                        Else
+                            CriteriaSelectionText = ""
                         End If
                         ' For NOT IN, the bracket opened here is closed at the end of the IN
                         ' branch, giving NOT ({field} in ['A','B']).
@@ -1238,7 +1245,7 @@ Namespace ACCTivateApp.ACCTivate
                         End Select
 
                     Else
-                        CriteriaSelectionText = REL_ALL_TEXT
+                        If SelectionFormula = "" Then CriteriaSelectionText = REL_ALL_TEXT
                     End If
                 End If
             Next
