@@ -32,7 +32,10 @@ Namespace ACCTivateApp.ACCTivate
 
 		Public Sub Add(ItemPoint As ItemPoint)
 			ItemPoints.Add(ItemPoint)
-			Add(ItemPoint.Item, ItemPoint.PointIndex)
+			If Not Items.ContainsKey(ItemPoint.Item) Then
+				Items.Add(ItemPoint.Item, New List(Of Integer))
+			End If
+			Items(ItemPoint.Item).Add(ItemPoint.PointIndex)
 		End Sub
 
 		Public Sub Add(Points As List(Of ItemPoint))
