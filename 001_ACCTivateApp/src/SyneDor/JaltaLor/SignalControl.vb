@@ -154,6 +154,7 @@ Public Class SignalControl
             Try
                 Invoke(New Action(AddressOf RaiseSignalled))
             Catch ex As Exception
+                m_Signalled = False
             End Try
         End If
     End Sub
