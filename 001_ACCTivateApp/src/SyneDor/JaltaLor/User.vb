@@ -506,13 +506,13 @@ Public Class User
 
     Private Sub GetExtraAccessValues()
         Using conn As ACCTivate.Connections = Me.CompanyConnectionInformation.OpenConnections(15)
-            Dim sSQL As String = "SELECT a.Name, a.EMail, s.SalespersonID, s.Name As SalespersonName FROM tbAccess a INNER JOIN tbSalespersonInfo s ON s.GUIDSalesperson = a.GUIDSalesperson WHERE GUIDAccess = @GUIDAccess"
+            Dim sSQL As String = "SELECT a.Name, a.EMail, s.SalespersonID, s.Name As SalespersonName FROM tbAccess a LEFT OUTER JOIN tbSalespersonInfo s ON s.GUIDSalesperson = a.GUIDSalesperson WHERE GUIDAccess = @GUIDAccess"
             Dim cmd As New SqlCommand(sSQL, conn.ConnectionADODotNet, conn.TransactionADODotNet)
             cmd.Parameters.Add("@GUIDAccess", SqlDbType.UniqueIdentifier).Value = m_GUIDAccess
             Dim dr As DataRow = conn.ReturnDataRow(cmd, "tbAccess")
-            ' The INNER JOIN yields no row for a user without a matching salesperson. The flag
-            ' then stays False, every property access queries again, and all four values stay
-            ' Nothing.
+            ' The LEFT OUTER JOIN still yields a row for a user without a matching salesperson,
+            ' with null salesperson columns. Only when no tbAccess row exists does the flag stay
+            ' False, every property access query again, and all four values stay Nothing.
             If dr IsNot Nothing Then
                 m_Name = Common.CStr2(dr("Name"))
                 m_SalespersonID = Common.CStr2(dr("SalespersonID"))
