@@ -546,6 +546,7 @@ Public Class WarehouseLayoutControl
             Me.WorkPanel.Invalidate()
             Me.WHScale.Invalidate()
         End If
+        Window.Dispose()
     End Sub
 
     ''' <summary>
@@ -617,7 +618,7 @@ Public Class WarehouseLayoutControl
         Graphics.DrawLines(ScalePen, Pts)
 
         Dim SF As SizeF = Graphics.MeasureString("0", Panel.Font)
-        Graphics.DrawString("0", Panel.Font, ScaleBrush, New PointF(8 - SF.Width / 2, Panel.Height - Control.ScaleY(27) - SF.Height))
+        Graphics.DrawString("0", Panel.Font, ScaleBrush, New PointF(Control.ScaleX(8) - SF.Width / 2, Panel.Height - Control.ScaleY(27) - SF.Height))
 
         ' The label is the design length of 100 scaled pixels. For example, ScaleValue 0.5 at 96
         ' DPI labels ToDesignUnits(50).
@@ -637,6 +638,7 @@ Public Class WarehouseLayoutControl
         Pt = New PointF(Control.ScaleX(8), Panel.Height - Control.ScaleY(16))
         Rectangle = RectangleF.Union(Rectangle, New RectangleF(Pt, SF))
         Graphics.DrawString(S, F, ScaleBrush, Pt)
+        F.Dispose()
 
         Return Rectangle
     End Function
