@@ -106,6 +106,10 @@ Namespace ACCTivateApp.ACCTivate
 			XmlWriterSettings.OmitXmlDeclaration = True
 			XmlWriterSettings.Indent = True
 			XmlWriterSettings.NewLineOnAttributes = False
+			' The writer follows the reader's conformance level, so fragments with several
+			' top-level elements can be written.
+			XmlWriterSettings.ConformanceLevel = If(XmlReader.Settings Is Nothing,
+			 ConformanceLevel.Document, XmlReader.Settings.ConformanceLevel)
 			Using XmlOut As XmlWriter = XmlWriter.Create(Sb, XmlWriterSettings)
 				' When the reader is in its initial state, WriteNode reads to the end, so the
 				' reader cannot be reused afterwards. Default attributes are not written.
