@@ -291,6 +291,11 @@ Public Class ActivityDetailViewModel
         If _ReportList.IsFaulted AndAlso e.PropertyName = "IsFaulted" Then
             ProviderException(_ReportList.Exception)
         End If
+        If e.PropertyName = "Result" Then
+            For Each prop In {"ReportList", "DefaultReportID", "DefaultReportName"}
+                OnPropertyChanged(New PropertyChangedEventArgs(prop))
+            Next
+        End If
     End Sub
 
     ''' <summary>
