@@ -228,6 +228,7 @@ Public Class ConfigCCProcessing
         End With
         Me.lblIntuit.Text = My.Resources.Resources.StringConnectedToQB
         Me.pictConnectToQB.Visible = False
+        Me.btnDisconnectIntuit.Visible = True
     End Sub
     Private Async Sub btnDisconnectIntuit_Click(sender As Object, e As EventArgs) Handles btnDisconnectIntuit.Click
         Dim oIntuit As New ACCTivate.IntuitProcessCreditCard(Me.TestMode)
