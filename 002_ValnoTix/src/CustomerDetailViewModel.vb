@@ -261,6 +261,7 @@ Public Class CustomerDetailViewModel
 				If _Jobs.Count = 0 Then
 					_Jobs = Nothing
 				End If
+				JobsFilter = _JobsFilter
 				_CustomFields = GetCustomFieldInfo(Results.Result.Tables("CustomFields"))
 				' Columns.Add throws on a duplicate name, so these run only once for each result
 				' set.
@@ -359,9 +360,9 @@ Public Class CustomerDetailViewModel
 			.Item("TotalChargeCountStr") = "charge".ToPlural(.Field(Of Integer)("TotalChargeCount"), True)
 			.Item("TotalChargeAmountStr") = FormatAmount(.Field(Of Decimal?)("TotalChargeAmount"))
 			' Credits are added, not subtracted, so this is net only if TotalCreditAmount is
-			' stored negative: 1000 + 50 + (-200) = 850. Unlike the nullable reads above, these
-			' reads throw on DBNull.
-			Dim nsa As Decimal = .Field(Of Decimal)("TotalInvoiceAmount") + .Field(Of Decimal)("TotalChargeAmount") + .Field(Of Decimal)("TotalCreditAmount") 'calculate net sales amount
+			' stored negative: 1000 + 50 + (-200) = 850. A null total counts as
+			' zero.
+			Dim nsa As Decimal = .Field(Of Decimal?)("TotalInvoiceAmount").GetValueOrDefault() + .Field(Of Decimal?)("TotalChargeAmount").GetValueOrDefault() + .Field(Of Decimal?)("TotalCreditAmount").GetValueOrDefault() 'calculate net sales amount
 			.Item("NetSalesStr") = FormatAmount(nsa)
 		End With
 	End Sub
