@@ -105,6 +105,11 @@ Public Class DataPresentationDetail
 
             'Everybody calls model, so initialize
             Dim vm = DirectCast(_DetailScreen.DataContext, DetailViewModel)
+            Dim oldVm = TryCast(Me.DataContext, DetailViewModel)
+            If oldVm IsNot Nothing Then
+                RemoveHandler oldVm.Results.PropertyChanged, AddressOf ViewModelResults_PropertyChanged
+                RemoveHandler oldVm.PropertyChanged, AddressOf ViewModel_PropertyChanged
+            End If
             Me.DataContext = vm
             AddHandler vm.Results.PropertyChanged, AddressOf ViewModelResults_PropertyChanged
             AddHandler vm.PropertyChanged, AddressOf ViewModel_PropertyChanged
