@@ -153,6 +153,7 @@ Public Class DataPresentationList
     End Sub
 
     Private Sub CmbFilters_Loaded(sender As Object, e As RoutedEventArgs)
+        RemoveHandler CType(cmbFilters.Items, Specialized.INotifyCollectionChanged).CollectionChanged, AddressOf CmbFilters_CollectionChanged
         AddHandler CType(cmbFilters.Items, Specialized.INotifyCollectionChanged).CollectionChanged, AddressOf CmbFilters_CollectionChanged
     End Sub
 
