@@ -17,7 +17,14 @@ Public Class EqualityToVisibilityConverter
 			value = ""
 		End If
 
-		If value = parameter Then
+		Dim isEqual As Boolean
+		Try
+			isEqual = (value = parameter)
+		Catch ex As InvalidCastException
+			isEqual = False
+		End Try
+
+		If isEqual Then
 			Return Visibility.Visible
 		Else
 			Return Visibility.Collapsed
