@@ -13,6 +13,11 @@ Public Class InputBindingBehavior
     ''' </summary>
     Shared ReadOnly trackedFrameWorkElementsToBindings As New Dictionary(Of Integer, Tuple(Of WeakReference(Of FrameworkElement), List(Of InputBinding)))
 
+    ''' <summary>
+    ''' The top element each tracked element's bindings were moved to, keyed the same way.
+    ''' </summary>
+    Shared ReadOnly trackedTopElements As New Dictionary(Of Integer, WeakReference(Of FrameworkElement))
+
     Public Shared Function GetPropagateInputBindingsToWindow(obj As FrameworkElement) As Boolean
         Return obj.GetValue(PropagateInputBindingsToWindowProperty)
     End Function
@@ -24,8 +29,14 @@ Public Class InputBindingBehavior
     Private Shared Sub OnPropagateInputBindingsToWindowChanged(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
         Dim frameworkElement = CType(d, FrameworkElement)
 
-        AddHandler frameworkElement.Loaded, AddressOf FrameworkElement_Loaded
-        AddHandler frameworkElement.Unloaded, AddressOf FrameworkElement_Unloaded
+        RemoveHandler frameworkElement.Loaded, AddressOf FrameworkElement_Loaded
+        RemoveHandler frameworkElement.Unloaded, AddressOf FrameworkElement_Unloaded
+        If CBool(e.NewValue) Then
+            AddHandler frameworkElement.Loaded, AddressOf FrameworkElement_Loaded
+            AddHandler frameworkElement.Unloaded, AddressOf FrameworkElement_Unloaded
+        Else
+            FrameworkElement_Unloaded(frameworkElement, Nothing)
+        End If
     End Sub
 
     ''' <summary>
@@ -66,6 +77,7 @@ Public Class InputBindingBehavior
         For Each binding In inputBindings.Item2
             _TopElement.InputBindings.Add(binding)
         Next
+        trackedTopElements(frameworkElement.GetHashCode()) = New WeakReference(Of FrameworkElement)(_TopElement)
 
         ' Clearing completes the move. From here the stored list is the only record of these
         ' bindings.
@@ -73,10 +85,6 @@ Public Class InputBindingBehavior
     End Sub
 
     Private Shared Sub FrameworkElement_Unloaded(sender As Object, e As RoutedEventArgs)
-        If _TopElement Is Nothing Then
-            Return
-        End If
-
         Dim frameworkElement = CType(sender, FrameworkElement)
         Dim frameworkElementHash = frameworkElement.GetHashCode()
         Dim inputBindings As Tuple(Of WeakReference(Of FrameworkElement), List(Of InputBinding)) = Nothing
@@ -84,15 +92,20 @@ Public Class InputBindingBehavior
         ' No entry means nothing was moved at load, so there is nothing to give back.
         If Not trackedFrameWorkElementsToBindings.TryGetValue(frameworkElementHash, inputBindings) Then Return
 
+        Dim topElementReference As WeakReference(Of FrameworkElement) = Nothing
+        Dim topElement As FrameworkElement = Nothing
+        If trackedTopElements.TryGetValue(frameworkElementHash, topElementReference) Then topElementReference.TryGetTarget(topElement)
+
         For Each binding In inputBindings.Item2
             frameworkElement.InputBindings.Add(binding)
-            _TopElement.InputBindings.Remove(binding)
+            If topElement IsNot Nothing Then topElement.InputBindings.Remove(binding)
         Next
 
         inputBindings.Item2.Clear()
         trackedFrameWorkElementsToBindings.Remove(frameworkElementHash)
+        trackedTopElements.Remove(frameworkElementHash)
         ' Also drops bindings of elements that were collected without ever raising Unloaded.
-        CleanupBindingsDictionary(_TopElement, trackedFrameWorkElementsToBindings)
+        CleanupBindingsDictionary(topElement, trackedFrameWorkElementsToBindings)
     End Sub
 
     Private Shared Sub CleanupBindingsDictionary(TopElement As FrameworkElement, bindingsDictionary As Dictionary(Of Integer, Tuple(Of WeakReference(Of FrameworkElement), List(Of InputBinding))))
@@ -106,12 +119,17 @@ Public Class InputBindingBehavior
                 If Not frameworkElementWithBindings.Item1.TryGetTarget(frameworkElement) Then
                     Debug.WriteLine("InputBindingBehavior: FrameWorkElement {0} never unloaded, but was GCed; cleaning up leftover KeyBindings", key)
 
+                    Dim ownTopReference As WeakReference(Of FrameworkElement) = Nothing
+                    Dim ownTop As FrameworkElement = Nothing
+                    If trackedTopElements.TryGetValue(key, ownTopReference) Then ownTopReference.TryGetTarget(ownTop) Else ownTop = TopElement
+
                     For Each binding In frameworkElementWithBindings.Item2
-                        TopElement.InputBindings.Remove(binding)
+                        If ownTop IsNot Nothing Then ownTop.InputBindings.Remove(binding)
                     Next
 
                     frameworkElementWithBindings.Item2.Clear()
                     bindingsDictionary.Remove(key)
+                    trackedTopElements.Remove(key)
                 End If
             End If
         Next
