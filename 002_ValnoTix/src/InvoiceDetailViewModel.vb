@@ -190,7 +190,7 @@ Public Class InvoiceDetailViewModel
         End Get
         Set(value As Boolean)
             _ShowForeignAmounts = value
-            OnDisplayCurrencyChanged()
+            If _Header IsNot Nothing AndAlso Results.Result IsNot Nothing Then OnDisplayCurrencyChanged()
         End Set
     End Property
 
