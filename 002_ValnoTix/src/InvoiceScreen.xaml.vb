@@ -70,7 +70,8 @@ Public Class InvoiceScreen
             Dim total As Double = 0
             With ic.ItemContainerGenerator
                 For i = 0 To ic.Items.Count - 1
-                    total += (CType(.ContainerFromIndex(i), FrameworkElement)).ActualHeight
+                    Dim container = CType(.ContainerFromIndex(i), FrameworkElement)
+                    If container IsNot Nothing Then total += container.ActualHeight
                 Next
             End With
             Return total + 6
