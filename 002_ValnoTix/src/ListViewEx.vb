@@ -59,7 +59,7 @@ Public Class ListViewEx
                     Dim cindex As Integer
                     If columnIndices.TryGetValue(key, cindex) Then
                         gv.Columns(cindex).Width = i3
-                        If cindex <> i Then
+                        If cindex <> i AndAlso i < gv.Columns.Count Then
                             gv.Columns.Move(cindex, i)
                             'Must re-index since the indices hash will be out of sync otherwise
                             columnIndices = GetColumnIndices()
@@ -69,7 +69,7 @@ Public Class ListViewEx
             Next
 
             'Sort
-            If Not String.IsNullOrEmpty(SortKey) Then
+            If Not String.IsNullOrEmpty(SortKey) AndAlso columnIndices.ContainsKey(SortKey) Then
                 ' This runs after all moves, so columnIndices matches the final column order.
                 GridViewSort.ApplySort(Me.Items, SortKey, Me, gv.Columns(columnIndices(SortKey)), SortDir)
             End If
