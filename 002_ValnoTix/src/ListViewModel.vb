@@ -344,6 +344,11 @@ Public MustInherit Class ListViewModel
 
         ' The flag is set inside QueryFilterColumns, so filter columns are queried only once, on
         ' the first data query.
+        _exception = Nothing
+        RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs("ErrorMessage"))
+        RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs("Exception"))
+        RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs("IsFaulted"))
+
         If Not _filterColumnsQueried Then QueryFilterColumns()
 
         Dim LoadingProxy As Boolean = _ListDataPending IsNot Nothing
@@ -374,7 +379,7 @@ Public MustInherit Class ListViewModel
             ' ListData is swapped only when loading finishes, so the view keeps the previous rows
             ' during a reload.
             If LoadingProxy.IsLoading = False Then
-                ListData = _ListDataPending
+                If Me.LocalRanking Then FilterAndRank() Else ListData = _ListDataPending
                 RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs("ListData"))
                 RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs("ListHasRecords"))
                 RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs("ListHasNoRecords"))
