@@ -184,6 +184,7 @@ Public Class NotifyTaskCompletionCollection
         End If
         Debug.Print("Canceling load of page {0}", pageIndex)
         CleanUpPage(pageIndex)
+        RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs("IsLoading"))
     End Sub
 
     Public Sub CleanUpPages()
