@@ -9,7 +9,7 @@ Public Class NullToVisibilityConverter
 
 	''' <summary>
 	''' The parameter is a bit mask: 1 inverts, 2 counts an empty string as null, 4 counts numeric
-	''' zero as null, and 8 gives Hidden instead of Visible. With parameter 3, "" matches as null,
+	''' zero as null, and 8 gives Hidden instead of Collapsed. With parameter 3, "" matches as null,
 	''' the result is inverted, and the element is Visible.
 	''' </summary>
 	Public Function Convert(ByVal value As Object, ByVal targetType As Type, ByVal parameter As Object, ByVal culture As System.Globalization.CultureInfo) As Object Implements System.Windows.Data.IValueConverter.Convert
@@ -38,9 +38,9 @@ Public Class NullToVisibilityConverter
 			ReturnValue = Not ReturnValue
 		End If
 
-		If ReturnValue Then
+		If ReturnValue AndAlso Not MAKE_HIDDEN Then
 			Return Visibility.Collapsed
-		ElseIf MAKE_HIDDEN Then
+		ElseIf ReturnValue Then
 			Return Visibility.Hidden
 		Else
 			Return Visibility.Visible
