@@ -83,6 +83,7 @@ Public Class OrderDetailViewModel
                 _Order = Nothing
                 _OrderDetail = Nothing
                 _Picklists = Nothing
+                _ReportList = Nothing
                 _Caption = Nothing
                 _CustomFields = Nothing
                 _CustomDetailDefs = Nothing
@@ -103,6 +104,9 @@ Public Class OrderDetailViewModel
                 "HaveContactInfo",
                 "OrderDetail",
                 "Picklists",
+                "ReportList",
+                "HaveReportMenu",
+                "DefaultReportName",
                 "CustomFields"}
             For Each prop In bindprops
                 OnPropertyChanged(New PropertyChangedEventArgs(prop))
@@ -242,9 +246,11 @@ Public Class OrderDetailViewModel
         End Get
         Set(value As Boolean)
             _ShowForeignAmounts = value
-            ' This recomputes the display strings right away, so a result with an Order row must
-            ' already be loaded.
-            OnDisplayCurrencyChanged()
+            ' This recomputes the display strings right away when a result with an Order row is
+            ' already loaded. Otherwise the load applies the setting when it completes.
+            If Results IsNot Nothing AndAlso Results.IsSuccessfullyCompleted AndAlso Results.Result.Tables("Order").Rows.Count > 0 Then
+                OnDisplayCurrencyChanged()
+            End If
         End Set
     End Property
 
