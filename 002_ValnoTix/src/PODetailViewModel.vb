@@ -102,10 +102,10 @@ Public Class PODetailViewModel : Inherits DetailViewModel : Implements ITimeline
     Public Sub New(User As IUser, GUIDPO As Guid)
         MyBase.New(User, DataPresentationTypes.Purchase_Detail)
         Dim q As New ACCTivateApp.ACCTivate.DataPresentation.Queries(User)
-        Me.ID = GUIDPO
         Me.TimelineTypes = New TimelineTypeList(q.GetPOTimelineTypes())
         ' A previously saved type selection is restored as the starting filter.
         _TimelineTypeFilter = RestoreTimelineTypeSelections(Me.TimelineTypes)
+        Me.ID = GUIDPO
     End Sub
 
     Protected Overrides Sub IDChanged()
@@ -161,7 +161,7 @@ Public Class PODetailViewModel : Inherits DetailViewModel : Implements ITimeline
         ' Each status maps to its own report document type, and blank status is treated like
         ' issued or completed. An unknown status returns Nothing, which leaves ReportList Nothing,
         ' so there is no default report and no menu.
-        Select Case CStr(_PO("POStatus"))
+        Select Case CStr(DefaultIfNull(_PO("POStatus"), ""))
             Case "Q"
                 DocType = "PORFQ"
             Case "A"
