@@ -285,6 +285,8 @@ Public Class ProductDetailViewModel : Inherits DetailViewModel : Implements ITim
                 _Components = Nothing
                 _WhereUsed = Nothing
                 _AlternateIDs = Nothing
+                _TopCustomers = Nothing
+                _PriceCodeUsage = Nothing
                 _Caption = Nothing
                 _CustomFields = Nothing
             End If
