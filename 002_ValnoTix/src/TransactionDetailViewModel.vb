@@ -23,7 +23,7 @@ Public Class TransactionDetailViewModel
     End Property
     Public ReadOnly Property IsDraft As Boolean
         Get
-            Return _Transaction IsNot Nothing AndAlso Not CBool(_Transaction("PostedToINV"))
+            Return _Transaction IsNot Nothing AndAlso Not FalseIfNull(_Transaction("PostedToINV"))
         End Get
     End Property
     Public ReadOnly Property ShowCost As Boolean
@@ -39,7 +39,7 @@ Public Class TransactionDetailViewModel
                     Case "L"
                         Return False
                     Case Else
-                        Return CBool(_Transaction("PostedToINV"))
+                        Return FalseIfNull(_Transaction("PostedToINV"))
                 End Select
             End If
         End Get
@@ -50,7 +50,7 @@ Public Class TransactionDetailViewModel
                 Return False
             Else
                 Return Common.IsIn(CStr(_Transaction("Source")), "R", "L") _
-                    OrElse CBool(_Transaction("PostedToINV"))
+                    OrElse FalseIfNull(_Transaction("PostedToINV"))
             End If
         End Get
     End Property
@@ -177,7 +177,7 @@ Public Class TransactionDetailViewModel
             Row("StatusDescription") = "Voided"
             Row("StatusDate") = Row("VoidedDate")
             Row("StatusChangedBy") = If(IsDBNull(Row("VoidedBy")), "", $"by {Row("VoidedBy")}")
-        ElseIf Row.Field(Of Boolean)("PostedToINV") Then
+        ElseIf FalseIfNull(Row("PostedToINV")) Then
             Row("StatusDescription") = "Posted"
             Row("StatusDate") = Row("DatePostedToINV")
             Row("StatusChangedBy") = If(IsDBNull(Row("PostedToINVBy")), "", $"by {Row("PostedToINVBy")}")
