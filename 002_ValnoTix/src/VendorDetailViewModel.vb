@@ -128,6 +128,9 @@ Public Class VendorDetailViewModel
             Else
                 _Vendor = Nothing
                 _Caption = Nothing
+                _Heading = Nothing
+                _Products = Nothing
+                _phoneEmailList = Nothing
             End If
 
             ' Raised whether or not the vendor was found, so bindings refresh either way. Any new
