@@ -279,6 +279,8 @@ Public Class CustomerDetailViewModel
 				_Jobs = Nothing
 				_CustomFields = Nothing
 				_Caption = Nothing
+				_Heading = Nothing
+				_PhoneEmailList = Nothing
 			End If
 			' Passing _DefaultReportID here raises the change for the "Customer" property.
 			For Each pname In {"Caption", "ShowSpinner", _DefaultReportID, "Heading", "ContactFullName", "AmountHeading", "BalanceHeading", "PriceHeading", "SalesSummaryHeading", "CustomerShip", "HaveShipLocations", "SelectedPKLocation",
