@@ -142,6 +142,7 @@ Public Class PODetailViewModel : Inherits DetailViewModel : Implements ITimeline
                 '  will ensure that at least we don't crash...
                 _PO = Nothing
                 _PODetail = Nothing
+                _ReportList = Nothing
                 _Caption = Nothing
                 _CustomFields = Nothing
                 _CustomDetailDefs = Nothing
@@ -149,7 +150,8 @@ Public Class PODetailViewModel : Inherits DetailViewModel : Implements ITimeline
 
             'Notify that all data has changed
             Dim PropsChanged() As String = {"Caption", "ShowSpinner", "PO", "PODetail",
-                                            "RequestedPastDue", "PromisedPastDue", "CustomFields"}
+                                            "RequestedPastDue", "PromisedPastDue", "ReportList",
+                                            "HaveReportMenu", "DefaultReportName", "CustomFields"}
             For Each PropChanged As String In PropsChanged
                 OnPropertyChanged(New PropertyChangedEventArgs(PropChanged))
             Next
