@@ -95,7 +95,7 @@ Public Class PODetailViewModel : Inherits DetailViewModel : Implements ITimeline
         End Get
         Set(NewValue As Boolean)
             _ShowForeignAmounts = NewValue
-            OnDisplayCurrencyChanged()
+            If _PO IsNot Nothing AndAlso Results.Result IsNot Nothing Then OnDisplayCurrencyChanged()
         End Set
     End Property
 
@@ -292,8 +292,8 @@ Public Class PODetailViewModel : Inherits DetailViewModel : Implements ITimeline
 
     Private Sub OnDisplayCurrencyChanged()
         Dim Currency = If(Me.ShowForeignAmounts, "Foreign", "")
-        ' This assumes results have arrived with at least one PO row. It also runs from the
-        ' ShowForeignAmounts setter, so that property should only be set once data is loaded.
+        ' This assumes results have arrived with at least one PO row. The ShowForeignAmounts
+        ' setter calls it only then; otherwise the load applies the setting.
         Dim r = Me.Results.Result.Tables("PO").Rows(0)
         ' The prefix picks the source column: "Foreign" & "TotalAmount" gives ForeignTotalAmount,
         ' and "" & "TotalAmount" gives TotalAmount.
