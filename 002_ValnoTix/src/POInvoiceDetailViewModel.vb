@@ -48,7 +48,7 @@ Public Class POInvoiceDetailViewModel
         End Get
         Set(value As Boolean)
             _ShowForeignAmounts = value
-            OnDisplayCurrencyChanged()
+            If _Header IsNot Nothing AndAlso Results.Result IsNot Nothing Then OnDisplayCurrencyChanged()
         End Set
     End Property
 
