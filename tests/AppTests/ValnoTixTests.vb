@@ -273,6 +273,31 @@ Public Class ValnoTixTests
         Assert.AreEqual({Today, 20D, 62D}, {Last("Date"), Last("Quantity"), Last("Value")})
     End Sub
 
+    ''' <summary>Whether the detail view model, loaded again once it is watched, announces Name (as its load does
+    ''' when it has taken in the result) within 10 seconds.</summary>
+    Private Shared Function Announces(Model As ValnoTix.DetailViewModel, Name As String) As Boolean
+        Dim Done As New Threading.ManualResetEventSlim
+        AddHandler Model.PropertyChanged, Sub(s, e) If e.PropertyName = Name Then Done.Set()
+        Model.ID = Model.ID
+        Return Done.Wait(10000)
+    End Function
+
+    <Test>
+    Public Sub DetailScreensLoadADraftWithNoPostedFlagAndAPOWithNoStatus()
+        Dim GUIDPO, GUIDProduct As Guid
+        Dim GUIDVendor = MakeVendor(GUIDPO, GUIDProduct), ID = "V" & GUIDVendor.ToString("N").Substring(0, 8)
+        Dim GUIDDraft = Guid.NewGuid(), RegNumber = New Random().Next(100000, Integer.MaxValue)
+        Exec(Session.Connections.ConnectionADODotNet, "UPDATE tbPO SET POStatus = NULL WHERE GUIDPO = @p0; INSERT INTO tbINVRegister (RegNumber, Source) VALUES (@p1, 'R');" &
+             "INSERT INTO tbINVTransaction (GUIDINVTransaction, RegNumber, TransactionNumber, GUIDVendor) VALUES (@p2, @p1, 1, @p3)", GUIDPO, RegNumber, GUIDDraft, GUIDVendor)
+        Dim Draft As New ValnoTix.TransactionDetailViewModel(User, GUIDDraft)
+        Assert.IsTrue(Announces(Draft, "IsDraft"))
+        Assert.IsTrue(Draft.IsDraft)
+        Assert.AreEqual("Draft", Draft.Transaction("StatusDescription"))
+        Dim PO As New ValnoTix.PODetailViewModel(User, GUIDPO)
+        Assert.IsTrue(Announces(PO, "PO"))
+        Assert.AreEqual("Purchase Order PO" & ID & " - " & ID, PO.Caption)
+    End Sub
+
     ''' <summary>How many rows a query's result holds (a task's, once it has run).</summary>
     Private Shared Function Size(Result As Object) As Integer
         If TypeOf Result Is Threading.Tasks.Task Then Result = Result.Result
