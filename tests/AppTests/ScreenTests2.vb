@@ -271,6 +271,28 @@ Public Class ScreenTests2
         Assert.IsTrue(Grid.IsLastDetail)
     End Sub
 
+    ' A banded grid's layout as the detail grids save and load it, on a view of two bands: after
+    ' the view is changed, loading the saved layout puts each column back in its band at its width.
+    <Test>
+    Public Sub BandedGridLayoutLoadsIntoItsBandsWithItsWidths()
+        Dim View As New OurAdvBandedGridView
+        Dim First As New DevExpress.XtraGrid.Views.BandedGrid.GridBand, Second As New DevExpress.XtraGrid.Views.BandedGrid.GridBand
+        View.Bands.AddRange({First, Second})
+        Dim A As New DevExpress.XtraGrid.Views.BandedGrid.BandedGridColumn With {.FieldName = "A", .Visible = True, .Width = 60}
+        Dim B As New DevExpress.XtraGrid.Views.BandedGrid.BandedGridColumn With {.FieldName = "B", .Visible = True, .Width = 90}
+        View.Columns.AddRange({A, B})
+        First.Columns.Add(A)
+        Second.Columns.Add(B)
+        Dim Saved = OurAdvBandedGridView.ToXML(View)
+        B.OwnerBand = First
+        A.Width = 10
+        B.Width = 10
+        OurAdvBandedGridView.FromXml(View, Saved)
+        Assert.AreSame(First, A.OwnerBand)
+        Assert.AreSame(Second, B.OwnerBand)
+        Assert.AreEqual({60, 90}, {A.Width, B.Width})
+    End Sub
+
     <Test>
     Public Sub PicklistShowsItsLineAndSavesThePickedQuantity()
         Dim ProductID = "PK" & Guid.NewGuid().ToString("N").Substring(0, 8)
