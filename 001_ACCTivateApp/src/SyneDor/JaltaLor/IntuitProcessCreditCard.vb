@@ -249,6 +249,8 @@ Public Class IntuitProcessCreditCard
                     Case Else
                         .StatusMessage = "Status OK"
                 End Select
+                .StatusCode = If(.Success, "0", If(Status = "DECLINED", "10401", "10500"))
+                .StatusSeverity = If(.Success, "Info", "Error")
             Else
                 .StatusMessage = GetErrorMessage()
             End If
