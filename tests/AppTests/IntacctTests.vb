@@ -110,6 +110,29 @@ Public Class IntacctTests
     End Sub
 
     <Test>
+    Public Sub PaymentOfACustomerNotHereIsStillPulled()
+        Dim Cn = Session.Connections.ConnectionADODotNet
+        Exec(Cn, "DELETE FROM tbCustomerPayment WHERE TxnID=80")
+        Exec(Cn, "DELETE FROM tbSyncTime WHERE TableName='CustomerPayment'")
+        Exec(Cn, "UPDATE tbCustomer SET CustID='CUST1-AWAY' WHERE CustID='CUST1'")
+        Try
+            CType(NewIntacct("admin-secret"), Intacct).SyncPayments_Full()
+        Finally
+            Exec(Cn, "UPDATE tbCustomer SET CustID='CUST1' WHERE CustID='CUST1-AWAY'")
+        End Try
+        Assert.AreEqual(25D, Scalar(Cn, "SELECT TotalAmount FROM tbCustomerPayment WHERE TxnID=80 AND GUIDCustomer IS NULL"))
+    End Sub
+
+    <Test>
+    Public Sub InvoiceCopyTakesAProductWithNoSalesTaxCode()
+        Dim Cn = Session.Connections.ConnectionADODotNet
+        Exec(Cn, "DELETE FROM tbProduct WHERE ItemKey=7")
+        Exec(Cn, "INSERT INTO tbProduct (GUIDProduct, ItemKey, ProductID, Description, SalesUnit) VALUES (NEWID(), 7, 'BOLT', 'Bolt', 'Bag')")
+        CType(NewIntacct("admin-secret"), Intacct).CopyAllIntacctInvoices()
+        Assert.AreEqual("BOLT", Scalar(Cn, "SELECT d.ProductID FROM tbInvoiceDetail d JOIN tbInvoice i ON i.GUIDInvoice=d.GUIDInvoice WHERE i.TxnID=70"))
+    End Sub
+
+    <Test>
     Public Sub InventoryCostJournalGoesToIntacctAndItsKeyIsWrittenBack()
         Dim Detail = Guid.NewGuid(), Stock = Guid.NewGuid(), Loss = Guid.NewGuid(), Reg = New Random().Next(100000, 999999), Cn = Session.Connections.ConnectionADODotNet
         Exec(Cn, "INSERT INTO tbGLAccount (GUIDAccount, Account, Description, Active) VALUES (@p0, '1400', 'Stock', 1), (@p1, '5100', 'Shrinkage', 1)", Stock, Loss)
