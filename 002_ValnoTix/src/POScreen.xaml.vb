@@ -68,7 +68,8 @@ Public Class POScreen : Implements IDetailScreen, INotifyPropertyChanged
                 Dim Ht As Double = 0
                 Dim icg As ItemContainerGenerator = ic.ItemContainerGenerator
                 For r As Integer = 0 To ic.Items.Count - 1
-                    Ht += CType(icg.ContainerFromIndex(r), FrameworkElement).ActualHeight
+                    Dim container = CType(icg.ContainerFromIndex(r), FrameworkElement)
+                    If container IsNot Nothing Then Ht += container.ActualHeight
                 Next
                 ' Adds 6 for the items control padding of 3 at the top and 3 at the bottom.
                 Return Ht + 6
