@@ -86,7 +86,8 @@ Public ReadOnly Property ItemsMaxHeight() As Double
         Dim RunningTotal As Double = 0
         With ic.ItemContainerGenerator
             For i As Integer = 0 To ic.Items.Count - 1
-                RunningTotal += CType(.ContainerFromIndex(i), FrameworkElement).ActualHeight
+                Dim container = CType(.ContainerFromIndex(i), FrameworkElement)
+                If container IsNot Nothing Then RunningTotal += container.ActualHeight
             Next
         End With
         ' 6 matches ic's bottom margin in the XAML. For example, items of 40, 30 and 50 give 126.
