@@ -75,7 +75,8 @@ Public Class POInvoiceScreen
       Dim m As Double = Nothing
       With ic.ItemContainerGenerator
         For i As Integer = 0 To ic.Items.Count - 1
-          m += CType(.ContainerFromIndex(i), FrameworkElement).ActualHeight
+          Dim container = CType(.ContainerFromIndex(i), FrameworkElement)
+          If container IsNot Nothing Then m += container.ActualHeight
         Next
       End With
       ' Item heights plus 6; for example, three items of 100 give 306.
