@@ -37,7 +37,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
             ' The "u" pattern puts a space between date and time and ends in "Z"; replacing the
             ' space with "T" gives the ISO 8601 form. SetValue means a reused Parameters list gets
             ' a fresh timestamp rather than a duplicate entry.
-            Parameters.SetValue("Timestamp", Replace(Common.FormatDate(Now, "u", CultureInfo.InvariantCulture), " ", "T"))
+            Parameters.SetValue("Timestamp", Replace(Common.FormatDate(Date.UtcNow, "u", CultureInfo.InvariantCulture), " ", "T"))
             Parameters.SetValue("SignatureMethod", "HmacSHA256")
             Parameters.SetValue("SignatureVersion", "2")
             Parameters.SetValue("Version", "2011-01-01")
@@ -90,11 +90,9 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
         End Function
 
         Private Shared Function GenerateSignature(ByVal Key As String, ByVal StringToSign As String) As String
-            ' The secret key is base64-decoded before use, so Template.Password must hold base64
-            ' text or Convert.FromBase64String throws FormatException. ASCII encoding of the
-            ' string to sign relies on the parameter values already being percent-encoded at this
-            ' point.
-            Return Convert.ToBase64String(HmacSHA256(Convert.FromBase64String(Key), System.Text.Encoding.ASCII.GetBytes(StringToSign)))
+            ' The secret key is used as its UTF-8 bytes. ASCII encoding of the string to sign
+            ' relies on the parameter values already being percent-encoded at this point.
+            Return Convert.ToBase64String(HmacSHA256(System.Text.Encoding.UTF8.GetBytes(Key), System.Text.Encoding.ASCII.GetBytes(StringToSign)))
         End Function
 
         Private Shared Function HmacSHA256(ByVal Key() As Byte, ByVal Message() As Byte) As Byte()
@@ -115,7 +113,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
                 Implements IComparer(Of AmazonConnector.Parameter)
 
                 Function Compare(ByVal x As Parameter, ByVal y As Parameter) As Integer Implements IComparer(Of Parameter).Compare
-                    Return String.Compare(x.Name, y.Name)
+                    Return String.Compare(x.Name, y.Name, StringComparison.Ordinal)
                 End Function
             End Class
 
@@ -124,11 +122,11 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
                 Dim encoded As New List(Of Byte)
                 changeArray = Encoding.UTF8.GetBytes(Value)
                 For Each b As Byte In changeArray
-                    ' Only ASCII letters, digits, "-", "_" and "~" pass through unchanged; every
-                    ' other byte, including ".", is written as %XX. Multi-byte UTF-8 characters
+                    ' Only ASCII letters, digits, "-", "_", "." and "~" pass through unchanged;
+                    ' every other byte is written as %XX. Multi-byte UTF-8 characters
                     ' are encoded byte by byte, so "é" becomes "%C3%A9".
                     If ((b >= 97) AndAlso (b <= 122)) OrElse ((b >= 65) AndAlso (b <= 90)) OrElse _
-                                ((b >= 48) AndAlso (b <= &H39)) OrElse (((b = 45) OrElse (b = 95)) OrElse (b = &H7E)) Then
+                                ((b >= 48) AndAlso (b <= &H39)) OrElse (((b = 45) OrElse (b = 46) OrElse (b = 95)) OrElse (b = &H7E)) Then
                         encoded.Add(b)
                     Else
                         Dim hexText As String = Hex(b)
