@@ -113,7 +113,11 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
 			Dim authClient As AdminServiceSoapClient = NewAdminServiceSoapClient()
 			credentials.DeveloperKey = Me.DeveloperKey
 			credentials.Password = Me.DeveloperPassword
-			authClient.RequestAccess(credentials, CInt2(Template.Username, 0))
+			Try
+				authClient.RequestAccess(credentials, CInt2(Template.Username, 0))
+			Finally
+				CloseClient(authClient)
+			End Try
 			Log.LogNote("Sent application access request to ChannelAdvisor.  Check Account Authorizations on Manage Developers admin page, enable access, and enter Access ID into template source screen in Acctivate.  Then run sync again.", ACCTivate.DataExchange.Log.EntryType.InformationNote)
 		End Sub
 

@@ -95,7 +95,11 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
             objCredentials.DeveloperKey = DeveloperKey
             objCredentials.Password = DeveloperPassword
             ' Template.Username must hold an integer. CInt2 is given 0 as its fallback.
-            objAdminServiceSoapClient.RequestAccess(objCredentials, CInt2(Template.Username, 0).Value)
+            Try
+                objAdminServiceSoapClient.RequestAccess(objCredentials, CInt2(Template.Username, 0).Value)
+            Finally
+                CloseClient(objAdminServiceSoapClient)
+            End Try
             Log.LogNote("Sent application access request to ChannelAdvisor.  Check Account Authorizations on Manage Developers admin page, enable access, and enter Access ID into template source screen in Jaltalor.  Then run sync again.", Log.EntryType.InformationNote, False, Nothing, False)
         End Sub
 
