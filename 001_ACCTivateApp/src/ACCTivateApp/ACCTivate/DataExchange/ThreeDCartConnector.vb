@@ -244,8 +244,8 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
                                    "<batchSize>" & MAX_ORDERS_TO_DOWNLOAD & "</batchSize>" &
                                    "<startNum>" & ((FileNumber - 1) * MAX_ORDERS_TO_DOWNLOAD + 1) & "</startNum>" &
                                    "<startFrom>true</startFrom>" &
-                                   "<dateFrom>" & If(StartOrderDate.HasValue, StartOrderDate.Value.ToString("MM/dd/yyyy"), "") & "</dateFrom>" &
-                                   "<dateTo>" & If(EndOrderDate.HasValue, EndOrderDate.Value.ToString("MM/dd/yyyy"), "") & "</dateTo>" &
+                                   "<dateFrom>" & If(StartOrderDate.HasValue, StartOrderDate.Value.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture), "") & "</dateFrom>" &
+                                   "<dateTo>" & If(EndOrderDate.HasValue, EndOrderDate.Value.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture), "") & "</dateTo>" &
                                    "<callBackURL></callBackURL>" &
                                  "</getOrder>" &
                                "</soap:Body>" &
@@ -388,7 +388,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
                                    "<invoiceNum>" & HttpUtility.HtmlEncode(TrackingNumber.Item("WebOrderNumber")) & "</invoiceNum>" &
                                    "<shipmentID></shipmentID>" &
                                    "<tracking>" & HttpUtility.HtmlEncode(TrackingNumber.Item("TrackingNumber") & "") & "</tracking>" &
-                                   "<shipmentDate>" & If(Not IsDBNull(TrackingNumber.Item("ShipmentDate")), HttpUtility.HtmlEncode(CDate(TrackingNumber.Item("ShipmentDate")).ToString("MM/dd/yyyy")), "") & "</shipmentDate>" &
+                                   "<shipmentDate>" & If(Not IsDBNull(TrackingNumber.Item("ShipmentDate")), HttpUtility.HtmlEncode(CDate(TrackingNumber.Item("ShipmentDate")).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture)), "") & "</shipmentDate>" &
                                    "<callBackURL></callBackURL>" &
                                  "</updateOrderShipment>" &
                                "</soap:Body>" &
