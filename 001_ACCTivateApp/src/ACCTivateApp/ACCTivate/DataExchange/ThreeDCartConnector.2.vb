@@ -196,10 +196,10 @@ Public Class ThreeDCartConnector
         & HttpUtility.HtmlEncode(m_State.Template.Password) _
         & "</userKey><batchSize>" & BatchSize & "</batchSize><startNum>" & ((StartNum - 1) * BatchSize + 1) & "</startNum><startFrom>true</startFrom>" _
         & "<dateFrom>" _
-        & If(StartOrderDate Is Nothing, "", StartOrderDate.Value.ToString("MM/dd/yyyy")) _
+        & If(StartOrderDate Is Nothing, "", StartOrderDate.Value.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture)) _
         & "</dateFrom>" _
         & "<dateTo>" _
-        & If(EndOrderDate Is Nothing, "", EndOrderDate.Value.ToString("MM/dd/yyyy")) _
+        & If(EndOrderDate Is Nothing, "", EndOrderDate.Value.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture)) _
         & "</dateTo>" _
         & "<callBackURL></callBackURL></getOrder></soap:Body></soap:Envelope>"
 
@@ -285,7 +285,7 @@ Public Class ThreeDCartConnector
         & "<shipmentID></shipmentID>" _
         & "<tracking>" & HttpUtility.HtmlEncode(Row("TrackingNumber") & "") & "</tracking>" _
         & "<shipmentDate>" _
-        & If(IsDBNull(Row("ShipmentDate")), "", HttpUtility.HtmlEncode(CDate(Row("ShipmentDate")).ToString("MM/dd/yyyy"))) _
+        & If(IsDBNull(Row("ShipmentDate")), "", HttpUtility.HtmlEncode(CDate(Row("ShipmentDate")).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture))) _
         & "</shipmentDate>" _
       & "<callBackURL></callBackURL></updateOrderShipment></soap:Body></soap:Envelope>"
 
