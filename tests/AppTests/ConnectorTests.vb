@@ -229,6 +229,37 @@ Public Class ConnectorTests
         Assert.IsTrue(Sent.Any(Function(S) S.Contains("/comments") AndAlso S.Contains("complete")))
     End Sub
 
+    ''' <summary>
+    ''' An order shipped in two shipments of a package each: the first upload creates a store shipment
+    ''' for each; when both shipments change and the first package gets a new tracking number, the
+    ''' next upload adds tracks to the two store shipments and creates none.
+    ''' </summary>
+    <Test>
+    Public Sub MagentoV2ReuploadOfTwoPackagesCreatesNoShipment()
+        MakeTemplate("MagentoV2", "magento2/", "", "secret", "", Exports)
+        Dim Notes = Sync("MAGENTOV2")
+        Assert.AreEqual(2, SyncedOrders("MAGENTOV2"), String.Join(vbLf, Notes))
+        Dim First = Guid.NewGuid(), Second = Guid.NewGuid(), FirstPack = Guid.NewGuid()
+        Exec("DECLARE @Order uniqueidentifier, @Detail uniqueidentifier " &
+             "SELECT TOP 1 @Order = o.GUIDOrder, @Detail = d.GUIDOrderDetail FROM tbOrders o INNER JOIN tbOrderDetail d ON d.GUIDOrder = o.GUIDOrder WHERE o." & TemplateOrders & " ORDER BY o.WebOrderNumber " &
+             "INSERT INTO tbShipment (GUIDShipment, ShipmentNumber, ShipmentStatus, Carrier, ShipmentDate) VALUES (@p1, 'M1', 'S', 'UPS', GETDATE()), (@p2, 'M2', 'S', 'UPS', GETDATE()) " &
+             "INSERT INTO tbShipmentOrder (GUIDShipment, GUIDOrder) VALUES (@p1, @Order), (@p2, @Order) " &
+             "INSERT INTO tbShipmentPack (GUIDShipmentPack, GUIDShipment, PackNumber, CarrierPackageID, Voided) VALUES (@p3, @p1, 1, '1ZM1', 0), (NEWID(), @p2, 1, '1ZM2', 0) " &
+             "INSERT INTO tbShipmentItem (GUIDShipmentPack, GUIDOrderDetail, QtyShipped) SELECT GUIDShipmentPack, @Detail, 1 FROM tbShipmentPack WHERE GUIDShipment IN (@p1, @p2)",
+             "MAGENTOV2", First, Second, FirstPack)
+        ' The uploads not among Earlier that created a store shipment (POST .../order/{id}/ship).
+        Dim Uploaded = Function() IO.Directory.GetFiles(Uploads, "magento2-*.txt")
+        Dim Created = Function(Earlier As String()) Uploaded().Except(Earlier).Count(Function(F) IO.File.ReadAllText(F).Split(CChar(vbLf))(0).EndsWith("/ship"))
+        Dim Before = Uploaded()
+        Notes = Sync("MAGENTOV2")
+        Assert.AreEqual(2, Created(Before), String.Join(vbLf, Notes))
+        Exec("UPDATE tbShipmentPack SET CarrierPackageID = '1ZM1B' WHERE GUIDShipmentPack = @p0 UPDATE tbShipment SET UpdatedDate = @p1 WHERE GUIDShipment IN (@p2, @p3)", FirstPack, Now.AddMinutes(1), First, Second)
+        Before = Uploaded()
+        Notes = Sync("MAGENTOV2")
+        Assert.AreEqual("Complete", Notes.Last(), String.Join(vbLf, Notes))
+        Assert.AreEqual(0, Created(Before), String.Join(vbLf, Notes))
+    End Sub
+
     ''' <summary>BigCommerce by OAuth (X-Auth-Client and X-Auth-Token) sends stock through the v3 catalogue.</summary>
     <Test>
     Public Sub BigCommerceOAuthSyncUploadsStockThroughV3()
