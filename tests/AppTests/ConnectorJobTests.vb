@@ -57,6 +57,14 @@ Public Class ConnectorJobTests
         Assert.AreEqual(2, Store.Count("SELECT COUNT(*) FROM tbOrders WHERE WebOrderNumber IN ('5001', '5002') AND " & ConnectorTests.TemplateOrders, "VOLUSION"), String.Join(vbLf, Notes))
     End Sub
 
+    ''' <summary>A closed range followed by another range goes to the store as groups that bring in the closed range's orders.</summary>
+    <Test>
+    Public Sub MagentoV2DownloadsOrdersByNumberRanges()
+        Store.MakeTemplate("MagentoV2", "magento2/", "", "secret", "")
+        Dim Notes = Store.Sync("MAGENTOV2", "000000001-000000002,000000009", "OrderNumber")
+        Assert.AreEqual(2, Store.SyncedOrders("MAGENTOV2"), String.Join(vbLf, Notes))
+    End Sub
+
     ''' <summary>The store's two carriers and three services are recorded once, and the template then holds its codes as imported.</summary>
     <Test>
     Public Sub ShipStationCarrierAndServiceCodesComeDown()
