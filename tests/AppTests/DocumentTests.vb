@@ -57,6 +57,15 @@ Public Class DocumentTests
         Assert.AreEqual("Unexpected number at character 3", Message)
     End Sub
 
+    ' A recordset filter in ors of ands keeps its <= and >= operators whole and the group after a double "not";
+    ' an empty filter stays empty.
+    <Test>
+    Public Sub RecordsetFilterKeepsTwoCharacterComparisonsAndADoublyNegatedGroup()
+        Assert.AreEqual("((Qty >= 5 and Price <= 10) or (Qty >= 5 and Price > 20))", Interop.NewCommon().RecordsetFilterParser_ToOrsOfAnds("Qty >= 5 and (Price <= 10 or Price > 20)"))
+        Assert.AreEqual("(Qty = 1 or Qty = 2)", Interop.NewCommon().RecordsetFilterParser_ToOrsOfAnds("not not (Qty = 1 or Qty = 2)"))
+        Assert.AreEqual("", Interop.NewCommon().RecordsetFilterParser_ToOrsOfAnds(""))
+    End Sub
+
     ' A paged lookup with its row count and no sort order still gives its rows.
     <Test>
     Public Sub PagedLookupWithoutASortGivesItsRows()

@@ -262,6 +262,38 @@ Public Class EdiTests
         Assert.IsTrue(File.Exists(Path.Combine(Folder, ID, "in", "History", "ship.txt")))
     End Sub
 
+    ' Two shipments in one 945: the first ships 3 of a lot against an order of two lines of 2, the
+    ' second ships another order two days later. The lot is split 2 and 1 over the lines, the pack
+    ' weighs the row's 1.5 once, and each order takes its own shipment's date.
+    <Test>
+    Public Sub WarehouseShippingAdvice945SplitsALotRowOverTwoLinesAndDatesEachOrder()
+        Dim ID = "W945L"
+        Dim Partner = AddPartner(ID, False, "W", "945")
+        Dim LotProduct = Guid.NewGuid(), LotProductID = "L" & LotProduct.ToString("N").Substring(0, 8), Lot = Guid.NewGuid()
+        Run("INSERT INTO tbProduct (GUIDProduct, ProductID, Description, Status, Discontinued, CostMethod, InventoryControlType, MaintainInventoryType, Unit) VALUES (@p0, @p1, 'EDI lot product', 1, 0, 'A', 'L', 1, 'EA');" &
+            "INSERT INTO tbProductWarehouse (GUIDProductWarehouse, GUIDProduct, GUIDWarehouse) VALUES (NEWID(), @p0, @p2);" &
+            "INSERT INTO tbINVLotSerial (GUIDINVLotSerial, GUIDProduct, Number) VALUES (@p3, @p0, 'LOT-1');" &
+            "INSERT INTO tbINVTransactionDetail (GUIDINVTransactionDetail, TransactionType, GUIDProduct, ProductID, GUIDWarehouse, GUIDINVLotSerial, Quantity, PostedToINV, TransactionDate) VALUES (NEWID(), 'R', @p0, @p1, @p2, @p3, 10, 1, '20240101')", LotProduct, LotProductID, Warehouse, Lot)
+        Dim Order = AddOrder("PO-L" & ID), Other = AddOrder("PO-M" & ID)
+        Run("UPDATE tbOrderDetail SET GUIDProduct=@p1, ProductID=@p2 WHERE GUIDOrder=@p0", Order, LotProduct, LotProductID)
+        Run("INSERT INTO tbOrderDetail (GUIDOrderDetail, GUIDOrder, LineNumber, ComponentLevel, LineType, GUIDProduct, ProductID, Description, GUIDWarehouse, QtyOrdered, QtyScheduled, QtyShipped, Unit, DisplayUnitFactor, Price, Amount, Exported940, Completed)" &
+            " VALUES (NEWID(), @p0, 2, 0, 'P', @p1, @p2, 'EDI lot product', @p3, 2, 2, 0, 'EA', 1, 3.5, 7, 0, 0)", Order, LotProduct, LotProductID, Warehouse)
+        Dim Shipment = Function(PO As String, ShipDate As String) String.Join(vbTab, New String() {"S", "945", ID, "", "WHS1", ShipDate, PO, "", PO}.Concat(Enumerable.Repeat("", 27)))
+        File.WriteAllLines(Path.Combine(Folder, ID, "in", "ship.txt"), {
+            Shipment("PO-L" & ID, "20240105"),
+            String.Join(vbTab, "I", "", LotProductID, "", "3", "", "", "EA", "", "", "", "LOT-1", "", "", "1.5"),
+            Shipment("PO-M" & ID, "20240107"),
+            String.Join(vbTab, "I", "", "P" & Product.ToString("N").Substring(0, 8), "", "2", "", "", "EA", "", "", "", "", "", "", "1")})
+
+        RunMailBox(ID, "945")
+
+        Dim Lots = EDI.Session.Connections.ReturnDataTable("SELECT l.Quantity FROM tbOrderDetailLot l INNER JOIN tbOrderDetail d ON d.GUIDOrderDetail=l.GUIDOrderDetail WHERE d.GUIDOrder='" & Order.ToString() & "' ORDER BY l.Quantity", "Lots")
+        Assert.AreEqual({1D, 2D}, Lots.Rows.Cast(Of Data.DataRow).Select(Function(R) CDec(R(0))).ToArray())
+        Assert.AreEqual(1.5D, CDec(Value("SELECT p.Weight FROM tbShipmentPack p INNER JOIN tbShipmentOrder o ON o.GUIDShipment=p.GUIDShipment WHERE o.GUIDOrder=@p0", Order)))
+        Assert.AreEqual(New Date(2024, 1, 5), CDate(Value("SELECT LastShipmentDate FROM tbOrders WHERE GUIDOrder=@p0", Order)))
+        Assert.AreEqual(New Date(2024, 1, 7), CDate(Value("SELECT LastShipmentDate FROM tbOrders WHERE GUIDOrder=@p0", Other)))
+    End Sub
+
     ' A shipment "SH-" & ID of the whole order, in one pack, shipped and not yet exported.
     Private Function AddShipment(ID As String, Order As Guid) As Guid
         Run("UPDATE tbOrderDetail SET QtyShipped=2 WHERE GUIDOrder=@p0", Order)

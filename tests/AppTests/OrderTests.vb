@@ -197,6 +197,43 @@ Public Class OrderTests
         Assert.AreEqual(2D, Detail.QtyPicked)
     End Sub
 
+    ' An issue's line of 2 with two lots, deleted from its order: the line goes back to the issue and both lots are deleted.
+    <Test>
+    Public Sub IssueLineWithTwoLotsIsUnlinkedWithoutItsLots()
+        Dim GUIDProduct = Guid.NewGuid(), LotProductID = "OTU" & GUIDProduct.ToString("N").Substring(0, 8), GUIDIssue = Guid.NewGuid()
+        Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
+            Exec(Cn, "INSERT INTO tbProduct (GUIDProduct, ProductID, Description, MaintainInventoryType, InventoryControlType, Unit, ListPrice, Status) VALUES (@p0, @p1, 'Lot widget', 1, 'L', 'EA', 2.5, 1);" &
+                 "INSERT INTO tbProductWarehouse (GUIDProduct, GUIDWarehouse, Deleted) VALUES (@p0, @p2, 0)", GUIDProduct, LotProductID, GUIDWarehouse)
+            For Each Number In {"LOT-1", "LOT-2"}
+                Exec(Cn, "DECLARE @Lot UNIQUEIDENTIFIER = NEWID();" &
+                     "INSERT INTO tbINVLotSerial (GUIDINVLotSerial, GUIDProduct, Number) VALUES (@Lot, @p0, @p3);" &
+                     "INSERT INTO tbINVTransactionDetail (GUIDINVTransactionDetail, TransactionType, GUIDProduct, ProductID, GUIDWarehouse, GUIDINVLotSerial, Quantity, PostedToINV) VALUES (NEWID(), 'R', @p0, @p1, @p2, @Lot, 1, 1)", GUIDProduct, LotProductID, GUIDWarehouse, Number)
+            Next
+        End Using
+        Dim Order = CType(Interop.NewSalesOrder(Session), SalesOrder)
+        Order.CustomerID = CustID
+        Order.GUIDBranch = GUIDBranch.ToString("B").ToUpper()
+        Dim Line = Order.CreateSalesOrderDetail()
+        Line.ProductID = LotProductID
+        Line.QtyOrdered = 2D
+        For Each Number In {"LOT-1", "LOT-2"}
+            Dim Lot = Line.CreateSalesOrderDetailLot()
+            Lot.LotNumber = Number
+            Lot.Quantity = 1D
+        Next
+        Order.Reprice()
+        Order.Schedule()
+        Order.Recompute()
+        Order.Update()
+        Exec(Session.Connections.ConnectionADODotNet, "UPDATE tbOrderDetail SET GUIDIssue = @p0 WHERE GUIDOrderDetail = @p1", GUIDIssue, Guid.Parse(Line.GUIDOrderDetail))
+        Assert.AreEqual(2, CInt(Scalar(Session.Connections.ConnectionADODotNet, "SELECT COUNT(*) FROM tbOrderDetailLot WHERE GUIDOrderDetail = @p0", Guid.Parse(Line.GUIDOrderDetail))))
+        Dim Loaded = CType(Interop.NewSalesOrder3(Session, Order.GUIDOrder), SalesOrder)
+        Loaded.SalesOrderDetails(0).Delete()
+        Loaded.Update()
+        Assert.AreEqual(0, CInt(Scalar(Session.Connections.ConnectionADODotNet, "SELECT COUNT(*) FROM tbOrderDetailLot WHERE GUIDOrderDetail = @p0", Guid.Parse(Line.GUIDOrderDetail))))
+        Assert.AreEqual(1, CInt(Scalar(Session.Connections.ConnectionADODotNet, "SELECT COUNT(*) FROM tbOrderDetail WHERE GUIDIssue = @p0 AND GUIDOrder IS NULL", GUIDIssue)))
+    End Sub
+
     <Test>
     Public Sub OrderManagementBarsCountAScheduledUnprintedOrder()
         Dim Order = NewOrder(2D)
