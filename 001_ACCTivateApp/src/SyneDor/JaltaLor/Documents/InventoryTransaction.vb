@@ -283,7 +283,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
 				' An unknown warehouse ID gives an empty GUID and leaves the destination
 				' unchanged.
 				Dim GUIDWarehouse As String = Common.ToStringGuid(Session.Company.GetGUIDWarehouseFromWarehouseID(Value))
-				If GUIDWarehouse <> "" Then m_InvTransactionRow.GUIDToWarehouse = GUIDWarehouse
+				If GUIDWarehouse <> "" Then Me.GUIDToWarehouse = GUIDWarehouse
 			End Set
 		End Property
 
