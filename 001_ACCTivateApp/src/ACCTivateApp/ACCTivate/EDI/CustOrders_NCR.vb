@@ -158,7 +158,7 @@ Namespace ACCTivateApp.ACCTivate.EDI
                     Return True
                 Else
                     RaiseLogEvent("Could not find directory: " & .MailBoxPath & ".", Log.EntryType.WarningNote)
-                    RaiseLogEvent("success", Log.EntryType.WarningNote)
+                    RaiseLogEvent("failure", Log.EntryType.WarningNote)
                     Return False
                 End If
             End With

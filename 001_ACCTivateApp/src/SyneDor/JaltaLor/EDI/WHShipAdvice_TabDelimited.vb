@@ -168,7 +168,7 @@ Namespace ACCTivateApp.ACCTivate.EDI
             With m_Totals.Box
                 If Not System.IO.Directory.Exists(.MailBoxPath) Then
                     RaiseLogEvent("Could not find directory: " & (.MailBoxPath).QuotedText("""") & ".", Log.EntryType.WarningNote) 'Could be user error, so show it.
-                    RaiseLogEvent("success", Log.EntryType.WarningNote)
+                    RaiseLogEvent("failure", Log.EntryType.WarningNote)
                     Return False
                 End If
 
