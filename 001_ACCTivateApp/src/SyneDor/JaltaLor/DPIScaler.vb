@@ -120,8 +120,8 @@ Namespace ACCTivateApp.ACCTivate
                 End If
             ElseIf TypeOf Control Is SplitContainer Then
                 Dim ThisControl As SplitContainer = CType(Control, SplitContainer)
-                ThisControl.Panel1MinSize = ScaleWidth(G, ThisControl.Panel1MinSize)
-                ThisControl.Panel2MinSize = ScaleWidth(G, ThisControl.Panel2MinSize)
+                ThisControl.Panel1MinSize = Scale(G, ThisControl.Panel1MinSize, ThisControl.Orientation = Orientation.Horizontal)
+                ThisControl.Panel2MinSize = Scale(G, ThisControl.Panel2MinSize, ThisControl.Orientation = Orientation.Horizontal)
                 ' A horizontal splitter's thickness runs vertically, so it scales by height.
                 ThisControl.SplitterWidth = Scale(G, ThisControl.SplitterWidth, ThisControl.Orientation = Orientation.Horizontal)
                 Dim Vertical As Boolean = (ThisControl.Orientation = Orientation.Vertical)
