@@ -280,6 +280,8 @@ Public Class ProductDetailViewModel : Inherits DetailViewModel : Implements ITim
             Else
                 _Product = Nothing
                 _ProductWarehouse = Nothing
+                _ProductWarehouseList = Nothing
+                _ProductWarehouseListWithAll = Nothing
                 _Substitutions = Nothing
                 _Vendors = Nothing
                 _Components = Nothing
