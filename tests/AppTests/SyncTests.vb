@@ -188,6 +188,25 @@ Public Class SyncTests
         Assert.AreEqual(2, Count("SELECT COUNT(*) FROM tbProductClass WHERE ProductClassID LIKE 'SYNC%'"))
     End Sub
 
+    ''' <summary>Fields imported one after another into a record: each refused value is reported, and a good value after them is written.</summary>
+    <Test>
+    Public Sub FieldsAfterARefusedValueAreReportedAndWritten()
+        Using AppUser = OpenUser(App, CompanyID, Logon, Password)
+            Using Session = AppUser.OpenSession()
+                Dim Mapping = DirectCast(Interop.NewImportMapping(Session), DataExchange.Import.ImportMapping)
+                Mapping.TemplateID = "CLASSES"
+                Dim Records As New DataExchange.Import.ImportRecords
+                Records("tbProductClass") = New DataExchange.Import.ImportRecord With {.rs = Session.Connections.ReturnRS("SELECT * FROM tbProductClass WHERE 1 = 0")}
+                Records("tbProductClass").rs.AddNew()
+                Assert.IsNotNull(DataExchange.Import.ImportDocument.ImportField(Mapping, Records, "maybe", "tbProductClass|Active", True))
+                Assert.IsNotNull(DataExchange.Import.ImportDocument.ImportField(Mapping, Records, "perhaps", "tbProductClass|Active", True))
+                Assert.IsNull(DataExchange.Import.ImportDocument.ImportField(Mapping, Records, "Class four", "tbProductClass|Description", True))
+                Assert.AreEqual("Class four", Records("tbProductClass").rs.Fields("Description").Value)
+                Records("tbProductClass").rs.CancelUpdate()
+            End Using
+        End Using
+    End Sub
+
     ' The product column is keyed by GUID: its lookup (a TRY ... CATCH batch) compares the product ID
     ' with the key, fails, and matches it with the product ID in the CATCH block.
     <Test>
@@ -250,6 +269,22 @@ Public Class SyncTests
                 Template.Update(Session)
             End Using
             Assert.AreEqual("UPS", New CodeConverter(AppUser).ToAcctivate(TemplateID, "carrier", "ups_ground", "", ""))
+        End Using
+    End Sub
+
+    ''' <summary>A template reloaded after a code lookup finds the code conversions saved since.</summary>
+    <Test>
+    Public Sub ReloadedTemplateFindsCodeConversionsSavedSince()
+        Using AppUser = OpenUser(App, CompanyID, Logon, Password)
+            Using Session = AppUser.OpenSession()
+                Dim Template = DirectCast(Interop.NewShoppingCartTemplate2(Session, TemplateID), ShoppingCartTemplate)
+                Assert.IsNull(Template.FindCodeConversion("carrier", "", "fedex_home"))
+                Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
+                    Exec(Cn, "INSERT INTO tbImportCodeConversion (TemplateID, Code, AcctivateBaseID, AcctivateID, WebBaseID, WebID) VALUES (@p0, 'carrier', '', 'FEDEX', '', 'fedex_home')", TemplateID)
+                End Using
+                Template.Reload(Session)
+                Assert.AreEqual("FEDEX", Template.FindCodeConversion("carrier", "", "fedex_home")("AcctivateID"))
+            End Using
         End Using
     End Sub
 
