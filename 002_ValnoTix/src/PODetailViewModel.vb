@@ -95,17 +95,17 @@ Public Class PODetailViewModel : Inherits DetailViewModel : Implements ITimeline
         End Get
         Set(NewValue As Boolean)
             _ShowForeignAmounts = NewValue
-            OnDisplayCurrencyChanged()
+            If _PO IsNot Nothing AndAlso Results.Result IsNot Nothing Then OnDisplayCurrencyChanged()
         End Set
     End Property
 
     Public Sub New(User As IUser, GUIDPO As Guid)
         MyBase.New(User, DataPresentationTypes.Purchase_Detail)
         Dim q As New ACCTivateApp.ACCTivate.DataPresentation.Queries(User)
-        Me.ID = GUIDPO
         Me.TimelineTypes = New TimelineTypeList(q.GetPOTimelineTypes())
         ' A previously saved type selection is restored as the starting filter.
         _TimelineTypeFilter = RestoreTimelineTypeSelections(Me.TimelineTypes)
+        Me.ID = GUIDPO
     End Sub
 
     Protected Overrides Sub IDChanged()
@@ -142,6 +142,7 @@ Public Class PODetailViewModel : Inherits DetailViewModel : Implements ITimeline
                 '  will ensure that at least we don't crash...
                 _PO = Nothing
                 _PODetail = Nothing
+                _ReportList = Nothing
                 _Caption = Nothing
                 _CustomFields = Nothing
                 _CustomDetailDefs = Nothing
@@ -149,7 +150,8 @@ Public Class PODetailViewModel : Inherits DetailViewModel : Implements ITimeline
 
             'Notify that all data has changed
             Dim PropsChanged() As String = {"Caption", "ShowSpinner", "PO", "PODetail",
-                                            "RequestedPastDue", "PromisedPastDue", "CustomFields"}
+                                            "RequestedPastDue", "PromisedPastDue", "ReportList",
+                                            "HaveReportMenu", "DefaultReportName", "CustomFields"}
             For Each PropChanged As String In PropsChanged
                 OnPropertyChanged(New PropertyChangedEventArgs(PropChanged))
             Next
@@ -161,7 +163,7 @@ Public Class PODetailViewModel : Inherits DetailViewModel : Implements ITimeline
         ' Each status maps to its own report document type, and blank status is treated like
         ' issued or completed. An unknown status returns Nothing, which leaves ReportList Nothing,
         ' so there is no default report and no menu.
-        Select Case CStr(_PO("POStatus"))
+        Select Case CStr(DefaultIfNull(_PO("POStatus"), ""))
             Case "Q"
                 DocType = "PORFQ"
             Case "A"
@@ -290,8 +292,8 @@ Public Class PODetailViewModel : Inherits DetailViewModel : Implements ITimeline
 
     Private Sub OnDisplayCurrencyChanged()
         Dim Currency = If(Me.ShowForeignAmounts, "Foreign", "")
-        ' This assumes results have arrived with at least one PO row. It also runs from the
-        ' ShowForeignAmounts setter, so that property should only be set once data is loaded.
+        ' This assumes results have arrived with at least one PO row. The ShowForeignAmounts
+        ' setter calls it only then; otherwise the load applies the setting.
         Dim r = Me.Results.Result.Tables("PO").Rows(0)
         ' The prefix picks the source column: "Foreign" & "TotalAmount" gives ForeignTotalAmount,
         ' and "" & "TotalAmount" gives TotalAmount.

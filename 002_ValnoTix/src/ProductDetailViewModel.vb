@@ -280,11 +280,15 @@ Public Class ProductDetailViewModel : Inherits DetailViewModel : Implements ITim
             Else
                 _Product = Nothing
                 _ProductWarehouse = Nothing
+                _ProductWarehouseList = Nothing
+                _ProductWarehouseListWithAll = Nothing
                 _Substitutions = Nothing
                 _Vendors = Nothing
                 _Components = Nothing
                 _WhereUsed = Nothing
                 _AlternateIDs = Nothing
+                _TopCustomers = Nothing
+                _PriceCodeUsage = Nothing
                 _Caption = Nothing
                 _CustomFields = Nothing
             End If

@@ -120,8 +120,8 @@ Namespace ACCTivateApp.ACCTivate
                 End If
             ElseIf TypeOf Control Is SplitContainer Then
                 Dim ThisControl As SplitContainer = CType(Control, SplitContainer)
-                ThisControl.Panel1MinSize = ScaleWidth(G, ThisControl.Panel1MinSize)
-                ThisControl.Panel2MinSize = ScaleWidth(G, ThisControl.Panel2MinSize)
+                ThisControl.Panel1MinSize = Scale(G, ThisControl.Panel1MinSize, ThisControl.Orientation = Orientation.Horizontal)
+                ThisControl.Panel2MinSize = Scale(G, ThisControl.Panel2MinSize, ThisControl.Orientation = Orientation.Horizontal)
                 ' A horizontal splitter's thickness runs vertically, so it scales by height.
                 ThisControl.SplitterWidth = Scale(G, ThisControl.SplitterWidth, ThisControl.Orientation = Orientation.Horizontal)
                 Dim Vertical As Boolean = (ThisControl.Orientation = Orientation.Vertical)
@@ -130,9 +130,9 @@ Namespace ACCTivateApp.ACCTivate
                 ' 0.
                 If ThisControl.FixedPanel = FixedPanel.Panel2 Then
                     Dim Value As Integer = If(ThisControl.Orientation = Orientation.Vertical, ThisControl.Width, ThisControl.Height)
-                    ThisControl.SplitterDistance = Math.Max(Value - Scale(G, (Value - ThisControl.SplitterDistance), Vertical), 0)
+                    ThisControl.SplitterDistance = Math.Max(Value - Scale(G, (Value - ThisControl.SplitterDistance), Not Vertical), 0)
                 Else
-                    ThisControl.SplitterDistance = Scale(G, ThisControl.SplitterDistance, Vertical)
+                    ThisControl.SplitterDistance = Scale(G, ThisControl.SplitterDistance, Not Vertical)
                 End If
             End If
         End Sub
