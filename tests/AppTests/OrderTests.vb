@@ -56,18 +56,39 @@ Public Class OrderTests
         CloseAll(Session, User, App)
     End Sub
 
-    Private Function NewOrder(ByVal Quantity As Decimal, Optional ByVal Product As String = Nothing) As SalesOrder
+    ' A saved order of one line; Lots gives the quantities of the lot product's LOT-1, LOT-2, ... selected on it.
+    Private Function NewOrder(ByVal Quantity As Decimal, Optional ByVal Product As String = Nothing, Optional ByVal Lots As Decimal() = Nothing) As SalesOrder
         Dim Order = CType(Interop.NewSalesOrder(Session), SalesOrder)
         Order.CustomerID = CustID
         Order.GUIDBranch = GUIDBranch.ToString("B").ToUpper()
         Dim Line = Order.CreateSalesOrderDetail()
         Line.ProductID = If(Product, ProductID)
         Line.QtyOrdered = Quantity
+        For i = 0 To If(Lots?.Length, 0) - 1
+            Dim Lot = Line.CreateSalesOrderDetailLot()
+            Lot.LotNumber = "LOT-" & (i + 1)
+            Lot.Quantity = Lots(i)
+        Next
         Order.Reprice()
         Order.Schedule()
         Order.Recompute()
         Order.Update()
         Return Order
+    End Function
+
+    ' A lot product Prefix & 8 characters in the warehouse, with its lots LOT-1, LOT-2, ... of the given quantities received.
+    Private Function AddLotProduct(Prefix As String, ParamArray LotQuantities() As Decimal) As String
+        Dim GUIDProduct = Guid.NewGuid(), LotProductID = Prefix & GUIDProduct.ToString("N").Substring(0, 8)
+        Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
+            Exec(Cn, "INSERT INTO tbProduct (GUIDProduct, ProductID, Description, MaintainInventoryType, InventoryControlType, Unit, ListPrice, Status) VALUES (@p0, @p1, 'Lot widget', 1, 'L', 'EA', 2.5, 1);" &
+                 "INSERT INTO tbProductWarehouse (GUIDProduct, GUIDWarehouse, Deleted) VALUES (@p0, @p2, 0)", GUIDProduct, LotProductID, GUIDWarehouse)
+            For i = 0 To LotQuantities.Length - 1
+                Exec(Cn, "DECLARE @Lot UNIQUEIDENTIFIER = NEWID();" &
+                     "INSERT INTO tbINVLotSerial (GUIDINVLotSerial, GUIDProduct, Number) VALUES (@Lot, @p0, @p3);" &
+                     "INSERT INTO tbINVTransactionDetail (GUIDINVTransactionDetail, TransactionType, GUIDProduct, ProductID, GUIDWarehouse, GUIDINVLotSerial, Quantity, PostedToINV) VALUES (NEWID(), 'R', @p0, @p1, @p2, @Lot, @p4, 1)", GUIDProduct, LotProductID, GUIDWarehouse, "LOT-" & (i + 1), LotQuantities(i))
+            Next
+        End Using
+        Return LotProductID
     End Function
 
     <Test>
@@ -157,13 +178,7 @@ Public Class OrderTests
     ' A lot item with 2 on hand, all held by an order that has 3 more backordered: a new order gets none.
     <Test>
     Public Sub LotItemHeldByABackorderIsNotScheduledOnANewOrder()
-        Dim GUIDProduct = Guid.NewGuid(), GUIDLot = Guid.NewGuid(), LotProductID = "OTL" & GUIDProduct.ToString("N").Substring(0, 8)
-        Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
-            Exec(Cn, "INSERT INTO tbProduct (GUIDProduct, ProductID, Description, MaintainInventoryType, InventoryControlType, Unit, ListPrice, Status) VALUES (@p0, @p1, 'Lot widget', 1, 'L', 'EA', 2.5, 1);" &
-                 "INSERT INTO tbProductWarehouse (GUIDProduct, GUIDWarehouse, Deleted) VALUES (@p0, @p2, 0);" &
-                 "INSERT INTO tbINVLotSerial (GUIDINVLotSerial, GUIDProduct, Number) VALUES (@p3, @p0, 'LOT-1');" &
-                 "INSERT INTO tbINVTransactionDetail (GUIDINVTransactionDetail, TransactionType, GUIDProduct, ProductID, GUIDWarehouse, GUIDINVLotSerial, Quantity, PostedToINV) VALUES (NEWID(), 'R', @p0, @p1, @p2, @p3, 2, 1)", GUIDProduct, LotProductID, GUIDWarehouse, GUIDLot)
-        End Using
+        Dim LotProductID = AddLotProduct("OTL", 2D)
         Assert.AreEqual(2D, NewOrder(5D, LotProductID).SalesOrderDetails(0).QtyScheduled)
         Assert.AreEqual(0D, NewOrder(3D, LotProductID).SalesOrderDetails(0).QtyScheduled)
     End Sub
@@ -171,26 +186,7 @@ Public Class OrderTests
     ' A line of 3 with 2 of a lot selected: the lot is counted once, so the picklist picks 2 and allocates all 3.
     <Test>
     Public Sub SelectedLotIsCountedOnceOnThePicklist()
-        Dim GUIDProduct = Guid.NewGuid(), LotProductID = "OTK" & GUIDProduct.ToString("N").Substring(0, 8)
-        Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
-            Exec(Cn, "INSERT INTO tbProduct (GUIDProduct, ProductID, Description, MaintainInventoryType, InventoryControlType, Unit, ListPrice, Status) VALUES (@p0, @p1, 'Lot widget', 1, 'L', 'EA', 2.5, 1);" &
-                 "INSERT INTO tbProductWarehouse (GUIDProduct, GUIDWarehouse, Deleted) VALUES (@p0, @p2, 0);" &
-                 "INSERT INTO tbINVLotSerial (GUIDINVLotSerial, GUIDProduct, Number) VALUES (@p3, @p0, 'LOT-1');" &
-                 "INSERT INTO tbINVTransactionDetail (GUIDINVTransactionDetail, TransactionType, GUIDProduct, ProductID, GUIDWarehouse, GUIDINVLotSerial, Quantity, PostedToINV) VALUES (NEWID(), 'R', @p0, @p1, @p2, @p3, 5, 1)", GUIDProduct, LotProductID, GUIDWarehouse, Guid.NewGuid())
-        End Using
-        Dim Order = CType(Interop.NewSalesOrder(Session), SalesOrder)
-        Order.CustomerID = CustID
-        Order.GUIDBranch = GUIDBranch.ToString("B").ToUpper()
-        Dim Line = Order.CreateSalesOrderDetail()
-        Line.ProductID = LotProductID
-        Line.QtyOrdered = 3D
-        Dim Lot = Line.CreateSalesOrderDetailLot()
-        Lot.LotNumber = "LOT-1"
-        Lot.Quantity = 2D
-        Order.Reprice()
-        Order.Schedule()
-        Order.Recompute()
-        Order.Update()
+        Dim Order = NewOrder(3D, AddLotProduct("OTK", 5D), {2D})
         Dim Made = Picklist.CreateAndUpdatePicklists(Session, {Guid.Parse(Order.GUIDOrder)}, "", False)
         Dim Detail = CType(Interop.NewPicklist(Session, Made(0).GUIDPicklist.ToString()), Picklist).Details(0)
         Assert.AreEqual(3D, Detail.QtyToPick)
@@ -200,31 +196,9 @@ Public Class OrderTests
     ' An issue's line of 2 with two lots, deleted from its order: the line goes back to the issue and both lots are deleted.
     <Test>
     Public Sub IssueLineWithTwoLotsIsUnlinkedWithoutItsLots()
-        Dim GUIDProduct = Guid.NewGuid(), LotProductID = "OTU" & GUIDProduct.ToString("N").Substring(0, 8), GUIDIssue = Guid.NewGuid()
-        Using Cn = App.OpenCompanyConnectionInformation(CompanyID).OpenDBConnectionADODotNet()
-            Exec(Cn, "INSERT INTO tbProduct (GUIDProduct, ProductID, Description, MaintainInventoryType, InventoryControlType, Unit, ListPrice, Status) VALUES (@p0, @p1, 'Lot widget', 1, 'L', 'EA', 2.5, 1);" &
-                 "INSERT INTO tbProductWarehouse (GUIDProduct, GUIDWarehouse, Deleted) VALUES (@p0, @p2, 0)", GUIDProduct, LotProductID, GUIDWarehouse)
-            For Each Number In {"LOT-1", "LOT-2"}
-                Exec(Cn, "DECLARE @Lot UNIQUEIDENTIFIER = NEWID();" &
-                     "INSERT INTO tbINVLotSerial (GUIDINVLotSerial, GUIDProduct, Number) VALUES (@Lot, @p0, @p3);" &
-                     "INSERT INTO tbINVTransactionDetail (GUIDINVTransactionDetail, TransactionType, GUIDProduct, ProductID, GUIDWarehouse, GUIDINVLotSerial, Quantity, PostedToINV) VALUES (NEWID(), 'R', @p0, @p1, @p2, @Lot, 1, 1)", GUIDProduct, LotProductID, GUIDWarehouse, Number)
-            Next
-        End Using
-        Dim Order = CType(Interop.NewSalesOrder(Session), SalesOrder)
-        Order.CustomerID = CustID
-        Order.GUIDBranch = GUIDBranch.ToString("B").ToUpper()
-        Dim Line = Order.CreateSalesOrderDetail()
-        Line.ProductID = LotProductID
-        Line.QtyOrdered = 2D
-        For Each Number In {"LOT-1", "LOT-2"}
-            Dim Lot = Line.CreateSalesOrderDetailLot()
-            Lot.LotNumber = Number
-            Lot.Quantity = 1D
-        Next
-        Order.Reprice()
-        Order.Schedule()
-        Order.Recompute()
-        Order.Update()
+        Dim GUIDIssue = Guid.NewGuid()
+        Dim Order = NewOrder(2D, AddLotProduct("OTU", 1D, 1D), {1D, 1D})
+        Dim Line = Order.SalesOrderDetails(0)
         Exec(Session.Connections.ConnectionADODotNet, "UPDATE tbOrderDetail SET GUIDIssue = @p0 WHERE GUIDOrderDetail = @p1", GUIDIssue, Guid.Parse(Line.GUIDOrderDetail))
         Assert.AreEqual(2, CInt(Scalar(Session.Connections.ConnectionADODotNet, "SELECT COUNT(*) FROM tbOrderDetailLot WHERE GUIDOrderDetail = @p0", Guid.Parse(Line.GUIDOrderDetail))))
         Dim Loaded = CType(Interop.NewSalesOrder3(Session, Order.GUIDOrder), SalesOrder)
