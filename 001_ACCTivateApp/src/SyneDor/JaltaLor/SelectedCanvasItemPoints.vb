@@ -23,11 +23,7 @@ Namespace ACCTivateApp.ACCTivate
 		End Sub
 
 		Public Sub Add(Item As CanvasItem, PointIndex As Integer)
-			ItemPoints.Add(New ItemPoint(Item, PointIndex))
-			If Not Items.ContainsKey(Item) Then
-				Items.Add(Item, New List(Of Integer))
-			End If
-			Items(Item).Add(PointIndex)
+			Add(New ItemPoint(Item, PointIndex))
 		End Sub
 
 		Public Sub Add(ItemPoint As ItemPoint)

@@ -904,7 +904,7 @@ Namespace ACCTivateApp.ACCTivate.EDI
                         If dtDetails Is Nothing Then Return False
 
                         m_MatchValue = m_Order.GUIDOrder.UnWrap()
-                        m_OrderShipments(m_Order.GUIDOrder.UnWrap()) = m_Shipment
+                        m_OrderShipments(m_MatchValue) = m_Shipment
                         ' Order details are loaded once per order for the whole file. A second
                         ' shipment for the same order reuses the same Details945 entries, so
                         ' QtyShipped, WasShipped and the lot totals accumulate across shipments.

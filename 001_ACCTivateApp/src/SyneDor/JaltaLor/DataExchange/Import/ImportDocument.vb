@@ -763,10 +763,8 @@ Public Class ImportDocument
         End If
 
         ' Collect the warnings
-        Dim Warning As Data.DataRowView
-        For Each Warning In Log.Warnings
-            WarningCount -= 1
-            If WarningCount >= 0 Then Continue For
+        For i As Integer = WarningCount To Log.Warnings.Count - 1
+            Dim Warning As Data.DataRowView = Log.Warnings(i)
             ' One message box is shown per warning, blocking until it is dismissed.
             If PromptToTruncate Then MsgBox(DisplayName & ": " & Warning("Note"))
             ' Warnings are joined with CR LF.
