@@ -279,10 +279,10 @@ Partial Public Class DataPresentation
             ' PresentationDetail is Nothing until the frame is set. In that case, or if the detail
             ' has no DetailViewModel context, this line throws and the error is reported instead
             ' of raising NewNote.
-            Dim cx As DetailViewModel = CType(PresentationDetail.DataContext, DetailViewModel)
+            Dim DetailModel As DetailViewModel = CType(PresentationDetail.DataContext, DetailViewModel)
             ' The note is attached to the record shown in the detail view, not to the command
             ' parameter. The parameter supplies only the second string.
-            RaiseEvent NewNote(CType(cx.ID, Guid).ToString("B"), CType(e.Parameter, String))
+            RaiseEvent NewNote(CType(DetailModel.ID, Guid).ToString("B"), CType(e.Parameter, String))
         Catch ex As Exception
             DataPresentation_Exception(ex)
         End Try
@@ -325,9 +325,9 @@ Partial Public Class DataPresentation
         Try
             ' A missing List, list view model or FilterInfo throws here. The exception is reported
             ' and OpenFilter is not raised.
-            Dim lx As ListViewModel = CType(PresentationFrame.List.DataContext, ListViewModel)
-            Dim fx As FilterInfo = lx.FilterInfo
-            RaiseEvent OpenFilter(fx.FieldValueList, fx.FilterColumns.Result)
+            Dim ListModel As ListViewModel = CType(PresentationFrame.List.DataContext, ListViewModel)
+            Dim Filter As FilterInfo = ListModel.FilterInfo
+            RaiseEvent OpenFilter(Filter.FieldValueList, Filter.FilterColumns.Result)
         Catch ex As Exception
             DataPresentation_Exception(ex)
         End Try

@@ -45,11 +45,11 @@ Public Class DataPresentationDetail
     End Property
 
     Private Shared Sub DisplayItemChanged(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
-        Dim d2 = DirectCast(d, DataPresentationDetail)
-        Dim stuff = DirectCast(e.NewValue, Tuple(Of DataPresentationTypes, Object))
+        Dim PresentationDetail = DirectCast(d, DataPresentationDetail)
+        Dim NewItem = DirectCast(e.NewValue, Tuple(Of DataPresentationTypes, Object))
         ' A missing tuple or type -1 is ignored, with no caption change and no screen change.
-        If stuff Is Nothing OrElse stuff.Item1 = -1 Then Return
-        d2.DisplayDetail(stuff.Item1, stuff.Item2)
+        If NewItem Is Nothing OrElse NewItem.Item1 = -1 Then Return
+        PresentationDetail.DisplayDetail(NewItem.Item1, NewItem.Item2)
     End Sub
 
     Private Sub DisplayDetail(DetailType As DataPresentationTypes, DetailID As Object)

@@ -76,8 +76,8 @@ Public Class DataPresentationList
     Public Shared ReadOnly Property FilterExpressionProperty As DependencyProperty = DependencyProperty.Register("FilterExpression", GetType(IAdhocFilter), GetType(DataPresentationList),
                                                                                                               New FrameworkPropertyMetadata(Nothing, AddressOf FilterExpressionChanged) With {.BindsTwoWayByDefault = True})
     Private Shared Sub FilterExpressionChanged(ByVal d As DependencyObject, ByVal e As DependencyPropertyChangedEventArgs)
-        Dim me1 = DirectCast(d, DataPresentationList)
-        me1.FilterExpressionChanged(e.NewValue)
+        Dim PresentationList = DirectCast(d, DataPresentationList)
+        PresentationList.FilterExpressionChanged(e.NewValue)
     End Sub
 
     Private Sub FilterExpressionChanged(NewValue As Object)

@@ -36,29 +36,29 @@ Public Class ListViewEx
             For i As Integer = 0 To nameVals.Count - 1
                 ' The split on "|" has already happened, so no "|" is left here. It briefly stands
                 ' in for an escaped "=" so the split below sees only the separator.
-                Dim svNoEscapedPipes As String = nameVals(i).Replace("\=", "|")
-                Dim nv() As String = svNoEscapedPipes.Split("="c)
+                Dim svNoEscapedEquals As String = nameVals(i).Replace("\=", "|")
+                Dim nv() As String = svNoEscapedEquals.Split("="c)
                 ' Malformed entries are skipped, but they still count toward the target position
                 ' i.
                 If nv.Count <> 2 Then Continue For
                 Dim key As String = nv(0).Replace("|", "=")
-                Dim s3 As String
+                Dim WidthText As String
                 ' If several entries carry a sort mark, the last one wins.
                 If nv(1).EndsWith("+") OrElse nv(1).EndsWith("-") Then
                     SortKey = key
                     SortDir = If(nv(1).Substring(nv(1).Length - 1) = "+", ComponentModel.ListSortDirection.Ascending, ComponentModel.ListSortDirection.Descending)
-                    s3 = nv(1).Substring(0, nv(1).Length - 1)
+                    WidthText = nv(1).Substring(0, nv(1).Length - 1)
                 Else
-                    s3 = nv(1)
+                    WidthText = nv(1)
                 End If
-                Dim i3 As Double
-                If Not Double.TryParse(s3, i3) Then i3 = Double.NaN
+                Dim ColumnWidth As Double
+                If Not Double.TryParse(WidthText, ColumnWidth) Then ColumnWidth = Double.NaN
 
-                If Not Double.IsNaN(i3) Then
+                If Not Double.IsNaN(ColumnWidth) Then
                     'Set width and then do moves
                     Dim cindex As Integer
                     If columnIndices.TryGetValue(key, cindex) Then
-                        gv.Columns(cindex).Width = i3
+                        gv.Columns(cindex).Width = ColumnWidth
                         If cindex <> i AndAlso i < gv.Columns.Count Then
                             gv.Columns.Move(cindex, i)
                             'Must re-index since the indices hash will be out of sync otherwise

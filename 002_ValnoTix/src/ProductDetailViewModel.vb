@@ -683,7 +683,7 @@ Public Class ProductDetailViewModel : Inherits DetailViewModel : Implements ITim
     End Sub
 
     Private Sub AddExtraProductWarehouseColumns()
-        Dim LoctionListTable As DataTable = Nothing
+        Dim LocationListTable As DataTable = Nothing
         Dim t As DataTable = Results.Result.Tables("ProductWarehouse")
         With t.Columns
             .Add("AvgCostString", GetType(String))
@@ -693,7 +693,7 @@ Public Class ProductDetailViewModel : Inherits DetailViewModel : Implements ITim
             .Add("Locations", GetType(DataView))
         End With
         If _User.Company.IsMultipleBinLocationsEnabled Then
-            LoctionListTable = Results.Result.Tables("Locations")
+            LocationListTable = Results.Result.Tables("Locations")
         End If
         ' The currency symbol is escaped so the custom format treats it as a literal. For example,
         ' with "$" and 4 cost decimals the format is "\$#,0.0000", and 12.5 with unit EA becomes
@@ -708,8 +708,8 @@ Public Class ProductDetailViewModel : Inherits DetailViewModel : Implements ITim
             r("IsMinStockVisible") = r.Field(Of Decimal?)("ReorderPoint").GetValueOrDefault <> 0 AndAlso r.Field(Of Decimal?)("StockingLevel").GetValueOrDefault <> 0
             ' Locations are filled only when multiple bin locations are enabled and the product is
             ' inventoried. Each view holds only that warehouse's rows, sorted by Location.
-            If LoctionListTable IsNot Nothing Then r("Locations") = If(IsInventoried,
-                                                                      New DataView(LoctionListTable,
+            If LocationListTable IsNot Nothing Then r("Locations") = If(IsInventoried,
+                                                                      New DataView(LocationListTable,
                                                                                    $"GUIDWarehouse='{r.Field(Of Guid)("GUIDWarehouse").ToString}'",
                                                                                    "Location",
                                                                                    DataViewRowState.CurrentRows), Nothing)
@@ -834,7 +834,7 @@ Public Class ProductDetailViewModel : Inherits DetailViewModel : Implements ITim
 
 #End Region
 
-#Region "Event Hadlers"
+#Region "Event Handlers"
 
     Private Sub _Timeline_PropertyChanged(sender As Object, e As PropertyChangedEventArgs) Handles _Timeline.PropertyChanged
         ' The view is notified only when loading finishes, not when it starts.
