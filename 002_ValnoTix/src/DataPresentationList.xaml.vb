@@ -371,8 +371,7 @@ Public Class FilterExpressionToStringConverter
         Return CType(value, IAdhocFilter)?.AsString
     End Function
     Public Function ConvertBack(value As Object, targetType As Type, parameter As Object, culture As CultureInfo) As Object Implements IValueConverter.ConvertBack
-        Dim NewFilter = New AdhocFilter With {.AsString = CStr(value)}
-        Return NewFilter
+        Return New AdhocFilter With {.AsString = CStr(value)}
     End Function
 End Class
 

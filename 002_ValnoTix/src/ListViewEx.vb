@@ -20,8 +20,7 @@ Public Class ListViewEx
 
             ' Only "=" in keys is escaped. The width is written and parsed with the current
             ' culture.
-            Dim s As String = String.Join("|", gv.Columns.Select(Of String)(Function(Column) $"{GetHeaderProperty(Column).Replace("=", "\=")}={Column.Width}{GetSortIndicator(Column)}"))
-            Return s
+            Return String.Join("|", gv.Columns.Select(Of String)(Function(Column) $"{GetHeaderProperty(Column).Replace("=", "\=")}={Column.Width}{GetSortIndicator(Column)}"))
         End Get
         Set(Value As String)
             Dim gv As GridView = TryCast(Me.View, GridView)

@@ -8,11 +8,10 @@ namespace DevExpress.UserSkins {
 		public string[] SkinInfo1 { 
 				get { 
 						// Each call builds a new array, so callers may modify it freely.
-						string[] array = new string[] { 
+						return new string[] { 
 								"Acctivate", 
 								"acctivate."
 						};
-						return array;
 					}
 			}
 	}
