@@ -139,7 +139,7 @@ Partial Public Class DataPresentation
         m_PresentationElement.CommandBindings.Add(New CommandBinding(PresentationCommands.EditPicklist, AddressOf EditPicklist_Executed))
         m_PresentationElement.CommandBindings.Add(New CommandBinding(PresentationCommands.SetCaption, AddressOf SetCaption_Executed))
         m_PresentationElement.CommandBindings.Add(New CommandBinding(PresentationCommands.Reload, AddressOf Reload_Executed))
-        ' Email parameters attachment, should not depend on user rights, bug 25784
+        ' Email parameters attachment, should not depend on user rights
         m_PresentationElement.CommandBindings.Add(New CommandBinding(PresentationCommands.EditEmail, AddressOf EditEmail_Executed))
 
         m_PresentationElement.CommandBindings.Add(New CommandBinding(PresentationCommands.OpenActivity, AddressOf OpenActivity_Executed))

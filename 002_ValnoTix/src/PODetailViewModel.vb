@@ -15,7 +15,7 @@ Public Class PODetailViewModel : Inherits DetailViewModel : Implements ITimeline
     Private _CustomDetailDefs As DataTable
     Private WithEvents _Timeline As NotifyTaskCompletionCollection
     Private _TimelineTypeFilter As List(Of String)
-    Private _ShowForeignAmounts As Boolean = True   'per AP10-3380 We'll always show foreign currencies if applicable
+    Private _ShowForeignAmounts As Boolean = True   'We'll always show foreign currencies if applicable
     Public ReadOnly Property TimelineTypes As TimelineTypeList Implements ITimelineViewModel.TimelineTypes 'property stand-alone (not private _var) because we won't need a change notifier
 
     Public ReadOnly Property PO As DataRowView
@@ -110,7 +110,7 @@ Public Class PODetailViewModel : Inherits DetailViewModel : Implements ITimeline
 
     Protected Overrides Sub IDChanged()
         _IDNativeType = _ID
-        'THIS FIXES THE "5-SECOND DELAY" ISSUE IN AP10-1379
+        'THIS FIXES THE "5-SECOND DELAY" ISSUE
         Dim q As New ACCTivateApp.ACCTivate.DataPresentation.Queries(_User)
         ' Assigning _Results hooks the new task to Results_PropertyChanged through Handles, so all
         ' header and detail setup happens when "Result" is raised.
