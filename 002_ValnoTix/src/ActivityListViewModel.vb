@@ -48,13 +48,13 @@ Public Class ActivityListViewModel
     End Property
 
     Protected Overrides Sub DoQueryFilterColumns()
-        Dim q As New ACCTivate.DataPresentation.Queries(CType(_User, IUser))
+        Dim q As New ACCTivate.DataPresentation.Queries(_User)
         ' Uses the metadata cancellation token, so cancelling that source abandons the filter
         ' column load.
         Me.FilterColumns = New NotifyTaskCompletion(Of DataTable)(q.GetActivityFilterColumnsAsync(_CTSourceMeta.Token))
     End Sub
     Protected Overrides Sub DoQueryData()
-        Dim q As New ACCTivate.DataPresentation.Queries(CType(_User, IUser))
+        Dim q As New ACCTivate.DataPresentation.Queries(_User)
         ' The filter string, expression and sort direction are read when this call is made. A
         ' later change to any of them needs another DoQueryData to take effect.
         _ListDataPending = New NotifyTaskCompletionCollection(New PresentationListProvider(Me._User, Me.FilterString, Me.FilterExpression, Me.SortAscending, AddressOf q.GetActivityCountAsync, AddressOf q.GetActivityListAsync))

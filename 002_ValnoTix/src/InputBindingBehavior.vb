@@ -5,7 +5,7 @@ Imports System.Windows.Input
 
 Public Class InputBindingBehavior
     Private Shared _TopElement As FrameworkElement
-    Public Shared ReadOnly Property PropagateInputBindingsToWindowProperty As DependencyProperty = DependencyProperty.RegisterAttached("PropagateInputBindingsToWindow", GetType(Boolean), GetType(InputBindingBehavior), New PropertyMetadata(CType(False, Boolean), AddressOf OnPropagateInputBindingsToWindowChanged))
+    Public Shared ReadOnly Property PropagateInputBindingsToWindowProperty As DependencyProperty = DependencyProperty.RegisterAttached("PropagateInputBindingsToWindow", GetType(Boolean), GetType(InputBindingBehavior), New PropertyMetadata(False, AddressOf OnPropagateInputBindingsToWindowChanged))
 
     ''' <summary>
     ''' Entries are keyed by the element's hash code. The element is held weakly so this map does

@@ -32,7 +32,7 @@ Public Class OrderTimelineProvider
 
   Public Sub BeginFetchCount() Implements IItemsProviderAsync.BeginFetchCount
     Dim q As New ACCTivate.DataPresentation.Queries(_User)
-    Dim t As Threading.Tasks.Task(Of Object) = CType(q.GetOrderTimelineCountAsync(_GUIDOrder, _TypeFilter, _LookFor), Threading.Tasks.Task(Of Object))
+    Dim t As Threading.Tasks.Task(Of Object) = q.GetOrderTimelineCountAsync(_GUIDOrder, _TypeFilter, _LookFor)
     ' The wrapper is not stored; results come back only through CountStatusChanged.
     Dim ntc As NotifyTaskCompletion(Of Object) = New NotifyTaskCompletion(Of Object)(t, AddressOf CountStatusChanged)
 

@@ -72,7 +72,7 @@ Public Class RenderToIPicture
 
 			Dim m_Buffer As Byte() = New Byte(BitmapData.Stride * BitmapData.Height - 1) {}
 
-			RenderedImage.CopyPixels(DirectCast(m_Buffer, System.Array), BitmapData.Stride, 0)
+			RenderedImage.CopyPixels(m_Buffer, BitmapData.Stride, 0)
 			Marshal.Copy(m_Buffer, 0, BitmapData.Scan0, m_Buffer.Length)
 
 			temp.UnlockBits(BitmapData)
