@@ -70,10 +70,10 @@ Public Class RenderToIPicture
 			Dim BitmapData As System.Drawing.Imaging.BitmapData
 			BitmapData = temp.LockBits(New System.Drawing.Rectangle(0, 0, temp.Width, temp.Height), System.Drawing.Imaging.ImageLockMode.ReadWrite, System.Drawing.Imaging.PixelFormat.Format32bppPArgb)
 
-			Dim m_Buffer As Byte() = New Byte(BitmapData.Stride * BitmapData.Height - 1) {}
+			Dim Pixels As Byte() = New Byte(BitmapData.Stride * BitmapData.Height - 1) {}
 
-			RenderedImage.CopyPixels(m_Buffer, BitmapData.Stride, 0)
-			Marshal.Copy(m_Buffer, 0, BitmapData.Scan0, m_Buffer.Length)
+			RenderedImage.CopyPixels(Pixels, BitmapData.Stride, 0)
+			Marshal.Copy(Pixels, 0, BitmapData.Scan0, Pixels.Length)
 
 			temp.UnlockBits(BitmapData)
 
