@@ -9,9 +9,9 @@ namespace XtremeMarkup
         private void Init()
         {
             IConnectionPoint pCP = null;
-            Guid gUID = new Guid("39851BEA-6B68-4E54-BC24-2F891C6C2167");
+            Guid riid = new Guid("39851BEA-6B68-4E54-BC24-2F891C6C2167");
             // A failing HRESULT surfaces as an exception here.
-            this.m_ConnectionPointContainer.FindConnectionPoint(ref gUID, out pCP);
+            this.m_ConnectionPointContainer.FindConnectionPoint(ref riid, out pCP);
             this.m_ConnectionPoint = pCP;
             this.m_aEventSinkHelpers = new System.Collections.ArrayList();
         }
