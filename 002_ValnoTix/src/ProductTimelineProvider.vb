@@ -46,21 +46,21 @@ Public Class ProductTimelineProvider
     Public Sub BeginFetchCount() Implements IItemsProviderAsync.BeginFetchCount
         ' Each fetch builds its own Queries object for this user, so count and range requests
         ' share no query state.
-        Dim _Queries As New Queries(_User)
-        Dim CountLoadTask As New NotifyTaskCompletion(Of Object)(_Queries.GetProductTimelineCountAsync(_GUIDProduct, _TypeFilter, _LookFor), AddressOf CountStatusChanged)
+        Dim queries As New Queries(_User)
+        Dim CountLoadTask As New NotifyTaskCompletion(Of Object)(queries.GetProductTimelineCountAsync(_GUIDProduct, _TypeFilter, _LookFor), AddressOf CountStatusChanged)
     End Sub
 
     Private Sub CountStatusChanged(sender As Object, e As System.ComponentModel.PropertyChangedEventArgs)
-        Dim _Task As NotifyTaskCompletion(Of Object) = CType(sender, NotifyTaskCompletion(Of Object))
+        Dim TaskObject As NotifyTaskCompletion(Of Object) = CType(sender, NotifyTaskCompletion(Of Object))
         ' PropertyChanged fires once per changed property, so checking the name as well as the
         ' state makes each outcome raise exactly one event.
-        If _Task.IsSuccessfullyCompleted AndAlso e.PropertyName = "IsSuccessfullyCompleted" Then                'Only act on completed event
-            RaiseEvent CountLoaded(CType(_Task.Result, Integer))
-        ElseIf (_Task.IsFaulted AndAlso e.PropertyName = "IsFaulted") OrElse (_Task.IsCanceled AndAlso e.PropertyName = "IsCanceled") Then
+        If TaskObject.IsSuccessfullyCompleted AndAlso e.PropertyName = "IsSuccessfullyCompleted" Then                'Only act on completed event
+            RaiseEvent CountLoaded(CType(TaskObject.Result, Integer))
+        ElseIf (TaskObject.IsFaulted AndAlso e.PropertyName = "IsFaulted") OrElse (TaskObject.IsCanceled AndAlso e.PropertyName = "IsCanceled") Then
             RaiseEvent CountLoadFailed()
             ' CountLoadFailed is always raised first. Exception follows only for faulted tasks
             ' whose error counts as a real SQL exception; cancellations never raise it.
-            If e.PropertyName = "IsFaulted" AndAlso ListViewModel.IsRealSqlException(_Task.Exception) Then RaiseEvent [Exception](_Task.Exception)
+            If e.PropertyName = "IsFaulted" AndAlso ListViewModel.IsRealSqlException(TaskObject.Exception) Then RaiseEvent [Exception](TaskObject.Exception)
         End If
     End Sub
 
@@ -71,21 +71,21 @@ Public Class ProductTimelineProvider
     ''' <param name="count">Number of record to be fetched (less than count requested if index + count would exceed total count).</param>
     ''' <remarks>When done raises one of the following load outcomes: <see cref="RangeLoaded"/>, <see cref="RangeLoadFailed"/></remarks>
     Public Sub BeginFetchRange(index As Integer, count As Integer) Implements IItemsProviderAsync.BeginFetchRange
-        Dim _Queries As New Queries(_User)
-        Dim RangeLoadTask As New NotifyTaskCompletion(Of DataView)(_Queries.GetProductTimelineAsync(_GUIDProduct, _TypeFilter, _LookFor, index, count), index, AddressOf RangeStatusChanged)
+        Dim queries As New Queries(_User)
+        Dim RangeLoadTask As New NotifyTaskCompletion(Of DataView)(queries.GetProductTimelineAsync(_GUIDProduct, _TypeFilter, _LookFor, index, count), index, AddressOf RangeStatusChanged)
     End Sub
 
 
     Private Sub RangeStatusChanged(sender As Object, e As System.ComponentModel.PropertyChangedEventArgs)
-        Dim _Task As NotifyTaskCompletion(Of DataView) = CType(sender, NotifyTaskCompletion(Of DataView))  'Get Handle to Task
-        If _Task.IsSuccessfullyCompleted AndAlso e.PropertyName = "IsSuccessfullyCompleted" Then                'Only act on completed event
+        Dim TaskObject As NotifyTaskCompletion(Of DataView) = CType(sender, NotifyTaskCompletion(Of DataView))  'Get Handle to Task
+        If TaskObject.IsSuccessfullyCompleted AndAlso e.PropertyName = "IsSuccessfullyCompleted" Then                'Only act on completed event
             ' Columns are added before RangeLoaded so handlers always receive rows with the
             ' display fields filled in.
-            AddExtraTimelineColumns(_Task.Result)
-            RaiseEvent RangeLoaded(CType(_Task.Data, Integer), _Task.Result)
-        ElseIf (_Task.IsFaulted AndAlso e.PropertyName = "IsFaulted") OrElse (_Task.IsCanceled AndAlso e.PropertyName = "IsCanceled") Then
-            RaiseEvent RangeLoadFailed(CType(_Task.Data, Integer))
-            If e.PropertyName = "IsFaulted" AndAlso ListViewModel.IsRealSqlException(_Task.Exception) Then RaiseEvent [Exception](_Task.Exception)
+            AddExtraTimelineColumns(TaskObject.Result)
+            RaiseEvent RangeLoaded(CType(TaskObject.Data, Integer), TaskObject.Result)
+        ElseIf (TaskObject.IsFaulted AndAlso e.PropertyName = "IsFaulted") OrElse (TaskObject.IsCanceled AndAlso e.PropertyName = "IsCanceled") Then
+            RaiseEvent RangeLoadFailed(CType(TaskObject.Data, Integer))
+            If e.PropertyName = "IsFaulted" AndAlso ListViewModel.IsRealSqlException(TaskObject.Exception) Then RaiseEvent [Exception](TaskObject.Exception)
         End If
     End Sub
 
