@@ -261,7 +261,6 @@ Public Class MagentoConnector
         Dim Batch As ArrayList
         Dim Codes As New List(Of Code)
         '-----
-        'SCR 50677 'SCR 46111
         Dim OneShipmentPerOrder As Boolean = Common.CBoolean(Template.GetOption("Shipment", "OneShipmentPerOrder"))
         Dim ItemsByGUIDShipmentPack As New DataView(TrackingNumbers.Items, "", "GUIDShipmentPack", DataViewRowState.CurrentRows)
         Dim ExportByCarrier As Boolean = Common.CBoolean(Template.GetOption("Shipment", "Carrier"))
@@ -360,7 +359,7 @@ Public Class MagentoConnector
         '-----
 
         If Not OneShipmentPerOrder Then
-            'Scr 50677- We would like to modify this item to create SO shipments
+            'We would like to modify this item to create SO shipments
             'at the Order and SKU Level rather than at the Order Level only.
             'For the current Tracking Number, Package, Item download
             'you get three arrays - Order Tracking, Package. Item. 
@@ -485,7 +484,7 @@ Public Class MagentoConnector
             Loop
         End If
         '-----
-        'Scr 50677- we would like to update the codes that store the carrier information.. 
+        'we would like to update the codes that store the carrier information.. 
         'instead of being preset. 
         If ExportByCarrier Then
             'done so that the tracking info is not clobbered by setting carrier to custom
@@ -501,7 +500,7 @@ Public Class MagentoConnector
                     ' With ExportByCarrier on, the row's carrier is looked up among the store's
                     ' carrier codes. If it isn't found, or the option is off, the track is sent as
                     ' "custom", with the row's carrier text passed alongside.
-                    Dim c As Code = If(ExportByCarrier, Code.Find(Codes, "Carrier", "", carrier), Nothing) 'scr 50677 'if carrier exists take that. .. it is the default behaviour. 
+                    Dim c As Code = If(ExportByCarrier, Code.Find(Codes, "Carrier", "", carrier), Nothing) 'if carrier exists take that. .. it is the default behaviour. 
                     carrier = If(c Is Nothing, "custom", c.ID)
                     AddTracksCalls.Add(New Object() {"sales_order_shipment.addTrack", _
                                                      New Object() {row("WebPackageID"), carrier, row("Carrier"), row("TrackingNumber")}})
@@ -592,7 +591,7 @@ Public Class MagentoConnector
                                 ' A field bounded on both sides is sent as a from/to range.
                                 ' Example: OrderDate >= A And OrderDate <= B becomes {"created_at"
                                 ' => {"from" => A, "to" => B}}.
-                                If ExistingFilters.ContainsKey("gteq") And ExistingFilters.ContainsKey("lteq") Then 'SCR 46111
+                                If ExistingFilters.ContainsKey("gteq") And ExistingFilters.ContainsKey("lteq") Then
                                     ExistingFilters.Add("from", ExistingFilters.Item("gteq"))
                                     ExistingFilters.Add("to", ExistingFilters.Item("lteq"))
                                     ExistingFilters.Remove("lteq")
@@ -670,7 +669,7 @@ Public Class MagentoConnector
 
     Public Sub Download(ByVal Filters As ACCTivate.DataExchange.FilterOperator, ByVal OrdersOutFilename As String, ByVal CustomersOutFilename As String) Implements IGenericDownload.Download
         Dim SessionToken As String = ""
-        Dim ResponseText As String 'SCR 36473
+        Dim ResponseText As String
         Dim Result As String
         Dim Result2 As String
         Dim doc As XPathDocument
@@ -749,7 +748,7 @@ Public Class MagentoConnector
             Dim doc2 As Xml.XmlDocument = XmlRpc.NewXmlDocument(Result)
             nav = doc2.CreateNavigator
             '-----------------------------------------------------
-            'SCR-61792 change to unlimited Tax for bundles
+            'change to unlimited Tax for bundles
             iter = nav.Select("/array/value/items/array/value")
             While iter.MoveNext
                 Dim productType As String = GetXPathValue(iter.Current, "product_type")
@@ -774,7 +773,7 @@ Public Class MagentoConnector
                     If parentItemId <> "" Then
                         ' The parent is found by item_id among the sibling items of the same
                         ' order; a child whose parent isn't there is left unchanged.
-                        Dim iterSelect As XPathNodeIterator = iter.Current.Select("../value[item_id = '" & parentItemId & "']") 'scr 67256- fix for bundle child items
+                        Dim iterSelect As XPathNodeIterator = iter.Current.Select("../value[item_id = '" & parentItemId & "']") 'fix for bundle child items
                         If iterSelect.MoveNext Then
                             Dim ParentTaxPercent As String = CDec2(GetXPathValue(iterSelect.Current, "tax_percent"), 0D)
                             Dim ParentTaxAmount As String = CDec2(GetXPathValue(iterSelect.Current, "tax_amount"), 0D)
@@ -800,7 +799,7 @@ Public Class MagentoConnector
             End While
             '-----
             Result = doc2.InnerXml
-            'End of SCR-61792
+            'End of unlimited Tax for bundles
             '-----------------------------------------------------
             WebShoppingCartSync.WriteText(TempDirectory, "sales_order_info.xml", Result)
             State.Transform(Session.Application.Configuration.GetACCTivatePath, ImportOrdersXslt, "sales_order_info.xml", OrdersOutFilename)
@@ -825,14 +824,14 @@ Public Class MagentoConnector
                 If ApiCalls_GetAddressInfo.Count > 0 Then
                     ResponseText = XmlRpc.PostXmlRpcReturnSimplifiedResult(TempDirectory, _
                                                                            "customer_address_info", Template.Url, XmlRpc.Request("multiCall", _
-                                                                            SessionToken, ApiCalls_GetAddressInfo.ToArray), WriteLog) 'Refactored SCR 36473
+                                                                            SessionToken, ApiCalls_GetAddressInfo.ToArray), WriteLog)
                     WebShoppingCartSync.WriteText(TempDirectory, "customer_address_info.xml", ResponseText)
                 End If
             End If
             ' The customer, address list and address info responses are all saved to the temp
             ' directory before this merge. Its output, customer_info_merged.xml, is the input of
             ' the customer import transform.
-            State.Transform(Session.Application.Configuration.GetACCTivatePath, "ImportMagentoMergeCustomers.xslt", "customer_info.xml", "customer_info_merged.xml") 'This was implied in to consolidated into one customer call.'SCR 36473
+            State.Transform(Session.Application.Configuration.GetACCTivatePath, "ImportMagentoMergeCustomers.xslt", "customer_info.xml", "customer_info_merged.xml") 'This was implied in to consolidated into one customer call.
             '-----
             If CustomersOutFilename <> "" Then State.Transform(Session.Application.Configuration.GetACCTivatePath, ImportCustomersXslt, "customer_info_merged.xml", CustomersOutFilename)
         End If

@@ -223,7 +223,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
             'May throw.
 
             'used to be when we changed and catalog (product, journal, kit or digital fulfillment), a fulfillment was posted
-            'this is confusing to customers and was corrected (1) two different code paths (2) see task #4104
+            'this is confusing to customers and was corrected: two different code paths
             'diffent code path should produce the same results or be combined into one code path.
 
             Using Session As Session = m_User.OpenSession()

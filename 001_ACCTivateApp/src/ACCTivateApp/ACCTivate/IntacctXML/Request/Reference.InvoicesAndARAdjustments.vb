@@ -854,7 +854,6 @@ Namespace ACCTivateApp.ACCTivate.IntacctXML.Request
         ''' </summary>
         Private recurinvoiceitemsField() As recurlineitem
 
-        'IE-107967
         'New fields added for credit card functionality in INT
 
         Private paymethodField As String
@@ -873,13 +872,12 @@ Namespace ACCTivateApp.ACCTivate.IntacctXML.Request
         Private creditcardtypeField As String
         '-----------------------------------------------------
 
-        'IE-102204
-        'TASK0054546--New fields added for Zuora changes in INT for recurinvoice-23/02/2016
+        'New fields added for Zuora changes in INT for recurinvoice-23/02/2016
         Private expirednotifyField As String
 
         Private expirednotifyemailField As String
 
-        'TASK0054845--New fields added for Payment type as ACH for recurinvoice-26/02/2016
+        'New fields added for Payment type as ACH for recurinvoice-26/02/2016
         Private accounttypeField As String
 
         ''' <summary>
