@@ -220,9 +220,9 @@ Partial Public Class Intacct
 				' A blank product line comes back as Nothing. It is swapped for DBNull.Value so
 				' that SQL NULL is sent, because a parameter whose Value is Nothing is not sent at
 				' all.
-				Dim o2 As Object = GetACCTProductType(objItem.productlineid, sg)
-				If o2 Is Nothing Then o2 = DBNull.Value
-				.Value = o2
+				Dim ProductTypeValue As Object = GetACCTProductType(objItem.productlineid, sg)
+				If ProductTypeValue Is Nothing Then ProductTypeValue = DBNull.Value
+				.Value = ProductTypeValue
 			End With
 
 			cmd.Parameters("@Unit").Value = GetACCTUOM(objItem.standardunit)

@@ -372,7 +372,7 @@ Public Class XpathScratchpad
                     Using XslParser = XmlReader.Create(XslReader)
                         ' No byte order mark is written, so GetString does not return a leading
                         ' U+FEFF that would stop the result from parsing.
-                        Dim TheXml As UTF8Encoding = New UTF8Encoding(False)
+                        Dim Utf8NoBom As UTF8Encoding = New UTF8Encoding(False)
                         Dim TheXslt As New XslCompiledTransform()
                         Dim TheXsltSettings As XsltSettings = New XsltSettings(True, True)
 
@@ -387,12 +387,12 @@ Public Class XpathScratchpad
                         Using ms As MemoryStream = New MemoryStream()
                             Using xmlRdr As StringReader = New StringReader(XmlValue)
                                 Using Reader As XmlReader = XmlReader.Create(xmlRdr)
-                                    Using Writer As XmlWriter = New XmlTextWriter(ms, TheXml)
+                                    Using Writer As XmlWriter = New XmlTextWriter(ms, Utf8NoBom)
                                         TheXslt.Transform(Reader, ArgList, Writer)
                                     End Using
                                     ' This runs after the writer's Using block so the writer has
                                     ' flushed everything into the stream before it is read.
-                                    TransformResult = TheXml.GetString(ms.ToArray())
+                                    TransformResult = Utf8NoBom.GetString(ms.ToArray())
                                 End Using
                             End Using
                         End Using

@@ -31,7 +31,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
         Public Shared Function GenerateAmazonURL(ByVal SecretKey As String, ByVal Method As String, _
         ByVal Url As String, ByVal Parameters As Parameters) As String
             Dim builder As New StringBuilder()
-            Dim builder2 As New StringBuilder()
+            Dim StringToSign As New StringBuilder()
             Dim uri As New Uri(Url)
 
             ' The "u" pattern puts a space between date and time and ends in "Z"; replacing the
@@ -46,20 +46,20 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
             ' covers them in exactly this order, and the same order is then sent in the query
             ' string.
             Parameters.Sort(New Parameter.Comparer)
-            builder2.Append(UCase(Method))
-            builder2.Append(vbLf)
-            builder2.Append(uri.Host)
-            builder2.Append(vbLf)
-            builder2.Append(uri.AbsolutePath)
-            builder2.Append(vbLf)
+            StringToSign.Append(UCase(Method))
+            StringToSign.Append(vbLf)
+            StringToSign.Append(uri.Host)
+            StringToSign.Append(vbLf)
+            StringToSign.Append(uri.AbsolutePath)
+            StringToSign.Append(vbLf)
             ' Mid from position 2 drops the leading "?" of any query already in Url. An empty
             ' query adds nothing.
-            builder2.Append(Mid(uri.Query, 2))
-            builder2.Append(Parameters.ToString)
+            StringToSign.Append(Mid(uri.Query, 2))
+            StringToSign.Append(Parameters.ToString)
 
             ' Signature is added only after signing, so it is never part of the text it signs.
             ' Because it is appended after the sort, it comes last in the returned query.
-            Parameters.SetValue("Signature", GenerateSignature(SecretKey, builder2.ToString))
+            Parameters.SetValue("Signature", GenerateSignature(SecretKey, StringToSign.ToString))
             Return (Url & "?" & Parameters.ToString)
         End Function
 

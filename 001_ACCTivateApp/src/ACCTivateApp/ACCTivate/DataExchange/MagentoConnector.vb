@@ -567,9 +567,9 @@ Public Class MagentoConnector
             Else
                 Throw New ACCTivateException("Unknown comparison operator '" & Op & "'")
             End If
-            Dim New1 As New Hashtable
-            New1.Add(Op, DictionaryValue)
-            Filters2.Add(DictionaryKey, New1)
+            Dim NewFilter As New Hashtable
+            NewFilter.Add(Op, DictionaryValue)
+            Filters2.Add(DictionaryKey, NewFilter)
             Return Filters2
         ElseIf TypeOf (Filters) Is LogicalOperator Then
             ' And and Or are matched case-insensitively here.

@@ -75,18 +75,18 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
         ''' only the first queued task is compared; with Expedite the whole queue is searched. Tasks
         ''' whose ByGUID differs are never merged, because their key lists are not comparable.
         ''' </summary>
-        Protected Overrides Function InternalQueueTask(ByVal Task2 As BackgroundTask,
+        Protected Overrides Function InternalQueueTask(ByVal NewTask As BackgroundTask,
                                                        Optional ByVal Expedite As Boolean = False) As BackgroundTask
 
             ' The queue holds only ShippingWorkstationSync.Task, so any other BackgroundTask fails
             ' this cast.
-            Dim Task As ShippingWorkstationSync.Task = CType(Task2, ShippingWorkstationSync.Task)
+            Dim Task As ShippingWorkstationSync.Task = CType(NewTask, ShippingWorkstationSync.Task)
 
-            For Each Task3 As BackgroundTask In Me.m_Queue
-                Dim Task4 As Task = CType(Task3, Task)
+            For Each QueuedItem As BackgroundTask In Me.m_Queue
+                Dim QueuedTask As Task = CType(QueuedItem, Task)
 
-                If Task4.TaskType = Task.TaskType Then
-                    If Task4.TaskType = ShippingWorkstationSync.TaskType.SyncAndImportPackages Then
+                If QueuedTask.TaskType = Task.TaskType Then
+                    If QueuedTask.TaskType = ShippingWorkstationSync.TaskType.SyncAndImportPackages Then
                         'This task is a stub that syncs orders. Can't have more than one of these in a queue.
                         'There is a chance that a request to sync ship station and then import packages will get added
                         'while another sync is running. This will result in some packages not being loaded since
@@ -96,32 +96,32 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
                         'Simple solution is to delay the requested sync and package import.
                         'If packages were imported, then syncing orders won't matter too much. It should happen right away.
                         'When a packages are imported we don't call sync and import packages, so this is not a concern.
-                        Return Task4
-                    ElseIf Task4.TaskType = ShippingWorkstationSync.TaskType.ImportPackages Then
+                        Return QueuedTask
+                    ElseIf QueuedTask.TaskType = ShippingWorkstationSync.TaskType.ImportPackages Then
                         ' An empty key list means all orders. It already covers whatever the new
                         ' request lists.
-                        If Task4.NoPKs Then
+                        If QueuedTask.NoPKs Then
                             'This task is a stub. Can't have more than one of these in a queue that affects all orders.
-                            Return Task4
+                            Return QueuedTask
                         ElseIf Task.NoPKs Then
                             'This task will affect all orders. Make any previously queued tasks moot.
-                            Task4.OrderPKs = New List(Of String)
+                            QueuedTask.OrderPKs = New List(Of String)
                             ' Clearing the list turns the queued task into an all-orders import,
                             ' which covers the keys it held before.
-                            Return Task4
-                        ElseIf Task4.ByGUID = Task.ByGUID Then
-                            'Task4 and task both have a list of orders.
-                            Task4.OrderPKs.AddRange(Task.OrderPKs)
+                            Return QueuedTask
+                        ElseIf QueuedTask.ByGUID = Task.ByGUID Then
+                            'QueuedTask and task both have a list of orders.
+                            QueuedTask.OrderPKs.AddRange(Task.OrderPKs)
                             ' AddRange does not remove duplicates, so an order listed twice is
                             ' imported twice.
-                            Return Task4
+                            Return QueuedTask
                         End If
-                    ElseIf Task4.TaskType = ShippingWorkstationSync.TaskType.ExportOrdersToShip Then
+                    ElseIf QueuedTask.TaskType = ShippingWorkstationSync.TaskType.ExportOrdersToShip Then
                         'This task has a list of orders.
-                        If Task4.ByGUID = Task.ByGUID Then
-                            'Task4 and task both have a list of orders.
-                            Task4.OrderPKs.AddRange(Task.OrderPKs)
-                            Return Task4
+                        If QueuedTask.ByGUID = Task.ByGUID Then
+                            'QueuedTask and task both have a list of orders.
+                            QueuedTask.OrderPKs.AddRange(Task.OrderPKs)
+                            Return QueuedTask
                         End If
                     End If
                 End If

@@ -511,26 +511,26 @@ Public Class WooCommerceConnector : Inherits ShoppingCartConnector : Implements 
     End Sub
 
     Public Shared Function GetString(ByVal Parameters As List(Of Parameter), ByVal MagicQuotes As Boolean) As String
-      Dim String_Renamed As New StringBuilder
+      Dim Builder As New StringBuilder
 
       For Each Parameter As Parameter In Parameters
-        If (String_Renamed.Length > 0) Then
-          String_Renamed.Append("&")
+        If (Builder.Length > 0) Then
+          Builder.Append("&")
         End If
         Dim Value As String = Parameter.Name
         If (MagicQuotes) Then
           Value = WooCommerceConnector.MagicQuote(Value)
         End If
-        String_Renamed.Append(EscapeURL(Value))
-        String_Renamed.Append("=")
+        Builder.Append(EscapeURL(Value))
+        Builder.Append("=")
         Value = Parameter.Value
         If (MagicQuotes) Then
           Value = WooCommerceConnector.MagicQuote(Value)
         End If
-        String_Renamed.Append(EscapeURL(Value))
+        Builder.Append(EscapeURL(Value))
       Next
 
-      Return String_Renamed.ToString
+      Return Builder.ToString
     End Function
 
     Public Shared Function CloneList(ByVal Parameters As List(Of Parameter)) As List(Of Parameter)

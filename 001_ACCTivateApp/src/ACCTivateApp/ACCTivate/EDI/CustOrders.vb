@@ -137,7 +137,7 @@ Public Class CustOrders
             '***
             ' Pull in the partner information
             '***
-            mt = Nothing
+            m_ShipToWarehouses = Nothing
             m_Partner = m_EDI.Partner(PartnerID)
             If m_Partner Is Nothing Then
                 Throw New ACCTivateException("Partner " & PartnerID.QuotedText & " not found.")
@@ -384,17 +384,17 @@ Public Class CustOrders
     ''' Per-instance cache keyed by LocationID. A not-found result is stored as Nothing, so later
     ''' calls return it without querying again.
     ''' </summary>
-    Private mt As Hashtable     'holds defaults for each location (after splitting it's randomized!)
+    Private m_ShipToWarehouses As Hashtable     'holds defaults for each location (after splitting it's randomized!)
     Protected Function GetShipToWarehouse(Connections As Connections,
                                           LocationID As String) As String
 
         '***
         ' Initialize values for split SOs
         '***
-        If mt Is Nothing Then
-            mt = New Hashtable
-        ElseIf mt.ContainsKey(LocationID) Then
-            Return mt(LocationID)
+        If m_ShipToWarehouses Is Nothing Then
+            m_ShipToWarehouses = New Hashtable
+        ElseIf m_ShipToWarehouses.ContainsKey(LocationID) Then
+            Return m_ShipToWarehouses(LocationID)
         End If
 
         '***
@@ -417,12 +417,12 @@ Public Class CustOrders
             RS = Connections.ReturnDisconnectedReadonlyRS(SQL)
             If RS.HasRecords() Then
                 'add to hash table
-                mt.Add(LocationID, NothingIfNull(RS.Fields("GUIDWarehouse").Value))
+                m_ShipToWarehouses.Add(LocationID, NothingIfNull(RS.Fields("GUIDWarehouse").Value))
                 Return String_IfNull(RS.Fields("GUIDWarehouse").Value, "")
             End If
 
             'put it in the hash as "not found"
-            mt.Add(LocationID, Nothing)
+            m_ShipToWarehouses.Add(LocationID, Nothing)
             Return Nothing     'DoesNotExist
 
         Finally

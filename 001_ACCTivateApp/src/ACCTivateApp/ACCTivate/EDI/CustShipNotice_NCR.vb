@@ -51,10 +51,10 @@ Namespace ACCTivateApp.ACCTivate.EDI
                 .Prepared = True
             End With
             '
-            Dim xx As X12
+            Dim objX12 As X12
             Dim SomethingWritten As Boolean
-            xx = New X12(m_Transaction.OurAppCode, m_Transaction.PartnerAppCode, InterchangeControlVersion.Version_3020)
-            With xx
+            objX12 = New X12(m_Transaction.OurAppCode, m_Transaction.PartnerAppCode, InterchangeControlVersion.Version_3020)
+            With objX12
                 .SenderIIDQualifier = m_Partner.OurIDQualifier
                 .SenderID = m_Partner.OurID
                 .SenderAppCode = m_Transaction.OurAppCode
@@ -87,16 +87,16 @@ Namespace ACCTivateApp.ACCTivate.EDI
                         ' lines creates no file. Writing goes to the .wrk name until the file is
                         ' complete.
                         If Not SomethingWritten Then
-                            xx.OpenX12File(ExportPath & ".wrk", False, "*", "~")
-                            xx.StartGroup("SH")
+                            objX12.OpenX12File(ExportPath & ".wrk", False, "*", "~")
+                            objX12.StartGroup("SH")
                             SomethingWritten = True
                         End If
                         ' Each shipped line is its own 856 transaction with its own BSN, header
                         ' and CTT of 1. A shipment with three shipped lines gives three
                         ' transactions with the same shipment number.
-                        WriteShipmentBegin(xx)
-                        WriteShipmentDetail(xx)
-                        WriteShipmentSummary(xx, 1)
+                        WriteShipmentBegin(objX12)
+                        WriteShipmentDetail(objX12)
+                        WriteShipmentSummary(objX12, 1)
                         m_rsShipmentDetail.MoveNext()
                     End While
                     ' Only new selections set the exported flag; resubmissions by date or by
@@ -124,12 +124,12 @@ Namespace ACCTivateApp.ACCTivate.EDI
             End While
             Catch
                 ' A write that throws leaves the work file closed.
-                xx.CloseX12File()
+                objX12.CloseX12File()
                 Throw
             End Try
             If SomethingWritten Then
-                xx.EndGroup()
-                xx.CloseX12File()
+                objX12.EndGroup()
+                objX12.CloseX12File()
                 Try
                     ' Rename fails when the target exists, so an earlier file of that name is
                     ' deleted first. The Finally block renames whether or not the delete worked.

@@ -491,7 +491,7 @@ Namespace ACCTivateApp.ACCTivate.EDI
 
             Dim MaxLen As Integer
             Dim MaxNameLen As Integer
-            Dim s1 As String = ""
+            Dim OptionLabel As String = ""
 
             ' The ID and name are filled with 128 characters and read back. The length read back,
             ' less 7 for " (copy)", caps how much of the source text is kept. If the field holds
@@ -516,8 +516,8 @@ Namespace ACCTivateApp.ACCTivate.EDI
 
             ' The copied options overwrite the seeded defaults. Defaults the source lacks are
             ' kept.
-            For Each s1 In CopyOf.Options.Keys
-                Me(s1) = CopyOf(s1)
+            For Each OptionLabel In CopyOf.Options.Keys
+                Me(OptionLabel) = CopyOf(OptionLabel)
             Next
             For Each EDIP In CopyOf.TransactionInfo
                 ' Each transaction is rebuilt for this partner and the given company rather than
@@ -527,7 +527,7 @@ Namespace ACCTivateApp.ACCTivate.EDI
         End Sub
 
         Sub SaveItem(ByVal Session As Session)
-            Dim s1 As String
+            Dim sSQL As String
             Dim Keys() As String
             ' The new GUID is pushed to every transaction before anything is written, so their
             ' rows point at this partner.
@@ -556,8 +556,8 @@ Namespace ACCTivateApp.ACCTivate.EDI
             Next
             ' Removes stored options whose labels are no longer in the table, before the remaining
             ' ones are written.
-            s1 = "DELETE FROM [tbEDIPartnerOption] WHERE [GUIDPartner]=" & GUIDPartnerAsString.DBQuote(False) & If(Keys.GetLength(0) = 0, "", " AND [OptionLabel] NOT IN(" & Join(Keys, ",") & ")")
-            Session.Connections.ExecuteADODotNetCommand(s1)
+            sSQL = "DELETE FROM [tbEDIPartnerOption] WHERE [GUIDPartner]=" & GUIDPartnerAsString.DBQuote(False) & If(Keys.GetLength(0) = 0, "", " AND [OptionLabel] NOT IN(" & Join(Keys, ",") & ")")
+            Session.Connections.ExecuteADODotNetCommand(sSQL)
             Dim OI As DictionaryEntry
             For Each OI In Options
                 ' Per-option upsert. The SERIALIZABLE hint keeps the range locked between UPDATE
@@ -569,9 +569,9 @@ Namespace ACCTivateApp.ACCTivate.EDI
                                           " IF @@ROWCOUNT=0 INSERT [tbEDIPartnerOption]([GUIDPartnerOption],[GUIDPartner],[OptionLabel],[OptionValue])" &
                                           "VALUES(NEWID()," & GUIDPartnerAsString.DBQuote(False) & "," & CStr2(OI.Key).DBQuote(True) & "," & CStr2(OI.Value).DBQuote(True) & ")" &
                                           " COMMIT TRAN"
-                s1 = BeginTran
+                sSQL = BeginTran
 
-                Session.Connections.ExecuteADODotNetCommand(s1)
+                Session.Connections.ExecuteADODotNetCommand(sSQL)
             Next
 
         End Sub

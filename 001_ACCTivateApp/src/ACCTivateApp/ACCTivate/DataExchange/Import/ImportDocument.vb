@@ -501,9 +501,9 @@ Public Class ImportDocument
     End Sub
     Public Shared Function AddError(ByRef Errors As Collections.ArrayList, ByVal Field As String, ByVal Value As String, ByVal Description As String) As Collections.Hashtable
         ' Add an error to an error list
-        Dim Error_Renamed As Collections.Hashtable = CreateErrorObject(Field, Value, Description)
-        AddErrorObject(Errors, Error_Renamed)
-        Return Error_Renamed
+        Dim ErrorObject As Collections.Hashtable = CreateErrorObject(Field, Value, Description)
+        AddErrorObject(Errors, ErrorObject)
+        Return ErrorObject
 
     End Function
     Private Function IImportDocument_AddError(ByRef Errors As Collections.ArrayList, ByVal Field As String, ByVal Value As String, ByVal Description As String) As Collections.Hashtable Implements IImportDocument.AddError
