@@ -243,7 +243,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
                         ' With a limit of 10, "1Z111" and "1Z222" join as "1Z111 1Z222" (11
                         ' characters), which is cut to "1Z111 1Z22". A number near the limit can
                         ' be cut partway through.
-                        drOrder("TrackingNumber") = Left(CStr(drOrder("TrackingNumber") & " " & drPack.Row("TrackingNumber")), CInt(MaxTrackingNumberLength))
+                        drOrder("TrackingNumber") = Left(CStr(drOrder("TrackingNumber") & " " & drPack.Row("TrackingNumber")), MaxTrackingNumberLength)
                     Else
                         ' The call in New passes no limit, so every tracking number is appended,
                         ' separated by single spaces.
@@ -262,7 +262,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
                     drOrder("Carrier") = drPack.Row("Carrier")
                     drOrder("CarrierService") = drPack.Row("CarrierService")
                     If MaxTrackingNumberLength > 0 Then
-                        drOrder("TrackingNumber") = Left(CStr(drPack.Row("TrackingNumber")), CInt(MaxTrackingNumberLength))
+                        drOrder("TrackingNumber") = Left(CStr(drPack.Row("TrackingNumber")), MaxTrackingNumberLength)
                     Else
                         drOrder("TrackingNumber") = drPack.Row("TrackingNumber")
                     End If

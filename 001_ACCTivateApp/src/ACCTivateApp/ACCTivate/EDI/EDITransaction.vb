@@ -82,7 +82,7 @@ Namespace ACCTivateApp.ACCTivate.EDI
             ' all, the NOT IN clause is left out, so every option row for this transaction is
             ' deleted.
             Dim sSQL = "DELETE FROM [tbEDIPartnerTransactionOption] WHERE [GUIDPartnerTransaction]=" & DBQuote(GUIDPartnerTransaction.AsString, False) & _
-                CStr(If(sKeysArray.GetLength(0) = 0, "", " AND [OptionLabel] NOT IN(" & String.Join(",", sKeysArray) & ")"))
+                If(sKeysArray.GetLength(0) = 0, "", " AND [OptionLabel] NOT IN(" & String.Join(",", sKeysArray) & ")")
             Session.Connections.ExecuteADODotNetCommand(sSQL)
 
             For Each entry As DictionaryEntry In m_Options
