@@ -1058,8 +1058,7 @@ Public Class CommandBarUtilities
         ''' Converts a .NET Image into the OLE picture type the icon set and COM controls use.
         ''' </summary>
         Friend Function StdPictureFromImage(ByVal img As Image) As stdole.StdPicture
-            Dim picture As stdole.StdPicture = DirectCast(System.Windows.Forms.AxHost.GetIPictureDispFromPicture(img), stdole.StdPicture)
-            Return picture
+            Return DirectCast(System.Windows.Forms.AxHost.GetIPictureDispFromPicture(img), stdole.StdPicture)
         End Function ' StdPictureFromImage
     End Class
 #End Region

@@ -98,8 +98,7 @@ Public Class ShopifyConnector
     _Url = New Uri(_Url, "api/")
     Dim _ApiVersion As String = "2020-10"
     _Url = New Uri(_Url, _ApiVersion & "/")
-    Dim Result As String = New Uri(_Url, Filepath).AbsoluteUri
-    Return Result
+    Return New Uri(_Url, Filepath).AbsoluteUri
   End Function
   Sub New(ByVal State As ConnectorState)
     MyBase.New(State)

@@ -300,8 +300,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
             Next
 
             'now invoke method
-            Dim result = m_Method.Invoke(m_Obj, Args)
-            Return result
+            Return m_Method.Invoke(m_Obj, Args)
         End Function
 
     End Class
