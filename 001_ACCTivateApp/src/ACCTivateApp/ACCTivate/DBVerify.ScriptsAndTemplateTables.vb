@@ -273,9 +273,9 @@ Partial Public Class DBVerify
                                             Comp = String.Compare(CStr(rSQL(Key)).TrimEnd(), CStr(rJet(Key)).TrimEnd(), True)
                                         Else
                                             ' Any other key type must convert to Integer.
-                                            Dim sSQL As Integer = CType(rSQL(Key), Integer)
-                                            Dim sJet As Integer = CType(rJet(Key), Integer)
-                                            Comp = Math.Sign(sSQL - sJet)
+                                            Dim SqlKeyValue As Integer = CType(rSQL(Key), Integer)
+                                            Dim JetKeyValue As Integer = CType(rJet(Key), Integer)
+                                            Comp = Math.Sign(SqlKeyValue - JetKeyValue)
                                         End If
                                         If Comp <> 0 Then Exit For
                                     Next

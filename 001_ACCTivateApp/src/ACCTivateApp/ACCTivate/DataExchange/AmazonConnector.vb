@@ -69,19 +69,19 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
         ''' </summary>
         Public Function GenerateAmazonURL(ByVal Method As String, ByVal Url As String, ByVal Parameters As Parameters) As String
             Parameters.SetValue("AWSAccessKeyId", Me.Template.Username)
-            Dim MerchantID As String = Template.GetOption("Source", "MerchantID")
+            Dim OptionValue As String = Template.GetOption("Source", "MerchantID")
             ' MerchantID and SellerID are sent as separate parameters, Merchant and SellerId.
             ' Either one is left out when its option is empty.
-            If MerchantID <> "" Then Parameters.SetValue("Merchant", MerchantID)
-            MerchantID = Template.GetOption("Source", "SellerID")
-            If MerchantID <> "" Then Parameters.SetValue("SellerId", MerchantID)
+            If OptionValue <> "" Then Parameters.SetValue("Merchant", OptionValue)
+            OptionValue = Template.GetOption("Source", "SellerID")
+            If OptionValue <> "" Then Parameters.SetValue("SellerId", OptionValue)
 
             ' The comma-separated list becomes numbered parameters starting at 1: "A1, B2" gives
             ' MarketplaceId.Id.1=A1 and MarketplaceId.Id.2=B2. Spaces around each piece are
             ' trimmed.
-            MerchantID = Template.GetOption("Source", "MarketplaceIDs")
-            If MerchantID <> "" Then
-                Dim Pieces() As String = Split(MerchantID, ",")
+            OptionValue = Template.GetOption("Source", "MarketplaceIDs")
+            If OptionValue <> "" Then
+                Dim Pieces() As String = Split(OptionValue, ",")
                 For X As Integer = 0 To UBound(Pieces)
                     Parameters.SetValue("MarketplaceId.Id." & (X + 1), Trim(Pieces(X)))
                 Next

@@ -253,8 +253,8 @@ Public Class MagentoConnector
         Dim nav As XPathNavigator
         Dim iter, iter2 As XPathNodeIterator
         Dim ApiCalls As New ArrayList
-        Dim ApiCalls2 As New ArrayList
-        Dim ApiCalls3 As New ArrayList
+        Dim ShipmentListCalls As New ArrayList
+        Dim ShipmentInfoCalls As New ArrayList
         Dim CreateShipmentCalls As New ArrayList
         Dim AddTracksCalls As New ArrayList
         Dim RemoveTracksCalls As New ArrayList
@@ -271,7 +271,7 @@ Public Class MagentoConnector
         Orders.Columns.Add("CompleteInMagento", GetType(Boolean))
         Dim OrdersByOrderNumber As New DataView(Orders, "", "WebOrderNumber", DataViewRowState.CurrentRows)
         Dim Packages As DataTable = TrackingNumbers.Packages
-        Dim PackagesByOrderNumber2 As New DataView(Packages, "", "WebOrderNumber", DataViewRowState.CurrentRows)
+        Dim PackagesByOrderNumber As New DataView(Packages, "", "WebOrderNumber", DataViewRowState.CurrentRows)
         Dim PackagesByWebPackageID As New DataView(Packages, "", "WebPackageID", DataViewRowState.CurrentRows)
         For Each Row As DataRow In Orders.Rows
             ' The order number is the order.info argument. The response gives back the order_id
@@ -296,7 +296,7 @@ Public Class MagentoConnector
                         Dim NewFilter As New Hashtable
                         NewFilter.Add("eq", OrderID)
                         NewFilters.Add("order_id", NewFilter)
-                        ApiCalls2.Add(New Object() {"sales_order_shipment.list", New Object() {NewFilters}})
+                        ShipmentListCalls.Add(New Object() {"sales_order_shipment.list", New Object() {NewFilters}})
                         Dim rows As DataRowView() = OrdersByOrderNumber.FindRows(GetXPathValue(iter.Current, "increment_id"))
                         If rows IsNot Nothing AndAlso UBound(rows) >= 0 Then
                             rows(0)("WebOrderPK") = OrderID
@@ -310,8 +310,8 @@ Public Class MagentoConnector
         Loop
         '-----
         XCount = 1
-        Do While ApiCalls2.Count > 0
-            Batch = Grab(ApiCalls2, 50)
+        Do While ShipmentListCalls.Count > 0
+            Batch = Grab(ShipmentListCalls, 50)
             Result = DoMultiCall(SessionToken, "export_sales_order_shipment_list_" & XCount, Batch.ToArray, False)
             XCount += 1
             If Result <> "" Then
@@ -320,15 +320,15 @@ Public Class MagentoConnector
                 iter = nav.Select("/array/value/array/value/increment_id")
                 Do While iter.MoveNext
                     If iter.Current.Value <> "" Then
-                        ApiCalls3.Add(New Object() {"sales_order_shipment.info", New Object() {iter.Current.Value}})
+                        ShipmentInfoCalls.Add(New Object() {"sales_order_shipment.info", New Object() {iter.Current.Value}})
                     End If
                 Loop
             End If
         Loop
         '-----
         XCount = 1
-        Do While ApiCalls3.Count > 0
-            Batch = Grab(ApiCalls3, 50)
+        Do While ShipmentInfoCalls.Count > 0
+            Batch = Grab(ShipmentInfoCalls, 50)
             Result = DoMultiCall(SessionToken, "export_sales_order_shipment_info_" & XCount, Batch.ToArray, False)
             XCount += 1
             If Result <> "" Then
@@ -408,7 +408,7 @@ Public Class MagentoConnector
                             ' Results come back in request order, so index picks the create call
                             ' in this batch and, from it, the order number it was made for.
                             Dim WebOrderNumber As String = Batch(index)(1)(0)
-                            Dim rows As DataRowView() = PackagesByOrderNumber2.FindRows(WebOrderNumber)
+                            Dim rows As DataRowView() = PackagesByOrderNumber.FindRows(WebOrderNumber)
                             If rows IsNot Nothing AndAlso UBound(rows) >= 0 Then
                                 For Each prow2 As DataRowView In rows
                                     If prow2.Row("WebPackageID") & "" = "" Then
@@ -425,7 +425,7 @@ Public Class MagentoConnector
         Else
             For Each row As DataRow In Orders.Rows
                 If Not IsDBNull(row("CompleteInMagento")) AndAlso Not row.Field(Of Boolean)("CompleteInMagento") Then
-                    Dim rows As DataRowView() = PackagesByOrderNumber2.FindRows(row("WebOrderNumber"))
+                    Dim rows As DataRowView() = PackagesByOrderNumber.FindRows(row("WebOrderNumber"))
                     If rows IsNot Nothing AndAlso UBound(rows) >= 0 Then
                         Dim shipmentnumber As String = ""
                         For Each row2 As DataRowView In rows
@@ -467,7 +467,7 @@ Public Class MagentoConnector
                         Dim ShipmentNumber As String = GetXPathValue(iter.Current, "text()")
                         If ShipmentNumber <> "" Then
                             Dim WebOrderNumber As String = Batch(index)(1)(0)
-                            Dim rows As DataRowView() = PackagesByOrderNumber2.FindRows(WebOrderNumber)
+                            Dim rows As DataRowView() = PackagesByOrderNumber.FindRows(WebOrderNumber)
                             If rows IsNot Nothing AndAlso UBound(rows) >= 0 Then
                                 For Each row As DataRowView In rows
                                     ' Every package of the order without a WebPackageID receives
