@@ -71,7 +71,7 @@ Namespace ACCTivateApp.ACCTivate.EDI
       End With
 
       '-- Initial the ANSI X12 Interface 
-      X = New X12(m_Transaction.OurAppCode, m_Transaction.PartnerAppCode, "00302")
+      X = New X12(m_Transaction.OurAppCode, m_Transaction.PartnerAppCode, InterchangeControlVersion.Version_3020)
       With X
         .SenderIIDQualifier = m_Partner.OurIDQualifier
         .SenderID = m_Partner.OurID

@@ -51,7 +51,7 @@ Namespace ACCTivateApp.ACCTivate.EDI
         .Prepared = True
       End With
 
-      X12 = New X12(m_Transaction.OurAppCode, m_Transaction.PartnerAppCode, "00302")
+      X12 = New X12(m_Transaction.OurAppCode, m_Transaction.PartnerAppCode, InterchangeControlVersion.Version_3020)
       With X12
         .SenderIIDQualifier = m_Partner.OurIDQualifier
         .SenderID = m_Partner.OurID

@@ -207,7 +207,7 @@ Namespace ACCTivateApp.ACCTivate.EDI
             End Select
 
             'Open file and process it
-            Dim objX12 As New X12(m_Transaction.OurAppCode, m_Transaction.PartnerAppCode, "00401")
+            Dim objX12 As New X12(m_Transaction.OurAppCode, m_Transaction.PartnerAppCode, InterchangeControlVersion.Version_4010)
             objX12.OpenForReading(FullName, m_Totals.TotalLines)
             Try
                 'Check file
@@ -218,7 +218,7 @@ Namespace ACCTivateApp.ACCTivate.EDI
                 End If
                 ' Only ISA version 00307 is accepted. Any other version ends processing before
                 ' acknowledgements are written.
-                If Not objX12.InterchangeControlVersion.Trim.IsEqual("00307", True) Then
+                If Not objX12.InterchangeControlVersion.Trim.IsEqual(InterchangeControlVersion.Version_3070, True) Then
                     RaiseLogEvent("Incorrect Interchange version found.", Log.EntryType.ErrorNote)
                     objX12.CloseX12File()
                     Return False
@@ -1074,7 +1074,7 @@ Namespace ACCTivateApp.ACCTivate.EDI
             Dim TempFullName As String = AckTransaction.MailBoxExpanded(m_EDI, m_Partner, m_EDI.PartnerRecord_System, False)
             RaiseLogEvent("Creating acknowledgements in " & TempFullName.QuotedText("""", False, False) & ".", Log.EntryType.InformationNote)
 
-            Dim retObjX12 As New X12(m_Transaction.OurAppCode, m_Transaction.PartnerAppCode, "00307")
+            Dim retObjX12 As New X12(m_Transaction.OurAppCode, m_Transaction.PartnerAppCode, InterchangeControlVersion.Version_3070)
             With retObjX12
                 .SenderIIDQualifier = m_Partner.OurIDQualifier
                 .SenderID = m_Partner.OurID

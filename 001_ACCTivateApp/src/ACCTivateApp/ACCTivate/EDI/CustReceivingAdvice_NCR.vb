@@ -51,7 +51,7 @@ Friend Class CustReceivingAdvice_NCR
             Throw New Exception("Unable to locate company address information.  Please check your Acctivate setup.")
         End If
 
-        Dim objX12 As New X12(m_Transaction.OurAppCode, m_Transaction.PartnerAppCode, "00302")
+        Dim objX12 As New X12(m_Transaction.OurAppCode, m_Transaction.PartnerAppCode, InterchangeControlVersion.Version_3020)
         With objX12
             .SenderIIDQualifier = m_Partner.OurIDQualifier
             .SenderID = m_Partner.OurID
