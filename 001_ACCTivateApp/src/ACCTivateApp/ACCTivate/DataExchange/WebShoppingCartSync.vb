@@ -2017,14 +2017,14 @@ Public Class WebShoppingCartSync
         MyBase.Cancel()
 
         ' Stop the processing of orders and customers.
-        Dim Temp = m_ProcessOrdersFromXML
-        If Not Temp Is Nothing Then Temp.Cancel()
-        Dim Temp2 = m_ProcessCustomersFromXML
-        If Not Temp2 Is Nothing Then Temp2.Cancel()
+        Dim OrderProcessor = m_ProcessOrdersFromXML
+        If Not OrderProcessor Is Nothing Then OrderProcessor.Cancel()
+        Dim CustomerProcessor = m_ProcessCustomersFromXML
+        If Not CustomerProcessor Is Nothing Then CustomerProcessor.Cancel()
 
         ' Stop the connector from downloading if that hasn't completed yet.
-        Dim Temp3 = m_Connector
-        If Not Temp3 Is Nothing Then Temp3.Cancel()
+        Dim Connector = m_Connector
+        If Not Connector Is Nothing Then Connector.Cancel()
     End Sub
 
     Public Sub CancelImport() Implements ACCTivateApp.ACCTivateAppInterfaces.IWebShoppingCartSync.CancelImport
