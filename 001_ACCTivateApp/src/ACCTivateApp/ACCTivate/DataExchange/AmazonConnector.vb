@@ -537,7 +537,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
                             OrderNumbers.Add(idNodes.Current.Value)
                         Loop
                     Finally
-                        If Not (xReader Is Nothing) Then DirectCast(xReader, IDisposable).Dispose()
+                        If Not (xReader Is Nothing) Then xReader.Dispose()
                     End Try
                     I += 1
                 Loop
@@ -676,7 +676,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
             Finally
                 ' Disposing the writer closes the output file even when a read or parse fails
                 ' partway through, and the file may then be incomplete.
-                If Not (Writer Is Nothing) Then DirectCast(Writer, IDisposable).Dispose()
+                If Not (Writer Is Nothing) Then Writer.Dispose()
             End Try
         End Sub
 
