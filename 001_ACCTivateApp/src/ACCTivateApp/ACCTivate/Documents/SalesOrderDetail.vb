@@ -427,10 +427,10 @@ Namespace ACCTivateApp.ACCTivate.Documents
         Return SalesOrderDetailLots.FindLotSerial(LotSerial)
       End If
     End Function
-    Private Function IISalesordeRdetail_FindLotSerialForSameProduct(ByVal LotSerial As String) As ISalesOrderDetailLot Implements ISalesOrderDetail.FindLotSerialForSameProduct
+    Private Function ISalesOrderDetail_FindLotSerialForSameProduct(ByVal LotSerial As String) As ISalesOrderDetailLot Implements ISalesOrderDetail.FindLotSerialForSameProduct
       Return Me.FindLotSerialForSameProduct(LotSerial)
     End Function
-    Private Function IISalesordeRdetail_CreateSalesOrderDetail() As ISalesOrderDetail Implements ISalesOrderDetail.CreateSalesOrderDetail
+    Private Function ISalesOrderDetail_CreateSalesOrderDetail() As ISalesOrderDetail Implements ISalesOrderDetail.CreateSalesOrderDetail
       Return Me.CreateSalesOrderDetail()
     End Function
 
@@ -438,11 +438,11 @@ Namespace ACCTivateApp.ACCTivate.Documents
       Return Me.SalesOrderDetailLots.CreateSalesOrderDetailLot(Me)
     End Function
 
-    Private Function IISalesordeRdetail_CreateSalesOrderDetailLot() As ISalesOrderDetailLot Implements ISalesOrderDetail.CreateSalesOrderDetailLot
+    Private Function ISalesOrderDetail_CreateSalesOrderDetailLot() As ISalesOrderDetailLot Implements ISalesOrderDetail.CreateSalesOrderDetailLot
       Return Me.CreateSalesOrderDetailLot()
     End Function
 
-    Private ReadOnly Property IISalesOrderDetail_SalesOrderDetailLots As ISalesOrderDetailLots Implements ISalesOrderDetail.SalesOrderDetailLots
+    Private ReadOnly Property ISalesOrderDetail_SalesOrderDetailLots As ISalesOrderDetailLots Implements ISalesOrderDetail.SalesOrderDetailLots
       Get
         Return Me.SalesOrderDetailLots
       End Get
@@ -1156,7 +1156,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
       End If
     End Sub
 
-    Private ReadOnly Property ISales_OrderDetail_Price As Object Implements ISalesOrderDetail.Price
+    Private ReadOnly Property ISalesOrderDetail_Price As Object Implements ISalesOrderDetail.Price
       Get
         Return Price
       End Get
@@ -1567,7 +1567,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
       End Set
     End Property
 
-    Private ReadOnly Property ISalesORderDetail_LineNumber As Object Implements ISalesOrderDetail.LineNumber
+    Private ReadOnly Property ISalesOrderDetail_LineNumber As Object Implements ISalesOrderDetail.LineNumber
       Get
         Return LineNumber
       End Get
@@ -1976,7 +1976,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
       End Set
     End Property
 
-    Private ReadOnly Property IISalesOrderDetail_DisplayQtyOrdered As Object Implements ISalesOrderDetail.DisplayQtyOrdered
+    Private ReadOnly Property ISalesOrderDetail_DisplayQtyOrdered As Object Implements ISalesOrderDetail.DisplayQtyOrdered
       Get
         Return DisplayQtyOrdered
       End Get
@@ -3046,7 +3046,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
 #End Region
 
-    Private ReadOnly Property IISalesOrderDetail_Subcomponents As ISalesOrderDetails Implements ISalesOrderDetail.Subcomponents
+    Private ReadOnly Property ISalesOrderDetail_Subcomponents As ISalesOrderDetails Implements ISalesOrderDetail.Subcomponents
       Get
         Return Subcomponents
       End Get
