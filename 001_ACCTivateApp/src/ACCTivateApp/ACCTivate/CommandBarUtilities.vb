@@ -683,7 +683,7 @@ Public Class CommandBarUtilities
     ''' Explicit interface implementation, reachable only through ICmdBarUtil; it forwards to
     ''' ImageMarkupIcons.
     ''' </summary>
-    Private Function MarkupIcons_1() As Object Implements ICmdBarUtil.MarkupIcons
+    Private Function ICmdBarUtil_MarkupIcons() As Object Implements ICmdBarUtil.MarkupIcons
         Return Me.ImageMarkupIcons
     End Function
 

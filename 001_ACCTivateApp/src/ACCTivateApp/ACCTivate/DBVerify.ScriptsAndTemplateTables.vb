@@ -461,8 +461,8 @@ Partial Public Class DBVerify
     ' up to the next semicolon. If neither key is found, "" is returned.
     Private Function GetCSValue(s As String, k1 As String, k2 As String) As String
         Dim res As String = ""
-        If Not GetCSValue1(s, k1, res) Then
-            GetCSValue1(s, k2, res)
+        If Not TryGetCSValue(s, k1, res) Then
+            TryGetCSValue(s, k2, res)
         End If
         Return res
     End Function
@@ -472,7 +472,7 @@ Partial Public Class DBVerify
     ''' k = "Database", InStr gives 10, p becomes 19, and with no ";" after it res = "b". The key is
     ''' matched anywhere, so "Source" also matches inside "Data Source=".
     ''' </summary>
-    Private Function GetCSValue1(s As String, k As String, ByRef res As String) As Boolean
+    Private Function TryGetCSValue(s As String, k As String, ByRef res As String) As Boolean
         Dim p As Integer = InStr(1, s, k + "=", CompareMethod.Text)
         If p = 0 Then
             res = ""

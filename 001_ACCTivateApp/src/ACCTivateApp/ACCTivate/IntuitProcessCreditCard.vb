@@ -139,7 +139,7 @@ Public Class IntuitProcessCreditCard
         Return Charge(CreditCard, New Guid(GUIDInvoice), TransactionReqID, Amount, TaxAmount)
     End Function
 
-    Private Function ProcessCreditCardIProcessCreditCard_Charge(CreditCard As ICreditCard, GUIDInvoice As String, TransactionReqID As String, Amount As Decimal, TaxAmount As Decimal) As Boolean Implements IProcessCreditCard.Charge
+    Private Function IProcessCreditCard_Charge(CreditCard As ICreditCard, GUIDInvoice As String, TransactionReqID As String, Amount As Decimal, TaxAmount As Decimal) As Boolean Implements IProcessCreditCard.Charge
         Return Charge_COMInterop(CreditCard, GUIDInvoice, TransactionReqID, Amount, TaxAmount)
     End Function
 
@@ -208,7 +208,7 @@ Public Class IntuitProcessCreditCard
         Return Authorize(CreditCard, New Guid(GUIDOrder), TransactionReqID, Amount, TaxAmount)
     End Function
 
-    Private Function ProcessCreditCardIProcessCreditCard_Authorize(CreditCard As ICreditCard, GUIDOrder As String, TransactionReqID As String, Amount As Decimal, TaxAmount As Decimal) As Boolean Implements IProcessCreditCard.Authorize
+    Private Function IProcessCreditCard_Authorize(CreditCard As ICreditCard, GUIDOrder As String, TransactionReqID As String, Amount As Decimal, TaxAmount As Decimal) As Boolean Implements IProcessCreditCard.Authorize
         Return Authorize_COMInterop(CreditCard, GUIDOrder, TransactionReqID, Amount, TaxAmount)
     End Function
 

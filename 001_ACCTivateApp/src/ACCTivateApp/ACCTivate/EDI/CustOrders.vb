@@ -174,8 +174,8 @@ Public Class CustOrders
     End Sub
 
 
-    Protected Function GetCustomerPKB(Connections As Connections,
-                                      ShipToLocationID As String) As String
+    Protected Function GetCustomerPK(Connections As Connections,
+                                     ShipToLocationID As String) As String
         '*****************************************************************
         ' given a shipping location, returns the PK, if any for the
         '    customer (partner), or Nothing, if order can't be 

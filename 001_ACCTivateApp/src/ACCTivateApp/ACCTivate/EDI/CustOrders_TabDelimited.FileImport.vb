@@ -327,7 +327,7 @@ Namespace ACCTivateApp.ACCTivate.EDI
 		Protected Function CustomerPK(Connections As Connections, ShipToLocationID As String) As String
 			Dim Result As String = ""
 
-			If ShipToLocationID.IsNotEmpty Then Result = GetCustomerPKB(Connections, ShipToLocationID)
+			If ShipToLocationID.IsNotEmpty Then Result = GetCustomerPK(Connections, ShipToLocationID)
 			If Result.IsEmpty Then
 				Dim PartnerCustomerID As String = ""
 				' If there is a single partner customer, the value it returns becomes the result.

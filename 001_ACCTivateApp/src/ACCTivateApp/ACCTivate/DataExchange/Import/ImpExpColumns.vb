@@ -160,7 +160,7 @@ Public Class ImpExpColumns
 		Return Columns.Item(Index)
 	End Function
 
-	Private Function Items1(ByVal Index As Integer) As ACCTivateAppInterfaces.IImpExpColumn Implements ACCTivateAppInterfaces.IImpExpColumns.Items
+	Private Function IImpExpColumns_Items(ByVal Index As Integer) As ACCTivateAppInterfaces.IImpExpColumn Implements ACCTivateAppInterfaces.IImpExpColumns.Items
 		Return Items(Index)
 	End Function
 
@@ -189,7 +189,7 @@ Public Class ImpExpColumns
 		Return Column.DisplayName
 	End Function
 
-	Private Function GetImpExpColumn1(ByVal SubdocumentID As String, ByVal InternalName As String) As ACCTivateAppInterfaces.IImpExpColumn Implements ACCTivateAppInterfaces.IImpExpColumns.GetImpExpColumn
+	Private Function IImpExpColumns_GetImpExpColumn(ByVal SubdocumentID As String, ByVal InternalName As String) As ACCTivateAppInterfaces.IImpExpColumn Implements ACCTivateAppInterfaces.IImpExpColumns.GetImpExpColumn
 		Return GetImpExpColumn(SubdocumentID, InternalName)
 	End Function
 
