@@ -61,7 +61,7 @@ Public Class Log
         End Set
     End Property
 
-    Private Property ISignalControl_SignalControl As ACCTivateAppInterfaces.ISignalControl Implements ACCTivateAppInterfaces.IDataExchangeLog.SignalControl
+    Private Property IDataExchangeLog_SignalControl As ACCTivateAppInterfaces.ISignalControl Implements ACCTivateAppInterfaces.IDataExchangeLog.SignalControl
         Get
             Return Me.SignalControl
         End Get

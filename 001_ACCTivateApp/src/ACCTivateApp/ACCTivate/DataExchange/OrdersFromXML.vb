@@ -27,7 +27,7 @@ Namespace ACCTivateApp.ACCTivate.DataExchange
       End Property
 
       <XmlIgnore()> _
-      Private ReadOnly Property IOrdersFromXML_Item(ByVal Index As Integer) As XmlSchema.Order Implements IOrdersFromXML.Orders
+      Private ReadOnly Property IOrdersFromXML_Orders(ByVal Index As Integer) As XmlSchema.Order Implements IOrdersFromXML.Orders
          Get
             Return Me.Orders(Index)
          End Get

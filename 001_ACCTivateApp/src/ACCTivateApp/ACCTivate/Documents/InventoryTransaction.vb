@@ -623,7 +623,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
 			End While
 		End Sub
 
-		Private ReadOnly Property Log1() As DataExchange.Log Implements IBusinessLogicObject.Log
+		Private ReadOnly Property IBusinessLogicObject_Log() As DataExchange.Log Implements IBusinessLogicObject.Log
 			Get
 				Return Log
 			End Get
@@ -766,7 +766,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
 		End Property
 #End Region
 
-		Private ReadOnly Property Session1() As Session Implements IBusinessLogicObject.Session
+		Private ReadOnly Property IBusinessLogicObject_Session() As Session Implements IBusinessLogicObject.Session
 			Get
 				Return Me.Session
 			End Get
