@@ -377,12 +377,12 @@ Namespace ACCTivateApp.ACCTivate.EDI
 
 			If Cols(Hdr.ShipDate).IsValidEDIDate Then Order.RequestedShipDate = Item(Cols, Hdr.ShipDate).EDIDateToDate("", Nothing)
 
-			Dim HasLintAddress As Boolean = False
+			Dim HasFileAddress As Boolean = False
 			Dim ShipToInfo As ShipToInformation = Nothing
 			' Validate ship-to address using:
 			If Cols(Hdr.ShipToAddress1).IsNotEmpty Then
 				'   * Provided address information
-				HasLintAddress = True
+				HasFileAddress = True
 				ShipToInfo = New ShipToInformation
 				If Cols(Hdr.ShipToLocationID).IsNotEmpty Then
 					ShipToInfo.LocationID = Cols(Hdr.ShipToLocationID)
@@ -429,7 +429,7 @@ Namespace ACCTivateApp.ACCTivate.EDI
 
 				' Only an address supplied in the file is copied onto the order; looked-up
 				' locations are referenced by ID alone.
-				If HasLintAddress Then ShipToInfo.CopyToOrder(Order)
+				If HasFileAddress Then ShipToInfo.CopyToOrder(Order)
 			Else
 				RaiseLogEvent("PO {0} does not have a ship-to address, a ship-to location ID, or a store ID".FormatWith(Cols(Hdr.CustomerPO)), DataExchange.Log.EntryType.WarningNote)
 			End If
