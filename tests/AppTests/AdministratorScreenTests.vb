@@ -4,11 +4,12 @@ Imports ACCTivateApp.ACCTivate
 Imports ACCTivateApp.ACCTivateAppInterfaces
 Imports ACCTivateApp.ACCTivate.Documents
 
-' The screens as the host shows them: each control is made, handed the user or session the way
-' the host does, shown in a window on the virtual display (.ci/run sets DISPLAY), and driven
-' through its own public members against the SQL Server stand-in, with data made by the test.
+' The screens as the host shows them to the administrator: each control is made, handed the
+' user or session the way the host does, shown in a window on the virtual display (.ci/run sets
+' DISPLAY), and driven through its own public members against the SQL Server stand-in, with data
+' made by the test.
 <TestFixture>
-Public Class ScreenTests2
+Public Class AdministratorScreenTests
 
     Private Const CompanyID As String = "TEST"
     ' The administrator of a fresh company, with the permissions it ships with (the void screen asks for one).
@@ -22,7 +23,7 @@ Public Class ScreenTests2
     <OneTimeSetUp>
     Public Sub OpenSession()
         Interop = New ComInterop
-        App = OpenApplication(Interop, MakeInstallationFolder("ScreenTests2", CompanyID))
+        App = OpenApplication(Interop, MakeInstallationFolder("AdministratorScreenTests", CompanyID))
         User = OpenUser(App, CompanyID, Logon, Password)
         Session = CType(User.OpenSession(), Session)
     End Sub
