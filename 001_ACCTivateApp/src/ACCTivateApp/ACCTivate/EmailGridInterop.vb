@@ -310,7 +310,7 @@ Namespace ACCTivateApp.ACCTivate
     ''' </summary>
     Private WithEvents m_Grid As ACCTivateApp.ACCTivate.EmailGrid
     Private m_Locked As Boolean
-    Private m_DocType As String ' track DocType per Jira 5127
+    Private m_DocType As String ' track DocType
 
     Public Event RowDoubleClick(ByVal GUIDNotes As String)
     Public Event OpenDocument(ByVal GUIDDocument As String)
@@ -326,7 +326,7 @@ Namespace ACCTivateApp.ACCTivate
         MyBase.New()
 
         ' DocType defaults to "E" and is passed to the grid when it is created.
-        m_DocType = "E" ' track DocType per Jira 5127
+        m_DocType = "E" ' track DocType
 
         Try
 
@@ -368,7 +368,7 @@ Namespace ACCTivateApp.ACCTivate
                 ' Locked and DocType values that the host set before instantiation are applied
                 ' here. That is why both properties keep a copy in a field.
                 m_Grid.Locked = m_Locked
-                m_Grid.DocType = m_DocType ' track DocType per Jira 5127
+                m_Grid.DocType = m_DocType ' track DocType
 
                 Me.ResumeLayout()
                 Me.PerformLayout()

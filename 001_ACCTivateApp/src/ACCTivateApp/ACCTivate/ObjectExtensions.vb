@@ -794,7 +794,7 @@ Public Module ObjectExtensions
         ' Text that VB can already read as a date is rewritten as eight digits (yyyyMMdd) so it
         ' passes the length check below. Any time part of that text is dropped here; only
         ' TimeValue supplies a time.
-        If IsDate(DateValue) Then DateValue = CDate(DateValue).AsSortableString(False, True)    'PATCH-5192
+        If IsDate(DateValue) Then DateValue = CDate(DateValue).AsSortableString(False, True)
         ' The culture's time separator is removed, so with ":" as the separator "14:30:15" becomes
         ' "143015".
         TimeValue = TimeValue.Replace(CultureInfo.CurrentCulture.DateTimeFormat.TimeSeparator, "")
@@ -1593,12 +1593,12 @@ Public Module ObjectExtensions
     ''' <param name="Precision">precision of a numeric value</param>
     ''' <param name="NumericScale">Scale used in calculations</param>
     ''' <returns>a parameter object</returns>
-    ''' <remarks>PATCH-3486 updated so 0 lares can be used for parameter size when testing is done for instances where it is a string and the value is empty but we want to keep it</remarks>
+    ''' <remarks>Updated so 0 lares can be used for parameter size when testing is done for instances where it is a string and the value is empty but we want to keep it</remarks>
     <Extension(), CLSCompliant(False)>
     Public Function AppendParameter(ByRef This As ADODB.Command, ByVal ParamName As String, Optional ByVal ParamType As ADODB.DataTypeEnum = ADODB.DataTypeEnum.adEmpty,
      Optional ByVal Direction As ADODB.ParameterDirectionEnum = ADODB.ParameterDirectionEnum.adParamInput, Optional ByVal Size As Integer = 0,
      Optional ByVal Value As Object = Nothing, Optional ByVal Precision As Object = Nothing, Optional ByVal NumericScale As Object = Nothing) As ADODB.Parameter
-        'PATCH-3486 updated so 0 lares can be used for parameter size when testing is done for instances where it is a string and the value is empty but we want to keep it
+        'Updated so 0 lares can be used for parameter size when testing is done for instances where it is a string and the value is empty but we want to keep it
         With This
             Dim P As ADODB.Parameter = .CreateParameter(ParamName, ParamType, Direction, Size)
             With P

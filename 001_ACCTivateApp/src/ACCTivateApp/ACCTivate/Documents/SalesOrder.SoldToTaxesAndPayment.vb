@@ -16,7 +16,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
                 ' Sold-To field. Setting it to True keeps the current values.
                 If value <> mg.SoldToOverride Then
                     mg.SoldToOverride = value
-                    'FL-334: forget the overridden address when the Sold-To override is cleared
+                    'Forget the overridden address when the Sold-To override is cleared
                     If (Not mg.SoldToOverride) Then SetDefaultsFromShipToRecord(False, False)
                 End If
             End Set
@@ -790,7 +790,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
                         findPaymentMethodInTablePaymentMethod = New SqlCommand("SELECT GUIDPaymentMethod FROM tbPaymentMethod WHERE Name = @Name")
                         findPaymentMethodInTablePaymentMethod.Parameters.Add("Name", SqlDbType.VarChar).Value = Value
                     End If
-                    'FL-1051: Check for null GUID string as well as GUID to improve accuracy
+                    'Check for null GUID string as well as GUID to improve accuracy
                     guidPaymentMethod = DBGUIDToString(Session.Connections.ReturnValue(findPaymentMethodInTablePaymentMethod, "GUIDPaymentMethod")) & ""
                     If guidPaymentMethod = "" Then Throw New ACCTivateWarningException("Unknown payment method '" & Value & "'")
                     Me.GUIDPaymentMethod = guidPaymentMethod

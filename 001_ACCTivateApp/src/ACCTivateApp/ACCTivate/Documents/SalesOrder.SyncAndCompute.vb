@@ -234,7 +234,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
         End Sub
 
         'The unrounded formula is now used in computing the percent value for display
-        ' in the order screens.  See Bug 12249.
+        ' in the order screens.
         Private Sub ComputeUnroundedDiscountPercent()
             If mg.DiscountType = "$" Then
                 If mg.DiscountAmount <> 0 Then
