@@ -428,8 +428,7 @@ Partial Public Class ButtonBarControl
         Get
             ' The scroll offset is the inner panel's location negated, since scrolling moves the
             ' inner panel left or up inside the outer panel.
-            Dim result As Point = New Point(0 - InnerPanel.Left, 0 - InnerPanel.Top)
-            Return result
+            Return New Point(0 - InnerPanel.Left, 0 - InnerPanel.Top)
         End Get
     End Property
     <CLSCompliant(False)> _
@@ -471,8 +470,7 @@ Partial Public Class ButtonBarControl
     Private Function BoundScroll(ByVal Point As Point) As Point
         ' The scroll offset is clamped to 0 through (content length minus viewport length). Max is
         ' applied last, so when the content is shorter than the viewport the offset is 0.
-        Dim result As Point = New Point(Math.Max(Math.Min(InnerPanel.Width - OuterPanel.Width, Point.X), 0), Math.Max(Math.Min(InnerPanel.Height - OuterPanel.Height, Point.Y), 0))
-        Return result
+        Return New Point(Math.Max(Math.Min(InnerPanel.Width - OuterPanel.Width, Point.X), 0), Math.Max(Math.Min(InnerPanel.Height - OuterPanel.Height, Point.Y), 0))
     End Function
     Private Sub SetScroll(ByVal X As Integer, ByVal Y As Integer)
         SetScroll(New Point(X, Y))

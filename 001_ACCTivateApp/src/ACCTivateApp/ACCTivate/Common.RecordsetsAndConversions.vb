@@ -756,8 +756,7 @@ Namespace ACCTivateApp.ACCTivate
             If g Is Nothing OrElse IsDBNull(g) Then
                 Return Nothing
             ElseIf TypeOf g Is Guid Then
-                Dim c As Guid = CType(g, Guid)
-                Return c
+                Return CType(g, Guid)
             ElseIf TypeOf g Is String AndAlso CStr(g) = "" Then
                 Return Nothing
             Else

@@ -167,8 +167,7 @@ Partial Public Class Common
         Try
             ' A parse or formatting failure returns the input unchanged.
             Dim p As New XPathParser(Xml)
-            Dim results As String = p.PrettyPrint()
-            Return results
+            Return p.PrettyPrint()
         Catch ex As Exception
             'for now, return unmodified string
             Return Xml

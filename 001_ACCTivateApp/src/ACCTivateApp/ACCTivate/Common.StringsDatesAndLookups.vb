@@ -129,8 +129,7 @@ Namespace ACCTivateApp.ACCTivate
                 Case "packagenumber", "packnumber" : ColumnName = "CartonNumber"
             End Select
 
-            Dim RetVal As String = GenerateFriendlyName(ColumnName)
-            Return RetVal
+            Return GenerateFriendlyName(ColumnName)
         End Function
         Private Function ICommon_TransformFriendlyName(ColumnName As String) As String Implements ICommon.TransformFriendlyName
             Return TransformFriendlyName(ColumnName)

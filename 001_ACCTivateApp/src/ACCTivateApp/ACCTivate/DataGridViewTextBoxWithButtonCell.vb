@@ -17,16 +17,12 @@ Public Class DataGridViewTextBoxWithButtonCell
     ''' </summary>
     Private Function TextRectangle(ByVal CellRect As Rectangle) As Rectangle
         ' Calculate the rectangle in which we draw the text part of our cell.
-        Dim Rect As New Rectangle(CellRect.X, CellRect.Y, CellRect.Width - CellRect.Height + 1, CellRect.Height)
-
-        Return Rect
+        Return New Rectangle(CellRect.X, CellRect.Y, CellRect.Width - CellRect.Height + 1, CellRect.Height)
     End Function
 
     Private Function ButtonRectangle(ByVal CellRect As Rectangle) As Rectangle
         ' Calculate the rectangle in which we draw the button part of our cell.
-        Dim Rect As New Rectangle(CellRect.X + CellRect.Width - 1 - CellRect.Height + 1, CellRect.Y, CellRect.Height, CellRect.Height)
-
-        Return Rect
+        Return New Rectangle(CellRect.X + CellRect.Width - 1 - CellRect.Height + 1, CellRect.Y, CellRect.Height, CellRect.Height)
     End Function
 
     ''' <summary>

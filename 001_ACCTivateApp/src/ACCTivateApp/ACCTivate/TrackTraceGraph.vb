@@ -57,8 +57,7 @@ Public Class NodeControl
 
   Private ReadOnly Property DisplayRectangle As Rectangle Implements INodeControl.DisplayRectangle
     Get
-      Dim R = New Rectangle(m_Location, m_Size)
-      Return R
+      Return New Rectangle(m_Location, m_Size)
     End Get
   End Property
 
@@ -327,8 +326,7 @@ Public Class ProductComponentTrackTraceSource
     ' prefix is built into the text; the ID is passed as a parameter.
     Dim Cmd As New SqlClient.SqlCommand("SELECT pc.GUIDProduct, pc.ComponentGUIDProduct, pr.ProductID, prc.ProductID AS ComponentProductID FROM tbProductComponent pc INNER JOIN tbProduct pr ON pr.GUIDProduct = pc.GUIDProduct INNER JOIN tbProduct prc ON prc.GUIDProduct = pc.ComponentGUIDProduct WHERE pc." & If(Backwards, "", "Component") & "GUIDProduct = @GUIDProduct")
     Cmd.Parameters.Add("@GUIDProduct", SqlDbType.UniqueIdentifier).Value = GUIDProduct
-    Dim Result As DataTable = Session.Connections.ReturnDataTable(Cmd, "Result", False)
-    Return Result
+    Return Session.Connections.ReturnDataTable(Cmd, "Result", False)
   End Function
 
   Private Function EdgeExists(GUIDProduct As Guid, ComponentGUIDProduct As Guid) As Boolean

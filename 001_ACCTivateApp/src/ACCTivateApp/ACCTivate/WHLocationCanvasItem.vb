@@ -166,8 +166,7 @@ Public Class WHLocationCanvasItem
     End Function
 
     Public Overrides Function GetBounds() As System.Drawing.RectangleF
-        Dim bounds = MyBase.GetBounds()
-        Return bounds
+        Return MyBase.GetBounds()
     End Function
 
     Private ReadOnly Property CaptionBounds() As Rectangle

@@ -176,9 +176,7 @@ Namespace ACCTivateApp.ACCTivate
              "WHERE " & WhereClause &
              " ORDER BY ProductID, Warehouse, Qty"
 
-      Dim DataTable = ConnectionsService.ReturnDataTable(sSQL, "WorkOrders", False)
-
-      Return DataTable
+      Return ConnectionsService.ReturnDataTable(sSQL, "WorkOrders", False)
 
     End Function
 

@@ -140,8 +140,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
                                 "WHERE pc.[GUIDProduct]=" & DBQuote(If(GUIDProduct = "", "{00000000-0000-0000-0000-000000000000}", GUIDProduct), False) & " " & _
                                     "AND pc.[ComponentType]=" & DBQuote(REG_SOURCE, False) & " " & _
                                 "ORDER BY pc.[Sequence]"
-            Dim t As DataTable = Session.Connections.ReturnDataTable(Sql, "ProductComponent", False)
-            Return t
+            Return Session.Connections.ReturnDataTable(Sql, "ProductComponent", False)
         End Function
 
         '------------------------------------------------------------------------------------------------------------------

@@ -267,8 +267,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
             Get
                 ' When the customer record has no GUIDCurrency, the company's home currency GUID
                 ' is used. The appended "" ensures a string is returned.
-                Dim c As String = ACCTivate.Common.ValueOrDefault(GetCurrentCustomerRecords.rsCustomer, "GUIDCurrency", ACCTivate.Common.ToStringGuid(Session.User.Company.GUIDHomeCurrency)) & ""
-                Return c
+                Return ACCTivate.Common.ValueOrDefault(GetCurrentCustomerRecords.rsCustomer, "GUIDCurrency", ACCTivate.Common.ToStringGuid(Session.User.Company.GUIDHomeCurrency)) & ""
             End Get
         End Property
 
@@ -290,30 +289,26 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
         Public ReadOnly Property CustomerComment() As String Implements ACCTivateAppInterfaces.ISalesOrder.CustomerComment
             Get
-                Dim c As String = ACCTivate.Common.ValueOrDefault(GetCurrentCustomerRecords.rsCustomerNotes, "Comment", "") & ""
-                Return c
+                Return ACCTivate.Common.ValueOrDefault(GetCurrentCustomerRecords.rsCustomerNotes, "Comment", "") & ""
             End Get
         End Property
 
         Public ReadOnly Property CustomerPopUpNotes() As Boolean Implements ACCTivateAppInterfaces.ISalesOrder.CustomerPopUpNotes
             Get
                 ' When there are no notes rows, pop-up notes default to False.
-                Dim c As Boolean = ACCTivate.Common.ValueOrDefault(GetCurrentCustomerRecords.rsCustomerNotes, "PopUpNotes", False)
-                Return c
+                Return ACCTivate.Common.ValueOrDefault(GetCurrentCustomerRecords.rsCustomerNotes, "PopUpNotes", False)
             End Get
         End Property
 
         Public ReadOnly Property ShipToComment() As String Implements ACCTivateAppInterfaces.ISalesOrder.ShipToComment
             Get
-                Dim c As String = ACCTivate.Common.ValueOrDefault(GetCurrentCustomerRecords.rsShipToNotes, "Comment", "") & ""
-                Return c
+                Return ACCTivate.Common.ValueOrDefault(GetCurrentCustomerRecords.rsShipToNotes, "Comment", "") & ""
             End Get
         End Property
 
         Public ReadOnly Property ShipToPopUpNotes() As Boolean Implements ACCTivateAppInterfaces.ISalesOrder.ShipToPopUpNotes
             Get
-                Dim c As Boolean = ACCTivate.Common.ValueOrDefault(GetCurrentCustomerRecords.rsShipToNotes, "PopUpNotes", False)
-                Return c
+                Return ACCTivate.Common.ValueOrDefault(GetCurrentCustomerRecords.rsShipToNotes, "PopUpNotes", False)
             End Get
         End Property
 

@@ -506,8 +506,7 @@ Public Class Inventory
     Cmd.Parameters.Add("@TransactionNumber", SqlDbType.Int).Value = SectionNumber
     ' The table names are matched to the result sets by position, so they must follow the order of
     ' the SELECTs above.
-    Dim DataSet As DataSet = Session.Connections.ReturnDataSet(Cmd, New String() {"CountSheetHeader", "CountSheetSectionHeader", "CountSheetSectionDetails", "CountSheetProducts", "UnambiguousBarcodeValues"}, False)
-    Return DataSet
+    Return Session.Connections.ReturnDataSet(Cmd, New String() {"CountSheetHeader", "CountSheetSectionHeader", "CountSheetSectionDetails", "CountSheetProducts", "UnambiguousBarcodeValues"}, False)
 
   End Function
 
