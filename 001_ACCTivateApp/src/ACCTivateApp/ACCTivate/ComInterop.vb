@@ -460,7 +460,7 @@ Namespace ACCTivateApp.ACCTivate
 
             ' A parsed number that matches no ENCCProcessor member still converts without error
             ' and only fails here, in Case Else, with an ArgumentException naming "CCProcessor".
-            Select Case CType(CCProcessor, ENCCProcessor)
+            Select Case CCProcessor
                 Case ENCCProcessor.None
                     Throw New System.ArgumentException("Credit card processing is not enabled for this company")
                 Case ENCCProcessor.Intuit

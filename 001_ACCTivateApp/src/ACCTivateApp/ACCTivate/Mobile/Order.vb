@@ -1098,7 +1098,7 @@ Namespace ACCTivateApp.ACCTivate.Mobile
 					End If
 
 					If PrintShippingLabels > 0 Then
-						Mobile.Order.PrintShippingLabels(Session, OrderGUID, CInt(PrintShippingLabels))
+						Mobile.Order.PrintShippingLabels(Session, OrderGUID, PrintShippingLabels)
 					End If
 				End Using
 			Next
