@@ -225,12 +225,6 @@ Public Class XmlRpc
                                    Optional ByRef HttpStatusCode As Integer = Nothing,
                                    Optional ByRef ResponseHeaders As System.Net.WebHeaderCollection = Nothing) As String
         Dim Result As String = ""
-        Dim Request1 As String = Request
-        Dim Method1 As String = Method
-        Dim TempDirectory1 As String = TempDirectory
-        Dim Name1 As String = Name
-        Dim WriteLog1 As Boolean = WriteLog
-        Dim ContentType1 As String = ContentType
         ' False means no byte order mark is written at the start of the request body.
         Dim Encoding1 As UTF8Encoding = New UTF8Encoding(False)
         Dim HttpRequest As WebRequest = Nothing
@@ -243,12 +237,12 @@ Public Class XmlRpc
             ' Logging needs both WriteLog and a non-empty Name, because Name is the file name
             ' prefix, for example Name "orders" gives "orders_request.xml" in
             ' TempDirectory\Protocol. Every part is escaped so the log stays well-formed XML.
-            If WriteLog1 And Name1 <> "" Then
-                DataExchange.WebShoppingCartSync.WriteText(TempDirectory1 & "\Protocol", Name1 & "_request.xml", "<request>" &
-                    "<method>" & Common.EscapeHTML(Method1, False) & "</method>" &
-                    "<content-type>" & Common.EscapeHTML(ContentType1, False) & "</content-type>" &
+            If WriteLog And Name <> "" Then
+                DataExchange.WebShoppingCartSync.WriteText(TempDirectory & "\Protocol", Name & "_request.xml", "<request>" &
+                    "<method>" & Common.EscapeHTML(Method, False) & "</method>" &
+                    "<content-type>" & Common.EscapeHTML(ContentType, False) & "</content-type>" &
                     "<url>" & Common.EscapeHTML(Url, False) & "</url>" &
-                    "<message>" & Common.EscapeHTML(Request1, False) & "</message></request>")
+                    "<message>" & Common.EscapeHTML(Request, False) & "</message></request>")
             End If
 
             HttpRequest = WebRequest.Create(Url)
@@ -256,8 +250,8 @@ Public Class XmlRpc
             If Username <> "" And Password <> "" Then HttpRequest.Credentials = New NetworkCredential(Username, Password)
             ' In milliseconds: 3,000,000 ms is 50 minutes.
             HttpRequest.Timeout = 3000000
-            HttpRequest.Method = UCase(Method1)
-            If ContentType1 <> "" Then HttpRequest.ContentType = ContentType1
+            HttpRequest.Method = UCase(Method)
+            If ContentType <> "" Then HttpRequest.ContentType = ContentType
             If AdditionalHeaders IsNot Nothing Then
                 For Each Header As String In AdditionalHeaders.Keys
                     HttpRequest.Headers.Add(Header, AdditionalHeaders(Header))
@@ -266,7 +260,7 @@ Public Class XmlRpc
 
             ' A request body is sent only when a content type is given. GET passes an empty
             ' content type and sends no body, and so does a POST whose content type is empty.
-            If ContentType1 <> "" Then
+            If ContentType <> "" Then
                 Completed = False
                 AsynchResult = HttpRequest.BeginGetRequestStream(AddressOf AsyncComplete, Nothing)
                 ThreadPool.RegisterWaitForSingleObject(AsynchResult.AsyncWaitHandle, AddressOf RequestTimeout, HttpRequest, HttpRequest.Timeout, True)
@@ -336,11 +330,11 @@ Public Class XmlRpc
                     Throw New ACCTivateException(Wex.Message)
                 End If
             End Try
-            If WriteLog1 And Name1 <> "" Then
+            If WriteLog And Name <> "" Then
                 Result = If(Result, String.Empty)
                 ' The response log gets a .json extension when the body starts with "{" or "[",
                 ' and .xml otherwise, including for an empty body.
-                DataExchange.WebShoppingCartSync.WriteText(TempDirectory1 & "\Protocol", Name1 & "_response" &
+                DataExchange.WebShoppingCartSync.WriteText(TempDirectory & "\Protocol", Name & "_response" &
                                                            If(Result.StartsWith("{") OrElse Result.StartsWith("["),
                                                            ".json", ".xml"), Result)
             End If
