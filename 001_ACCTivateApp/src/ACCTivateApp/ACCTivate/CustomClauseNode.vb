@@ -46,11 +46,11 @@ Public Class CustomClauseNode
             Dim newType As ClauseType
             newType = CType(Value, ClauseType)
             Node.Operation = CType([Enum].ToObject(GetType(ClauseType), Value), ClauseType)
-            Dim Function1 As ICustomFunctionOperatorBrowsable = OurFilterTreeNodeModel.ClauseTypeToCustomFunction(newType)
-            If Function1 IsNot Nothing Then
+            Dim CustomFunc As ICustomFunctionOperatorBrowsable = OurFilterTreeNodeModel.ClauseTypeToCustomFunction(newType)
+            If CustomFunc IsNot Nothing Then
                 ' The property fills one operand slot, so a function taking 3 operands gets 2
                 ' value slots.
-                FilterControlHelpers.ForceAdditionalParamsCount(Node.AdditionalOperands, Function1.MaxOperandCount - 1)
+                FilterControlHelpers.ForceAdditionalParamsCount(Node.AdditionalOperands, CustomFunc.MaxOperandCount - 1)
             End If
             Node.NodeChanged()
             ' Focus moves only if the next element is still on this node.
@@ -60,11 +60,11 @@ Public Class CustomClauseNode
                 Node.FocusInfo = newFocus
             End If
         Else
-            Dim Function1 As ICustomFunctionOperatorBrowsable = OurFilterTreeNodeModel.ClauseTypeToCustomFunction(Node.Operation)
-            If Function1 IsNot Nothing Then
+            Dim CustomFunc As ICustomFunctionOperatorBrowsable = OurFilterTreeNodeModel.ClauseTypeToCustomFunction(Node.Operation)
+            If CustomFunc IsNot Nothing Then
                 ' Element index n maps to parameter n - 1 and value slot n - 2; e.g. element 2 is
                 ' parameter 1 and slot 0. String parameters are stored as entered.
-                If OurFilterTreeNodeModel.GetParameterType(Function1, Element.Index - 1, Node.AdditionalOperands.Count + 1) Is GetType(String) Then
+                If OurFilterTreeNodeModel.GetParameterType(CustomFunc, Element.Index - 1, Node.AdditionalOperands.Count + 1) Is GetType(String) Then
                     If Element.Index >= 2 Then
                         Node.AdditionalOperands(Element.Index - 2) = New OperandValue(Value)
                     End If
@@ -129,9 +129,9 @@ Public Class CustomClauseNode
     ''' </summary>
     Public Function GetCorrectedValueType(ByVal Index As Integer, ByVal Value As Object) As Object
         Dim valueType As Type = Me.GetValueType()
-        Dim Function1 As ICustomFunctionOperatorBrowsable = OurFilterTreeNodeModel.ClauseTypeToCustomFunction(Operation)
-        If Function1 IsNot Nothing Then
-            valueType = OurFilterTreeNodeModel.GetParameterType(Function1, Index + 1, AdditionalOperands.Count + 1)
+        Dim CustomFunc As ICustomFunctionOperatorBrowsable = OurFilterTreeNodeModel.ClauseTypeToCustomFunction(Operation)
+        If CustomFunc IsNot Nothing Then
+            valueType = OurFilterTreeNodeModel.GetParameterType(CustomFunc, Index + 1, AdditionalOperands.Count + 1)
         End If
         If valueType Is Nothing Then Return Value
         Return DevExpress.Data.Helpers.FilterHelperBase.CorrectFilterValueType(valueType, Value)

@@ -346,7 +346,7 @@ Partial Public Class DBVerify
                 SPName = SPName.Substring(0, nSPParms)
                 If strSPParm.Contains(" EXECUTE AS '{dbowner}'") Then
                     'Need to determine database owner
-                    Dim bAlestUnsuccessful As Boolean = False
+                    Dim bOwnerReassigned As Boolean = False
                     ' Looks up the database user mapped to the database owner. If the owner has
                     ' none, ownership is reassigned to the owner's login and the lookup runs once
                     ' more. A second miss, an empty result or a failed reassignment skips this
@@ -369,7 +369,7 @@ Partial Public Class DBVerify
                         If IsDBNull(drDB(0)) = False Then
                             strSPOwner = drDB.Field(Of String)(0)
                         Else
-                            If bAlestUnsuccessful = True Then
+                            If bOwnerReassigned = True Then
                                 SendStatus(ACCTivateAppInterfaces.DBVStatusTypes.Mismatch, ACCTivateAppInterfaces.DBVObjectTypes.DBVStoredProcedure, SPName, "Could not determine database principal name for the database owner when creating stored procedure to execute as owner")
                                 Continue For
                             End If
@@ -382,7 +382,7 @@ Partial Public Class DBVerify
                                 SendStatus(ACCTivateAppInterfaces.DBVStatusTypes.Mismatch, ACCTivateAppInterfaces.DBVObjectTypes.DBVStoredProcedure, SPName, "Could not change database owner: " & Common.GetAllExceptionMessages(ex, " --> "))
                                 Continue For
                             End Try
-                            bAlestUnsuccessful = True
+                            bOwnerReassigned = True
                         End If
                     Loop While String.IsNullOrEmpty(strSPOwner)
                     strSPParm = strSPParm.Replace("{dbowner}", strSPOwner)

@@ -272,12 +272,12 @@ Namespace ACCTivateApp.ACCTivate
         Private Function GetMsgPropertyInteger(ByVal PropertyID As Integer, ByRef PropertyValue As Integer) As Boolean
             ' The tag is the ID shifted left 16 bits plus the type, e.g. PR_IMPORTANCE &H17
             ' becomes &H00170003. IDs up to &H7FFF fit in an Integer.
-            Dim Property64 As Integer = PropertyID * (65536) + PT_LONG
+            Dim PropertyTag As Integer = PropertyID * (65536) + PT_LONG
             Dim index As Integer
             ' Property entries begin after a 32-byte header and are 16 bytes each. The tag is at
             ' +0 and the value at +8. Only the low 32 bits of the value are returned.
             For index = 32 To UBound(m_BinaryProps) Step 16
-                If GetInteger(m_BinaryProps, index) = Property64 Then
+                If GetInteger(m_BinaryProps, index) = PropertyTag Then
                     PropertyValue = GetInteger(m_BinaryProps, index + 8)
                     Return True
                 End If
@@ -287,13 +287,13 @@ Namespace ACCTivateApp.ACCTivate
 
         Private Function GetMsgPropertySysTime(ByVal PropertyID As Integer, ByRef PropertyValue As Date) As Boolean
             ' PR_CLIENT_SUBMIT_TIME &H39 with PT_SYSTIME &H40 gives the tag &H00390040.
-            Dim Property64 As Long = PropertyID * (65536) + PT_SYSTIME
+            Dim PropertyTag As Long = PropertyID * (65536) + PT_SYSTIME
             Dim index As Integer
             Dim ft1 As System.Runtime.InteropServices.ComTypes.FILETIME
             Dim ft2 As System.Runtime.InteropServices.ComTypes.FILETIME
             Dim st3 As SYSTEMTIME
             For index = 32 To UBound(m_BinaryProps) Step 16
-                If GetInteger(m_BinaryProps, index) = Property64 Then
+                If GetInteger(m_BinaryProps, index) = PropertyTag Then
                     ft1.dwLowDateTime = GetInteger(m_BinaryProps, index + 8)
                     ' A FILETIME is 64 bits split into two halves. The high half sits at +12 in
                     ' the same 16-byte entry.

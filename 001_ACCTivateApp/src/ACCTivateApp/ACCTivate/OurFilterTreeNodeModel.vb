@@ -353,18 +353,18 @@ Public Class OurFilterTreeNodeModel
         End If
         If TypeOf Criteria Is UnaryOperator Then
             Dim resultNode As ClauseNode
-            Dim unaryalCriteria As UnaryOperator
+            Dim unaryCriteria As UnaryOperator
             resultNode = Nothing
-            unaryalCriteria = CType(Criteria, UnaryOperator)
+            unaryCriteria = CType(Criteria, UnaryOperator)
             resultNode = CreateClauseNode()
             ' IsNull is the only other unary operator supported; Not is handled above.
-            Select Case unaryalCriteria.OperatorType
+            Select Case unaryCriteria.OperatorType
                 Case UnaryOperatorType.IsNull
                     resultNode.Operation = ClauseType.IsNull
                 Case Else
                     Return Nothing
             End Select
-            resultNode.FirstOperand = CType(unaryalCriteria.Operand, OperandProperty)
+            resultNode.FirstOperand = CType(unaryCriteria.Operand, OperandProperty)
             Return resultNode
         End If
         If TypeOf Criteria Is NullOperator Then

@@ -212,15 +212,15 @@ Namespace ACCTivateApp.ACCTivate
                 "WHERE pc.GUIDProduct IN (" & ComponentGUIDProduct & ")" &
                 " AND p.AssemblyType IN ('A', 'C', 'V')"
 
-        Dim DataTable1 = ConnectionsService.ReturnDataTable(sSQL1, "Components", False)
+        Dim LevelComponents = ConnectionsService.ReturnDataTable(sSQL1, "Components", False)
         ' Added before merging so every merged level has the same columns.
-        DataTable1.Columns.Add("Quantity", GetType(Decimal))
+        LevelComponents.Columns.Add("Quantity", GetType(Decimal))
 
-        Me.Merge(DataTable, DataTable1)
+        Me.Merge(DataTable, LevelComponents)
 
         Got.AddRange(ToGet)
 
-        ToGet = DataTable1.UniqueValues(Of Guid)("GUIDProduct").Except(Got).ToList
+        ToGet = LevelComponents.UniqueValues(Of Guid)("GUIDProduct").Except(Got).ToList
 
       End While
 
@@ -322,8 +322,8 @@ Namespace ACCTivateApp.ACCTivate
         UnpostedComponentTable = ConnectionsService.ReturnDataTable(sSQL, "UnpostedComponents", False)
       End If
 
-      Dim WorkOrihTable As DataTable = Nothing
-      Dim WorkOrihView As DataView = Nothing
+      Dim AllWorkOrders As DataTable = Nothing
+      Dim UnpostedComponentView As DataView = Nothing
 
       If IncludeAllActiveAssemblies Then
 
@@ -332,14 +332,14 @@ Namespace ACCTivateApp.ACCTivate
                                                  " AND (p.[Status] <> 0 AND p.[MaintainInventoryType] IN (" & CInt(InventoryControlTypes.NonStock) & "," & CInt(InventoryControlTypes.AssemblyBoM) & ") AND p.[AssemblyType] IN ('A', 'C', 'V'))" &
                                                  ")")
 
-        Me.Merge(WorkOrihTable, WorkOrderTable)
+        Me.Merge(AllWorkOrders, WorkOrderTable)
         ' Their products are added so their bills of materials are expanded as well.
         UniqueGUIDProducts.AddUnique(WorkOrderTable.UniqueValues(Of Guid)("GUIDProduct"))
 
         Dim Tmp As New List(Of Guid)
 
-        WorkOrihView = New DataView(WorkOrderTable, "UnpostedComponentQuantity<0", "", DataViewRowState.CurrentRows)
-        For Each Row In WorkOrihView
+        UnpostedComponentView = New DataView(WorkOrderTable, "UnpostedComponentQuantity<0", "", DataViewRowState.CurrentRows)
+        For Each Row In UnpostedComponentView
           Tmp.Add(Row("GUIDProduct"))
         Next
 
@@ -368,23 +368,23 @@ Namespace ACCTivateApp.ACCTivate
         UniqueGUIDProductWarehouses.AddUnique(ComponentsTable.UniqueValues(Of Guid)("GUIDProductWarehouse"))
       End If
 
-      If WorkOrihTable IsNot Nothing Then
+      If AllWorkOrders IsNot Nothing Then
         ' Drops product-warehouses already loaded by the first query so the merge does not load
         ' them twice.
-        UniqueGUIDProductWarehouses = UniqueGUIDProductWarehouses.Except(WorkOrihTable.UniqueValues(Of Guid)("GUIDProductWarehouse")).ToList
+        UniqueGUIDProductWarehouses = UniqueGUIDProductWarehouses.Except(AllWorkOrders.UniqueValues(Of Guid)("GUIDProductWarehouse")).ToList
       End If
 
       ' An empty list becomes "1=0". The merge then still yields an empty table with the full
       ' schema, so the columns below can always be added.
-      Merge(WorkOrihTable, GetWorkOrderRecords(GUIDProductWarehouseInWhereClause(UniqueGUIDProductWarehouses)))
+      Merge(AllWorkOrders, GetWorkOrderRecords(GUIDProductWarehouseInWhereClause(UniqueGUIDProductWarehouses)))
 
-      WorkOrihTable.Columns.Add("SuggestedQty", GetType(Decimal))
+      AllWorkOrders.Columns.Add("SuggestedQty", GetType(Decimal))
       ' Flags rows checked for building with a quantity below the suggestion. CheckedWarningCount
       ' counts the same condition.
-      WorkOrihTable.Columns.Add("WarningIcon", GetType(Boolean), "ISNULL(Qty, 0) < ISNULL(SuggestedQty, 0) AND ISNULL(BuildChecked, 0) <> 0")
-      WorkOrihTable.Columns.Add("ReferencedBySalesOrder", GetType(Boolean)).DefaultValue = False
+      AllWorkOrders.Columns.Add("WarningIcon", GetType(Boolean), "ISNULL(Qty, 0) < ISNULL(SuggestedQty, 0) AND ISNULL(BuildChecked, 0) <> 0")
+      AllWorkOrders.Columns.Add("ReferencedBySalesOrder", GetType(Boolean)).DefaultValue = False
 
-      Dim WorkOrderView = New DataView(WorkOrihTable, "", "GUIDProductWarehouse", DataViewRowState.CurrentRows)
+      Dim WorkOrderView = New DataView(AllWorkOrders, "", "GUIDProductWarehouse", DataViewRowState.CurrentRows)
 
       Dim GUIDProductWarehouses As New List(Of Guid)
 
@@ -403,7 +403,7 @@ Namespace ACCTivateApp.ACCTivate
 
       End If
 
-      Me.DebugDisplayWorkOrders(WorkOrihTable, "Initial Work Orders")
+      Me.DebugDisplayWorkOrders(AllWorkOrders, "Initial Work Orders")
 
       ' Only the first row found for each product-warehouse is flagged.
       For Each Row In OrderDetailTable.Rows
@@ -429,7 +429,7 @@ Namespace ACCTivateApp.ACCTivate
         Next
       End If
 
-      For Each Row In WorkOrihTable.Rows
+      For Each Row In AllWorkOrders.Rows
 
         Dim QtyOnHand = ZeroIfNull(Row("Available"))
         Dim QtyOrder = ZeroIfNull(Row("QuantityOnOrder"))
@@ -447,18 +447,18 @@ Namespace ACCTivateApp.ACCTivate
 
       Next
 
-      Me.DebugDisplayWorkOrders(WorkOrihTable, "After computing suggested qty")
+      Me.DebugDisplayWorkOrders(AllWorkOrders, "After computing suggested qty")
 
       ' Marks every row unchanged, so the computed SuggestedQty is never written back. Only later
       ' edits and the carried-over values below count as modified for Update.
-      WorkOrihTable.AcceptChanges()
+      AllWorkOrders.AcceptChanges()
 
       ' Keeps the user's unsaved Qty and BuildChecked across a refresh, matched by
       ' product-warehouse. m_WorkOrderByPW still refers to the previous table here because it is
       ' replaced only at the end.
       If Not DiscardQtys AndAlso Me.m_WorkOrders IsNot Nothing Then
         Dim Col = m_WorkOrders.Columns("Qty")
-        For Each NewRow As DataRow In WorkOrihTable.Rows
+        For Each NewRow As DataRow In AllWorkOrders.Rows
           Dim OldRow = Me.m_WorkOrderByPW.FindRow(NewRow.Item("GUIDProductWarehouse"))
           If OldRow IsNot Nothing Then
             If OldRow.Modified(Col) Then
@@ -552,7 +552,7 @@ Namespace ACCTivateApp.ACCTivate
 
       ' The shown data is replaced only here, after the carry-over above has read the previous
       ' table.
-      m_WorkOrders = WorkOrihTable
+      m_WorkOrders = AllWorkOrders
       m_WorkOrderByPW = WorkOrderView
       m_ReferenceByPW = New DataView(m_References, "", "GUIDProductWarehouse", DataViewRowState.CurrentRows)
 

@@ -226,7 +226,7 @@ Public Class XmlRpc
                                    Optional ByRef ResponseHeaders As System.Net.WebHeaderCollection = Nothing) As String
         Dim Result As String = ""
         ' False means no byte order mark is written at the start of the request body.
-        Dim Encoding1 As UTF8Encoding = New UTF8Encoding(False)
+        Dim BodyEncoding As UTF8Encoding = New UTF8Encoding(False)
         Dim HttpRequest As WebRequest = Nothing
         Dim AsynchResult As IAsyncResult
         Dim StatusCode As Integer
@@ -278,7 +278,7 @@ Public Class XmlRpc
                     Throw New ACCTivateCancelException("Canceled by user.")
                 End If
                 Using RequestStream As Stream = HttpRequest.EndGetRequestStream(AsynchResult)
-                    Using StreamWriter As New StreamWriter(RequestStream, Encoding1)
+                    Using StreamWriter As New StreamWriter(RequestStream, BodyEncoding)
                         StreamWriter.Write(Request)
                         StreamWriter.Dispose()
                     End Using

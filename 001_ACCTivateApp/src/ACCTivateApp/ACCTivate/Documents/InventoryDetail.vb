@@ -347,7 +347,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
                     ' (3), then a UPC cross reference (4). Within a priority, primary cross
                     ' references come first, then ProductID in alphabetical order. TOP 1 keeps
                     ' only the first match.
-                    Dim c2 As String = _
+                    Dim LookupSQL As String = _
                         "SELECT TOP 1 GUIDProduct " & _
                         "FROM ( " & _
                             "-- Disable lookup of vendor product id at the moment" & vbCrLf & _
@@ -378,7 +378,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
                         ") ProductRecords " & _
                         "ORDER BY Priority, AltPrimary DESC, ProductID"
 
-                    Dim c As New SqlCommand(c2)
+                    Dim c As New SqlCommand(LookupSQL)
                     c.Parameters.Add("ProductID", SqlDbType.VarChar).Value = value
                     Dim ProductRow As DataRow = Session.Connections.ReturnDataRow(c, "Product")
                     If ProductRow IsNot Nothing Then
