@@ -174,7 +174,7 @@ Namespace ACCTivateApp.ACCTivate
 
             ' When the property is absent, 1 is used, which is normal on MAPI's 0–2 importance
             ' scale.
-            If Not GetMsgPropertyInteger(PR_IMPORTANCE, m_Importance) Then m_Importance = 1
+            If Not GetMsgPropertyInteger(PR_IMPORTANCE, m_Importance) Then m_Importance = ACCTivateAppInterfaces.MessageImportance.eMessageImportanceNormal
             ' Without a submit time, DateSent falls back to the current local time, so it is never
             ' left at its default.
             If Not GetMsgPropertySysTime(PR_CLIENT_SUBMIT_TIME, m_DateSent) Then m_DateSent = Now

@@ -435,10 +435,10 @@ Namespace ACCTivateApp.ACCTivate.Documents
                             If Taxable Then
                                 ' On a taxable order every P, S or C line gets the header code,
                                 ' unless freight is exempt for the category and the line's
-                                ' inventory type is 102. In that case newGuidTaxCode stays Nothing
-                                ' and the line keeps its current code.
+                                ' inventory type is shipping (102). In that case newGuidTaxCode
+                                ' stays Nothing and the line keeps its current code.
                                 If taxableOrderFreight Or
-                                    Not lineItemMaintainInventoryType = 102 Then
+                                    Not lineItemMaintainInventoryType = Inventory.ItemType.itShipping Then
                                     newGuidTaxCode = GUIDTaxCode
                                 End If
                             Else
