@@ -415,7 +415,7 @@ Public Class Picklist
         Dim PicksTable = OrderDetailsByGUIDWarehouse.FindDataRows(GUIDWarehouse).CopyToDataTable
         If PicksTable.Rows.Count = 0 Then Return Nothing
 
-        Dim PicksByGUIDProduct0 As New DataView(PicksTable, "", "GUIDProduct, GUIDWHLocation", DataViewRowState.CurrentRows)
+        Dim PicksByProductAndLocation As New DataView(PicksTable, "", "GUIDProduct, GUIDWHLocation", DataViewRowState.CurrentRows)
 
         Dim PicklistTable As DataTable = Tables.tbPicklistDataRow.NewTable()
         Dim PicklistOrderTable As DataTable = Tables.tbPicklistOrderDataRow.NewTable()
@@ -514,7 +514,7 @@ Public Class Picklist
                         ' Subtract off stock allocated on other 
                         ' picklists for this transaction.
                         Available -= Allocations.Reserved(GUIDProduct, rowGUIDWHLocation)
-                        Dim OtherPickRows = PicksByGUIDProduct0.FindDataRows(GUIDProduct, ToAdoDotNetGuid(rowGUIDWHLocation))
+                        Dim OtherPickRows = PicksByProductAndLocation.FindDataRows(GUIDProduct, ToAdoDotNetGuid(rowGUIDWHLocation))
                         For Each OtherPickRow As DataRow In OtherPickRows
                             Available += CDec2(OtherPickRow("QtyScheduled"))
                         Next
@@ -523,10 +523,10 @@ Public Class Picklist
                     ' Now we iterate over the Locations amount of each 
                     ' and adding the amounts the current picklist will pick.
                     Dim RowIndex As Integer = 0
-                    Dim Locations0 As New DataView(Locations, "", "Available DESC", DataViewRowState.CurrentRows)
-                    While RemainingToBeAllocated > 0 AndAlso RowIndex < Locations0.Count
+                    Dim LocationsByAvailable As New DataView(Locations, "", "Available DESC", DataViewRowState.CurrentRows)
+                    While RemainingToBeAllocated > 0 AndAlso RowIndex < LocationsByAvailable.Count
                         ' Pick whatever is available at this location.
-                        Dim LocationRow As DataRow = Locations0(RowIndex).Row
+                        Dim LocationRow As DataRow = LocationsByAvailable(RowIndex).Row
                         Dim rowGUIDWHLocation As Guid? = ToNullableGuid(LocationRow("GUIDWHLocation"))
                         Dim QtyPicked = System.Math.Max(CDec2(LocationRow("Available")), 0D)
                         QtyPicked = System.Math.Min(RemainingToBeAllocated, QtyPicked)
@@ -1089,13 +1089,13 @@ Public Class Picklist
                         SalesOrderDetail.Length = OrderDetails.Map(Of Decimal?)(AddressOf LengthPerStockingUnit).Reduce(Sum)
                         ' Remove SalesOrderDetailLots that are associated from this sales order
                         ' detail that have not yet been invoiced.
-                        Dim SalesOrderDetailLots0 As New List(Of SalesOrderDetailLot)
+                        Dim LotsToDelete As New List(Of SalesOrderDetailLot)
                         For Each SalesOrderDetailLot In SalesOrderDetail.SalesOrderDetailLots
                             If SalesOrderDetailLot.GUIDInvoiceDetail = "" Then
-                                SalesOrderDetailLots0.Add(SalesOrderDetailLot)
+                                LotsToDelete.Add(SalesOrderDetailLot)
                             End If
                         Next
-                        For Each SalesOrderDetailLot In SalesOrderDetailLots0
+                        For Each SalesOrderDetailLot In LotsToDelete
                             SalesOrderDetailLot.Delete()
                         Next
                         For Each OrderDetail In OrderDetails
@@ -1923,9 +1923,9 @@ Public Class Picklist
                         ByVal QtyToPick As Nullable(Of Decimal), _
                         ByVal OrderDetailLot As DataRow)
             If OrderDetailLot IsNot Nothing AndAlso Not QtyPicked.HasValue Then
-                Dim OrderDetailLot0 As New Tables.tbOrderDetailLotDataRow(OrderDetailLot)
-                If OrderDetailLot0.Quantity IsNot Nothing Then
-                    QtyPicked = (If(QtyPicked.HasValue, QtyPicked.Value, 0D)) + CDec(OrderDetailLot0.Quantity)
+                Dim OrderDetailLotRow As New Tables.tbOrderDetailLotDataRow(OrderDetailLot)
+                If OrderDetailLotRow.Quantity IsNot Nothing Then
+                    QtyPicked = (If(QtyPicked.HasValue, QtyPicked.Value, 0D)) + CDec(OrderDetailLotRow.Quantity)
                 End If
             End If
             Me.GUIDWHLocation = GUIDWHLocation

@@ -522,9 +522,9 @@ Public Class Inventory
   ''' Reads without taking or checking a lock.
   ''' </summary>
   Public Shared Function GetCountSheetSectionDataSet(ByVal Session As Session, ByVal SheetNumber As Integer, ByVal SectionNumber As Integer, ByVal BlindInventoryCount As Boolean) As DataSet
-    Dim Unused1 As Date
-    Dim Unused2 As String = ""
-    Return GetCountSheetSectionDataSet(Session, SheetNumber, SectionNumber, BlindInventoryCount, 0, Unused1, Unused2)
+    Dim UnusedLockDate As Date
+    Dim UnusedLockMessage As String = ""
+    Return GetCountSheetSectionDataSet(Session, SheetNumber, SectionNumber, BlindInventoryCount, 0, UnusedLockDate, UnusedLockMessage)
   End Function
 
   Public Shared Function UnlockCountSection(ByVal Session As Session, ByVal SheetNumber As Integer, ByVal SectionNumber As Integer, ByVal LockDate As Date) As Boolean
