@@ -585,7 +585,7 @@ Partial Public Class TrackAndTrace
     Private Sub TraceGridView_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles TraceGridView.DoubleClick
         If TraceGridView.CurrentRow Is Nothing Then Exit Sub
         Dim Row As DataRow = CType(TraceGridView.CurrentRow.DataBoundItem, DataRowView).Row
-        Dim DocType As String = CType(Row, DataRow).AsString("DocType")
+        Dim DocType As String = Row.AsString("DocType")
         Select Case DocType
             ' "O" opens an order by number and line.
             Case "O"
