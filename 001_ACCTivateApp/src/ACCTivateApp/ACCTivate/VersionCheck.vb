@@ -86,7 +86,7 @@ Public Class VersionCheck
         ' Computed from the first Application passed and reused for the rest of the process.
         Static ClientFilesPath As String
         Dim bReboot As Boolean
-        Dim i, ximrc As Integer
+        Dim i, ProgIDResult As Integer
         Dim DestinationFile As String = ""
         Dim PackageVersion As String
         Dim bMissing As Boolean
@@ -135,8 +135,8 @@ Public Class VersionCheck
                 Case DependencyType.dtRegisteredDLL
                     ' 0 means found, 1 version unreadable, 2 no InprocServer32 path, 3 ProgID not
                     ' registered. DestinationFile receives the registered path when one exists.
-                    ximrc = GetVersionByProgID(DepList(i).ID, FileVer, DestinationFile)
-                    Select Case ximrc
+                    ProgIDResult = GetVersionByProgID(DepList(i).ID, FileVer, DestinationFile)
+                    Select Case ProgIDResult
                         Case 0
 
                             bMissing = False
@@ -151,7 +151,7 @@ Public Class VersionCheck
                             bMissing = True
 
                         Case 2, 3
-                            ErrMsg = "Component " & DepList(i).ID & " not registered (" & ximrc & ")."
+                            ErrMsg = "Component " & DepList(i).ID & " not registered (" & ProgIDResult & ")."
                             bMissing = True
 
                     End Select
