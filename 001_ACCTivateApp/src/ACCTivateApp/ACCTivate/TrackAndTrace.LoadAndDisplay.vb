@@ -205,9 +205,9 @@ Partial Public Class TrackAndTrace
     ''' </summary>
     Public Function HandleKey(KeyCode As Integer, Shift As Integer) As Boolean
         Dim keyCode2 = CType(KeyCode, Keys)
-        If (Shift And 2) <> 0 Then keyCode2 = keyCode2 Or Keys.Control
-        If (Shift And 4) <> 0 Then keyCode2 = keyCode2 Or Keys.Alt
-        If (Shift And 1) <> 0 Then keyCode2 = keyCode2 Or Keys.Shift
+        If (Shift And CtrlMask) <> 0 Then keyCode2 = keyCode2 Or Keys.Control
+        If (Shift And AltMask) <> 0 Then keyCode2 = keyCode2 Or Keys.Alt
+        If (Shift And ShiftMask) <> 0 Then keyCode2 = keyCode2 Or Keys.Shift
         Dim e As New KeyEventArgs(keyCode2)
 
         ' The dummy sender matches none of the per-control cases, so only the global shortcuts
