@@ -6,7 +6,7 @@ Imports ACCTivateApp.ACCTivateAppInterfaces
 Namespace ACCTivateApp.ACCTivate.Documents
 
     ''' <summary>
-    ''' The order's state, constructors, loading, saving and identity: the header row (mg), its
+    ''' The order's state, constructors, loading, saving and identity: the header row (m_Row), its
     ''' detail, lot and payment tables, the optional recordset bridges, and the detail list built
     ''' over them.
     ''' </summary>
@@ -18,7 +18,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
         Private m_Session As Session
         Private m_Log As DataExchange.Log
-        Private mg As tbOrdersDataRow
+        Private m_Row As tbOrdersDataRow
         Private m_SalesOrderDetails As SalesOrderDetails
         Private m_INVLotSerials As InventoryLotSerials
         Private m_PaymentAuthorizationList As PaymentAuthorizationList
@@ -71,14 +71,14 @@ Namespace ACCTivateApp.ACCTivate.Documents
             Row.GUIDOrder = GetGUID()
             Row.OrderNumber = ""
             Init(Session, Row.DataRow, tbOrderDetailDataRow.NewTable(), tbOrderDetailLotDataRow.NewTable(), tbCreditCardAuthorizationDataRow.NewTable(), Nothing)
-            mg.EntryDate = Now()
-            mg.EnteredBy = Session.User.LogonID
-            mg.OrderDate = Today
-            mg.RequestedShipDate = mg.OrderDate
-            mg.SoldToOverride = False
-            mg.ShipToOverride = False
-            mg.DiscountType = "%"
-            mg.ExchangeRate = 1D
+            m_Row.EntryDate = Now()
+            m_Row.EnteredBy = Session.User.LogonID
+            m_Row.OrderDate = Today
+            m_Row.RequestedShipDate = m_Row.OrderDate
+            m_Row.SoldToOverride = False
+            m_Row.ShipToOverride = False
+            m_Row.DiscountType = "%"
+            m_Row.ExchangeRate = 1D
             OrderType = "O"
         End Sub
 
@@ -113,12 +113,12 @@ Namespace ACCTivateApp.ACCTivate.Documents
             LotBridge = New AdoBridge(rsOrderDetailLot, RecordsetUtilities)
             Dim PaymentTable As DataTable = If(rsPayment Is Nothing, tbCreditCardAuthorizationDataRow.NewTable(), New AdoBridge(rsPayment, RecordsetUtilities).DataTable)
             Init(Session, OrderBridge.DataTable.Rows(0), DetailBridge.DataTable, LotBridge.DataTable, PaymentTable, Nothing)
-            LoadEDITables(ToAdoDotNetGuid(mg.GUIDOrder))
+            LoadEDITables(ToAdoDotNetGuid(m_Row.GUIDOrder))
         End Sub
 
         Private Sub Init(ByVal Session As Session, ByVal OrderRow As DataRow, ByVal DetailTable As DataTable, ByVal LotTable As DataTable, ByVal PaymentTable As DataTable, ByVal LotSerialTable As DataTable)
             m_Session = Session
-            mg = New tbOrdersDataRow(OrderRow)
+            m_Row = New tbOrdersDataRow(OrderRow)
             SalesOrderTable = OrderRow.Table
             SalesOrderDetailTable = DetailTable
             SalesOrderDetailLotTable = LotTable
@@ -230,13 +230,13 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
         Public ReadOnly Property DataRow As DataRow Implements IBusinessLogicObject.DataRow
             Get
-                Return mg.DataRow
+                Return m_Row.DataRow
             End Get
         End Property
 
         Public ReadOnly Property GUIDOrder As String
             Get
-                Return mg.GUIDOrder
+                Return m_Row.GUIDOrder
             End Get
         End Property
 
@@ -253,19 +253,19 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
         Public Property OrderNumber As String
             Get
-                Return mg.OrderNumber
+                Return m_Row.OrderNumber
             End Get
             Set(ByVal Value As String)
-                mg.OrderNumber = Value
+                m_Row.OrderNumber = Value
             End Set
         End Property
 
         Public Property OrderDate As Object
             Get
-                Return mg.OrderDate
+                Return m_Row.OrderDate
             End Get
             Set(ByVal Value As Object)
-                mg.OrderDate = Value
+                m_Row.OrderDate = Value
             End Set
         End Property
 
@@ -275,14 +275,14 @@ Namespace ACCTivateApp.ACCTivate.Documents
         ''' </summary>
         Public Property CustomerPK As String
             Get
-                Return mg.GUIDCustomer
+                Return m_Row.GUIDCustomer
             End Get
             Set(ByVal Value As String)
-                If Value = mg.GUIDCustomer Then Return
-                mg.GUIDCustomer = Value
-                mg.GUIDLocation = ""
-                mg.ShipToOverride = False
-                mg.SoldToOverride = False
+                If Value = m_Row.GUIDCustomer Then Return
+                m_Row.GUIDCustomer = Value
+                m_Row.GUIDLocation = ""
+                m_Row.ShipToOverride = False
+                m_Row.SoldToOverride = False
                 OrderedAmountsInvalidated = True
                 SetDefaultsFromShipToRecord(True, True)
             End Set
@@ -299,8 +299,8 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
         Public Property CustomerID As String
             Get
-                If mg.GUIDCustomer = "" Then Return ""
-                Return Customer.GetCustomerIDFromGUIDCustomer(Session, ToAdoDotNetGuid(mg.GUIDCustomer))
+                If m_Row.GUIDCustomer = "" Then Return ""
+                Return Customer.GetCustomerIDFromGUIDCustomer(Session, ToAdoDotNetGuid(m_Row.GUIDCustomer))
             End Get
             Set(ByVal Value As String)
                 ' Nothing or "" leaves the order without a customer.
@@ -316,10 +316,10 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
         Public Property GUIDCustomerType As String
             Get
-                Return mg.GUIDCustomerType
+                Return m_Row.GUIDCustomerType
             End Get
             Set(ByVal Value As String)
-                mg.GUIDCustomerType = Value
+                m_Row.GUIDCustomerType = Value
             End Set
         End Property
 
@@ -337,25 +337,25 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
         Public Property OriginType As String
             Get
-                Return mg.OriginType
+                Return m_Row.OriginType
             End Get
             Set(ByVal Value As String)
-                mg.OriginType = Value
+                m_Row.OriginType = Value
             End Set
         End Property
 
         Public Property OriginID As String
             Get
-                Return mg.OriginID
+                Return m_Row.OriginID
             End Get
             Set(ByVal Value As String)
-                mg.OriginID = Value
+                m_Row.OriginID = Value
             End Set
         End Property
 
         Public ReadOnly Property ExchangeRate As Decimal
             Get
-                Return mg.ExchangeRate
+                Return m_Row.ExchangeRate
             End Get
         End Property
 
@@ -511,18 +511,18 @@ Namespace ACCTivateApp.ACCTivate.Documents
         ''' overridden.
         ''' </summary>
         Private Sub RefreshSoldToFromCustomerRecords()
-            If mg.SoldToOverride Then Exit Sub
+            If m_Row.SoldToOverride Then Exit Sub
             Dim rs As ADODB.Recordset = m_CurrentCustomerRecords.rsCustomer
             If rs.EOF Then Exit Sub
-            mg.SoldToName = CStr2(rs.Fields("FullName").Value)
-            mg.SoldToAddress1 = CStr2(rs.Fields("Address").Value)
-            mg.SoldToAddress2 = CStr2(rs.Fields("Address2").Value)
-            mg.SoldToAddress3 = CStr2(rs.Fields("Address3").Value)
-            mg.SoldToAddress4 = CStr2(rs.Fields("Address4").Value)
-            mg.SoldToCity = CStr2(rs.Fields("City").Value)
-            mg.SoldToState = CStr2(rs.Fields("State").Value)
-            mg.SoldToZip = CStr2(rs.Fields("Zip").Value)
-            mg.SoldToCountry = CStr2(rs.Fields("Country").Value)
+            m_Row.SoldToName = CStr2(rs.Fields("FullName").Value)
+            m_Row.SoldToAddress1 = CStr2(rs.Fields("Address").Value)
+            m_Row.SoldToAddress2 = CStr2(rs.Fields("Address2").Value)
+            m_Row.SoldToAddress3 = CStr2(rs.Fields("Address3").Value)
+            m_Row.SoldToAddress4 = CStr2(rs.Fields("Address4").Value)
+            m_Row.SoldToCity = CStr2(rs.Fields("City").Value)
+            m_Row.SoldToState = CStr2(rs.Fields("State").Value)
+            m_Row.SoldToZip = CStr2(rs.Fields("Zip").Value)
+            m_Row.SoldToCountry = CStr2(rs.Fields("Country").Value)
         End Sub
 
         ''' <summary>
@@ -530,19 +530,19 @@ Namespace ACCTivateApp.ACCTivate.Documents
         ''' location the ship-to is blanked. The tax on the ordered amounts follows the address.
         ''' </summary>
         Private Sub RefreshShipToFromCustomerRecords()
-            If mg.ShipToOverride Then Exit Sub
+            If m_Row.ShipToOverride Then Exit Sub
             Dim rs As ADODB.Recordset = m_CurrentCustomerRecords.rsShip
             Dim Value As Func(Of String, String) = Function(Name As String) If(rs.EOF, "", CStr2(rs.Fields(Name).Value))
-            mg.ShipToDescription = Value("LocationName")
-            mg.ShipToAttn = Value("Attn")
-            mg.ShipToAddress1 = Value("Address1")
-            mg.ShipToAddress2 = Value("Address2")
-            mg.ShipToAddress3 = Value("Address3")
-            mg.ShipToAddress4 = Value("Address4")
-            mg.ShipToCity = Value("City")
-            mg.ShipToState = Value("State")
-            mg.ShipToZip = Value("Zip")
-            mg.ShipToCountry = Value("Country")
+            m_Row.ShipToDescription = Value("LocationName")
+            m_Row.ShipToAttn = Value("Attn")
+            m_Row.ShipToAddress1 = Value("Address1")
+            m_Row.ShipToAddress2 = Value("Address2")
+            m_Row.ShipToAddress3 = Value("Address3")
+            m_Row.ShipToAddress4 = Value("Address4")
+            m_Row.ShipToCity = Value("City")
+            m_Row.ShipToState = Value("State")
+            m_Row.ShipToZip = Value("Zip")
+            m_Row.ShipToCountry = Value("Country")
             OrderedAmountsInvalidated = True
         End Sub
 
@@ -569,7 +569,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
         ''' released order is no longer on manual hold.
         ''' </summary>
         Private Sub RecheckHoldStatus()
-            If mg.ManualHold AndAlso mg.HoldReleasedBy <> "" AndAlso Not IsNothing(NothingIfNull(mg.HoldReleasedDate)) Then mg.ManualHold = False
+            If m_Row.ManualHold AndAlso m_Row.HoldReleasedBy <> "" AndAlso Not IsNothing(NothingIfNull(m_Row.HoldReleasedDate)) Then m_Row.ManualHold = False
         End Sub
 
         ''' <summary>
@@ -593,18 +593,18 @@ Namespace ACCTivateApp.ACCTivate.Documents
         End Sub
         Public ReadOnly Property InDatabase As Boolean Implements IBusinessLogicObject.InDatabase
             Get
-                Return mg.InDatabase
+                Return m_Row.InDatabase
             End Get
         End Property
 
         Public ReadOnly Property MarkedAsDeleted As Boolean Implements IBusinessLogicObject.MarkedAsDeleted
             Get
-                Return mg.MarkedAsDeleted
+                Return m_Row.MarkedAsDeleted
             End Get
         End Property
 
         Public Sub SetProperty(ByVal PropertyName As String, ByVal Value As Object, ByVal Converter As DataExchange.IConvert) Implements IBusinessLogicObject.SetProperty
-            Common.SetProperty(Me, PropertyName, Value, mg.DataRow.Table.Columns(PropertyName), Converter)
+            Common.SetProperty(Me, PropertyName, Value, m_Row.DataRow.Table.Columns(PropertyName), Converter)
         End Sub
 
         Friend Sub NotifyPropertyChanged(ByVal PropertyName As String)
@@ -623,7 +623,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
             For Each Payment As PaymentAuthorization In PaymentAuthorizationList.ToList()
                 Payment.Delete()
             Next
-            mg.MarkAsDeleted()
+            m_Row.MarkAsDeleted()
         End Sub
 
         ''' <summary>
@@ -632,18 +632,18 @@ Namespace ACCTivateApp.ACCTivate.Documents
         ''' opened from a business activity has no header: only its lines are saved.
         ''' </summary>
         Public Sub GenerateUpdateStatements(ByVal Statements As ArrayList) Implements IBusinessLogicObject.GenerateUpdateStatements
-            If Not mg.MarkedAsDeleted Then
+            If Not m_Row.MarkedAsDeleted Then
                 m_INVLotSerials.GenerateUpdateStatements(Statements)
                 If GUIDIssue = "" Then
-                    If mg.OrderNumber = "" Then mg.OrderNumber = GetNextNumber(Session, "SalesOrder")
-                    If Not ManualUpdatedDate Then mg.UpdatedDate = Now()
-                    mg.UpdatedBy = Session.User.LogonID
-                    Statements.Add(mg.GenerateUpdateStatement(False))
+                    If m_Row.OrderNumber = "" Then m_Row.OrderNumber = GetNextNumber(Session, "SalesOrder")
+                    If Not ManualUpdatedDate Then m_Row.UpdatedDate = Now()
+                    m_Row.UpdatedBy = Session.User.LogonID
+                    Statements.Add(m_Row.GenerateUpdateStatement(False))
                 End If
             End If
             SalesOrderDetails.GenerateUpdateStatements(Statements)
             PaymentAuthorizationList.GenerateUpdateStatements(Statements)
-            If mg.MarkedAsDeleted AndAlso GUIDIssue = "" Then Statements.Add(mg.GenerateUpdateStatement(False))
+            If m_Row.MarkedAsDeleted AndAlso GUIDIssue = "" Then Statements.Add(m_Row.GenerateUpdateStatement(False))
         End Sub
 
         ''' <summary>
@@ -652,7 +652,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
         ''' saved again.
         ''' </summary>
         Public Overridable Sub Update(Optional ByVal serverSide As Boolean = False)
-            If Not mg.MarkedAsDeleted AndAlso (m_OrderedAmountsInvalidated OrElse m_ScheduledAmountsInvalidated) Then Recompute()
+            If Not m_Row.MarkedAsDeleted AndAlso (m_OrderedAmountsInvalidated OrElse m_ScheduledAmountsInvalidated) Then Recompute()
             Dim Statements As New ArrayList
             GenerateUpdateStatements(Statements)
             Session.Connections.ExecuteADODotNetCommands(Statements, True)

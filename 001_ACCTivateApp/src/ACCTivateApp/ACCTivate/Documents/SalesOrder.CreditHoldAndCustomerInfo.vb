@@ -21,9 +21,9 @@ Namespace ACCTivateApp.ACCTivate.Documents
                 ' The card number is kept encrypted in the record and decrypted on each read. Any
                 ' other payment category keeps its number (a check number) in CheckNo.
                 If PaymentCategory = PayCategory.tbiCreditCard Then
-                    Return Session.Company.DecryptCreditCardNumber(mg.CCNumber)
+                    Return Session.Company.DecryptCreditCardNumber(m_Row.CCNumber)
                 End If
-                Return mg.CheckNo
+                Return m_Row.CheckNo
             End Get
             Set(ByVal Value As String)
                 ' Concatenating with "" turns Nothing into "", so the code below always works on a
@@ -35,13 +35,13 @@ Namespace ACCTivateApp.ACCTivate.Documents
                 If PaymentCategory = PayCategory.tbiCreditCard Then
                     ' For card payments only the encrypted number goes to CCNumber, and CheckNo
                     ' gets the masked form for display.
-                    mg.CCNumber = Session.Company.EncryptCreditCardNumber(Value)
-                    mg.CheckNo = ACCTivate.Common.MaskCCNumber(Value)
+                    m_Row.CCNumber = Session.Company.EncryptCreditCardNumber(Value)
+                    m_Row.CheckNo = ACCTivate.Common.MaskCCNumber(Value)
                 Else
                     ' For any other category CCNumber is cleared and the raw value is kept in
                     ' CheckNo.
-                    mg.CCNumber = ""
-                    mg.CheckNo = Value
+                    m_Row.CCNumber = ""
+                    m_Row.CheckNo = Value
                 End If
             End Set
         End Property
@@ -51,10 +51,10 @@ Namespace ACCTivateApp.ACCTivate.Documents
         ' ************************************************************************
         Public Property CreditCardExpirationDate() As String Implements ACCTivateAppInterfaces.ISalesOrder.CreditCardExpirationDate
             Get
-                Return mg.CCExpDate
+                Return m_Row.CCExpDate
             End Get
             Set(ByVal Value As String)
-                mg.CCExpDate = Value
+                m_Row.CCExpDate = Value
             End Set
         End Property
 
@@ -63,10 +63,10 @@ Namespace ACCTivateApp.ACCTivate.Documents
         ' ************************************************************************
         Public Property CreditCardName() As String Implements ACCTivateAppInterfaces.ISalesOrder.CreditCardName
             Get
-                Return mg.CCName
+                Return m_Row.CCName
             End Get
             Set(ByVal Value As String)
-                mg.CCName = Value
+                m_Row.CCName = Value
             End Set
         End Property
 
@@ -75,10 +75,10 @@ Namespace ACCTivateApp.ACCTivate.Documents
         ' ************************************************************************
         Public Property CreditCardAddress() As String Implements ACCTivateAppInterfaces.ISalesOrder.CreditCardAddress
             Get
-                Return mg.CCAddress
+                Return m_Row.CCAddress
             End Get
             Set(ByVal Value As String)
-                mg.CCAddress = Value
+                m_Row.CCAddress = Value
             End Set
         End Property
 
@@ -87,10 +87,10 @@ Namespace ACCTivateApp.ACCTivate.Documents
         ' ************************************************************************
         Public Property CreditCardPostalCode() As String Implements ACCTivateAppInterfaces.ISalesOrder.CreditCardPostalCode
             Get
-                Return mg.CCPostalCode
+                Return m_Row.CCPostalCode
             End Get
             Set(ByVal Value As String)
-                mg.CCPostalCode = Value
+                m_Row.CCPostalCode = Value
             End Set
         End Property
 
@@ -99,17 +99,17 @@ Namespace ACCTivateApp.ACCTivate.Documents
         ' ************************************************************************
         Public Property AmtPaid() As <MarshalAs(UnmanagedType.Currency)> Decimal Implements ACCTivateAppInterfaces.ISalesOrder.AmtPaid
             Get
-                Return mg.AmtPaid
+                Return m_Row.AmtPaid
             End Get
             Set(ByVal Value As Decimal)
                 ' Stored amounts are always rounded to two places.
-                mg.AmtPaid = SymArithRound(Value, 2)
+                m_Row.AmtPaid = SymArithRound(Value, 2)
             End Set
         End Property
 
         Private Sub Interface_SetAmtPaid(Value As Object) Implements ACCTivateAppInterfaces.ISalesOrder.SetAmtPaid
             ' Nothing and DBNull are not passed to SymArithRound. Nothing is stored instead.
-            mg.AmtPaid = If(Not IsDBNull(Value) AndAlso Value IsNot Nothing, SymArithRound(Value, 2), Nothing)
+            m_Row.AmtPaid = If(Not IsDBNull(Value) AndAlso Value IsNot Nothing, SymArithRound(Value, 2), Nothing)
         End Sub
 #End Region ' Fields from Cust Credit Card Info
 
@@ -120,7 +120,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
         ' ************************************************************************
         Public ReadOnly Property TotalAmount() As <MarshalAs(UnmanagedType.Currency)> Decimal Implements ACCTivateAppInterfaces.ISalesOrder.TotalAmount
             Get
-                Return mg.TotalAmount
+                Return m_Row.TotalAmount
             End Get
         End Property
 
@@ -129,28 +129,28 @@ Namespace ACCTivateApp.ACCTivate.Documents
         ' ************************************************************************
         Public Property SubTotal() As <MarshalAs(UnmanagedType.Currency)> Decimal Implements ACCTivateAppInterfaces.ISalesOrder.SubTotal
             Get
-                Return mg.SubTotal
+                Return m_Row.SubTotal
             End Get
             Set(ByVal Value As Decimal)
-                mg.SubTotal = Value
+                m_Row.SubTotal = Value
             End Set
         End Property
 
         Public Property SalesTax() As <MarshalAs(UnmanagedType.Currency)> Decimal Implements ACCTivateAppInterfaces.ISalesOrder.SalesTax
             Get
-                Return mg.SalesTax
+                Return m_Row.SalesTax
             End Get
             Set(ByVal Value As Decimal)
                 ' Rounding comes before the comparison so that a value differing only past two
                 ' places (10.456 against a stored 10.46) counts as unchanged.
                 Value = SymArithRound(Value, 2)
-                ' Recompute first so mg.SalesTax holds the currently computed tax. Without this
+                ' Recompute first so m_Row.SalesTax holds the currently computed tax. Without this
                 ' the comparison could run against a stale figure.
                 Recompute(False)
                 ' The override and the scheduled-amount invalidation happen only when the rounded
                 ' value differs from the computed tax.
-                If mg.SalesTax <> Value Then
-                    mg.SalesTax = Value
+                If m_Row.SalesTax <> Value Then
+                    m_Row.SalesTax = Value
                     ScheduledAmountsInvalidated = True
                     ' Recompute again so the totals include the tax that was just assigned.
                     Recompute(False)
@@ -163,19 +163,19 @@ Namespace ACCTivateApp.ACCTivate.Documents
 #Region "Credit Approval Info"
         Public Property CreditApprovedBy() As String Implements ACCTivateAppInterfaces.ISalesOrder.CreditApprovedBy
             Get
-                Return mg.CreditApprovedBy
+                Return m_Row.CreditApprovedBy
             End Get
             Set(ByVal Value As String)
-                mg.CreditApprovedBy = Value
+                m_Row.CreditApprovedBy = Value
             End Set
         End Property
 
         Public Property CreditApprovalDate() As Object
             Get
-                Return mg.CreditApprovalDate
+                Return m_Row.CreditApprovalDate
             End Get
             Set(ByVal Value As Object)
-                mg.CreditApprovalDate = Value
+                m_Row.CreditApprovalDate = Value
             End Set
         End Property
 
@@ -195,19 +195,19 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
         Public Property ManualHold() As Boolean Implements ISalesOrder.ManualHold
             Get
-                Return mg.ManualHold
+                Return m_Row.ManualHold
             End Get
             Set(ByVal Value As Boolean)
-                mg.ManualHold = Value
+                m_Row.ManualHold = Value
             End Set
         End Property
 
         Public Property HoldReleasedBy() As String Implements ISalesOrder.HoldReleasedBy
             Get
-                Return mg.HoldReleasedBy
+                Return m_Row.HoldReleasedBy
             End Get
             Set(ByVal Value As String)
-                mg.HoldReleasedBy = Value
+                m_Row.HoldReleasedBy = Value
                 ' Changing who released the hold triggers a re-evaluation of the hold status.
                 RecheckHoldStatus()
             End Set
@@ -215,10 +215,10 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
         Public Shadows Property HoldReleasedDate() As Object
             Get
-                Return mg.HoldReleasedDate
+                Return m_Row.HoldReleasedDate
             End Get
             Set(ByVal Value As Object)
-                mg.HoldReleasedDate = Value
+                m_Row.HoldReleasedDate = Value
                 ' Changing the release date also re-evaluates the hold status, so setting both
                 ' fields runs the check twice.
                 RecheckHoldStatus()
@@ -243,19 +243,19 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
         Public Property PickTicketPrinted() As Boolean Implements ACCTivateAppInterfaces.ISalesOrder.PickTicketPrinted
             Get
-                Return mg.PickTicketPrinted
+                Return m_Row.PickTicketPrinted
             End Get
             Set(value As Boolean)
-                mg.PickTicketPrinted = value
+                m_Row.PickTicketPrinted = value
             End Set
         End Property
 
         Public Property ShippingDocumentPrinted() As Boolean Implements ACCTivateAppInterfaces.ISalesOrder.ShippingDocumentPrinted
             Get
-                Return mg.ShippingDocumentPrinted
+                Return m_Row.ShippingDocumentPrinted
             End Get
             Set(value As Boolean)
-                mg.ShippingDocumentPrinted = value
+                m_Row.ShippingDocumentPrinted = value
             End Set
         End Property
 
@@ -378,10 +378,10 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
         Public Property InvoiceFormat() As String Implements ACCTivateAppInterfaces.ISalesOrder.InvoiceFormat
             Get
-                Return mg.InvoiceFormat
+                Return m_Row.InvoiceFormat
             End Get
             Set(ByVal Value As String)
-                mg.InvoiceFormat = Value
+                m_Row.InvoiceFormat = Value
             End Set
         End Property
 
@@ -391,21 +391,21 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
         Public Shadows Property NumberOfPackages() As Object
             Get
-                Return mg.NumberOfPackages
+                Return m_Row.NumberOfPackages
             End Get
             Set(ByVal Value As Object)
-                mg.NumberOfPackages = Value
+                m_Row.NumberOfPackages = Value
             End Set
         End Property
 
         Private ReadOnly Property Interface_NumberOfPackages() As Object Implements ACCTivateAppInterfaces.ISalesOrder.NumberOfPackages
             Get
-                Return mg.NumberOfPackages
+                Return m_Row.NumberOfPackages
             End Get
         End Property
 
         Private Sub Interface_SetNumberOfPackages(Value As Object) Implements ACCTivateAppInterfaces.ISalesOrder.SetNumberOfPackages
-            mg.NumberOfPackages = Value
+            m_Row.NumberOfPackages = Value
         End Sub
 #End Region
 
@@ -568,10 +568,10 @@ Namespace ACCTivateApp.ACCTivate.Documents
 #Region "GUIDRelatedOrder"
         Public Property GUIDRelatedOrder() As String Implements ACCTivateAppInterfaces.ISalesOrder.GUIDRelatedOrder
             Get
-                Return mg.GUIDRelatedOrder
+                Return m_Row.GUIDRelatedOrder
             End Get
             Set(ByVal Value As String)
-                mg.GUIDRelatedOrder = Value
+                m_Row.GUIDRelatedOrder = Value
             End Set
         End Property
 

@@ -84,10 +84,10 @@ Namespace ACCTivateApp.ACCTivate.Documents
     ''' <returns>The user, as a string</returns>
     Public Property WorkFlowStatusChangedBy() As String Implements ISalesOrder.WorkFlowStatusChangedBy
       Get
-        Return mg.WorkFlowStatusChangedBy
+        Return m_Row.WorkFlowStatusChangedBy
       End Get
       Set(value As String)
-        mg.WorkFlowStatusChangedBy = value
+        m_Row.WorkFlowStatusChangedBy = value
       End Set
     End Property
 
@@ -98,10 +98,10 @@ Namespace ACCTivateApp.ACCTivate.Documents
     ''' <returns>The date and time, as a variant (datetime)</returns>
     Public Property WorkFlowStatusDate As Object
       Get
-        Return mg.WorkFlowStatusDate
+        Return m_Row.WorkFlowStatusDate
       End Get
       Set
-        mg.WorkFlowStatusDate = Value
+        m_Row.WorkFlowStatusDate = Value
       End Set
     End Property
     ''' <summary>
@@ -126,12 +126,12 @@ Namespace ACCTivateApp.ACCTivate.Documents
     ''' <value>The contract ID, as a string</value>
     Public Property ContractID As String Implements ISalesOrder.ContractID
       Get
-        Return mg.ContractID
+        Return m_Row.ContractID
       End Get
       Set(Value As String)
         ' The comparison ignores case, so entering "abc" over a stored "ABC" changes nothing. The
         ' contract's PO, terms and discount are applied only when a different contract is chosen.
-        If Not String.Equals(Value, mg.ContractID, StringComparison.InvariantCultureIgnoreCase) Then
+        If Not String.Equals(Value, m_Row.ContractID, StringComparison.InvariantCultureIgnoreCase) Then
 
           If Value <> "" Then
 
@@ -143,11 +143,11 @@ Namespace ACCTivateApp.ACCTivate.Documents
             If dr IsNot Nothing Then
               ' The stored ID comes from the database row, so the stored casing follows the
               ' database rather than the caller's input.
-              mg.ContractID = CStr2(dr("ContractID"))
+              m_Row.ContractID = CStr2(dr("ContractID"))
 
               Dim OrderPO As String = CStr2(dr("PO"))
               ' An empty PO on the contract leaves the order's existing PO in place.
-              If OrderPO <> "" Then mg.PO = OrderPO
+              If OrderPO <> "" Then m_Row.PO = OrderPO
 
               Dim _GUIDTerms = dr("GUIDTerms")
               ' A null terms value on the contract leaves the order's terms unchanged. Setting
@@ -172,7 +172,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
           Else
             ' Clearing the contract does not undo the PO, terms or discount copied from it
             ' earlier.
-            mg.ContractID = ""
+            m_Row.ContractID = ""
           End If
         End If
       End Set
@@ -186,7 +186,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
     ''' <remarks>The terms code pk is a guid string</remarks>
     Public Property TermsCodePK As String Implements ISalesOrder.TermsCodePK
       Get
-        Return mg.GUIDTerms
+        Return m_Row.GUIDTerms
       End Get
       Set(Value As String)
         ' Delegating to GUIDTerms keeps the stored terms description in step with the guid.
@@ -202,13 +202,13 @@ Namespace ACCTivateApp.ACCTivate.Documents
     ''' <remarks>This is a guid string of the terms primary key</remarks>
     Public Property GUIDTerms As String
       Get
-        Return mg.GUIDTerms
+        Return m_Row.GUIDTerms
       End Get
       Set(Value As String)
-        mg.GUIDTerms = Value
-        ' The description is read through TermsCodePK, which returns mg.GUIDTerms. The guid must
+        m_Row.GUIDTerms = Value
+        ' The description is read through TermsCodePK, which returns m_Row.GUIDTerms. The guid must
         ' therefore be assigned on the line above before this lookup.
-        mg.TermsDescription = CStr2(Session.Company.GetTermsCodeFromTermsCodePK(TermsCodePK).Value(Of String)("Description"))
+        m_Row.TermsDescription = CStr2(Session.Company.GetTermsCodeFromTermsCodePK(TermsCodePK).Value(Of String)("Description"))
       End Set
     End Property
 
@@ -219,7 +219,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
     ''' <returns>The terms code, as a string</returns>
     Public Property TermsCode As String Implements ISalesOrder.TermsCode
       Get
-        Dim dr As DataRow = Session.Company.GetTermsCodeFromTermsCodePK(mg.GUIDTerms)
+        Dim dr As DataRow = Session.Company.GetTermsCodeFromTermsCodePK(m_Row.GUIDTerms)
         If dr IsNot Nothing Then
           Return dr("TermsCode")
         Else
@@ -249,10 +249,10 @@ Namespace ACCTivateApp.ACCTivate.Documents
     ''' <returns>The discount type (" " or "%"), as a string</returns>
     Public Property DiscountType As String Implements ISalesOrder.DiscountType
       Get
-        Return mg.DiscountType
+        Return m_Row.DiscountType
       End Get
       Set(Value As String)
-        mg.DiscountType = Value
+        m_Row.DiscountType = Value
       End Set
     End Property
 
@@ -262,10 +262,10 @@ Namespace ACCTivateApp.ACCTivate.Documents
     ''' <value>The marketing code, as a string</value>
     Public Property MarketingCode As String Implements ISalesOrder.MarketingCode
       Get
-        Return mg.MarketingCode
+        Return m_Row.MarketingCode
       End Get
       Set(Value As String)
-        mg.MarketingCode = Value
+        m_Row.MarketingCode = Value
       End Set
     End Property
 
@@ -275,10 +275,10 @@ Namespace ACCTivateApp.ACCTivate.Documents
     ''' <value>The PO number, as a string</value>
     Public Property PONumber As String Implements ISalesOrder.PONumber
       Get
-        Return mg.PO
+        Return m_Row.PO
       End Get
       Set(Value As String)
-        mg.PO = Value
+        m_Row.PO = Value
       End Set
     End Property
 
@@ -288,10 +288,10 @@ Namespace ACCTivateApp.ACCTivate.Documents
     ''' <value>The tracking number, as a string</value>
     Public Property TrackingNumber As String Implements ISalesOrder.TrackingNumber
       Get
-        Return mg.TrackingNumber
+        Return m_Row.TrackingNumber
       End Get
       Set(Value As String)
-        mg.TrackingNumber = Value
+        m_Row.TrackingNumber = Value
       End Set
     End Property
 
@@ -301,10 +301,10 @@ Namespace ACCTivateApp.ACCTivate.Documents
     ''' <value>The next invoice to be assigned, as a string</value>
     Public Property NextInvoiceNumber As String Implements ISalesOrder.NextInvoiceNumber
       Get
-        Return mg.NextInvoiceNumber
+        Return m_Row.NextInvoiceNumber
       End Get
       Set(Value As String)
-        mg.NextInvoiceNumber = Value
+        m_Row.NextInvoiceNumber = Value
       End Set
     End Property
 
@@ -314,19 +314,19 @@ Namespace ACCTivateApp.ACCTivate.Documents
     ''' <value>The next shipment number, as a long</value>
     Public Property NextShipmentNumber As Integer Implements ISalesOrder.NextShipmentNumber
       Get
-        Return mg.NextShipmentNumber
+        Return m_Row.NextShipmentNumber
       End Get
       Set(Value As Integer)
-        mg.NextShipmentNumber = Value
+        m_Row.NextShipmentNumber = Value
       End Set
     End Property
 
     Public Property PackageWeight As Object
       Get
-        Return mg.PackageWeight
+        Return m_Row.PackageWeight
       End Get
       Set
-        mg.PackageWeight = Value
+        m_Row.PackageWeight = Value
       End Set
     End Property
     ''' <summary>
@@ -343,46 +343,46 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
     Public Property DeliveredBy As String Implements ISalesOrder.DeliveredBy
       Get
-        Return mg.DeliveredBy
+        Return m_Row.DeliveredBy
       End Get
       Set(Value As String)
-        mg.DeliveredBy = Value
+        m_Row.DeliveredBy = Value
       End Set
     End Property
 
     Public Property DeliveredTo As String Implements ISalesOrder.DeliveredTo
       Get
-        Return mg.DeliveredTo
+        Return m_Row.DeliveredTo
       End Get
       Set(Value As String)
-        mg.DeliveredTo = Value
+        m_Row.DeliveredTo = Value
       End Set
     End Property
 
     Public Property DeliveryMiles As <MarshalAs(UnmanagedType.Currency)> Decimal Implements ISalesOrder.DeliveryMiles
       Get
-        Return mg.DeliveryMiles
+        Return m_Row.DeliveryMiles
       End Get
       Set(Value As Decimal)
-        mg.DeliveryMiles = Value
+        m_Row.DeliveryMiles = Value
       End Set
     End Property
 
     Public Property DeliveryDate As Object
       Get
-        Return mg.DeliveryDate
+        Return m_Row.DeliveryDate
       End Get
       Set
-        mg.DeliveryDate = Value
+        m_Row.DeliveryDate = Value
       End Set
     End Property
 
     Public Property LastShipmentDate As Object
       Get
-        Return mg.LastShipmentDate
+        Return m_Row.LastShipmentDate
       End Get
       Set
-        mg.LastShipmentDate = Value
+        m_Row.LastShipmentDate = Value
       End Set
     End Property
     Private ReadOnly Property DeliveryDateImpl() As Object Implements ISalesOrder.DeliveryDate
@@ -399,10 +399,10 @@ Namespace ACCTivateApp.ACCTivate.Documents
     ''' <value>The reference, as a string</value>
     Public Property Reference As String Implements ISalesOrder.Reference
       Get
-        Return mg.Reference
+        Return m_Row.Reference
       End Get
       Set(Value As String)
-        mg.Reference = Value
+        m_Row.Reference = Value
       End Set
     End Property
 
@@ -412,10 +412,10 @@ Namespace ACCTivateApp.ACCTivate.Documents
     ''' <value>The reference, as a string</value>
     Public Property Reference2 As String Implements ISalesOrder.Reference2
       Get
-        Return mg.Reference2
+        Return m_Row.Reference2
       End Get
       Set(Value As String)
-        mg.Reference2 = Value
+        m_Row.Reference2 = Value
       End Set
     End Property
 
@@ -426,10 +426,10 @@ Namespace ACCTivateApp.ACCTivate.Documents
     ''' <returns>The class guid as a string</returns>
     Public Property GUIDClass As String Implements ISalesOrder.GUIDClass
       Get
-        Return mg.GUIDClass
+        Return m_Row.GUIDClass
       End Get
       Set(Value As String)
-        mg.GUIDClass = Value
+        m_Row.GUIDClass = Value
       End Set
     End Property
 
@@ -440,11 +440,11 @@ Namespace ACCTivateApp.ACCTivate.Documents
     ''' <returns>The class identifier as a string</returns>
     Public Property ClassID As String Implements ISalesOrder.ClassID
       Get
-        If mg.GUIDClass = "" Then Return ""
+        If m_Row.GUIDClass = "" Then Return ""
         ' With class tracking off, the getter returns "" even when a class guid is stored.
         If Not Session.Company.GetOptionBool("OrderProcessing", "UseClassTracking") Then Return ""
 
-        Dim dtClass As DataTable = Session.Connections.ReturnDataTable("SELECT Name FROM tbClass WHERE GUIDClass = '" & PrepLIKEString(mg.GUIDClass) & "'", "tbClass", False)
+        Dim dtClass As DataTable = Session.Connections.ReturnDataTable("SELECT Name FROM tbClass WHERE GUIDClass = '" & PrepLIKEString(m_Row.GUIDClass) & "'", "tbClass", False)
         If dtClass.Rows.Count > 0 Then
           Return dtClass.Rows(0)("Name")
         Else
@@ -480,13 +480,13 @@ Namespace ACCTivateApp.ACCTivate.Documents
     '''</remarks>
     Public Property GUIDBranch As String Implements ISalesOrder.GUIDBranch
       Get
-        Return mg.GUIDBranch
+        Return m_Row.GUIDBranch
       End Get
       Set(Value As String)
-        If Value = mg.GUIDBranch Then Return
+        If Value = m_Row.GUIDBranch Then Return
         ' Clearing the branch skips the lookup and the currency check.
         If Value = "" Then
-          mg.GUIDBranch = ""
+          m_Row.GUIDBranch = ""
           Exit Property
         End If
 
@@ -502,7 +502,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
         End If
 
         ' The stored guid is taken from the branch row, not from the caller's string.
-        mg.GUIDBranch = Common.IfNull(ToAdodbGuid(drNewBranch("GUIDBranch")), "", Nothing)
+        m_Row.GUIDBranch = Common.IfNull(ToAdodbGuid(drNewBranch("GUIDBranch")), "", Nothing)
       End Set
     End Property
 
@@ -514,7 +514,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
     ''' <returns>The branch id, as a string</returns>
     Public Property BranchID As String Implements ISalesOrder.BranchID
       Get
-        Return Session.Company.GetBranchIDFromGUIDBranch(mg.GUIDBranch)
+        Return Session.Company.GetBranchIDFromGUIDBranch(m_Row.GUIDBranch)
       End Get
       Set(Value As String)
         Dim NewBranchGuid As Object = ToAdodbGuid(Session.Company.GetGUIDBranchFromBranchID(Value))
@@ -533,10 +533,10 @@ Namespace ACCTivateApp.ACCTivate.Documents
     ''' <value>The job number, as a string</value>
     Public Property JobNumber As String Implements ISalesOrder.JobNumber
       Get
-        Return mg.JobNumber
+        Return m_Row.JobNumber
       End Get
       Set(Value As String)
-        mg.JobNumber = Value
+        m_Row.JobNumber = Value
       End Set
     End Property
 
@@ -545,10 +545,10 @@ Namespace ACCTivateApp.ACCTivate.Documents
     ''' </summary>
     Public Property SalespersonPK As String Implements ISalesOrder.SalespersonPK
       Get
-        Return mg.GUIDSalesperson
+        Return m_Row.GUIDSalesperson
       End Get
       Set(Value As String)
-        mg.GUIDSalesperson = Value
+        m_Row.GUIDSalesperson = Value
       End Set
     End Property
 
@@ -560,10 +560,10 @@ Namespace ACCTivateApp.ACCTivate.Documents
     ''' <returns>The salesperson guid, as a string</returns>
     Public Property GUIDSalesperson As String
       Get
-        Return mg.GUIDSalesperson
+        Return m_Row.GUIDSalesperson
       End Get
       Set(Value As String)
-        mg.GUIDSalesperson = Value
+        m_Row.GUIDSalesperson = Value
       End Set
     End Property
 
@@ -576,12 +576,12 @@ Namespace ACCTivateApp.ACCTivate.Documents
     Public Property SalespersonID As String Implements ISalesOrder.SalespersonID
       Get
         ' With no salesperson set, the getter returns "" without querying the database.
-        If mg.GUIDSalesperson = "" Then Return ""
+        If m_Row.GUIDSalesperson = "" Then Return ""
         Dim rst As Recordset
         Dim SQL As String
         Dim ReturnValue As String = ""
 
-        SQL = "Select SalespersonID From tbSalespersonInfo Where GUIDSalesperson='" & PrepLIKEString(mg.GUIDSalesperson) & "'"
+        SQL = "Select SalespersonID From tbSalespersonInfo Where GUIDSalesperson='" & PrepLIKEString(m_Row.GUIDSalesperson) & "'"
         rst = Session.Connections.ReturnDisconnectedReadonlyRS(SQL)
         Try
           ' Concatenating with "" turns a null field into an empty string.
@@ -618,10 +618,10 @@ Namespace ACCTivateApp.ACCTivate.Documents
     ''' </summary>
     Public Property EnteredBy As String Implements ISalesOrder.EnteredBy
       Get
-        Return mg.EnteredBy
+        Return m_Row.EnteredBy
       End Get
       Set(Value As String)
-        mg.EnteredBy = Value
+        m_Row.EnteredBy = Value
       End Set
     End Property
 
@@ -634,7 +634,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
     ''' </remarks>
     Public ReadOnly Property EntryDate As Date Implements ISalesOrder.EntryDate
       Get
-        Return mg.EntryDate
+        Return m_Row.EntryDate
       End Get
     End Property
 
@@ -646,12 +646,12 @@ Namespace ACCTivateApp.ACCTivate.Documents
     ''' </remarks>
     Private Sub SetEntryDateImpl(Value As Object) Implements ISalesOrder.SetEntryDate
       ' EntryDate is read-only in public, so this interface method is the only write path here.
-      mg.EntryDate = Value
+      m_Row.EntryDate = Value
     End Sub
 
     Private ReadOnly Property UpdatedDateImpl() As Object Implements ISalesOrder.UpdatedDate
       Get
-        Return mg.UpdatedDate
+        Return m_Row.UpdatedDate
       End Get
     End Property
 
@@ -659,15 +659,15 @@ Namespace ACCTivateApp.ACCTivate.Documents
       ' The flag is set with the value so the order records that this updated date was supplied by
       ' the caller.
       ManualUpdatedDate = True
-      mg.UpdatedDate = Value
+      m_Row.UpdatedDate = Value
     End Sub
 
     Public Property RequestedShipDate As Object
       Get
-        Return mg.RequestedShipDate
+        Return m_Row.RequestedShipDate
       End Get
       Set
-        mg.RequestedShipDate = Value
+        m_Row.RequestedShipDate = Value
       End Set
     End Property
     Private ReadOnly Property RequestedShipDateImpl() As Object Implements ISalesOrder.RequestedShipDate
@@ -681,10 +681,10 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
     Public Property QuotedDaysToShip As Object
       Get
-        Return mg.QuotedDaysToShip
+        Return m_Row.QuotedDaysToShip
       End Get
       Set
-        mg.QuotedDaysToShip = Value
+        m_Row.QuotedDaysToShip = Value
       End Set
     End Property
     Private ReadOnly Property QuotedDaysToShipImpl() As Object Implements ISalesOrder.QuotedDaysToShip
@@ -699,10 +699,10 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
     Public Property ShipmentPromisedDate As Object
       Get
-        Return mg.ShipmentPromisedDate
+        Return m_Row.ShipmentPromisedDate
       End Get
       Set
-        mg.ShipmentPromisedDate = Value
+        m_Row.ShipmentPromisedDate = Value
       End Set
     End Property
     Private ReadOnly Property ShipmentPromisedDateImpl() As Object Implements ISalesOrder.ShipmentPromisedDate
@@ -715,10 +715,10 @@ Namespace ACCTivateApp.ACCTivate.Documents
     End Sub
     Public Property DontShipAfterDate As Object
       Get
-        Return mg.DontShipAfter
+        Return m_Row.DontShipAfter
       End Get
       Set
-        mg.DontShipAfter = Value
+        m_Row.DontShipAfter = Value
       End Set
     End Property
     Private ReadOnly Property DontShipAfterDateImpl() As Object Implements ISalesOrder.DontShipAfterDate
@@ -732,10 +732,10 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
     Public Property DontShipBeforeDate As Object
       Get
-        Return mg.DontShipBefore
+        Return m_Row.DontShipBefore
       End Get
       Set
-        mg.DontShipBefore = Value
+        m_Row.DontShipBefore = Value
       End Set
     End Property
     Private ReadOnly Property DontShipBeforeDateImpl() As Object Implements ISalesOrder.DontShipBeforeDate
@@ -749,7 +749,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
     Public Property GUIDLocation As String Implements ISalesOrder.GUIDLocation
       Get
-        Return mg.GUIDLocation
+        Return m_Row.GUIDLocation
       End Get
       Set(Value As String)
         ' Delegating to ShipToPK means setting the location also resets the override and reloads
@@ -760,19 +760,19 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
     Public Property ShipToPK As String Implements ISalesOrder.ShipToPK
       Get
-        Return mg.GUIDLocation
+        Return m_Row.GUIDLocation
       End Get
       Set(Value As String)
         ' A Nothing value skips this check, so assigning Nothing always clears the location,
         ' resets the override and reloads defaults, even when the stored guid is also Nothing.
-        If Value IsNot Nothing AndAlso Value = mg.GUIDLocation Then Return
+        If Value IsNot Nothing AndAlso Value = m_Row.GUIDLocation Then Return
 
         ' The order of these steps matters. The guid is stored first so the defaults are read from
         ' the new location. The override flag is written to the field, not through ShipToOverride,
         ' so that setter does not also reload defaults. The single reload below then runs with its
         ' first argument True.
-        mg.GUIDLocation = Value
-        mg.ShipToOverride = False
+        m_Row.GUIDLocation = Value
+        m_Row.ShipToOverride = False
         SetDefaultsFromShipToRecord(True, False)
       End Set
     End Property
@@ -787,7 +787,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
     ''' </remarks>
     Public Property ShipToID As String Implements ISalesOrder.ShipToID
       Get
-        Return Customer.GetLocationIDFromGUIDCustomerAndGUIDLocation(Session, StringToDBGUID(mg.GUIDCustomer), StringToDBGUID(mg.GUIDLocation))
+        Return Customer.GetLocationIDFromGUIDCustomerAndGUIDLocation(Session, StringToDBGUID(m_Row.GUIDCustomer), StringToDBGUID(m_Row.GUIDLocation))
       End Get
       Set(Value As String)
         ' Concatenating with "" turns a Nothing result into an empty string before it is passed to
@@ -805,16 +805,16 @@ Namespace ACCTivateApp.ACCTivate.Documents
     ''' <returns>Whether the ship to was overridden, as a boolean</returns>
     Public Property ShipToOverride As Boolean Implements ISalesOrder.ShipToOverride
       Get
-        Return mg.ShipToOverride
+        Return m_Row.ShipToOverride
       End Get
       Set(Value As Boolean)
         ' Without this early exit, setting False when already False would reload the defaults
         ' again and overwrite current values.
-        If Value = mg.ShipToOverride Then Exit Property
-        mg.ShipToOverride = Value
+        If Value = m_Row.ShipToOverride Then Exit Property
+        m_Row.ShipToOverride = Value
         ' Switching the override off reloads every ship-to field from the location record and
         ' discards manual edits. Switching it on keeps the current values.
-        If Not mg.ShipToOverride Then SetDefaultsFromShipToRecord(False, False)
+        If Not m_Row.ShipToOverride Then SetDefaultsFromShipToRecord(False, False)
       End Set
     End Property
 
@@ -825,14 +825,14 @@ Namespace ACCTivateApp.ACCTivate.Documents
     ''' <returns>The ship to description, as a string</returns>
     Public Property ShipToDescription As String Implements ISalesOrder.ShipToDescription
       Get
-        Return mg.ShipToDescription
+        Return m_Row.ShipToDescription
       End Get
       Set(Value As String)
-        If Value <> mg.ShipToDescription Then
+        If Value <> m_Row.ShipToDescription Then
           ' The override is set first. Turning it on never reloads fields, so the value written
           ' next is kept.
           ShipToOverride = True
-          mg.ShipToDescription = Value
+          m_Row.ShipToDescription = Value
         End If
       End Set
     End Property
@@ -844,14 +844,14 @@ Namespace ACCTivateApp.ACCTivate.Documents
     ''' <returns>The ship to attn, as a string</returns>
     Public Property ShipToAttention As String Implements ISalesOrder.ShipToAttention
       Get
-        Return mg.ShipToAttn
+        Return m_Row.ShipToAttn
       End Get
       Set(Value As String)
-        If Value <> mg.ShipToAttn Then
+        If Value <> m_Row.ShipToAttn Then
           ' The override is set first. Turning it on never reloads fields, so the value written
           ' next is kept.
           ShipToOverride = True
-          mg.ShipToAttn = Value
+          m_Row.ShipToAttn = Value
         End If
       End Set
     End Property
@@ -875,106 +875,106 @@ Namespace ACCTivateApp.ACCTivate.Documents
 #Region "Address Facets"
     Public Property ShipToAddress1 As String Implements ISalesOrder.ShipToAddress1
       Get
-        Return mg.ShipToAddress1
+        Return m_Row.ShipToAddress1
       End Get
       Set(Value As String)
-        If Value <> mg.ShipToAddress1 Then
+        If Value <> m_Row.ShipToAddress1 Then
           ' Unlike description and attention, any address change also sets
           ' OrderedAmountsInvalidated as well as the override.
           OrderedAmountsInvalidated = True
           ShipToOverride = True
-          mg.ShipToAddress1 = Value
+          m_Row.ShipToAddress1 = Value
         End If
       End Set
     End Property
 
     Public Property ShipToAddress2 As String Implements ISalesOrder.ShipToAddress2
       Get
-        Return mg.ShipToAddress2
+        Return m_Row.ShipToAddress2
       End Get
       Set(Value As String)
-        If Value <> mg.ShipToAddress2 Then
+        If Value <> m_Row.ShipToAddress2 Then
           OrderedAmountsInvalidated = True
           ShipToOverride = True
-          mg.ShipToAddress2 = Value
+          m_Row.ShipToAddress2 = Value
         End If
       End Set
     End Property
 
     Public Property ShipToAddress3 As String Implements ISalesOrder.ShipToAddress3
       Get
-        Return mg.ShipToAddress3
+        Return m_Row.ShipToAddress3
       End Get
       Set(Value As String)
-        If Value <> mg.ShipToAddress3 Then
+        If Value <> m_Row.ShipToAddress3 Then
           OrderedAmountsInvalidated = True
           ShipToOverride = True
-          mg.ShipToAddress3 = Value
+          m_Row.ShipToAddress3 = Value
         End If
       End Set
     End Property
 
     Public Property ShipToAddress4 As String Implements ISalesOrder.ShipToAddress4
       Get
-        Return mg.ShipToAddress4
+        Return m_Row.ShipToAddress4
       End Get
       Set(Value As String)
-        If Value <> mg.ShipToAddress4 Then
+        If Value <> m_Row.ShipToAddress4 Then
           OrderedAmountsInvalidated = True
           ShipToOverride = True
-          mg.ShipToAddress4 = Value
+          m_Row.ShipToAddress4 = Value
         End If
       End Set
     End Property
 
     Public Property ShipToCity As String Implements ISalesOrder.ShipToCity
       Get
-        Return mg.ShipToCity
+        Return m_Row.ShipToCity
       End Get
       Set(Value As String)
-        If Value <> mg.ShipToCity Then
+        If Value <> m_Row.ShipToCity Then
           OrderedAmountsInvalidated = True
           ShipToOverride = True
-          mg.ShipToCity = Value
+          m_Row.ShipToCity = Value
         End If
       End Set
     End Property
 
     Public Property ShipToState As String Implements ISalesOrder.ShipToState
       Get
-        Return mg.ShipToState
+        Return m_Row.ShipToState
       End Get
       Set(Value As String)
-        If Value <> mg.ShipToState Then
+        If Value <> m_Row.ShipToState Then
           OrderedAmountsInvalidated = True
           ShipToOverride = True
-          mg.ShipToState = Value
+          m_Row.ShipToState = Value
         End If
       End Set
     End Property
 
     Public Property ShipToZip As String Implements ISalesOrder.ShipToZip
       Get
-        Return mg.ShipToZip
+        Return m_Row.ShipToZip
       End Get
       Set(Value As String)
-        If Value <> mg.ShipToZip Then
+        If Value <> m_Row.ShipToZip Then
           OrderedAmountsInvalidated = True
           ShipToOverride = True
-          mg.ShipToZip = Value
+          m_Row.ShipToZip = Value
         End If
       End Set
     End Property
 
     Public Property ShipToCountry As String Implements ISalesOrder.ShipToCountry
       Get
-        Return mg.ShipToCountry
+        Return m_Row.ShipToCountry
       End Get
       Set(Value As String)
-        If Value <> mg.ShipToCountry Then
+        If Value <> m_Row.ShipToCountry Then
           OrderedAmountsInvalidated = True
           ShipToOverride = True
-          mg.ShipToCountry = Value
+          m_Row.ShipToCountry = Value
         End If
       End Set
     End Property

@@ -14,28 +14,28 @@ Namespace ACCTivateApp.ACCTivate.Documents
             Set(value As Boolean)
                 ' Clearing the override re-applies the ship-to defaults and discards every custom
                 ' Sold-To field. Setting it to True keeps the current values.
-                If value <> mg.SoldToOverride Then
-                    mg.SoldToOverride = value
+                If value <> m_Row.SoldToOverride Then
+                    m_Row.SoldToOverride = value
                     'Forget the overridden address when the Sold-To override is cleared
-                    If (Not mg.SoldToOverride) Then SetDefaultsFromShipToRecord(False, False)
+                    If (Not m_Row.SoldToOverride) Then SetDefaultsFromShipToRecord(False, False)
                 End If
             End Set
             Get
-                Return mg.SoldToOverride
+                Return m_Row.SoldToOverride
             End Get
         End Property
 
         Public Property SoldToName() As String
             Get
-                Return mg.SoldToName
+                Return m_Row.SoldToName
             End Get
             Set(ByVal Value As String)
                 ' Any real change marks the address as overridden before it is stored. Because VB
                 ' compares Nothing and "" as equal, assigning "" over Nothing does not set the
                 ' override.
-                If Value <> mg.SoldToName Then
+                If Value <> m_Row.SoldToName Then
                     Me.SoldToOverride = True
-                    mg.SoldToName = Value
+                    m_Row.SoldToName = Value
                 End If
             End Set
         End Property
@@ -55,23 +55,23 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
         Public Property SoldToAddress1() As String
             Get
-                Return mg.SoldToAddress1
+                Return m_Row.SoldToAddress1
             End Get
             Set(ByVal Value As String)
-                If Value <> mg.SoldToAddress1 Then
+                If Value <> m_Row.SoldToAddress1 Then
                     Me.SoldToOverride = True
-                    mg.SoldToAddress1 = Value
+                    m_Row.SoldToAddress1 = Value
                 End If
             End Set
         End Property
         Public Property SoldToAddress2() As String
             Get
-                Return mg.SoldToAddress2
+                Return m_Row.SoldToAddress2
             End Get
             Set(ByVal Value As String)
-                If Value <> mg.SoldToAddress2 Then
+                If Value <> m_Row.SoldToAddress2 Then
                     Me.SoldToOverride = True
-                    mg.SoldToAddress2 = Value
+                    m_Row.SoldToAddress2 = Value
                 End If
             End Set
         End Property
@@ -83,67 +83,67 @@ Namespace ACCTivateApp.ACCTivate.Documents
         ''' <returns>string</returns>
         Public Property SoldToAddress3() As String
             Get
-                Return mg.SoldToAddress3
+                Return m_Row.SoldToAddress3
             End Get
             Set(ByVal Value As String)
-                If Value <> mg.SoldToAddress3 Then
+                If Value <> m_Row.SoldToAddress3 Then
                     Me.SoldToOverride = True
-                    mg.SoldToAddress3 = Value
+                    m_Row.SoldToAddress3 = Value
                 End If
             End Set
         End Property
         Public Property SoldToAddress4() As String
             Get
-                Return mg.SoldToAddress4
+                Return m_Row.SoldToAddress4
             End Get
             Set(ByVal Value As String)
-                If Value <> mg.SoldToAddress4 Then
+                If Value <> m_Row.SoldToAddress4 Then
                     Me.SoldToOverride = True
-                    mg.SoldToAddress4 = Value
+                    m_Row.SoldToAddress4 = Value
                 End If
             End Set
         End Property
         Public Property SoldToCity() As String
             Get
-                Return mg.SoldToCity
+                Return m_Row.SoldToCity
             End Get
             Set(ByVal Value As String)
-                If Value <> mg.SoldToCity Then
+                If Value <> m_Row.SoldToCity Then
                     Me.SoldToOverride = True
-                    mg.SoldToCity = Value
+                    m_Row.SoldToCity = Value
                 End If
             End Set
         End Property
         Public Property SoldToState() As String
             Get
-                Return mg.SoldToState
+                Return m_Row.SoldToState
             End Get
             Set(ByVal Value As String)
-                If Value <> mg.SoldToState Then
+                If Value <> m_Row.SoldToState Then
                     Me.SoldToOverride = True
-                    mg.SoldToState = Value
+                    m_Row.SoldToState = Value
                 End If
             End Set
         End Property
         Public Property SoldToZip() As String
             Get
-                Return mg.SoldToZip
+                Return m_Row.SoldToZip
             End Get
             Set(ByVal Value As String)
-                If Value <> mg.SoldToZip Then
+                If Value <> m_Row.SoldToZip Then
                     Me.SoldToOverride = True
-                    mg.SoldToZip = Value
+                    m_Row.SoldToZip = Value
                 End If
             End Set
         End Property
         Public Property SoldToCountry() As String
             Get
-                Return mg.SoldToCountry
+                Return m_Row.SoldToCountry
             End Get
             Set(ByVal Value As String)
-                If Value <> mg.SoldToCountry Then
+                If Value <> m_Row.SoldToCountry Then
                     Me.SoldToOverride = True
-                    mg.SoldToCountry = Value
+                    m_Row.SoldToCountry = Value
                 End If
             End Set
         End Property
@@ -151,58 +151,58 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
         Public Property ContactName() As String
             Get
-                Return mg.ContactName
+                Return m_Row.ContactName
             End Get
             Set(ByVal Value As String)
-                mg.ContactName = Value
+                m_Row.ContactName = Value
             End Set
         End Property
         Public Property ContactEMailAddress() As String
             Get
-                Return mg.ContactEMailAddress
+                Return m_Row.ContactEMailAddress
             End Get
             Set(ByVal Value As String)
-                mg.ContactEMailAddress = Value
+                m_Row.ContactEMailAddress = Value
             End Set
         End Property
         Public Property ContactFax() As String
             Get
-                Return mg.ContactFax
+                Return m_Row.ContactFax
             End Get
             Set(ByVal Value As String)
-                mg.ContactFax = Value
+                m_Row.ContactFax = Value
             End Set
         End Property
         Public Property ContactPhoneNumber() As String
             Get
-                Return mg.ContactPhoneNumber
+                Return m_Row.ContactPhoneNumber
             End Get
             Set(ByVal Value As String)
-                mg.ContactPhoneNumber = Value
+                m_Row.ContactPhoneNumber = Value
             End Set
         End Property
         Public Property Comment() As String
             Get
-                Return mg.Comment
+                Return m_Row.Comment
             End Get
             Set(ByVal Value As String)
-                mg.Comment = Value
+                m_Row.Comment = Value
             End Set
         End Property
         Public Property ShippingInstructions() As String
             Get
-                Return mg.ShippingInstructions
+                Return m_Row.ShippingInstructions
             End Get
             Set(ByVal Value As String)
-                mg.ShippingInstructions = Value
+                m_Row.ShippingInstructions = Value
             End Set
         End Property
         Public Property SpecialInstructions() As String
             Get
-                Return mg.SpecialInstructions
+                Return m_Row.SpecialInstructions
             End Get
             Set(ByVal Value As String)
-                mg.SpecialInstructions = Value
+                m_Row.SpecialInstructions = Value
             End Set
         End Property
 
@@ -223,11 +223,11 @@ Namespace ACCTivateApp.ACCTivate.Documents
         End Property
         Public Property TaxIncluded() As Boolean
             Get
-                Return mg.TaxIncluded
+                Return m_Row.TaxIncluded
             End Get
             Set(ByVal Value As Boolean)
-                If Value = mg.TaxIncluded Then Exit Property
-                mg.TaxIncluded = Value
+                If Value = m_Row.TaxIncluded Then Exit Property
+                m_Row.TaxIncluded = Value
             End Set
         End Property
         Public ReadOnly Property HasInvoices() As Boolean
@@ -254,7 +254,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
             Get
                 Dim taxableGuidTaxCode As String
 
-                taxableGuidTaxCode = Me.mg.GUIDTaxCode
+                taxableGuidTaxCode = Me.m_Row.GUIDTaxCode
                 ' An empty tax code means not taxable. A code that cannot be found throws a
                 ' warning exception rather than returning False, and that also affects
                 ' UpdateTaxPercentText.
@@ -272,7 +272,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
         End Property
         Friend Sub SetTaxableWithoutResettingTaxCodesOnDetails()
             OrderedAmountsInvalidated = True
-            mg.GUIDTaxCode = If(IsEmpty(DefaultTaxableTaxCode), DefaultTaxableTaxCode, TaxCodeItem_FromGUIDTaxCode(DefaultTaxableTaxCode).GUIDTaxCode)
+            m_Row.GUIDTaxCode = If(IsEmpty(DefaultTaxableTaxCode), DefaultTaxableTaxCode, TaxCodeItem_FromGUIDTaxCode(DefaultTaxableTaxCode).GUIDTaxCode)
         End Sub
 
         Friend Function TaxCodeItem_FromGUIDTaxCode(ByVal GUIDTaxCode As String) As Tables.tbTaxCodeDataRow
@@ -297,7 +297,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
         ''' <returns>the primary key of the sales tax category</returns>
         Public Property TaxCategoryPK() As String
             Get
-                Return mg.GUIDTaxCategory
+                Return m_Row.GUIDTaxCategory
             End Get
             Set(ByVal Value As String)
                 ' The percentages are read from the category and scaled by 100. For example, a
@@ -305,9 +305,9 @@ Namespace ACCTivateApp.ACCTivate.Documents
                 ' does not re-apply line tax codes; only a tax code change does.
                 Dim categoryData As New Tax.CategoryData(Me.Session, Value, Nothing, Nothing)
 
-                mg.GUIDTaxCategory = Value  'note: the tax category must be set before setting the tax code
-                mg.TaxPct = categoryData.SalesTaxPercent * 100
-                mg.FrtTaxPct = categoryData.FrtSalesTaxPercent * 100
+                m_Row.GUIDTaxCategory = Value  'note: the tax category must be set before setting the tax code
+                m_Row.TaxPct = categoryData.SalesTaxPercent * 100
+                m_Row.FrtTaxPct = categoryData.FrtSalesTaxPercent * 100
                 ' Amounts are recalculated because both the tax and freight tax rates may have
                 ' changed.
                 OrderedAmountsInvalidated = True
@@ -316,7 +316,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
         End Property
         Public Property TaxCategoryID() As String
             Get
-                Return Common.GetTaxCategoryIDFromGUIDTaxCategory(Me.Session, mg.GUIDTaxCategory)
+                Return Common.GetTaxCategoryIDFromGUIDTaxCategory(Me.Session, m_Row.GUIDTaxCategory)
             End Get
             Set(ByVal Value As String)
                 ' Goes through TaxCategoryPK so the percentages and the display text are
@@ -331,7 +331,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
         ''' <returns>the primary key of the sales tax category</returns>
         Public Property GUIDTaxCategory() As String
             Get
-                Return mg.GUIDTaxCategory
+                Return m_Row.GUIDTaxCategory
             End Get
             Set(ByVal Value As String)
                 TaxCategoryPK = Value
@@ -343,7 +343,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
         ''' <returns>the primary key of the sales tax code or an empty string if not set</returns>
         Public Property GUIDTaxCode() As String
             Get
-                Return mg.GUIDTaxCode
+                Return m_Row.GUIDTaxCode
             End Get
             Set(ByVal Value As String)
                 ' Amounts are flagged stale before the lookup, so they stay flagged even if an
@@ -351,12 +351,12 @@ Namespace ACCTivateApp.ACCTivate.Documents
                 OrderedAmountsInvalidated = True
                 ' Clearing the code leaves the detail lines' tax codes as they are.
                 If IsEmpty(Value) Then
-                    mg.GUIDTaxCode = Value
+                    m_Row.GUIDTaxCode = Value
                 Else
                     ' Stores the GUID exactly as the tax code row returns it, after checking that
                     ' it exists. Line codes are re-applied on every non-empty assignment, even
                     ' when the value is unchanged.
-                    mg.GUIDTaxCode = TaxCodeItem_FromGUIDTaxCode(Value).GUIDTaxCode
+                    m_Row.GUIDTaxCode = TaxCodeItem_FromGUIDTaxCode(Value).GUIDTaxCode
                     ResetLineTax()
                 End If
             End Set
@@ -370,7 +370,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
                 Try
                     ' Lookup failures are swallowed here, so an order holding a code that no
                     ' longer exists shows an empty name instead of failing.
-                    Return If(mg.GUIDTaxCode = "", "", TaxCodeItem_FromGUIDTaxCode(mg.GUIDTaxCode).Name)
+                    Return If(m_Row.GUIDTaxCode = "", "", TaxCodeItem_FromGUIDTaxCode(m_Row.GUIDTaxCode).Name)
                 Catch ex As Exception
                     Return ""
                 End Try
@@ -387,7 +387,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
         ''' <returns>the primary key of the sales tax code or an empty string if not set</returns>
         Public Property TaxCodePK() As String
             Get
-                Return mg.GUIDTaxCode
+                Return m_Row.GUIDTaxCode
             End Get
             Set(ByVal Value As String)
                 GUIDTaxCode = Value
@@ -451,13 +451,13 @@ Namespace ACCTivateApp.ACCTivate.Documents
                                     If Not lineItemNotForResale Then
                                         newGuidTaxCode = GUIDTaxCode
                                     Else
-                                        soDetail.jb.GUIDTaxCode = soDetail.SalesGUIDTaxCode
+                                        soDetail.m_Row.GUIDTaxCode = soDetail.SalesGUIDTaxCode
                                     End If
                                 End If
                             End If
                             If Not newGuidTaxCode Is Nothing Then
                                 If Session.Company.IsVAT Then
-                                    soDetail.jb.GUIDTaxCode = GUIDTaxCode
+                                    soDetail.m_Row.GUIDTaxCode = GUIDTaxCode
                                 Else
                                     'take the default taxable tax code if using the lineitem's specific tax code would contradict the header's taxable setting
                                     Dim temp As String = If(IsGUIDTaxCodeTaxable(soDetail.SalesGUIDTaxCode), GUIDTaxCode, If(soDetail.SalesGUIDTaxCode = "", DefaultNonTaxableTaxCode, soDetail.SalesGUIDTaxCode))
@@ -465,14 +465,14 @@ Namespace ACCTivateApp.ACCTivate.Documents
                                         temp = ""
                                     End If
                                     If temp <> "" Then
-                                        soDetail.jb.GUIDTaxCode = temp
+                                        soDetail.m_Row.GUIDTaxCode = temp
                                     End If
                                 End If
                             End If
                         ' Any line type other than P, S or C always takes the header tax code,
                         ' whatever the order's taxable setting.
                         Case Else
-                            soDetail.jb.GUIDTaxCode = GUIDTaxCode
+                            soDetail.m_Row.GUIDTaxCode = GUIDTaxCode
                     End Select
                 End If
             Next
@@ -485,7 +485,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
         ''' </summary>
         Public Property DiscountAmount() As Decimal
             Get
-                Return CType(mg.DiscountAmount, Decimal)
+                Return CType(m_Row.DiscountAmount, Decimal)
             End Get
             Set(ByVal Value As Decimal)
                 ' Setting an amount switches the discount type to "$", and setting
@@ -493,8 +493,8 @@ Namespace ACCTivateApp.ACCTivate.Documents
                 ' how the discount is applied.
                 OrderedAmountsInvalidated = True
 
-                mg.DiscountAmount = Value
-                mg.DiscountType = "$"
+                m_Row.DiscountAmount = Value
+                m_Row.DiscountType = "$"
             End Set
         End Property
         ''' <summary>
@@ -518,26 +518,26 @@ Namespace ACCTivateApp.ACCTivate.Documents
         ''' <remarks>again recall numbers for comparison purposes are 0 <= number <= 100</remarks>
         Public Property InvoiceDiscountPercent() As <MarshalAs(UnmanagedType.Currency)> Decimal
             Get
-                Return CType(mg.InvoiceDiscountPct, Decimal)
+                Return CType(m_Row.InvoiceDiscountPct, Decimal)
             End Get
             Set(ByVal Value As Decimal)
                 ' The value is a percent from 0 to 100, so 5 means 5%. The unrounded copy is kept
                 ' alongside the stored percent.
                 OrderedAmountsInvalidated = True
 
-                mg.InvoiceDiscountPct = Value
+                m_Row.InvoiceDiscountPct = Value
                 OrderDiscountPctUnrounded = Value
-                mg.DiscountType = "%"
+                m_Row.DiscountType = "%"
             End Set
         End Property
 
 
         Public Property PendingShippingCharges() As Object
             Get
-                Return mg.PendingShippingCharges
+                Return m_Row.PendingShippingCharges
             End Get
             Set(ByVal Value As Object)
-                mg.PendingShippingCharges = Value
+                m_Row.PendingShippingCharges = Value
             End Set
         End Property
         Private ReadOnly Property ISalesOrder_PendingShippingCharges() As Object Implements ACCTivateApp.ACCTivateAppInterfaces.ISalesOrder.PendingShippingCharges
@@ -560,52 +560,52 @@ Namespace ACCTivateApp.ACCTivate.Documents
                 shipToRow = Session.User.Company.GetShipViaRowFromShipVia(Value)
                 If shipToRow IsNot Nothing Then
                     ' Appending "" turns a DBNull column into an empty string.
-                    mg.ShipVia = shipToRow("ShipVia") & ""
+                    m_Row.ShipVia = shipToRow("ShipVia") & ""
                     Me.Carrier = shipToRow("DefaultCarrier") & ""
                     Me.CarrierService = shipToRow("DefaultCarrierService") & ""
                 Else
-                    mg.ShipVia = Value
+                    m_Row.ShipVia = Value
                     Me.Carrier = ""
                     Me.CarrierService = ""
                 End If
             End Set
             Get
-                Return mg.ShipVia
+                Return m_Row.ShipVia
             End Get
         End Property
         Public Property Carrier() As String
             Get
-                Return mg.Carrier
+                Return m_Row.Carrier
             End Get
             Set(ByVal Value As String)
-                mg.Carrier = Value
+                m_Row.Carrier = Value
             End Set
         End Property
 
         Public Property CarrierService() As String
             Get
-                Return mg.CarrierService
+                Return m_Row.CarrierService
             End Get
             Set(ByVal Value As String)
-                mg.CarrierService = Value
+                m_Row.CarrierService = Value
             End Set
         End Property
 
         Public Property FOB() As String
             Get
-                Return mg.FOB
+                Return m_Row.FOB
             End Get
             Set(ByVal Value As String)
-                mg.FOB = Value
+                m_Row.FOB = Value
             End Set
         End Property
 
         Public Property TaxPercent() As Object
             Get
-                Return mg.TaxPct
+                Return m_Row.TaxPct
             End Get
             Set(ByVal Value As Object)
-                mg.TaxPct = Value
+                m_Row.TaxPct = Value
                 UpdateTaxPercentText()
             End Set
         End Property
@@ -623,37 +623,37 @@ Namespace ACCTivateApp.ACCTivate.Documents
             ' FrtTaxPct 5 gives "7.25% / 5.00%". The format shows two to four decimals, so 7.125
             ' gives "7.125%".
             If Not Taxable Then
-                mg.TaxPercentText = ""
-            ElseIf mg.TaxPct = mg.FrtTaxPct OrElse mg.FrtTaxPct = 0 Then
-                mg.TaxPercentText = Format(mg.TaxPct, "0.00##") & "%"
+                m_Row.TaxPercentText = ""
+            ElseIf m_Row.TaxPct = m_Row.FrtTaxPct OrElse m_Row.FrtTaxPct = 0 Then
+                m_Row.TaxPercentText = Format(m_Row.TaxPct, "0.00##") & "%"
             Else
-                mg.TaxPercentText = Format(mg.TaxPct, "0.00##") & "% / " & Format(mg.FrtTaxPct, "0.00##") & "%"
+                m_Row.TaxPercentText = Format(m_Row.TaxPct, "0.00##") & "% / " & Format(m_Row.FrtTaxPct, "0.00##") & "%"
             End If
         End Sub
 
         Public ReadOnly Property TaxPercentText() As String
             Get
-                Return mg.TaxPercentText
+                Return m_Row.TaxPercentText
             End Get
         End Property
 
         Public ReadOnly Property SchedTermsDiscountAvailable()
             Get
-                Return mg.SchedTermsDiscountAvailable
+                Return m_Row.SchedTermsDiscountAvailable
             End Get
         End Property
         Public ReadOnly Property TermsDescription() As String
             Get
-                Return mg.TermsDescription
+                Return m_Row.TermsDescription
             End Get
         End Property
 
         Public Property FreightTaxPercent() As Object
             Get
-                Return mg.FrtTaxPct
+                Return m_Row.FrtTaxPct
             End Get
             Set(ByVal Value As Object)
-                mg.FrtTaxPct = Value
+                m_Row.FrtTaxPct = Value
                 UpdateTaxPercentText()
             End Set
         End Property
@@ -668,17 +668,17 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
         Public ReadOnly Property SchedSubTotal() As <MarshalAs(UnmanagedType.Currency)> Decimal
             Get
-                Return mg.SchedSubTotal
+                Return m_Row.SchedSubTotal
             End Get
         End Property
         Public ReadOnly Property SchedDiscountAmount() As <MarshalAs(UnmanagedType.Currency)> Decimal
             Get
-                Return mg.SchedDiscountAmount
+                Return m_Row.SchedDiscountAmount
             End Get
         End Property
         Public ReadOnly Property SchedSalesTax() As <MarshalAs(UnmanagedType.Currency)> Decimal
             Get
-                Return mg.SchedSalesTax
+                Return m_Row.SchedSalesTax
             End Get
         End Property
 
@@ -687,16 +687,16 @@ Namespace ACCTivateApp.ACCTivate.Documents
         ''' </summary>
         Public Property SchedShippingCharge() As <MarshalAs(UnmanagedType.Currency)> Decimal
             Get
-                Return mg.SchedShippingCharge
+                Return m_Row.SchedShippingCharge
             End Get
             Set(ByVal Value As Decimal)
-                mg.SchedShippingCharge = Value
+                m_Row.SchedShippingCharge = Value
             End Set
         End Property
 
         Public ReadOnly Property SchedTotalAmount() As <MarshalAs(UnmanagedType.Currency)> Decimal
             Get
-                Return mg.SchedTotalAmount
+                Return m_Row.SchedTotalAmount
             End Get
         End Property
         '''<summary>
@@ -704,7 +704,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
         '''</summary>
         Public ReadOnly Property MethodOfPayment() As Object
             Get
-                Return mg.MethodOfPayment
+                Return m_Row.MethodOfPayment
             End Get
         End Property
         Public Property PymtTypeId() As String 'a "name" associated with MethodOfPayment integer
@@ -739,8 +739,8 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
                 ' The GUID is stored before the lookup, so MethodOfPayment is always recomputed
                 ' from the value just assigned.
-                mg.GUIDPaymentMethod = Value
-                rs = FindPaymentMethod(Session.User, If(mg.GUIDPaymentMethod, ""))
+                m_Row.GUIDPaymentMethod = Value
+                rs = FindPaymentMethod(Session.User, If(m_Row.GUIDPaymentMethod, ""))
                 Try
                     If Not rs.EOF Then paymentMethodName = rs.Fields("Name").Value
                 Finally
@@ -753,15 +753,15 @@ Namespace ACCTivateApp.ACCTivate.Documents
                 ' same method differently.
                 Select Case LCase(paymentMethodName)
                     Case "check"
-                        mg.MethodOfPayment = 0
+                        m_Row.MethodOfPayment = 0
                     Case "cash"
-                        mg.MethodOfPayment = 2
+                        m_Row.MethodOfPayment = 2
                     Case Else
-                        mg.MethodOfPayment = 1
+                        m_Row.MethodOfPayment = 1
                 End Select
             End Set
             Get
-                Return mg.GUIDPaymentMethod
+                Return m_Row.GUIDPaymentMethod
             End Get
         End Property
 
@@ -799,9 +799,9 @@ Namespace ACCTivateApp.ACCTivate.Documents
             Get
                 ' Queries the database on every read. A GUID with no matching row yields whatever
                 ' ReturnValue gives for no result.
-                If mg.GUIDPaymentMethod <> "" Then
+                If m_Row.GUIDPaymentMethod <> "" Then
                     Dim paymentMethodCommand As New SqlCommand("SELECT Name FROM tbPaymentMethod WHERE GUIDPaymentMethod = @GUIDPaymentMethod")
-                    paymentMethodCommand.Parameters.Add("GUIDPaymentMethod", SqlDbType.UniqueIdentifier).Value = Common.StringToDBGUID(mg.GUIDPaymentMethod)
+                    paymentMethodCommand.Parameters.Add("GUIDPaymentMethod", SqlDbType.UniqueIdentifier).Value = Common.StringToDBGUID(m_Row.GUIDPaymentMethod)
                     Return Session.Connections.ReturnValue(paymentMethodCommand, "Name")
                 Else
                     Return ""
@@ -809,14 +809,14 @@ Namespace ACCTivateApp.ACCTivate.Documents
             End Get
         End Property
         ''' <summary>
-        ''' you can set CashAmount or CheckNumber but mg.MethodOfPayment determines what the other things are
+        ''' you can set CashAmount or CheckNumber but m_Row.MethodOfPayment determines what the other things are
         ''' </summary>
         Public Property CheckNumber() As String
             Get
-                Return mg.CheckNo
+                Return m_Row.CheckNo
             End Get
             Set(ByVal Value As String)
-                mg.CheckNo = Value
+                m_Row.CheckNo = Value
             End Set
         End Property
         Public ReadOnly Property PaymentCategory() As PayCategory Implements ACCTivateApp.ACCTivateAppInterfaces.ISalesOrder.PaymentCategory

@@ -28,7 +28,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
                 If Not Me.OrderBridge.Compare() Then
                     ' The header is rebuilt from the bridge's first row only when the bridge
                     ' differs from it.
-                    mg = New tbOrdersDataRow(OrderBridge.DataTable.Rows(0))
+                    m_Row = New tbOrdersDataRow(OrderBridge.DataTable.Rows(0))
                 End If
             End If
             If GUIDOrderDetails Is Nothing Then
@@ -236,8 +236,8 @@ Namespace ACCTivateApp.ACCTivate.Documents
         'The unrounded formula is now used in computing the percent value for display
         ' in the order screens.
         Private Sub ComputeUnroundedDiscountPercent()
-            If mg.DiscountType = "$" Then
-                If mg.DiscountAmount <> 0 Then
+            If m_Row.DiscountType = "$" Then
+                If m_Row.DiscountAmount <> 0 Then
                     Dim LinesDiscountablesTotal As Decimal = 0
                     Dim SchedLinesDiscountablesTotal As Decimal = 0
                     For Each od As SalesOrderDetail In SalesOrderDetails
@@ -250,18 +250,18 @@ Namespace ACCTivateApp.ACCTivate.Documents
                         ' unrounded value is kept, and only the stored percent is rounded. 10.00
                         ' off 30.00 keeps 33.333... but stores 33.33. A zero discountable total
                         ' gives 0, which avoids division by zero.
-                        OrderDiscountPctUnrounded = (mg.DiscountAmount / LinesDiscountablesTotal) * 100D
+                        OrderDiscountPctUnrounded = (m_Row.DiscountAmount / LinesDiscountablesTotal) * 100D
                     Else
                         OrderDiscountPctUnrounded = 0
                     End If
 
-                    mg.InvoiceDiscountPct = SymArithRound(CDec(OrderDiscountPctUnrounded), 2)
+                    m_Row.InvoiceDiscountPct = SymArithRound(CDec(OrderDiscountPctUnrounded), 2)
                 Else 'no discount amount
                     OrderDiscountPctUnrounded = 0
-                    mg.InvoiceDiscountPct = 0
+                    m_Row.InvoiceDiscountPct = 0
                 End If
             Else 'discount percent is what it is
-                OrderDiscountPctUnrounded = CDbl(mg.InvoiceDiscountPct)
+                OrderDiscountPctUnrounded = CDbl(m_Row.InvoiceDiscountPct)
             End If
         End Sub
 
@@ -320,7 +320,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
                             ' With tax included, the price moves by the change in unit tax since
                             ' the last calculation, so price plus tax stays the same. For example,
                             ' price 10.03 with old unit tax 0.80 and new 0.83 becomes 10.00.
-                            sod.jb.Price = sod.jb.Price - (UnitLineTaxAmount - sod.LineTaxPrice)
+                            sod.m_Row.Price = sod.m_Row.Price - (UnitLineTaxAmount - sod.LineTaxPrice)
                         End If
                         sod.LineTaxPrice = UnitLineTaxAmount
                     Next
@@ -357,13 +357,13 @@ Namespace ACCTivateApp.ACCTivate.Documents
         Private Sub ComputeSalesOrderTotals()
             'Fill columns for display
             'First summarize detail rows
-            mg.SubTotal = 0
-            mg.SchedSubTotal = 0
+            m_Row.SubTotal = 0
+            m_Row.SchedSubTotal = 0
             ' A "%" discount is rebuilt as the sum of line discounts. A "$" discount keeps the
             ' amount entered.
             If DiscountType = "%" Then
-                mg.DiscountAmount = 0
-                mg.SchedDiscountAmount = 0
+                m_Row.DiscountAmount = 0
+                m_Row.SchedDiscountAmount = 0
             End If
 
             Dim LinesAmountTotal As Decimal = 0
@@ -397,8 +397,8 @@ Namespace ACCTivateApp.ACCTivate.Documents
                     'Order Discount $ is sum of detail row discount amounts (when order discount is percent)
                     'Ditto Shipped-out Totals
                     If DiscountType = "%" Then
-                        mg.DiscountAmount = mg.DiscountAmount + od.InvoiceDiscountAmount
-                        mg.SchedDiscountAmount = mg.SchedDiscountAmount + od.SchedInvoiceDiscountAmount
+                        m_Row.DiscountAmount = m_Row.DiscountAmount + od.InvoiceDiscountAmount
+                        m_Row.SchedDiscountAmount = m_Row.SchedDiscountAmount + od.SchedInvoiceDiscountAmount
                     End If
                     LinesDiscountTotal = LinesDiscountTotal + od.InvoiceDiscountAmount
                     SchedLinesDiscountTotal = SchedLinesDiscountTotal + od.SchedInvoiceDiscountAmount
@@ -417,17 +417,17 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
             'rounding errors due to Discount % processing
             If DiscountableSum = 0 Then 'discountable sum would usually be 0 if DiscountPercent =100
-                mg.SchedDiscountAmount = 0
+                m_Row.SchedDiscountAmount = 0
             Else
                 ' The scheduled discount is the order discount in the scheduled share of
                 ' discountable amounts, for example 13.00 * 65.00 / 130.00 = 6.50. This replaces
                 ' the line sum taken above.
-                mg.SchedDiscountAmount = SymArithRound((mg.DiscountAmount * SchedDiscountableSum) / DiscountableSum, 2)
+                m_Row.SchedDiscountAmount = SymArithRound((m_Row.DiscountAmount * SchedDiscountableSum) / DiscountableSum, 2)
             End If
 
             If m_OrderedAmountsInvalidated Then
-                mg.SalesTax = UndiscountedTaxTotal
-                mg.SchedSalesTax = SchedUndiscountedTaxTotal
+                m_Row.SalesTax = UndiscountedTaxTotal
+                m_Row.SchedSalesTax = SchedUndiscountedTaxTotal
             Else
                 'Shipped-out tax does not get recomputed, only invoiced tax does.
                 'So, in order to avoid overwriting the shipped-out tax when
@@ -435,15 +435,15 @@ Namespace ACCTivateApp.ACCTivate.Documents
                 'to SchedSalesTax, which does get recalculated, according
                 'to the Shipped-out Sales Tax /order Sales Tax proportion.
                 If UndiscountedTaxTotal = 0 Then
-                    mg.SchedSalesTax = 0
+                    m_Row.SchedSalesTax = 0
                 Else
                     ' SalesTax keeps its stored value and the scheduled tax is scaled to it. For
                     ' example, 10.79 * 5.00 / 10.00 = 5.395, which is rounded to 5.40 below.
-                    mg.SchedSalesTax = (mg.SalesTax * SchedUndiscountedTaxTotal) / UndiscountedTaxTotal
+                    m_Row.SchedSalesTax = (m_Row.SalesTax * SchedUndiscountedTaxTotal) / UndiscountedTaxTotal
                 End If
             End If
 
-            With mg
+            With m_Row
                 Dim OrderTaxIncluded As Boolean = .TaxIncluded
                 .SalesTax = SymArithRound(.SalesTax, 2)
                 .SchedSalesTax = SymArithRound(.SchedSalesTax, 2)
@@ -470,14 +470,14 @@ Namespace ACCTivateApp.ACCTivate.Documents
             ' terms give an empty description and 0.
             Dim td As DataRow = Session.Company.GetTermsCodeFromTermsCodePK(TermsCodePK)
             If Not td Is Nothing Then
-                mg.TermsDescription = td.Item("Description") & ""
-                mg.SchedTermsDiscountAvailable = SymArithRound( _
+                m_Row.TermsDescription = td.Item("Description") & ""
+                m_Row.SchedTermsDiscountAvailable = SymArithRound( _
                         Me.SchedTotalAmount _
                         * ZeroIfNull(td.Item("DiscountPct")) _
                         / 100D, 2)
             Else
-                mg.TermsDescription = ""
-                mg.SchedTermsDiscountAvailable = 0
+                m_Row.TermsDescription = ""
+                m_Row.SchedTermsDiscountAvailable = 0
             End If
         End Sub
 
@@ -564,7 +564,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
                 'changed row and broadcast the event.
                 If Not IsDBNull(e.Row.Item("GUIDOrder")) _
                         AndAlso Not IsDBNull(e.Row.Item("GUIDOrderDetail")) _
-                        AndAlso ToGuid(mg.GUIDOrder).Equals(e.Row.Value(Of Guid)("GUIDOrder")) Then
+                        AndAlso ToGuid(m_Row.GUIDOrder).Equals(e.Row.Value(Of Guid)("GUIDOrder")) Then
 
                     Dim sod As SalesOrderDetail = Me.SalesOrderDetails.FindByGUIDOrderDetail(e.Row.Value(Of Guid)("GUIDOrderDetail"))
                     If Not sod Is Nothing Then
@@ -576,27 +576,27 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
         Public Property GUIDTemplate() As String Implements ISalesOrder.GUIDTemplate
             Get
-                Return mg.GUIDTemplate
+                Return m_Row.GUIDTemplate
             End Get
             Set(ByVal Value As String)
-                mg.GUIDTemplate = Value
+                m_Row.GUIDTemplate = Value
             End Set
         End Property
 
         Public Property TemplateID() As String Implements ISalesOrder.TemplateID
             Get
                 ' An empty GUID returns "" without querying tbImport.
-                If mg.GUIDTemplate = "" Then
+                If m_Row.GUIDTemplate = "" Then
                     Return ""
                 Else
                     Return Session.Connections.ReturnValue( _
-                        "SELECT TemplateID FROM tbImport WHERE GUIDTemplate = '" & PrepLIKEString(mg.GUIDTemplate) & "'", _
+                        "SELECT TemplateID FROM tbImport WHERE GUIDTemplate = '" & PrepLIKEString(m_Row.GUIDTemplate) & "'", _
                         "TemplateID")
                 End If
             End Get
             Set(ByVal Value As String)
                 If Value = "" Then
-                    mg.GUIDTemplate = ""
+                    m_Row.GUIDTemplate = ""
                 Else
                     Dim NewGUIDTemplate As String = DBGUIDToString(Session.Connections.ReturnValue( _
                         "SELECT GUIDTemplate FROM tbImport WHERE TemplateID = '" _
@@ -605,26 +605,26 @@ Namespace ACCTivateApp.ACCTivate.Documents
                     If NewGUIDTemplate = "" Then
                         Throw New ACCTivateWarningException("Unknown Template ID '" & Value & "'")
                     End If
-                    mg.GUIDTemplate = NewGUIDTemplate
+                    m_Row.GUIDTemplate = NewGUIDTemplate
                 End If
             End Set
         End Property
 
         Public Property WebOrderNumber() As String Implements ISalesOrder.WebOrderNumber
             Get
-                Return mg.WebOrderNumber
+                Return m_Row.WebOrderNumber
             End Get
             Set(value As String)
-                mg.WebOrderNumber = value
+                m_Row.WebOrderNumber = value
             End Set
         End Property
 
         Public Property WebOrderID() As String Implements ISalesOrder.WebOrderID
             Get
-                Return mg.WebOrderID
+                Return m_Row.WebOrderID
             End Get
             Set(value As String)
-                mg.WebOrderID = value
+                m_Row.WebOrderID = value
             End Set
         End Property
     End Class

@@ -47,7 +47,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
 					' Any non-zero RecordCount counts as true.
 					If rsShip.RecordCount Then
 						If ShipToPK = "" Then
-							mg.GUIDLocation = "" & rsShip.Fields("GUIDLocation").Value
+							m_Row.GUIDLocation = "" & rsShip.Fields("GUIDLocation").Value
 						End If
 						RefreshShipToFromCustomerRecords()
 						TaxCategoryPK = "" & rsShip.Fields("GUIDTaxCategory").Value
@@ -56,7 +56,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
 							If DefaultTaxCategory <> "" And TaxCategoryPK = "" Then TaxCategoryPK = DefaultTaxCategory
 						End If
 					Else
-						If ShipToPK = "" Then mg.GUIDLocation = ""
+						If ShipToPK = "" Then m_Row.GUIDLocation = ""
 						If TaxCategoryPK = "" Then TaxCategoryPK = ""
 						RefreshShipToFromCustomerRecords()
 					End If
@@ -74,7 +74,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
 					Dim GUIDBranch_ As String = "" & rsCustomerInfo.Fields("GUIDBranch").Value
 					If GUIDBranch_ <> "" Then GUIDBranch = GUIDBranch_
 				End If
-				mg.GUIDCustomerType = "" & rsCustomer.Fields("GUIDCustomerType").Value
+				m_Row.GUIDCustomerType = "" & rsCustomer.Fields("GUIDCustomerType").Value
 
 				If Not rsShipInfo.EOF Then
 					JobNumber = "" & rsShipInfo.Fields("DefaultJobNumber").Value
@@ -104,8 +104,8 @@ Namespace ACCTivateApp.ACCTivate.Documents
 				If CustomerPKOrShipToPKChanged Then
 					If Not rsShipInfo.EOF Then
 						' The two lines below are critical to make billing route work
-						mg.GUIDRoute = CStr(rsShipInfo.Fields("GUIDRoute").Value & "")
-						mg.StopNumber = Common.NothingIfNull(rsShipInfo.Fields("StopNumber").Value)
+						m_Row.GUIDRoute = CStr(rsShipInfo.Fields("GUIDRoute").Value & "")
+						m_Row.StopNumber = Common.NothingIfNull(rsShipInfo.Fields("StopNumber").Value)
 					End If
 				End If
 
@@ -123,28 +123,28 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
 		Public ReadOnly Property CustomerTypePK() As String Implements ISalesOrder.CustomerTypePK
 			Get
-				Return mg.GUIDCustomerType
+				Return m_Row.GUIDCustomerType
 			End Get
 		End Property
 
 		Public Property OrderType() As String Implements ISalesOrder.OrderType
 			Get
-				Return mg.Type
+				Return m_Row.Type
 			End Get
 			Set(ByVal Value As String)
 				' Value must not be Nothing; ToUpper would throw.
 				Value = Value.ToUpper
-				If Value = mg.Type Then Return
+				If Value = m_Row.Type Then Return
 
 				If Not Value.IsIn("O", "Q", "C", "S") Then Throw New ACCTivateWarningException("Unknown order type '" & Value & "'")
 
 				' Quote to order goes straight to status S through the OrderStatus setter instead
 				' of the defaults below.
 				If OrderType = "Q" AndAlso Value = "O" Then
-					mg.Type = Value
+					m_Row.Type = Value
 					OrderStatus = "S"
 				Else
-					mg.Type = Value
+					m_Row.Type = Value
 					SetDefaultOrderStatus()
 				End If
 			End Set
@@ -195,7 +195,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
 		Function ValidateOrderStatusChange(ByVal Value As String) As String
 			Value = UCase(Value)
-			If mg.OrderStatus = Value Then Return ""
+			If m_Row.OrderStatus = Value Then Return ""
 
 			If OrderType <> "Q" AndAlso Value = "Q" Then Return "Cannot change order status to Quote"
 			If OrderType = "Q" AndAlso Value = "C" Then Return "Cannot change quote status to Completed"
@@ -228,18 +228,18 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
 		Public Property OrderStatus() As String Implements ISalesOrder.OrderStatus
 			Get
-				Return mg.OrderStatus
+				Return m_Row.OrderStatus
 			End Get
 			Set(ByVal Value As String)
 				Value = Value.ToUpper
-				If mg.OrderStatus = Value Then Return
+				If m_Row.OrderStatus = Value Then Return
 				Dim ValidationError As String = ValidateOrderStatusChange(Value)
 				If ValidationError <> "" Then
 					WarningException(ValidationError)
 					Return
 				End If
 
-				Dim PreviousStatus As String = mg.OrderStatus
+				Dim PreviousStatus As String = m_Row.OrderStatus
 				' Setting OrderType to O re-enters this setter through OrderType, which sets
 				' status S. So by the time the lines below run, the order has already gone through
 				' status S once and PreviousStatus still holds Q.
@@ -273,11 +273,11 @@ Namespace ACCTivateApp.ACCTivate.Documents
 				End If
 
 				ScheduledAmountsInvalidated = True
-				mg.OrderStatus = Value
-				mg.StatusChangedBy = Session.User.LogonID
-				mg.StatusDate = Now()
+				m_Row.OrderStatus = Value
+				m_Row.StatusChangedBy = Session.User.LogonID
+				m_Row.StatusDate = Now()
 				' Completed stays in step with the status and is true only for C, X and R.
-				mg.Completed = Common.IsIn(mg.OrderStatus, "C", "X", "R")
+				m_Row.Completed = Common.IsIn(m_Row.OrderStatus, "C", "X", "R")
 
 
 				' When the first status is set on a new order, scheduling and workflow changes are
@@ -367,28 +367,28 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
 		Public Property LostBusinessCode() As String Implements ISalesOrder.LostBusinessCode
 			Get
-				Return mg.LostBusinessCode
+				Return m_Row.LostBusinessCode
 			End Get
 			Set(ByVal Value As String)
-				mg.LostBusinessCode = Value
+				m_Row.LostBusinessCode = Value
 			End Set
 		End Property
 
 		Public Property LostBusinessComment() As String Implements ISalesOrder.LostBusinessComment
 			Get
-				Return mg.LostBusinessComment
+				Return m_Row.LostBusinessComment
 			End Get
 			Set(ByVal Value As String)
-				mg.LostBusinessComment = Value
+				m_Row.LostBusinessComment = Value
 			End Set
 		End Property
 
 		Public Property StatusDate() As Object
 			Get
-				Return mg.StatusDate
+				Return m_Row.StatusDate
 			End Get
 			Set(ByVal Value As Object)
-				mg.StatusDate = Value
+				m_Row.StatusDate = Value
 			End Set
 		End Property
 
@@ -404,7 +404,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
 		Public ReadOnly Property StatusChangedBy() As String Implements ISalesOrder.StatusChangedBy
 			Get
-				Return mg.StatusChangedBy
+				Return m_Row.StatusChangedBy
 			End Get
 		End Property
 
@@ -443,20 +443,20 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
 		Public Property GUIDOrderWorkFlowStatus() As String Implements ISalesOrder.GUIDOrderWorkFlowStatus
 			Get
-				Return mg.GUIDOrderWorkFlowStatus
+				Return m_Row.GUIDOrderWorkFlowStatus
 			End Get
 			Set(ByVal Value As String)
 				' The comparison ignores case, so a GUID that differs only in case is neither
 				' validated nor stamped again.
-				If String.Equals(Value, mg.GUIDOrderWorkFlowStatus, StringComparison.InvariantCultureIgnoreCase) = False Then
+				If String.Equals(Value, m_Row.GUIDOrderWorkFlowStatus, StringComparison.InvariantCultureIgnoreCase) = False Then
 					Dim ValidationError As String = ValidateGUIDOrderWorkFlowStatusChange(Value)
 					If ValidationError <> "" Then
 						WarningException(ValidationError)
 						Return
 					End If
-					mg.GUIDOrderWorkFlowStatus = Value
-					mg.WorkFlowStatusChangedBy = Session.User.LogonID
-					mg.WorkFlowStatusDate = Date.Now
+					m_Row.GUIDOrderWorkFlowStatus = Value
+					m_Row.WorkFlowStatusChangedBy = Session.User.LogonID
+					m_Row.WorkFlowStatusDate = Date.Now
 				End If
 			End Set
 		End Property

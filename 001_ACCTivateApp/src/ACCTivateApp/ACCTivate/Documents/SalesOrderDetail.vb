@@ -111,14 +111,14 @@ Namespace ACCTivateApp.ACCTivate.Documents
     ''' </summary>
     Public ReadOnly Property RegNumber As Integer
       Get
-        If Not jb.DataRow.HasField("RegNumber") Then Return -1
-        Return Common.IfNull(jb.DataRow.Value(Of Integer?)("RegNumber"), -1)
+        If Not m_Row.DataRow.HasField("RegNumber") Then Return -1
+        Return Common.IfNull(m_Row.DataRow.Value(Of Integer?)("RegNumber"), -1)
       End Get
     End Property
     Public ReadOnly Property TransactionNumber As Integer
       Get
-        If Not jb.DataRow.HasField("TransactionNumber") Then Return -1
-        Return Common.IfNull(jb.DataRow.Value(Of Integer?)("TransactionNumber"), -1)
+        If Not m_Row.DataRow.HasField("TransactionNumber") Then Return -1
+        Return Common.IfNull(m_Row.DataRow.Value(Of Integer?)("TransactionNumber"), -1)
       End Get
     End Property
 
@@ -139,43 +139,43 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
       ' Defaults are filled between BeginEdit and EndEdit. The row joins the order's table only
       ' after EndEdit.
-      jb = New tbOrderDetailDataRow(SalesOrder.SalesOrderDetailTable.NewRow)
+      m_Row = New tbOrderDetailDataRow(SalesOrder.SalesOrderDetailTable.NewRow)
 
-      jb.DataRow.BeginEdit()
+      m_Row.DataRow.BeginEdit()
 
-      jb.GUIDOrderDetail = GetGUID()
+      m_Row.GUIDOrderDetail = GetGUID()
       ' Lines created for an issue link through GUIDIssue; all others link through GUIDOrder.
       If SalesOrder.GUIDIssue <> "" Then
-        jb.GUIDIssue = SalesOrder.GUIDIssue
+        m_Row.GUIDIssue = SalesOrder.GUIDIssue
       Else
-        jb.GUIDOrder = SalesOrder.GUIDOrder
+        m_Row.GUIDOrder = SalesOrder.GUIDOrder
       End If
-      jb.ProductID = ""
-      jb.Description = ""
-      jb.Unit = ""
-      jb.DisplayUnit = ""
-      jb.DisplayUnitFactor = 1
+      m_Row.ProductID = ""
+      m_Row.Description = ""
+      m_Row.Unit = ""
+      m_Row.DisplayUnit = ""
+      m_Row.DisplayUnitFactor = 1
       m_IsDiscreteUnit = False
-      jb.GUIDProductClass = ""
-      jb.InventoryControlType = ""
-      jb.VariableLength = False
-      jb.VariableWeight = False
-      jb.Note = ""
-      jb.ComponentLevel = 0
+      m_Row.GUIDProductClass = ""
+      m_Row.InventoryControlType = ""
+      m_Row.VariableLength = False
+      m_Row.VariableWeight = False
+      m_Row.Note = ""
+      m_Row.ComponentLevel = 0
 
       ' New lines on orders in status C, X or R start completed.
-      jb.Completed = Common.IsIn(SalesOrder.OrderStatus, "C", "X", "R")
+      m_Row.Completed = Common.IsIn(SalesOrder.OrderStatus, "C", "X", "R")
 
       pSalesOrder = SalesOrder
 
       If Not ParentSalesOrderDetail Is Nothing Then
-        jb.GUIDOrderDetail = GetGUID()
+        m_Row.GUIDOrderDetail = GetGUID()
         'Physically link details in parent-child relationship
-        jb.GUIDParentOrderDetail = ParentSalesOrderDetail.GUIDOrderDetail
-        jb.GUIDIssue = ParentSalesOrderDetail.GUIDIssue
-        jb.ComponentLevel = ParentSalesOrderDetail.ComponentLevel + 1
-        jb.ComponentQuantity = 1
-        jb.LineNumber = ParentSalesOrderDetail.LineNumber
+        m_Row.GUIDParentOrderDetail = ParentSalesOrderDetail.GUIDOrderDetail
+        m_Row.GUIDIssue = ParentSalesOrderDetail.GUIDIssue
+        m_Row.ComponentLevel = ParentSalesOrderDetail.ComponentLevel + 1
+        m_Row.ComponentQuantity = 1
+        m_Row.LineNumber = ParentSalesOrderDetail.LineNumber
         ' Sub-line numbers come from a counter on the top-level line, so they are unique across
         ' the whole component tree. Example: a top line with 3 sub-lines gives the next component
         ' 4.
@@ -184,17 +184,17 @@ Namespace ACCTivateApp.ACCTivate.Documents
           TopLevelParent = TopLevelParent.Parent
         Loop
         TopLevelParent.SubLineCount += 1
-        jb.SubLineNumber = TopLevelParent.SubLineCount
-        jb.ToBeBilled = ParentSalesOrderDetail.ToBeBilled
-        jb.GUIDTaxCode = ParentSalesOrderDetail.GUIDTaxCode
+        m_Row.SubLineNumber = TopLevelParent.SubLineCount
+        m_Row.ToBeBilled = ParentSalesOrderDetail.ToBeBilled
+        m_Row.GUIDTaxCode = ParentSalesOrderDetail.GUIDTaxCode
       Else
-        jb.LineNumber = SalesOrder.NextLineNumber
+        m_Row.LineNumber = SalesOrder.NextLineNumber
         Me.SubLineCount = 0
       End If
 
-      jb.DataRow.EndEdit()
+      m_Row.DataRow.EndEdit()
 
-      SalesOrder.SalesOrderDetailTable.Rows.Add(jb.DataRow)
+      SalesOrder.SalesOrderDetailTable.Rows.Add(m_Row.DataRow)
       SalesOrderDetailLots = New SalesOrderDetailLots(Me)
     End Sub
 
@@ -209,7 +209,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
       'Gets an existing detail line
       pSalesOrder = SalesOrder
       m_Parent = ParentSalesOrderDetail
-      jb = New tbOrderDetailDataRow(Row)
+      m_Row = New tbOrderDetailDataRow(Row)
       Subcomponents = New SalesOrderDetails(SalesOrder, Me, CType(Row.Value("GUIDOrderDetail"), Guid), ComponentIndex)
       AddHandler Subcomponents.Changed, AddressOf HandleSubcomponentChanged
       SalesOrderDetailLots = New SalesOrderDetailLots(Me)
@@ -233,7 +233,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
       Else
         ColumnName = PropertyName
       End If
-      Common.SetProperty(Me, PropertyName, Value, jb.DataRow.Table.Columns(ColumnName), Converter)
+      Common.SetProperty(Me, PropertyName, Value, m_Row.DataRow.Table.Columns(ColumnName), Converter)
     End Sub
 
     Public ReadOnly Property Parent As SalesOrderDetail
@@ -249,7 +249,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
     Public ReadOnly Property DataRow As DataRow Implements IBusinessLogicObject.DataRow
       Get
-        Return jb.DataRow
+        Return m_Row.DataRow
       End Get
     End Property
 
@@ -284,7 +284,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
     End Sub
     Public ReadOnly Property InDatabase() As Boolean Implements IBusinessLogicObject.InDatabase, ISalesOrderDetail.InDatabase
       Get
-        Return jb.InDatabase()
+        Return m_Row.InDatabase()
       End Get
     End Property
 
@@ -304,7 +304,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
         SalesOrderDetailLots(SalesOrderDetailLots.Count - 1).Delete()
       End While
 
-      jb.MarkAsDeleted()
+      m_Row.MarkAsDeleted()
 
       RaiseEvent Deleted(Me)
     End Sub
@@ -371,7 +371,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
     ''' rows in place.
     ''' </summary>
     Protected Friend Sub Unlink()
-      jb.GUIDOrder = ""
+      m_Row.GUIDOrder = ""
       While SalesOrderDetailLots.Count > 0
         SalesOrderDetailLots(SalesOrderDetailLots.Count - 1).Delete()
       End While
@@ -387,16 +387,16 @@ Namespace ACCTivateApp.ACCTivate.Documents
     ''' </summary>
     Friend Sub GenerateUpdateStatements(ByVal Statements As ArrayList) Implements IBusinessLogicObject.GenerateUpdateStatements
       Subcomponents.GenerateUpdateStatements(Statements)
-      Statements.Add(jb.GenerateUpdateStatement(False))
+      Statements.Add(m_Row.GenerateUpdateStatement(False))
       GenerateAdditionalUpdateStatements(Statements)
 
       Me.SalesOrderDetailLots.GenerateUpdateStatements(Statements)
 
       ' A saved top-level line that is being deleted also clears the link from any PO detail that
       ' points to it.
-      If InDatabase AndAlso MarkedAsDeleted AndAlso jb.DataRow.Value(Of Integer?)("ComponentLevel").GetValueOrDefault = 0 Then
+      If InDatabase AndAlso MarkedAsDeleted AndAlso m_Row.DataRow.Value(Of Integer?)("ComponentLevel").GetValueOrDefault = 0 Then
         'Unlink the deleted sales order detail from POs
-        Statements.Add(New SqlClient.SqlCommand("UPDATE tbPODetail SET GUIDOrderDetail = NULL WHERE GUIDOrderDetail = " & DBQuote(ToStringGuid(jb.DataRow.Value(Of Guid?)("GUIDOrderDetail")))))
+        Statements.Add(New SqlClient.SqlCommand("UPDATE tbPODetail SET GUIDOrderDetail = NULL WHERE GUIDOrderDetail = " & DBQuote(ToStringGuid(m_Row.DataRow.Value(Of Guid?)("GUIDOrderDetail")))))
       End If
     End Sub
 
@@ -454,7 +454,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
         ' Cached after the first read; every product or display-unit change resets it.
         If Not m_IsDiscreteUnit.HasValue Then
           Dim DiscreteUnit As Boolean
-          If Product.GetUnitFactor(Me.SalesOrder.Session, GUIDProduct, jb.Unit, jb.DisplayUnit, 1D, "", DiscreteUnit, False) Then
+          If Product.GetUnitFactor(Me.SalesOrder.Session, GUIDProduct, m_Row.Unit, m_Row.DisplayUnit, 1D, "", DiscreteUnit, False) Then
             m_IsDiscreteUnit = DiscreteUnit
           Else
             m_IsDiscreteUnit = False
@@ -491,7 +491,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
       End Get
     End Property
 
-    Friend jb As tbOrderDetailDataRow
+    Friend m_Row As tbOrderDetailDataRow
     Private m_Parent As SalesOrderDetail
     Private _SubLineCount As Integer
     Private Const PRODUCT_COLUMNS As String = "GUIDProduct, ProductID, Description, Unit, GUIDProductClass, SalesCategory, InventoryControlType, VariableLength, VariableWeight, Length, Weight, AssemblyType, MaintainInventoryType, ProductPriceCategory, NotForResale, CostMethod, Popup, Note, HasSubstitutions, Color, Size, SalesGUIDTaxCode, Taxable, SalesUnit"
@@ -532,40 +532,40 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
     Public Property GUIDIssue As String Implements ISalesOrderDetail.GUIDIssue
       Get
-        Return jb.GUIDIssue
+        Return m_Row.GUIDIssue
       End Get
       Set(ByVal Value As String)
-        jb.GUIDIssue = Value
+        m_Row.GUIDIssue = Value
       End Set
     End Property
 
     Public ReadOnly Property GUIDOrder() As String Implements ISalesOrderDetail.GUIDOrder
       Get
-        Return jb.GUIDOrder
+        Return m_Row.GUIDOrder
       End Get
     End Property
 
     Public ReadOnly Property GUIDOrderDetail() As String Implements ISalesOrderDetail.GUIDOrderDetail
       Get
-        Return jb.GUIDOrderDetail
+        Return m_Row.GUIDOrderDetail
       End Get
     End Property
 
     Public ReadOnly Property GUIDParentOrderDetail() As String Implements ISalesOrderDetail.GUIDParentOrderDetail
       Get
-        Return jb.GUIDParentOrderDetail
+        Return m_Row.GUIDParentOrderDetail
       End Get
     End Property
 
     Public ReadOnly Property ComponentLevel() As Integer Implements ISalesOrderDetail.ComponentLevel
       Get
-        Return jb.ComponentLevel
+        Return m_Row.ComponentLevel
       End Get
     End Property
 
     Public Property LineType() As String Implements ISalesOrderDetail.LineType
       Get
-        Return jb.LineType
+        Return m_Row.LineType
       End Get
       Set(ByVal Value As String)
         ' Line types are stored in upper case. A change is checked first, then applied by setting
@@ -618,8 +618,8 @@ Namespace ACCTivateApp.ACCTivate.Documents
           Dim ResultProductID As String = ProductID
           Dim ResultGUIDProduct As Guid?
           If LookupGUIDProduct(ResultProductID, ResultGUIDProduct) Then
-            jb.ProductID = ResultProductID
-            jb.GUIDProduct = ToStringGuid(ResultGUIDProduct)
+            m_Row.ProductID = ResultProductID
+            m_Row.GUIDProduct = ToStringGuid(ResultGUIDProduct)
           End If
           If GUIDProduct.IsEmpty() Then 'product could not be converted for "N" to "P"
             Message = $"Cannot change line type from {QuotedText(FromLineType)} to {QuotedText(ToLineType)} if {QuotedText(ProductID)} is not an inventoried product."
@@ -704,7 +704,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
     Public Property WarehouseID As String Implements ISalesOrderDetail.WarehouseID
       Get
-        Return SalesOrder.Session.Company.GetWarehouseIDFromGUIDWarehouse(Common.DefaultIfNull(Of Guid)(Common.StringToDBGUID(jb.GUIDWarehouse), Guid.Empty))
+        Return SalesOrder.Session.Company.GetWarehouseIDFromGUIDWarehouse(Common.DefaultIfNull(Of Guid)(Common.StringToDBGUID(m_Row.GUIDWarehouse), Guid.Empty))
       End Get
       Set(ByVal Value As String)
         Dim ErrorMessage As String = SetWarehouseID(Value)
@@ -724,7 +724,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
     ''' </summary>
     Public ReadOnly Property WarehouseLockedReason() As String
       Get
-        If LineType = "S" And Not jb.GUIDPODetail = "" Then
+        If LineType = "S" And Not m_Row.GUIDPODetail = "" Then
           Return "On purchase order."
         End If
         If ComponentLevel = 0 Then
@@ -747,7 +747,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
       Dim Cmd = New SqlClient.SqlCommand
       Dim Row As Object() = Nothing
 
-      If LineType = "S" And jb.GUIDPODetail <> "" Then
+      If LineType = "S" And m_Row.GUIDPODetail <> "" Then
         Return "Warehouse cannot be changed after Special Order PO has been created.  Delete item from PO " & SalesOrder.PONumber & " or cancel it."
       End If
 
@@ -757,7 +757,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
                       + " FROM tbProduct AS p" _
                       + " LEFT JOIN tbProductWarehouse AS pw ON pw.GUIDProduct=p.GUIDProduct AND pw.GUIDWarehouse=@GUIDWarehouse AND pw.Deleted=0" _
                       + " WHERE p.GUIDProduct=@GUIDProduct"
-      Cmd.Parameters.Add("@GUIDProduct", SqlDbType.UniqueIdentifier).Value = Common.StringToDBGUID(jb.GUIDProduct)
+      Cmd.Parameters.Add("@GUIDProduct", SqlDbType.UniqueIdentifier).Value = Common.StringToDBGUID(m_Row.GUIDProduct)
       Cmd.Parameters.Add("@GUIDWarehouse", SqlDbType.UniqueIdentifier).Value = Common.StringToDBGUID(Value)
 
       Cmd.Connection = SalesOrder.Session.Connections.ConnectionADODotNet
@@ -780,7 +780,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
         Return "Must set product before warehouse"
       End If
 
-      If jb.GUIDWarehouse <> Value Then
+      If m_Row.GUIDWarehouse <> Value Then
         If Not Value = "" Then
           ' A missing product-warehouse record means the product is not stocked in that warehouse.
           If IsDBNull(OnDemandGetRowColumn(Row, Cmd, 1)) Then
@@ -789,13 +789,13 @@ Namespace ACCTivateApp.ACCTivate.Documents
             If Session.Company.IsMultipleBinLocationsEnabled Then
               ' With advanced picking the bin is left blank; otherwise the product's default bin
               ' for the warehouse is used.
-              jb.GUIDWHLocation = If(Session.Company.IsAdvancedPickingEnabled, "", DefaultIfNull(DBGUIDToString(OnDemandGetRowColumn(Row, Cmd, 2)), ""))
+              m_Row.GUIDWHLocation = If(Session.Company.IsAdvancedPickingEnabled, "", DefaultIfNull(DBGUIDToString(OnDemandGetRowColumn(Row, Cmd, 2)), ""))
             End If
           End If
         End If
 
-        jb.GUIDWarehouse = Value
-        If Value = "" AndAlso Session.Company.IsMultipleBinLocationsEnabled Then jb.GUIDWHLocation = ""
+        m_Row.GUIDWarehouse = Value
+        If Value = "" AndAlso Session.Company.IsMultipleBinLocationsEnabled Then m_Row.GUIDWHLocation = ""
         ' Components follow this line's warehouse through their own setter, so its checks and
         ' errors apply to each of them.
         For Each SubSalesOrderDetail As SalesOrderDetail In Subcomponents
@@ -816,7 +816,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
     Public Property GUIDWarehouse() As String Implements ISalesOrderDetail.GUIDWarehouse
       Get
-        Return jb.GUIDWarehouse
+        Return m_Row.GUIDWarehouse
       End Get
       Set(ByVal Value As String)
         Dim ErrorMessage As String = SetGUIDWarehouse(Value)
@@ -836,14 +836,14 @@ Namespace ACCTivateApp.ACCTivate.Documents
     ''' </summary>
     Public Sub UsePrimaryWarehouseLocation()
       If pSalesOrder.Session.Company.IsMultipleBinLocationsEnabled Then
-        If Not Session.Company.IsAdvancedPickingEnabled OrElse jb.QtyOrdered < 0 Then
+        If Not Session.Company.IsAdvancedPickingEnabled OrElse m_Row.QtyOrdered < 0 Then
           Dim Cmd As New SqlClient.SqlCommand("SELECT GUIDWHLocation FROM tbProductWarehouse WHERE GUIDProduct=@GUIDProduct AND GUIDWarehouse=@GUIDWarehouse", SalesOrder.Session.Connections.ConnectionADODotNet, SalesOrder.Session.Connections.TransactionADODotNet)
           With Cmd.Parameters
-            .AddWithValue("@GUIDProduct", Common.ToAdoDotNetGuid(jb.GUIDProduct))
-            .AddWithValue("@GUIDWarehouse", Common.ToAdoDotNetGuid(jb.GUIDWarehouse))
+            .AddWithValue("@GUIDProduct", Common.ToAdoDotNetGuid(m_Row.GUIDProduct))
+            .AddWithValue("@GUIDWarehouse", Common.ToAdoDotNetGuid(m_Row.GUIDWarehouse))
           End With
           Dim Result As Object = Cmd.ExecuteScalar
-          jb.GUIDWHLocation = Common.ToStringGuid(Result)
+          m_Row.GUIDWHLocation = Common.ToStringGuid(Result)
         End If
       End If
     End Sub
@@ -916,7 +916,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
     ''' </summary>
     Public Sub SetProduct(ByVal GUIDProduct As Guid, ByVal ProductID As String)
       Me.GUIDProduct = ToStringGuid(GUIDProduct)
-      jb.ProductID = ProductID
+      m_Row.ProductID = ProductID
     End Sub
     Private Sub ISalesOrderDetail_SetProduct(ByVal GUIDProduct As String, ByVal ProductID As String) Implements ISalesOrderDetail.SetProduct
       SetProduct(ToGuid(GUIDProduct), ProductID)
@@ -924,7 +924,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
     Public Property GUIDProduct() As String Implements ISalesOrderDetail.GUIDProduct
       Get
-        Return jb.GUIDProduct
+        Return m_Row.GUIDProduct
       End Get
       Set(ByVal Value As String)
         SetNewProduct(True, LineType, Value, False, True, True)
@@ -933,17 +933,17 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
     Public Property GUIDSubstituteForProduct() As String Implements ISalesOrderDetail.GUIDSubstituteForProduct
       Get
-        Return jb.GUIDSubstituteForProduct
+        Return m_Row.GUIDSubstituteForProduct
       End Get
       Set(ByVal Value As String)
-        jb.GUIDSubstituteForProduct = Value
+        m_Row.GUIDSubstituteForProduct = Value
         m_ProductValues = Nothing
       End Set
     End Property
 
     Public Overridable Property ProductID() As String Implements ISalesOrderDetail.ProductID
       Get
-        Return jb.ProductID
+        Return m_Row.ProductID
       End Get
       Set(ByVal Value As String)
         ' A lookup handler may resolve the entry first, and a handled, complete result is applied
@@ -991,17 +991,17 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
     Public Property Description() As String Implements ISalesOrderDetail.Description
       Get
-        Return jb.Description
+        Return m_Row.Description
       End Get
       Set(ByVal Value As String)
-        jb.Description = Value
+        m_Row.Description = Value
         RaiseEvent Changed(Me) ' in case the SO item grid needs to be refreshed
       End Set
     End Property
 
     Public ReadOnly Property Unit() As String Implements ISalesOrderDetail.Unit
       Get
-        Return jb.Unit
+        Return m_Row.Unit
       End Get
     End Property
 
@@ -1019,10 +1019,10 @@ Namespace ACCTivateApp.ACCTivate.Documents
     End Property
     Public Property GUIDWHLocation() As String Implements ISalesOrderDetail.GUIDWHLocation
       Get
-        Return jb.GUIDWHLocation
+        Return m_Row.GUIDWHLocation
       End Get
       Set(ByVal Value As String)
-        jb.GUIDWHLocation = Value
+        m_Row.GUIDWHLocation = Value
         RaiseEvent Changed(Me) ' in case location grid needs to be refreshed, the location is shown in the location column
       End Set
     End Property
@@ -1064,10 +1064,10 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
     Public Property Reference() As String Implements ISalesOrderDetail.Reference
       Get
-        Return jb.Reference
+        Return m_Row.Reference
       End Get
       Set(ByVal Value As String)
-        jb.Reference = Value
+        m_Row.Reference = Value
         RaiseEvent Changed(Me)
       End Set
     End Property
@@ -1075,8 +1075,8 @@ Namespace ACCTivateApp.ACCTivate.Documents
     Public Property Taxable() As Boolean Implements ISalesOrderDetail.Taxable
       Get
         ' A line with no tax code reads as not taxable.
-        If jb.GUIDTaxCode = "" Then Return False
-        Return SalesOrder.TaxCodeItem_FromGUIDTaxCode(jb.GUIDTaxCode).Taxable
+        If m_Row.GUIDTaxCode = "" Then Return False
+        Return SalesOrder.TaxCodeItem_FromGUIDTaxCode(m_Row.GUIDTaxCode).Taxable
       End Get
       Set(ByVal Value As Boolean)
         ' True and False map to the order's default taxable and non-taxable codes, replacing
@@ -1092,7 +1092,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
     Public Property GUIDTaxCode() As String Implements ISalesOrderDetail.GUIDTaxCode
       Get
-        Return jb.GUIDTaxCode
+        Return m_Row.GUIDTaxCode
       End Get
       Set(ByVal Value As String)
         Me.SalesOrder.OrderedAmountsInvalidated = True
@@ -1101,9 +1101,9 @@ Namespace ACCTivateApp.ACCTivate.Documents
         ' themselves.
         Value = Value.IfEmpty(SalesOrder.GUIDTaxCode)
         If Value.IsEmpty Then
-          jb.GUIDTaxCode = Value
+          m_Row.GUIDTaxCode = Value
         Else
-          jb.GUIDTaxCode = SalesOrder.TaxCodeItem_FromGUIDTaxCode(Value).GUIDTaxCode
+          m_Row.GUIDTaxCode = SalesOrder.TaxCodeItem_FromGUIDTaxCode(Value).GUIDTaxCode
         End If
         For Each SubDetail In Subcomponents
           SubDetail.GUIDTaxCode = Value
@@ -1117,7 +1117,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
         Dim ReturnVal As String
         ' A failed lookup shows as an empty name instead of throwing from the getter.
         Try
-          ReturnVal = If(jb.GUIDTaxCode = "", "", SalesOrder.TaxCodeItem_FromGUIDTaxCode(jb.GUIDTaxCode).Name)
+          ReturnVal = If(m_Row.GUIDTaxCode = "", "", SalesOrder.TaxCodeItem_FromGUIDTaxCode(m_Row.GUIDTaxCode).Name)
         Catch ex As Exception
           ReturnVal = ""
         End Try
@@ -1131,13 +1131,13 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
     Public Property Price() As Object
       Get
-        Return jb.Price
+        Return m_Row.Price
       End Get
       Set(ByVal Value As Object)
         SalesOrder.OrderedAmountsInvalidated = True
-        jb.Price = Value
+        m_Row.Price = Value
         ' A price set here is locked with code '-', so later Reprice calls keep it.
-        jb.PriceCode = "-"
+        m_Row.PriceCode = "-"
         UpdateDisplayPrice()
         RaiseEvent Changed(Me)
       End Set
@@ -1149,10 +1149,10 @@ Namespace ACCTivateApp.ACCTivate.Documents
     ''' </summary>
     Private Sub UpdateDisplayPrice()
       If SalesOrder.TaxIncluded Then
-        jb.DisplayPrice = AddTaxToAmount(SalesOrder.Session, CDec(jb.Price), jb.GUIDTaxCode, True)
-        jb.LineTaxPrice = jb.DisplayPrice - jb.Price
+        m_Row.DisplayPrice = AddTaxToAmount(SalesOrder.Session, CDec(m_Row.Price), m_Row.GUIDTaxCode, True)
+        m_Row.LineTaxPrice = m_Row.DisplayPrice - m_Row.Price
       Else
-        jb.DisplayPrice = jb.Price
+        m_Row.DisplayPrice = m_Row.Price
       End If
     End Sub
 
@@ -1176,7 +1176,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
       End If
       Me.DisplayPrice = CDec(DisplayPrice)
       If PriceCode <> "" Then
-        jb.PriceCode = PriceCode
+        m_Row.PriceCode = PriceCode
       End If
       SalesOrder.OrderedAmountsInvalidated = True
       RaiseEvent Changed(Me)
@@ -1184,11 +1184,11 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
     Public Property PriceCode() As String Implements ISalesOrderDetail.PriceCode
       Get
-        Return jb.PriceCode
+        Return m_Row.PriceCode
       End Get
       Set(ByVal Value As String)
-        If Value <> jb.PriceCode Then
-          jb.PriceCode = Value
+        If Value <> m_Row.PriceCode Then
+          m_Row.PriceCode = Value
           Reprice()
           RaiseEvent Changed(Me)
         End If
@@ -1197,11 +1197,11 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
     Public Property PriceUnit() As String Implements ISalesOrderDetail.PriceUnit
       Get
-        Return jb.PriceUnit
+        Return m_Row.PriceUnit
       End Get
       Set(ByVal Value As String)
-        If Value <> jb.PriceUnit Then
-          jb.PriceCode = "-" 'Override price code because price unit was specified as locked
+        If Value <> m_Row.PriceUnit Then
+          m_Row.PriceCode = "-" 'Override price code because price unit was specified as locked
           SetPriceUnit(Value)
         End If
       End Set
@@ -1216,23 +1216,23 @@ Namespace ACCTivateApp.ACCTivate.Documents
       Dim PriceUnitFactorType As String = ""
       Dim IsDiscreteUnit As Boolean = False
       If Product.GetUnitFactor(SalesOrder.Session, GUIDProduct, Unit, PriceUnit, PriceUnitFactor, PriceUnitFactorType, IsDiscreteUnit, True) Then
-        jb.PriceUnit = PriceUnit
-        jb.PriceUnitFactor = PriceUnitFactor
-        jb.PriceUnitFactorType = PriceUnitFactorType
+        m_Row.PriceUnit = PriceUnit
+        m_Row.PriceUnitFactor = PriceUnitFactor
+        m_Row.PriceUnitFactorType = PriceUnitFactorType
         SalesOrder.OrderedAmountsInvalidated = True
         RaiseEvent Changed(Me)
         Return True
       End If
       Throw New ACCTivateWarningException((If(SalesOrder.OrderNumber <> "", $"On Order {SalesOrder.OrderNumber}, line ", "Line ")) _
-                                          & jb.LineNumber & ", an invalid price unit " & QuotedText(PriceUnit) & " was found for stocking unit " & QuotedText(Unit) & " for product " + jb.ProductID + ".")
+                                          & m_Row.LineNumber & ", an invalid price unit " & QuotedText(PriceUnit) & " was found for stocking unit " & QuotedText(Unit) & " for product " + m_Row.ProductID + ".")
     End Function
 
     Public Property PriceUnitFactor() As Object
       Get
-        Return jb.PriceUnitFactor
+        Return m_Row.PriceUnitFactor
       End Get
       Set(ByVal Value As Object)
-        jb.PriceUnitFactor = Value
+        m_Row.PriceUnitFactor = Value
         RaiseEvent Changed(Me)
       End Set
     End Property
@@ -1249,34 +1249,34 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
     Public Property PriceUnitFactorType() As String Implements ISalesOrderDetail.PriceUnitFactorType
       Get
-        Return jb.PriceUnitFactorType
+        Return m_Row.PriceUnitFactorType
       End Get
       Set(ByVal Value As String)
-        jb.PriceUnitFactorType = Value
+        m_Row.PriceUnitFactorType = Value
         RaiseEvent Changed(Me)
       End Set
     End Property
 
     Public Property DisplayPrice() As Decimal?
       Get
-        Return jb.DisplayPrice
+        Return m_Row.DisplayPrice
       End Get
       Set(ByVal Value As Decimal?)
         SalesOrder.OrderedAmountsInvalidated = True
-        jb.DisplayPrice = Value
-        jb.PriceCode = "-" 'Override price code, because display price specified as locked
+        m_Row.DisplayPrice = Value
+        m_Row.PriceCode = "-" 'Override price code, because display price specified as locked
         If SalesOrder.TaxIncluded Then
           ' The reverse of UpdateDisplayPrice: the entered price includes tax, and the net price
           ' is derived from it. Example: 120 under a 20 percent code stores 100, with 20 of line
           ' tax.
-          jb.Price = RemoveTaxFromAmount(SalesOrder.Session, Value, jb.GUIDTaxCode, True)
+          m_Row.Price = RemoveTaxFromAmount(SalesOrder.Session, Value, m_Row.GUIDTaxCode, True)
           If Value.HasValue Then
-            jb.LineTaxPrice = Value - jb.Price
+            m_Row.LineTaxPrice = Value - m_Row.Price
           Else
-            jb.LineTaxPrice = Nothing
+            m_Row.LineTaxPrice = Nothing
           End If
         Else
-          jb.Price = Value
+          m_Row.Price = Value
         End If
         RaiseEvent Changed(Me)
       End Set
@@ -1294,10 +1294,10 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
     Public Property LineTaxPrice() As Object
       Get
-        Return jb.LineTaxPrice
+        Return m_Row.LineTaxPrice
       End Get
       Set(ByVal Value As Object)
-        jb.LineTaxPrice = Value
+        m_Row.LineTaxPrice = Value
         RaiseEvent Changed(Me)
       End Set
     End Property
@@ -1314,10 +1314,10 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
     Public Property DisplayAmount() As Decimal?
       Get
-        Return jb.DisplayAmount
+        Return m_Row.DisplayAmount
       End Get
       Set(ByVal Value As Decimal?)
-        jb.DisplayAmount = Value
+        m_Row.DisplayAmount = Value
         RaiseEvent Changed(Me)
       End Set
     End Property
@@ -1334,11 +1334,11 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
     Public Property LineDiscountPct() As Decimal?
       Get
-        Return jb.LineDiscountPct
+        Return m_Row.LineDiscountPct
       End Get
       Set(ByVal Value As Decimal?)
         SalesOrder.OrderedAmountsInvalidated = True
-        jb.LineDiscountPct = Value
+        m_Row.LineDiscountPct = Value
         RaiseEvent Changed(Me)
       End Set
     End Property
@@ -1355,20 +1355,20 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
     Public Property SalesCategory() As String Implements ISalesOrderDetail.SalesCategory
       Get
-        Return jb.SalesCategory
+        Return m_Row.SalesCategory
       End Get
       Set(ByVal Value As String)
-        jb.SalesCategory = Value
+        m_Row.SalesCategory = Value
         RaiseEvent Changed(Me)
       End Set
     End Property
 
     Public Property SchedLineTaxAmount() As Object
       Get
-        Return jb.SchedLineTaxAmount
+        Return m_Row.SchedLineTaxAmount
       End Get
       Set(ByVal Value As Object)
-        jb.SchedLineTaxAmount = Value
+        m_Row.SchedLineTaxAmount = Value
         RaiseEvent Changed(Me)
       End Set
     End Property
@@ -1397,30 +1397,30 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
     Public Property Specification() As String Implements ISalesOrderDetail.Specification
       Get
-        Return jb.Specification
+        Return m_Row.Specification
       End Get
       Set(ByVal Value As String)
-        jb.Specification = Value
+        m_Row.Specification = Value
         RaiseEvent Changed(Me) ' in case the SO item grid needs to be refreshed
       End Set
     End Property
 
     Public Property VariableWeight() As Boolean Implements ISalesOrderDetail.VariableWeight
       Get
-        Return jb.VariableWeight
+        Return m_Row.VariableWeight
       End Get
       Set(ByVal Value As Boolean)
-        jb.VariableWeight = Value
+        m_Row.VariableWeight = Value
         RaiseEvent Changed(Me) ' in case the SO item grid needs to be refreshed
       End Set
     End Property
 
     Public Property Weight() As Decimal?
       Get
-        Return jb.Weight
+        Return m_Row.Weight
       End Get
       Set(ByVal Value As Decimal?)
-        jb.Weight = Value
+        m_Row.Weight = Value
         SalesOrder.OrderedAmountsInvalidated = True
         RaiseEvent Changed(Me) ' in case the SO item grid needs to be refreshed
       End Set
@@ -1438,20 +1438,20 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
     Public Property VariableLength() As Boolean Implements ISalesOrderDetail.VariableLength
       Get
-        Return jb.VariableLength
+        Return m_Row.VariableLength
       End Get
       Set(ByVal Value As Boolean)
-        jb.VariableLength = Value
+        m_Row.VariableLength = Value
         RaiseEvent Changed(Me)
       End Set
     End Property
 
     Public Property Length() As Decimal?
       Get
-        Return jb.Length
+        Return m_Row.Length
       End Get
       Set(ByVal Value As Decimal?)
-        jb.Length = Value
+        m_Row.Length = Value
         SalesOrder.OrderedAmountsInvalidated = True
         RaiseEvent Changed(Me) ' in case the SO item grid needs to be refreshed
       End Set
@@ -1469,10 +1469,10 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
     Public Property Amount() As Object
       Get
-        Return jb.Amount
+        Return m_Row.Amount
       End Get
       Set(ByVal Value As Object)
-        jb.Amount = Value
+        m_Row.Amount = Value
         RaiseEvent Changed(Me) ' in case the SO item grid needs to be refreshed
       End Set
     End Property
@@ -1489,40 +1489,40 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
     Public Property SpecialInstructions() As String Implements ISalesOrderDetail.SpecialInstructions
       Get
-        Return jb.SpecialInstructions
+        Return m_Row.SpecialInstructions
       End Get
       Set(ByVal Value As String)
-        jb.SpecialInstructions = Value
+        m_Row.SpecialInstructions = Value
         RaiseEvent Changed(Me)
       End Set
     End Property
 
     Public Property Discountable() As Boolean Implements ISalesOrderDetail.Discountable
       Get
-        Return jb.Discountable
+        Return m_Row.Discountable
       End Get
       Set(ByVal Value As Boolean)
-        jb.Discountable = Value
+        m_Row.Discountable = Value
         RaiseEvent Changed(Me)
       End Set
     End Property
 
     Public Property Note() As String Implements ISalesOrderDetail.Note
       Get
-        Return jb.Note
+        Return m_Row.Note
       End Get
       Set(ByVal Value As String)
-        jb.Note = Value
+        m_Row.Note = Value
         RaiseEvent Changed(Me)
       End Set
     End Property
 
     Public Property Freight() As Boolean Implements ISalesOrderDetail.Freight
       Get
-        Return jb.Freight
+        Return m_Row.Freight
       End Get
       Set(ByVal Value As Boolean)
-        jb.Freight = Value
+        m_Row.Freight = Value
         RaiseEvent Changed(Me)
       End Set
     End Property
@@ -1531,33 +1531,33 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
     Public Property InventoryControlType() As String Implements ISalesOrderDetail.InventoryControlType
       Get
-        Return jb.InventoryControlType
+        Return m_Row.InventoryControlType
       End Get
       Set(ByVal Value As String)
-        jb.InventoryControlType = Value
+        m_Row.InventoryControlType = Value
         RaiseEvent Changed(Me)
       End Set
     End Property
 
     Public Property ToBeBilled() As Boolean Implements ISalesOrderDetail.ToBeBilled
       Get
-        Return jb.ToBeBilled
+        Return m_Row.ToBeBilled
       End Get
       Set(ByVal Value As Boolean)
-        jb.ToBeBilled = Value
+        m_Row.ToBeBilled = Value
         RaiseEvent Changed(Me)
       End Set
     End Property
 
     Public Property LineNumber() As Object
       Get
-        Return jb.LineNumber
+        Return m_Row.LineNumber
       End Get
       Set(ByVal Value As Object)
         ' A null compares as -1, so null to null is not a change. Components always take this
         ' line's number.
-        If DefaultIfNull(Of Integer)(Value, -1) <> DefaultIfNull(Of Integer)(jb.LineNumber, -1) Then
-          jb.LineNumber = Value
+        If DefaultIfNull(Of Integer)(Value, -1) <> DefaultIfNull(Of Integer)(m_Row.LineNumber, -1) Then
+          m_Row.LineNumber = Value
           'Update all subcomponents
           For Each SubSalesOrderDetail In Subcomponents
             SubSalesOrderDetail.LineNumber = Value
@@ -1579,10 +1579,10 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
     Public Property SubLineNumber() As Object
       Get
-        Return jb.SubLineNumber
+        Return m_Row.SubLineNumber
       End Get
       Set(ByVal Value As Object)
-        jb.SubLineNumber = Value
+        m_Row.SubLineNumber = Value
         RaiseEvent Changed(Me)
       End Set
     End Property
@@ -1608,10 +1608,10 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
     Public Property LineTaxAmount() As Object
       Get
-        Return jb.LineTaxAmount
+        Return m_Row.LineTaxAmount
       End Get
       Set(ByVal Value As Object)
-        jb.LineTaxAmount = Value
+        m_Row.LineTaxAmount = Value
         RaiseEvent Changed(Me)
       End Set
     End Property
@@ -1628,24 +1628,24 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
     Public Property Completed() As Boolean Implements ISalesOrderDetail.Completed
       Get
-        Return jb.Completed
+        Return m_Row.Completed
       End Get
       Set(ByVal Value As Boolean)
-        jb.Completed = Value
+        m_Row.Completed = Value
         RaiseEvent Changed(Me)
       End Set
     End Property
 
     Public ReadOnly Property GUIDPODetail() As String Implements ISalesOrderDetail.GUIDPODetail
       Get
-        Return jb.GUIDPODetail
+        Return m_Row.GUIDPODetail
       End Get
     End Property
 
     Public ReadOnly Property GUIDPO() As String Implements ISalesOrderDetail.GUIDPO
       Get
-        If jb.DataRow.HasField("GUIDPO") Then
-          Return ToStringGuid(jb.DataRow.Value(Of Guid)("GUIDPO"))
+        If m_Row.DataRow.HasField("GUIDPO") Then
+          Return ToStringGuid(m_Row.DataRow.Value(Of Guid)("GUIDPO"))
         Else
           Return String.Empty
         End If
@@ -1684,7 +1684,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
       ' Completed lines schedule nothing. This check comes after the credit case, so lines on
       ' credit orders are scheduled even when completed.
-      If jb.Completed Then
+      If m_Row.Completed Then
         SetQtyScheduled(0)
         Exit Sub
       End If
@@ -1749,7 +1749,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
                 ' row must match this product and warehouse, be a P or S line, and sit on an order
                 ' of type S or O whose status is not C or X; a null type counts as O and a null
                 ' status as S.
-                If jb.InDatabase Then
+                If m_Row.InDatabase Then
                   SQL = "SELECT COALESCE(QtyScheduled,0)" + If(BackorderedReserve, " + COALESCE(QtyBackordered,0)", "") + " FROM tbOrderDetail AS od" _
                               & " LEFT JOIN tbOrders AS o ON o.GUIDOrder=od.GUIDOrder WHERE GUIDOrderDetail=" + DBQuote(GUIDOrderDetail) _
                               & " AND GUIDProduct=" + DBQuote(GUIDProduct) & " AND GUIDWarehouse = " & DBQuote(GUIDWarehouse) _
@@ -1781,7 +1781,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
             ' With a discrete display unit, top-level lines schedule only whole display units,
             ' truncating toward zero. Example: factor 12 and 30 scheduled gives 24.
-            If jb.ComponentLevel = 0 AndAlso IsDiscreteUnit Then SetQtyScheduled(DisplayUnitFactor * Fix(QtyScheduled / DisplayUnitFactor))
+            If m_Row.ComponentLevel = 0 AndAlso IsDiscreteUnit Then SetQtyScheduled(DisplayUnitFactor * Fix(QtyScheduled / DisplayUnitFactor))
           End If
         Case "N"
           'non-stock items, if you want to schedule them
@@ -1840,8 +1840,8 @@ Namespace ACCTivateApp.ACCTivate.Documents
       ' completes the line.
       If Me.SalesOrder.OrderStatus = "S" Then
         SetQtyBackordered()
-        If (jb.QtyOrdered > 0 And jb.QtyShipped >= jb.QtyOrdered) OrElse (jb.QtyOrdered < 0 And jb.QtyShipped <= jb.QtyOrdered) Then
-          jb.Completed = True
+        If (m_Row.QtyOrdered > 0 And m_Row.QtyShipped >= m_Row.QtyOrdered) OrElse (m_Row.QtyOrdered < 0 And m_Row.QtyShipped <= m_Row.QtyOrdered) Then
+          m_Row.Completed = True
         End If
       End If
       RaiseEvent Changed(Me)
@@ -1855,7 +1855,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
       Dim HasInvoices = SalesOrder.HasInvoices
 
       SalesOrder.ScheduledAmountsInvalidated = True
-      If jb.GUIDIssue.IsEmpty OrElse HasInvoices.IsFalse Then
+      If m_Row.GUIDIssue.IsEmpty OrElse HasInvoices.IsFalse Then
         If AssemblyType.IsEqual("S") Then
           For Each Subdetail In Subcomponents
             Subdetail.SetQtyScheduled(0)
@@ -1863,7 +1863,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
           ' The assortment line is written directly because its QtyScheduled setter refuses
           ' changes. The component calls above have already pushed their differences up, and this
           ' line then ends at 0.
-          jb.QtyScheduled = 0D
+          m_Row.QtyScheduled = 0D
           NotifyPropertyChanged("QtyScheduled")
         Else
           SetQtyScheduled(0)
@@ -1876,7 +1876,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
       End If
       Select Case SalesOrder.OrderStatus
         Case "B"
-          jb.QtyBackordered = 0
+          m_Row.QtyBackordered = 0
           NotifyPropertyChanged("QtyBackordered")
         Case "K"
           SetQtyBackordered()
@@ -1884,18 +1884,18 @@ Namespace ACCTivateApp.ACCTivate.Documents
           ' Runs for statuses X and R, and for C unless this line is already completed. An issue
           ' line on an order with invoices is detached from the order and left open; any other
           ' line is marked cancelled. Uninvoiced lots are removed in both cases.
-          If jb.Completed.IsFalse OrElse SalesOrder.OrderStatus.IsEqual("C").IsFalse Then
-            jb.QtyBackordered = 0
-            jb.Completed = True
-            If jb.GUIDIssue.IsNotEmpty Then
+          If m_Row.Completed.IsFalse OrElse SalesOrder.OrderStatus.IsEqual("C").IsFalse Then
+            m_Row.QtyBackordered = 0
+            m_Row.Completed = True
+            If m_Row.GUIDIssue.IsNotEmpty Then
               If HasInvoices Then
-                jb.GUIDOrder = ""
-                jb.Completed = False
+                m_Row.GUIDOrder = ""
+                m_Row.Completed = False
               Else
-                jb.LineCancelled = True
+                m_Row.LineCancelled = True
               End If
             Else
-              jb.LineCancelled = True
+              m_Row.LineCancelled = True
             End If
             ClearLots()
           End If
@@ -1908,7 +1908,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
     Public Property DisplayUnit() As String Implements ISalesOrderDetail.DisplayUnit
       Get
-        Return jb.DisplayUnit
+        Return m_Row.DisplayUnit
       End Get
       Set(ByVal Value As String)
         Dim Factor As Decimal
@@ -1916,14 +1916,14 @@ Namespace ACCTivateApp.ACCTivate.Documents
         Dim IsDiscreteUnit As Boolean
         ' A line with no stocking unit takes the given unit as both its stocking and display unit,
         ' with factor 1.
-        If jb.Unit = "" Then
-          jb.Unit = Value
-          jb.DisplayUnit = Value
-          jb.DisplayUnitFactor = 1D
+        If m_Row.Unit = "" Then
+          m_Row.Unit = Value
+          m_Row.DisplayUnit = Value
+          m_Row.DisplayUnitFactor = 1D
           m_IsDiscreteUnit = False
           SalesOrder.OrderedAmountsInvalidated = True
         Else
-          If Product.GetUnitFactor(SalesOrder.Session, jb.GUIDProduct, jb.Unit, Value, Factor, FactorType, IsDiscreteUnit, True) Then
+          If Product.GetUnitFactor(SalesOrder.Session, m_Row.GUIDProduct, m_Row.Unit, Value, Factor, FactorType, IsDiscreteUnit, True) Then
 
             ' The display quantities are read under the old factor and written back under the new
             ' one. The numbers shown stay the same and the stocking quantities change. Example: 36
@@ -1934,14 +1934,14 @@ Namespace ACCTivateApp.ACCTivate.Documents
             Dim bqp As Object = DisplayQtyPicked
             Dim bqs As Object = DisplayQtyScheduled
 
-            jb.DisplayUnit = Value
-            jb.DisplayUnitFactor = Factor
+            m_Row.DisplayUnit = Value
+            m_Row.DisplayUnitFactor = Factor
             m_IsDiscreteUnit = IsDiscreteUnit
 
-            jb.QtyBackordered = bbo * jb.DisplayUnitFactor
-            jb.QtyOrdered = bqo * jb.DisplayUnitFactor
-            jb.QtyPicked = bqp * jb.DisplayUnitFactor
-            jb.QtyScheduled = bqs * jb.DisplayUnitFactor
+            m_Row.QtyBackordered = bbo * m_Row.DisplayUnitFactor
+            m_Row.QtyOrdered = bqo * m_Row.DisplayUnitFactor
+            m_Row.QtyPicked = bqp * m_Row.DisplayUnitFactor
+            m_Row.QtyScheduled = bqs * m_Row.DisplayUnitFactor
 
             SalesOrder.OrderedAmountsInvalidated = True
             If SalesOrder.OrderStatus = "S" Then
@@ -1950,8 +1950,8 @@ Namespace ACCTivateApp.ACCTivate.Documents
               UnscheduleLine()
             End If
           Else
-            Throw New ACCTivateWarningException("On Order " + SalesOrder.OrderNumber + ", line " + CStr(jb.LineNumber) _
-            + ", an invalid display unit " + QuotedText(Value) + " was found for stocking unit " + QuotedText(Unit) + " for product " + jb.ProductID + ".")
+            Throw New ACCTivateWarningException("On Order " + SalesOrder.OrderNumber + ", line " + CStr(m_Row.LineNumber) _
+            + ", an invalid display unit " + QuotedText(Value) + " was found for stocking unit " + QuotedText(Unit) + " for product " + m_Row.ProductID + ".")
           End If
           RaiseEvent Changed(Me)
         End If
@@ -1961,7 +1961,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
     Public ReadOnly Property DisplayUnitFactor() As Decimal
       Get
-        Return IfNullOr(Of Decimal)(jb.DisplayUnitFactor, 0D, 1D)
+        Return IfNullOr(Of Decimal)(m_Row.DisplayUnitFactor, 0D, 1D)
       End Get
     End Property
 
@@ -2047,12 +2047,12 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
     Public Property QtyOrdered() As Decimal?
       Get
-        Return jb.QtyOrdered
+        Return m_Row.QtyOrdered
       End Get
       Set(ByVal Value As Decimal?)
         ' Unchanged values are skipped, so setting the same quantity does not reprice or
         ' reschedule.
-        If Not SalesOrder.SqlEquals(jb.QtyOrdered, Value) Then
+        If Not SalesOrder.SqlEquals(m_Row.QtyOrdered, Value) Then
           SetQtyOrdered(Value)
         End If
       End Set
@@ -2064,7 +2064,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
     ''' </summary>
     Private Sub SetQtyOrdered(Value As Object)
       SalesOrder.OrderedAmountsInvalidated = True
-      jb.QtyOrdered = Value
+      m_Row.QtyOrdered = Value
       Reprice()
       SetComponentQuantities(Me)
       If SalesOrder.OrderStatus = "S" Then
@@ -2087,10 +2087,10 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
     Public Property QtyScheduled() As Decimal?
       Get
-        Return jb.QtyScheduled
+        Return m_Row.QtyScheduled
       End Get
       Set(ByVal Value As Decimal?)
-        If Not SalesOrder.SqlEquals(jb.QtyScheduled, Value) Then
+        If Not SalesOrder.SqlEquals(m_Row.QtyScheduled, Value) Then
           ' An assortment's top line takes its scheduled quantity only from its components,
           ' through SetQtyScheduled, so a direct change is refused. A value equal to the current
           ' one passes silently.
@@ -2120,9 +2120,9 @@ Namespace ACCTivateApp.ACCTivate.Documents
       End If
       ' Scheduling something on a line that had nothing scheduled clears the order's printed
       ' pick-ticket flag.
-      If Value <> 0 AndAlso jb.QtyScheduled = 0 AndAlso SalesOrder.PickTicketPrinted Then SalesOrder.PickTicketPrinted = False
-      Dim PreviousQtyScheduled = ToNullableDec(jb.QtyScheduled)
-      jb.QtyScheduled = Value
+      If Value <> 0 AndAlso m_Row.QtyScheduled = 0 AndAlso SalesOrder.PickTicketPrinted Then SalesOrder.PickTicketPrinted = False
+      Dim PreviousQtyScheduled = ToNullableDec(m_Row.QtyScheduled)
+      m_Row.QtyScheduled = Value
       ' An assortment parent holds the sum of its components' scheduled quantities, so each change
       ' is passed up as a difference. Example: the parent has 7 and this component goes from 2 to
       ' 5, so the parent becomes 10. The parent's own call clamps the total and passes its
@@ -2173,14 +2173,14 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
     Public Property QtyInvoiced() As Decimal?
       Get
-        Return jb.QtyInvoiced
+        Return m_Row.QtyInvoiced
       End Get
       Set(ByVal Value As Decimal?)
         ' QtyInvoiced is not stored here; a total invoiced weight or length is spread back into
         ' the per-unit Weight or Length. Example: 50 invoiced over 4 scheduled gives a weight of
         ' 12.5; with nothing scheduled the result is 0. Weight follows any variable-weight or N
         ' line, while length also needs InventoryControlType S.
-        If IsSame(jb.QtyInvoiced, Value) = False Then
+        If IsSame(m_Row.QtyInvoiced, Value) = False Then
           Dim IsVariableLength As Boolean = VariableLength OrElse LineType = "N"
           Dim UpdateVariableLength As Boolean = IsVariableLength AndAlso InventoryControlType = "S"
           Dim IsVariableWeight As Boolean = VariableWeight OrElse LineType = "N"
@@ -2215,11 +2215,11 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
     Public Property QtyShipped() As Object
       Get
-        Return jb.QtyShipped
+        Return m_Row.QtyShipped
       End Get
       Set(ByVal Value As Object)
-        If jb.QtyShipped <> Value Then
-          jb.QtyShipped = Value
+        If m_Row.QtyShipped <> Value Then
+          m_Row.QtyShipped = Value
           If SalesOrder.OrderStatus = "S" Then
             ScheduleLine()
           Else
@@ -2242,10 +2242,10 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
     Public Property QtyPicked() As [Object]
       Get
-        Return jb.QtyPicked
+        Return m_Row.QtyPicked
       End Get
       Set(ByVal Value As [Object])
-        jb.QtyPicked = Value
+        m_Row.QtyPicked = Value
         RaiseEvent Changed(Me)
       End Set
     End Property
@@ -2262,7 +2262,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
     Public ReadOnly Property QtyBackordered() As [Object]
       Get
-        Return jb.QtyBackordered
+        Return m_Row.QtyBackordered
       End Get
     End Property
 
@@ -2285,12 +2285,12 @@ Namespace ACCTivateApp.ACCTivate.Documents
       (QtyOrdered < 0 And QtyBackordered > 0) Then
         QtyBackordered = 0
       End If
-      jb.QtyBackordered = QtyBackordered
+      m_Row.QtyBackordered = QtyBackordered
     End Sub
 
     Public ReadOnly Property ComponentQuantity() As Object
       Get
-        Return jb.ComponentQuantity
+        Return m_Row.ComponentQuantity
       End Get
     End Property
 
@@ -2306,11 +2306,11 @@ Namespace ACCTivateApp.ACCTivate.Documents
     ''' </summary>
     Private Sub SetComponentQuantity(ByVal OnThis As SalesOrderDetail, ByVal Quantity As Object)
       Dim QuantityDec = CDec2(Quantity)
-      OnThis.jb.ComponentQuantity = QuantityDec
+      OnThis.m_Row.ComponentQuantity = QuantityDec
 
       Dim Parent As SalesOrderDetail = OnThis.Parent
       If Parent IsNot Nothing AndAlso Parent.AssemblyType.IsIn("K", "B") Then
-        With OnThis.jb
+        With OnThis.m_Row
           .QtyOrdered = QuantityDec * ZeroIfNull(Parent.QtyOrdered)
           .QtyScheduled = QuantityDec * ZeroIfNull(Parent.QtyScheduled)
           .QtyShipped = QuantityDec * ZeroIfNull(Parent.QtyShipped)
@@ -2325,23 +2325,23 @@ Namespace ACCTivateApp.ACCTivate.Documents
     Private Sub SetComponentQuantities(ByVal Parent As SalesOrderDetail)
       If Not Parent.Subcomponents Is Nothing Then
         For Each Component As SalesOrderDetail In Parent.Subcomponents
-          SetComponentQuantity(Component, Component.jb.ComponentQuantity)
+          SetComponentQuantity(Component, Component.m_Row.ComponentQuantity)
         Next
       End If
     End Sub
 
     Private Sub SetComponentLevel(ByVal Level As Integer)
-      jb.ComponentLevel = Level
+      m_Row.ComponentLevel = Level
     End Sub
 
 #End Region
 
     Public Property SchedAmount() As Object
       Get
-        Return jb.SchedAmount
+        Return m_Row.SchedAmount
       End Get
       Set(ByVal Value As Object)
-        jb.SchedAmount = Value
+        m_Row.SchedAmount = Value
         RaiseEvent Changed(Me) ' in case the SO item grid needs to be refreshed
       End Set
     End Property
@@ -2358,10 +2358,10 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
     Public Property SchedInvoiceDiscountAmount() As Object
       Get
-        Return jb.SchedInvoiceDiscountAmount
+        Return m_Row.SchedInvoiceDiscountAmount
       End Get
       Set(ByVal Value As Object)
-        jb.SchedInvoiceDiscountAmount = Value
+        m_Row.SchedInvoiceDiscountAmount = Value
         RaiseEvent Changed(Me) ' in case the SO item grid needs to be refreshed
       End Set
     End Property
@@ -2378,11 +2378,11 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
     Public Property InvoiceDiscountAmount() As Object
       Get
-        Return jb.InvoiceDiscountAmount
+        Return m_Row.InvoiceDiscountAmount
       End Get
       Set(ByVal Value As Object)
         SalesOrder.OrderedAmountsInvalidated = True
-        jb.InvoiceDiscountAmount = Value
+        m_Row.InvoiceDiscountAmount = Value
         RaiseEvent Changed(Me) ' in case the SO item grid needs to be refreshed
       End Set
     End Property
@@ -2421,11 +2421,11 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
     Public Property GUIDProductClass() As String Implements ISalesOrderDetail.GUIDProductClass
       Get
-        Return jb.GUIDProductClass
+        Return m_Row.GUIDProductClass
       End Get
       Set(ByVal Value As String)
         SalesOrder.OrderedAmountsInvalidated = True
-        jb.GUIDProductClass = Value
+        m_Row.GUIDProductClass = Value
         RaiseEvent Changed(Me)
       End Set
     End Property
@@ -2441,8 +2441,8 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
     Public Property ProductClassID() As String Implements ISalesOrderDetail.ProductClassID
       Get
-        If jb.GUIDProductClass = "" Then Return ""
-        Return Product.GetProductClassIDFromGUIDProductClass(SalesOrder.Session, CType(Common.StringToDBGUID(jb.GUIDProductClass), Guid))
+        If m_Row.GUIDProductClass = "" Then Return ""
+        Return Product.GetProductClassIDFromGUIDProductClass(SalesOrder.Session, CType(Common.StringToDBGUID(m_Row.GUIDProductClass), Guid))
       End Get
       Set(ByVal Value As String)
         GUIDProductClass = "" & DBGUIDToString(Product.GetGUIDProductClassFromProductClassID(SalesOrder.Session, Value))
@@ -2451,30 +2451,30 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
     Public Property ProductTaxID() As String Implements ISalesOrderDetail.ProductTaxID
       Get
-        Return jb.ProductTaxID
+        Return m_Row.ProductTaxID
       End Get
       Set(ByVal Value As String)
-        jb.ProductTaxID = Value
+        m_Row.ProductTaxID = Value
         RaiseEvent Changed(Me)
       End Set
     End Property
 
     Public Property Exported940 As Boolean Implements ISalesOrderDetail.Exported940
       Get
-        Return jb.Exported940
+        Return m_Row.Exported940
       End Get
       Set(ByVal value As Boolean)
-        jb.Exported940 = value
+        m_Row.Exported940 = value
         RaiseEvent Changed(Me)
       End Set
     End Property
 
     Public Property Exported940Date As Object Implements ISalesOrderDetail.Exported940Date
       Get
-        Return jb.Exported940Date
+        Return m_Row.Exported940Date
       End Get
       Set(ByVal value As Object)
-        jb.Exported940Date = value
+        m_Row.Exported940Date = value
       End Set
     End Property
 
@@ -2486,9 +2486,9 @@ Namespace ACCTivateApp.ACCTivate.Documents
     ''' </summary>
     Public Sub ResetPrice() Implements ISalesOrderDetail.ResetPrice
       If LineType.IsIn("P", "N", "D", "S", "C") AndAlso GUIDProduct <> "" Then
-        jb.PriceCode = ""
-        jb.PriceUnit = jb.DisplayUnit
-        If jb.PriceUnit = "" Then jb.PriceUnit = jb.Unit
+        m_Row.PriceCode = ""
+        m_Row.PriceUnit = m_Row.DisplayUnit
+        If m_Row.PriceUnit = "" Then m_Row.PriceUnit = m_Row.Unit
         Reprice()
       End If
     End Sub
@@ -2504,15 +2504,15 @@ Namespace ACCTivateApp.ACCTivate.Documents
         Dim CurrencyRate As Decimal? = Nothing
         If SalesOrder.Session.Company.IsMulticurrencyEnabled Then CurrencyRate = SalesOrder.ExchangeRate
 
-        Dim Result = Product.LookupPrice(pSalesOrder.Session, Common.ToAdoDotNetGuid(jb.GUIDProduct), Common.ToAdoDotNetGuid(GUIDWarehouse), pSalesOrder.CustomerPK, pSalesOrder.ContractID, pSalesOrder.OrderDate, PriceCode, PriceUnit, ProductPriceCategory, QtyOrdered, Weight, Length, False, CurrencyRate)
+        Dim Result = Product.LookupPrice(pSalesOrder.Session, Common.ToAdoDotNetGuid(m_Row.GUIDProduct), Common.ToAdoDotNetGuid(GUIDWarehouse), pSalesOrder.CustomerPK, pSalesOrder.ContractID, pSalesOrder.OrderDate, PriceCode, PriceUnit, ProductPriceCategory, QtyOrdered, Weight, Length, False, CurrencyRate)
         ' A lookup with no result keeps the current price, code and unit.
         If Result IsNot Nothing Then
-          jb.Price = Result.Price
+          m_Row.Price = Result.Price
           If SalesOrder.TaxIncluded Then
-            jb.LineTaxPrice = AddTaxToAmount(Session, Result.Price, GUIDTaxCode, True) - Result.Price
+            m_Row.LineTaxPrice = AddTaxToAmount(Session, Result.Price, GUIDTaxCode, True) - Result.Price
           End If
-          jb.PriceCode = Result.PriceCode
-          jb.PriceUnit = Result.PriceUnit
+          m_Row.PriceCode = Result.PriceCode
+          m_Row.PriceUnit = Result.PriceUnit
         End If
         SetPriceUnitFactor()
       End If
@@ -2533,16 +2533,16 @@ Namespace ACCTivateApp.ACCTivate.Documents
           _PriceUnit = Unit
           IsDiscreteUnit = False
           If Not Product.GetUnitFactor(SalesOrder.Session, GUIDProduct, Unit, _PriceUnit, PriceUnitFactor, PriceUnitFactorType, IsDiscreteUnit, False) Then
-            jb.PriceUnit = SalesOrder.Session.Company.GetDefaultStockingUnit
-            jb.PriceUnitFactor = 1D
-            jb.PriceUnitFactorType = "S"
+            m_Row.PriceUnit = SalesOrder.Session.Company.GetDefaultStockingUnit
+            m_Row.PriceUnitFactor = 1D
+            m_Row.PriceUnitFactorType = "S"
             RaiseEvent Changed(Me)
             Exit Sub
           End If
         End If
-        jb.PriceUnit = _PriceUnit
-        jb.PriceUnitFactor = PriceUnitFactor
-        jb.PriceUnitFactorType = PriceUnitFactorType
+        m_Row.PriceUnit = _PriceUnit
+        m_Row.PriceUnitFactor = PriceUnitFactor
+        m_Row.PriceUnitFactorType = PriceUnitFactorType
         RaiseEvent Changed(Me)
 
       End If
@@ -2589,13 +2589,13 @@ Namespace ACCTivateApp.ACCTivate.Documents
       If KeepExistingQtyOrdered AndAlso ProductID <> "" AndAlso DisplayQtyOrdered.HasValue Then _QtyOrdered = DisplayQtyOrdered.Value
 
       ' All row changes sit inside one edit, which is closed even when a check below throws.
-      jb.DataRow.BeginEdit()
+      m_Row.DataRow.BeginEdit()
       Try
         ' With no type given, the type follows the product's inventory type. An unknown ID becomes
         ' a note line unless the order rejects invalid IDs.
         If _NewLineType = "" Then
-          jb.GUIDWarehouse = ""
-          jb.GUIDWHLocation = ""
+          m_Row.GUIDWarehouse = ""
+          m_Row.GUIDWHLocation = ""
 
           ProductDataSet = ProductWarehouseDS(ProductPK, ProductPKIsGUID)
 
@@ -2687,28 +2687,28 @@ Namespace ACCTivateApp.ACCTivate.Documents
               Case ""
                 m_IsDiscreteUnit = False
                 m_ProductValues = Nothing
-                jb.LineType = _NewLineType
-                jb.GUIDProduct = ""
-                jb.GUIDWarehouse = ""
-                jb.GUIDWHLocation = ""
-                jb.ProductID = ""
-                jb.Description = ""
-                jb.Unit = SalesOrder.Session.Company.GetDefaultStockingUnit
-                jb.PriceCode = "-"
+                m_Row.LineType = _NewLineType
+                m_Row.GUIDProduct = ""
+                m_Row.GUIDWarehouse = ""
+                m_Row.GUIDWHLocation = ""
+                m_Row.ProductID = ""
+                m_Row.Description = ""
+                m_Row.Unit = SalesOrder.Session.Company.GetDefaultStockingUnit
+                m_Row.PriceCode = "-"
                 If Not KeepExistingPrice Then
-                  jb.Price = 0D
-                  jb.DisplayUnit = SalesOrder.Session.Company.GetDefaultStockingUnit
-                  jb.DisplayUnitFactor = 1
+                  m_Row.Price = 0D
+                  m_Row.DisplayUnit = SalesOrder.Session.Company.GetDefaultStockingUnit
+                  m_Row.DisplayUnitFactor = 1
                 End If
-                jb.GUIDProductClass = ""
-                jb.InventoryControlType = ""
-                jb.SalesCategory = ""
-                jb.Length = Nothing
-                jb.Weight = Nothing
-                jb.VariableLength = False
-                jb.VariableWeight = False
-                jb.Note = ""
-                jb.Freight = False
+                m_Row.GUIDProductClass = ""
+                m_Row.InventoryControlType = ""
+                m_Row.SalesCategory = ""
+                m_Row.Length = Nothing
+                m_Row.Weight = Nothing
+                m_Row.VariableLength = False
+                m_Row.VariableWeight = False
+                m_Row.Note = ""
+                m_Row.Freight = False
               Case Else
                 If ProductRow Is Nothing Then
                   ' An unknown ID on a D or N line is kept as free text. It gets the default unit
@@ -2717,33 +2717,33 @@ Namespace ACCTivateApp.ACCTivate.Documents
                   If _NewLineType.IsIn("D", "N") Then 'Note line or drop ship
                     m_IsDiscreteUnit = False
                     m_ProductValues = Nothing
-                    jb.LineType = _NewLineType
-                    jb.GUIDProduct = ""
+                    m_Row.LineType = _NewLineType
+                    m_Row.GUIDProduct = ""
                     GUIDWarehouse = ""
-                    jb.ProductID = ProductPK
-                    jb.Description = ""
-                    jb.Unit = SalesOrder.Session.Company.GetDefaultStockingUnit
-                    jb.PriceCode = "-"
-                    jb.PriceUnit = jb.Unit
-                    jb.PriceUnitFactor = 1
+                    m_Row.ProductID = ProductPK
+                    m_Row.Description = ""
+                    m_Row.Unit = SalesOrder.Session.Company.GetDefaultStockingUnit
+                    m_Row.PriceCode = "-"
+                    m_Row.PriceUnit = m_Row.Unit
+                    m_Row.PriceUnitFactor = 1
                     If Not KeepExistingPrice Then
-                      jb.Price = 0D
-                      jb.DisplayUnit = jb.Unit
-                      jb.DisplayUnitFactor = 1 'Set to one because the DisplayUnit = StockingUnit
+                      m_Row.Price = 0D
+                      m_Row.DisplayUnit = m_Row.Unit
+                      m_Row.DisplayUnitFactor = 1 'Set to one because the DisplayUnit = StockingUnit
                     End If
-                    jb.InventoryControlType = ""
-                    jb.Length = Nothing
-                    jb.Weight = Nothing
-                    jb.VariableLength = False
-                    jb.VariableWeight = False
-                    jb.Note = ""
-                    jb.GUIDProductClass = pSalesOrder.Session.Company.GetOptionStr("Inventory", "DefaultNonStockedProductClass")
+                    m_Row.InventoryControlType = ""
+                    m_Row.Length = Nothing
+                    m_Row.Weight = Nothing
+                    m_Row.VariableLength = False
+                    m_Row.VariableWeight = False
+                    m_Row.Note = ""
+                    m_Row.GUIDProductClass = pSalesOrder.Session.Company.GetOptionStr("Inventory", "DefaultNonStockedProductClass")
                     If SalesOrder.GUIDTaxCode <> "" Then
                       GUIDTaxCode = SalesOrder.GUIDTaxCode
                     Else
                       GUIDTaxCode = SalesOrder.DefaultTaxableTaxCode
                     End If
-                    jb.Freight = False
+                    m_Row.Freight = False
                   Else
                     If ProductPKIsGUID Then
                       Throw New ACCTivateException("Invalid product")
@@ -2786,14 +2786,14 @@ Namespace ACCTivateApp.ACCTivate.Documents
                     Throw New ACCTivateException("Not licensed for special orders.")
                   End If
                   m_ProductValues = Nothing
-                  jb.LineType = _NewLineType
-                  jb.GUIDProduct = ResultGUIDProduct
+                  m_Row.LineType = _NewLineType
+                  m_Row.GUIDProduct = ResultGUIDProduct
                   ' Set through the property so the warehouse is validated, the bin is chosen and
                   ' scheduling is refreshed; an error message becomes a thrown warning.
                   GUIDWarehouse = ToStringGuid(_NewGUIDWarehouse)
-                  jb.ProductID = ResultProductID
-                  jb.Description = "" & ProductRow("Description")
-                  jb.Unit = "" & ProductRow("Unit")
+                  m_Row.ProductID = ResultProductID
+                  m_Row.Description = "" & ProductRow("Description")
+                  m_Row.Unit = "" & ProductRow("Unit")
                   If Not KeepExistingPrice Then
                     ' The display unit goes through the property after Unit is set, so quantities
                     ' convert against the new stocking unit. The sales unit is used when present,
@@ -2801,20 +2801,20 @@ Namespace ACCTivateApp.ACCTivate.Documents
                     DisplayUnit = IfNullOr(Of String)(ProductRow("SalesUnit"), "", DefaultIfNull(ProductRow("Unit"), ""))
                   End If
 
-                  jb.GUIDProductClass = ToStringGuid(ProductRow("GUIDProductClass"))
+                  m_Row.GUIDProductClass = ToStringGuid(ProductRow("GUIDProductClass"))
 
                   ' Built from the row already read, avoiding a second lookup.
                   m_ProductValues = New ProductValuesObject(Me, ProductRow)
-                  jb.InventoryControlType = If(IsNoteLine(), "", "" & ProductRow("InventoryControlType"))
-                  jb.SalesCategory = "" & ProductRow("SalesCategory")
-                  jb.Length = NothingIfNull(ProductRow("Length"))
-                  jb.Weight = NothingIfNull(ProductRow("Weight"))
-                  jb.VariableLength = FalseIfNull(ProductRow("VariableLength"))
-                  jb.VariableWeight = FalseIfNull(ProductRow("VariableWeight"))
-                  jb.Note = Common.DefaultIfNull(ProductRow("Note"), "")
-                  jb.Freight = Not IsNoteLine() AndAlso ProductMaintainInventoryType = Inventory.ItemType.itShipping
+                  m_Row.InventoryControlType = If(IsNoteLine(), "", "" & ProductRow("InventoryControlType"))
+                  m_Row.SalesCategory = "" & ProductRow("SalesCategory")
+                  m_Row.Length = NothingIfNull(ProductRow("Length"))
+                  m_Row.Weight = NothingIfNull(ProductRow("Weight"))
+                  m_Row.VariableLength = FalseIfNull(ProductRow("VariableLength"))
+                  m_Row.VariableWeight = FalseIfNull(ProductRow("VariableWeight"))
+                  m_Row.Note = Common.DefaultIfNull(ProductRow("Note"), "")
+                  m_Row.Freight = Not IsNoteLine() AndAlso ProductMaintainInventoryType = Inventory.ItemType.itShipping
 
-                  jb.GUIDSubstituteForProduct = ""
+                  m_Row.GUIDSubstituteForProduct = ""
                 End If
             End Select
             ' The tax code is recomputed on every product change, including clears.
@@ -2828,10 +2828,10 @@ Namespace ACCTivateApp.ACCTivate.Documents
                 Throw New ACCTivateException("Line type must be P, N, S, D, or C to set GUIDProduct")
               End If
             End If
-            jb.LineType = _NewLineType
-            jb.GUIDProduct = ""
+            m_Row.LineType = _NewLineType
+            m_Row.GUIDProduct = ""
             GUIDWarehouse = ""
-            jb.ProductID = ProductPK
+            m_Row.ProductID = ProductPK
         End Select
 
         SalesOrder.OrderedAmountsInvalidated = True
@@ -2842,7 +2842,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
         RefreshComponents(RefreshAction.RevertComponents, RenumberSubLineNumbers)
         ' With KeepExistingPrice, the quantity and price are left as they were.
         If Not KeepExistingPrice Then
-          If jb.LineType.IsIn("P", "S", "C", "D", "N") Then
+          If m_Row.LineType.IsIn("P", "S", "C", "D", "N") Then
             DisplayQtyOrdered = _QtyOrdered
             ResetPrice()
           End If
@@ -2850,7 +2850,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
         ' The bin is chosen last, once the product and warehouse are final.
         UsePrimaryWarehouseLocation()
       Finally
-        jb.DataRow.EndEdit()
+        m_Row.DataRow.EndEdit()
       End Try
 
       RaiseEvent Changed(Me)
@@ -2905,10 +2905,10 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
     Public Property WebOrderLineID As String
       Get
-        Return jb.WebOrderLineID
+        Return m_Row.WebOrderLineID
       End Get
       Set(ByVal value As String)
-        jb.WebOrderLineID = value
+        m_Row.WebOrderLineID = value
       End Set
     End Property
 
@@ -3009,7 +3009,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
               ' loop below does not recurse into them.
               If DoneDict.ContainsKey(Component) = False Then DoneDict.Add(Component, True)
 
-              Component.jb.ProductID = SubcomponentDR("ResultProductID") & ""
+              Component.m_Row.ProductID = SubcomponentDR("ResultProductID") & ""
               Component.SalesCategory = SubcomponentDR("SalesCategory") & ""
 
               ' Special-order-only components switch to line type S.
@@ -3054,7 +3054,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
     Public ReadOnly Property MarkedAsDeleted As Boolean Implements ISalesOrderDetail.MarkedAsDeleted, IBusinessLogicObject.MarkedAsDeleted
       Get
-        Return jb.MarkedAsDeleted
+        Return m_Row.MarkedAsDeleted
       End Get
     End Property
 
@@ -3099,10 +3099,10 @@ Namespace ACCTivateApp.ACCTivate.Documents
           ' units, rounded to 5 places. Example: 24 scheduled at a price-unit factor of 12 gives
           ' 2. A zero factor leaves QtyInvoiced empty and the ordered factor 0.
           If PriceUnitFactor <> 0 Then
-            jb.QtyInvoiced = SymArithRound(QtyScheduledAdjusted / PriceUnitFactor, 5)
+            m_Row.QtyInvoiced = SymArithRound(QtyScheduledAdjusted / PriceUnitFactor, 5)
             m_QtyOrderedFactor = QtyOrdered / PriceUnitFactor
           Else
-            jb.QtyInvoiced = Nothing
+            m_Row.QtyInvoiced = Nothing
             m_QtyOrderedFactor = 0
           End If
         Case "W"
@@ -3125,7 +3125,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
           Else
             WeightResult = QtyScheduledAdjusted * CDec2(Weight)
           End If
-          jb.QtyInvoiced = SymArithRound(WeightResult, 5)
+          m_Row.QtyInvoiced = SymArithRound(WeightResult, 5)
           m_QtyOrderedFactor = QtyOrdered * CDec2(Weight, 0)
         Case "L"
           Dim LengthResult As Decimal
@@ -3143,7 +3143,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
           Else
             LengthResult = QtyScheduledAdjusted * CDec2(Length)
           End If
-          jb.QtyInvoiced = SymArithRound(LengthResult, 5)
+          m_Row.QtyInvoiced = SymArithRound(LengthResult, 5)
           m_QtyOrderedFactor = QtyOrdered * CDec2(Length, 0)
         Case "P"
           Dim SpecPriceUnit As String = PriceUnit
@@ -3155,7 +3155,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
           Product.GetUnitFactor(Session, GUIDProduct, Unit, SpecPriceUnit, SpecFactor, SpecFactorType, SpecIsDiscreteUnit, False)
           If SpecPriceUnit <> PriceUnit Then PriceUnit = SpecPriceUnit
           If SpecFactor <> CDec2(PriceUnitFactor) Then PriceUnitFactor = SpecFactor
-          jb.QtyInvoiced = SymArithRound(QtyScheduledAdjusted / PriceUnitFactor, 5)
+          m_Row.QtyInvoiced = SymArithRound(QtyScheduledAdjusted / PriceUnitFactor, 5)
           m_QtyOrderedFactor = QtyOrdered / PriceUnitFactor
         Case "V"
           ' A variable factor is derived from the ordered and invoiced quantities, to 7 places.
@@ -3189,13 +3189,13 @@ Namespace ACCTivateApp.ACCTivate.Documents
       If SalesOrder.TaxIncluded Then
         m_LineAmount = m_UnroundedAmount
         m_LineSchedAmount = m_UnroundedSchedAmount
-        jb.Amount = (m_QtyOrderedFactor * Price) * (1D - LineDiscountPct.GetValueOrDefault() / 100D)
-        jb.SchedAmount = (QtyInvoiced.GetValueOrDefault() * Price) * (1D - LineDiscountPct.GetValueOrDefault() / 100D)
+        m_Row.Amount = (m_QtyOrderedFactor * Price) * (1D - LineDiscountPct.GetValueOrDefault() / 100D)
+        m_Row.SchedAmount = (QtyInvoiced.GetValueOrDefault() * Price) * (1D - LineDiscountPct.GetValueOrDefault() / 100D)
       Else
         m_LineAmount = SymArithRound(m_UnroundedAmount, 2)
         m_LineSchedAmount = SymArithRound(m_UnroundedSchedAmount, 2)
-        jb.Amount = m_LineAmount
-        jb.SchedAmount = m_LineSchedAmount
+        m_Row.Amount = m_LineAmount
+        m_Row.SchedAmount = m_LineSchedAmount
       End If
 
       ' Freight lines drop out of the discountable amount only when the company option excludes
@@ -3246,8 +3246,8 @@ Namespace ACCTivateApp.ACCTivate.Documents
         m_UnroundedSchedInvoiceDiscountAmount = 0
       End If
 
-      jb.InvoiceDiscountAmount = SymArithRound(m_UnroundedInvoiceDiscountAmount, 2)
-      jb.SchedInvoiceDiscountAmount = SymArithRound(m_UnroundedSchedInvoiceDiscountAmount, 2)
+      m_Row.InvoiceDiscountAmount = SymArithRound(m_UnroundedInvoiceDiscountAmount, 2)
+      m_Row.SchedInvoiceDiscountAmount = SymArithRound(m_UnroundedSchedInvoiceDiscountAmount, 2)
 
 
       m_TaxBasis = ZeroIfNull(m_UnroundedAmount) - ZeroIfNull(m_UnroundedInvoiceDiscountAmount)
@@ -3275,8 +3275,8 @@ Namespace ACCTivateApp.ACCTivate.Documents
         UnitPrice = ZeroIfNull(Price)
         LineAmount = ZeroIfNull(Amount)
       End If
-      jb.DisplayPrice = If(Price Is Nothing AndAlso UnitPrice = 0, CType(Nothing, Decimal?), UnitPrice)
-      jb.DisplayAmount = If(jb.DisplayPrice Is Nothing AndAlso LineAmount = 0, CType(Nothing, Decimal?), LineAmount)
+      m_Row.DisplayPrice = If(Price Is Nothing AndAlso UnitPrice = 0, CType(Nothing, Decimal?), UnitPrice)
+      m_Row.DisplayAmount = If(m_Row.DisplayPrice Is Nothing AndAlso LineAmount = 0, CType(Nothing, Decimal?), LineAmount)
     End Sub
 
     Public Event PropertyChanged As System.ComponentModel.PropertyChangedEventHandler Implements System.ComponentModel.INotifyPropertyChanged.PropertyChanged

@@ -51,7 +51,7 @@ Partial Public Class SalesOrderDetailTaxDocument
                     ' old tax 0, new tax 7: Price becomes 100, and a recalculation on the same 107
                     ' gross leaves it at 100.
                     If m_Parent.TaxIncluded Then
-                        m_Detail.jb.Price -= value - m_Detail.LineTaxPrice
+                        m_Detail.m_Row.Price -= value - m_Detail.LineTaxPrice
                     End If
                     m_Detail.LineTaxPrice = CDec(value)
                     LineTaxPriceByTaxId = value
