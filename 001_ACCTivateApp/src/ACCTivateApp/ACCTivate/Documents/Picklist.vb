@@ -1600,7 +1600,7 @@ Public Class Picklist
         End Get
     End Property
 
-    Private ReadOnly Property Log1() As Log Implements IBusinessLogicObject.Log
+    Private ReadOnly Property IBusinessLogicObject_Log() As Log Implements IBusinessLogicObject.Log
         Get
             Return m_Log
         End Get
