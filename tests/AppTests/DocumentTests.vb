@@ -172,6 +172,19 @@ Public Class DocumentTests
         Assert.AreEqual("K" & ID, Customer.LoadByCustomerID(Session, ID).ReferredBy)
     End Sub
 
+    ' A customer given a currency code by the Currency property keeps that currency.
+    <Test>
+    Public Sub CustomerCurrencySetByCodeIsSaved()
+        Dim ID = "DC" & Guid.NewGuid().ToString("N").Substring(0, 8), Code = Guid.NewGuid().ToString("N").Substring(0, 3).ToUpper()
+        Exec(Session.Connections.ConnectionADODotNet, "INSERT INTO tbCurrency (GUIDCurrency, CurrencyCode, IsActive) VALUES (NEWID(), @p0, 0)", Code)
+        Session.Company.RefreshInPlace()
+        Dim Customer = CType(Interop.NewCustomer(Session), Customer)
+        Customer.CustId = ID
+        Customer.Currency = Code
+        Customer.Update()
+        Assert.AreEqual(Code, Customer.LoadByCustomerID(Session, ID).Currency)
+    End Sub
+
     ' A terms code of the user's with the columns given, as the company's list (Company.TermsCode) hands it to Terms.CalculateTerms.
     Private Function NewTerms(ByVal Columns As String, ByVal ParamArray Values() As Object) As DataRow
         Dim Code = "DT" & Guid.NewGuid().ToString("N").Substring(0, 8)

@@ -931,7 +931,11 @@ Public Class Customer
         End Get
         Set(ByVal value As String)
             If value <> "" Then
-                Dim currencyRow As DataRow = m_Session.Company.GetCurrencyFromGUIDCurrency(GUIDCurrency)
+                Dim currencyRow As DataRow
+                Using selectCommand As New SqlClient.SqlCommand("SELECT GUIDCurrency FROM tbCurrency WHERE CurrencyCode = @CurrencyCode")
+                    selectCommand.Parameters.Add("CurrencyCode", SqlDbType.VarChar).Value = value
+                    currencyRow = m_Session.Connections.ReturnDataRow(selectCommand, "tbCurrency")
+                End Using
                 If currencyRow Is Nothing Then Throw New ACCTivateWarningException("Unknown currency '" & value & "'")
                 GUIDCurrency = CStr(DefaultIfNull(DBGUIDToString(currencyRow("GUIDCurrency")), ""))
             Else
