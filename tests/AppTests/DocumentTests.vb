@@ -245,4 +245,21 @@ Public Class DocumentTests
         Assert.AreEqual(0, CInt(Scalar(Session.Connections.ConnectionADODotNet, "SELECT COUNT(*) FROM tbCustomerContact WHERE GUIDCustomer = @p0", Guid.Parse(Customer.GUIDCustomer))))
     End Sub
 
+    ' A row deleted in the source table is deleted in the copy too, beside a changed one.
+    <Test>
+    Public Sub CopyChangesDeletesTheRowDeletedInTheSource()
+        Dim FromTable As New DataTable, ToTable As New DataTable
+        For Each Table In {FromTable, ToTable}
+            Table.Columns.Add("ID", GetType(Integer))
+            Table.Columns.Add("Note", GetType(String))
+            Table.Rows.Add(1, "a")
+            Table.Rows.Add(2, "b")
+            Table.AcceptChanges()
+        Next
+        FromTable.Rows(0).Delete()
+        FromTable.Rows(1)("Note") = "c"
+        Common.CopyChanges(FromTable, ToTable, "ID")
+        Assert.AreEqual({"c"}, ToTable.Select().Select(Function(R) R("Note")).ToArray())
+    End Sub
+
 End Class

@@ -83,7 +83,8 @@ Namespace ACCTivateApp.ACCTivate
 
             For Each FromRowView As DataRowView In FromView
                 Dim FromRow As DataRow = FromRowView.Row
-                Dim ToRow As DataRow = ToView.FindRow(FromRow(PK))
+                ' A deleted row has no current value, so its key comes from the Original version.
+                Dim ToRow As DataRow = ToView.FindRow(FromRow(PK, If(FromRow.RowState = DataRowState.Deleted, DataRowVersion.Original, DataRowVersion.Current)))
                 Dim IsNew As Boolean = False
 
                 If FromRow.MarkedAsDeleted Then
