@@ -262,4 +262,14 @@ Public Class DocumentTests
         Assert.AreEqual({"c"}, ToTable.Select().Select(Function(R) R("Note")).ToArray())
     End Sub
 
+    <Test>
+    Public Sub OriginalValueOfADeletedRowIsRead()
+        Dim Table As New DataTable
+        Table.Columns.Add("Note", GetType(String))
+        Table.Rows.Add("a")
+        Table.AcceptChanges()
+        Table.Rows(0).Delete()
+        Assert.AreEqual("a", Interop.NewCommon().GetValue(Table.Rows(0), "Note", True))
+    End Sub
+
 End Class

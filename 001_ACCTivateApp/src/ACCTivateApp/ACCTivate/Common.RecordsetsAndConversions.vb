@@ -23,9 +23,10 @@ Namespace ACCTivateApp.ACCTivate
 
             Dim Value As Object
             Dim Row As System.Data.DataRow = CType(DataRow, System.Data.DataRow)
-            ' The Original version exists only for Modified rows. Added or unchanged rows always
-            ' return Current, even when OriginalValue is True.
-            Dim Version As DataRowVersion = If(OriginalValue AndAlso Row.RowState = DataRowState.Modified, DataRowVersion.Original, DataRowVersion.Current)
+            ' The Original version is read for Modified and Deleted rows (a deleted row has no
+            ' Current one). Added or unchanged rows always return Current, even when OriginalValue
+            ' is True.
+            Dim Version As DataRowVersion = If(OriginalValue AndAlso (Row.RowState = DataRowState.Modified OrElse Row.RowState = DataRowState.Deleted), DataRowVersion.Original, DataRowVersion.Current)
             If TypeOf ColumnIndex Is String Then
                 Value = Row(CStr(ColumnIndex), Version)
             Else
