@@ -272,4 +272,11 @@ Public Class DocumentTests
         Assert.AreEqual("a", Interop.NewCommon().GetValue(Table.Rows(0), "Note", True))
     End Sub
 
+    ' A number is read as an OLE Automation date, as a date held in a Double is.
+    <Test>
+    Public Sub NumberIsReadAsADate()
+        Assert.AreEqual(New Date(1900, 1, 1), Common.ToNullableDate(2))
+        Assert.AreEqual(New Date(1900, 1, 1, 12, 0, 0), Common.ToNullableDate(2.5D))
+    End Sub
+
 End Class

@@ -562,7 +562,8 @@ Namespace ACCTivateApp.ACCTivate
                 Return Nothing
             ElseIf TypeOf Value Is Date OrElse TypeOf Value Is Decimal OrElse TypeOf Value Is Integer OrElse TypeOf Value Is Short OrElse
                     TypeOf Value Is Int64 OrElse TypeOf Value Is Single OrElse TypeOf Value Is Double Then
-                Return CDate(Value)
+                ' CDate takes no number, so a number is read as an OLE Automation date.
+                Return If(TypeOf Value Is Date, CDate(Value), Date.FromOADate(CDbl(Value)))
             End If
         End Function
 
