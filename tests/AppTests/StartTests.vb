@@ -128,4 +128,15 @@ Public Class StartTests
         End Using
     End Sub
 
+    ' A transaction that cannot join the open ADODB connection is not left behind for the next
+    ' connection or command.
+    <Test>
+    Public Sub FailedBeginTransactionLeavesNoTransaction()
+        Using Conn = App.OpenCompanyConnectionInformation(CompanyID).OpenConnections()
+            Conn.ConnectionADODB.Close()
+            Assert.Catch(Sub() Conn.BeginTransaction())
+            Assert.IsNull(Conn.TransactionADODotNet)
+        End Using
+    End Sub
+
 End Class

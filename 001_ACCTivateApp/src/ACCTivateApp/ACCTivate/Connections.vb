@@ -166,9 +166,10 @@ Namespace ACCTivateApp.ACCTivate
             Common.CopyTransaction(ConnectionADODotNet, m_TransactionADODotNet, m_ConnectionADODBWithShape)
           End If
         Catch ex As Exception
-          ' If joining fails, the SqlTransaction is rolled back and the count is not raised. Trans
-          ' was never opened, so disposing it does nothing.
+          ' If joining fails, the SqlTransaction is rolled back and cleared, and the count is not
+          ' raised. Trans was never opened, so disposing it does nothing.
           m_TransactionADODotNet.Rollback()
+          m_TransactionADODotNet = Nothing
           Common.PreserveStackTrace(ex)
           Throw
         End Try
