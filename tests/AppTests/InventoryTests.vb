@@ -418,4 +418,19 @@ Public Class InventoryTests
         Assert.AreEqual(0D, CDec(CType(WorkOrders.Table, DataTable).Select("GUIDProduct = '" & Assembled.ToString & "'").Single()("Qty")))
     End Sub
 
+    ' An assembly whose component is also a component of another product loads that component once.
+    <Test>
+    Public Sub AssemblyLoadsAComponentSharedWithAnotherProductOnce()
+        Dim Component = NewProduct(), Assembled = NewAssembledProduct(Component, 2D)
+        NewAssembledProduct(Component, 5D)
+        Dim Assembly As New InventoryAssemblySession(Session)
+        With Assembly.CreateTransaction()
+            .GUIDWarehouse = Warehouse.ToString("B")
+            .GUIDProduct = Assembled.ToString("B")
+            .AssemblyQuantity = 2D
+        End With
+        Assembly.Update()
+        Assert.AreEqual(-4D, CDec(New InventoryAssemblySession(Session, Assembly.RegNumber).Transactions.Single().Details.Single().Quantity))
+    End Sub
+
 End Class

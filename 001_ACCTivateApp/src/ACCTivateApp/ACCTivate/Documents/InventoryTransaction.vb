@@ -438,9 +438,9 @@ Namespace ACCTivateApp.ACCTivate.Documents
 			Dim Comm As New SqlClient.SqlCommand
 			Dim Detailselect As String
 			If TransactionType = "P" Then
-				' The LEFT JOIN keeps every detail. Only component lines get a VariableQuantity;
-				' the rest get NULL.
-				Detailselect = " SELECT td.*, pc.VariableQuantity FROM tbINVTransactionDetail td LEFT JOIN tbProductComponent pc ON pc.ComponentGUIDProduct = td.GUIDProduct AND td.TransactionType = 'C' WHERE RegNumber=@RegNumber"
+				' The LEFT JOIN keeps every detail. Only component lines get a VariableQuantity,
+				' from the component row of their own transaction's product; the rest get NULL.
+				Detailselect = " SELECT td.*, pc.VariableQuantity FROM tbINVTransactionDetail td LEFT JOIN tbProductComponent pc ON pc.ComponentGUIDProduct = td.GUIDProduct AND td.TransactionType = 'C' AND pc.GUIDProduct IN (SELECT ap.GUIDProduct FROM tbINVTransactionDetail ap WHERE ap.RegNumber = td.RegNumber AND ap.TransactionNumber = td.TransactionNumber AND ap.TransactionType = 'P') WHERE RegNumber=@RegNumber"
 			Else
 				Detailselect = " SELECT * FROM tbINVTransactionDetail WHERE RegNumber=@RegNumber"
 			End If
