@@ -139,4 +139,24 @@ Public Class StartTests
         End Using
     End Sub
 
+    ' An inner level disposed without Commit rolls back the outer Commit too.
+    <Test>
+    Public Sub InnerRollbackCancelsTheOuterCommit()
+        Using Conn = App.OpenCompanyConnectionInformation(CompanyID).OpenConnections()
+            Conn.ExecuteADODotNetCommand("DELETE FROM tbSystemOption WHERE OptionGroup='StartTests' AND [Option]='Inner'")
+            Using Outer = Conn.BeginTransaction()
+                Using Inner = Conn.BeginTransaction()
+                    Conn.ExecuteADODotNetCommand("INSERT INTO tbSystemOption (OptionGroup, [Option], Value) VALUES ('StartTests', 'Inner', 'x')")
+                End Using
+                Outer.Commit()
+            End Using
+            Assert.AreEqual(0, Conn.ReturnDataTable("SELECT * FROM tbSystemOption WHERE OptionGroup='StartTests' AND [Option]='Inner'", "o").Rows.Count)
+            Using Trans = Conn.BeginTransaction()
+                Conn.ExecuteADODotNetCommand("INSERT INTO tbSystemOption (OptionGroup, [Option], Value) VALUES ('StartTests', 'Inner', 'y')")
+                Trans.Commit()
+            End Using
+            Assert.AreEqual(1, Conn.ReturnDataTable("SELECT * FROM tbSystemOption WHERE OptionGroup='StartTests' AND [Option]='Inner'", "o").Rows.Count)
+        End Using
+    End Sub
+
 End Class

@@ -156,6 +156,7 @@ Namespace ACCTivateApp.ACCTivate
       ' open are joined here, and ones opened later are joined in their property getters.
       If m_TransactionOpenCount = 0 Then
         'Begin a transaction for the first call to BeginTransaction 
+        m_TransactionCanceled = False
         m_TransactionADODotNet = ConnectionADODotNet.BeginTransaction
         Try
           If Me.m_ConnectionADODB IsNot Nothing Then
@@ -215,11 +216,12 @@ Namespace ACCTivateApp.ACCTivate
     End Sub
 
     ''' <summary>
-    ''' An inner rollback only lowers the count and does not set m_TransactionCanceled. So an outer
-    ''' Commit still commits the inner level's work.
+    ''' An inner rollback only lowers the count and sets m_TransactionCanceled. So an outer Commit
+    ''' rolls back the whole transaction, the inner level's work with it.
     ''' </summary>
     Friend Sub RollbackTransaction()
       m_TransactionOpenCount = m_TransactionOpenCount - 1
+      m_TransactionCanceled = True
       If m_TransactionOpenCount = 0 Then
         'OK, last call rolls back transaction (otherwise, do nothing)
         Try
