@@ -335,4 +335,15 @@ Public Class OrderTests
         Assert.AreEqual(15D, CType(Interop.NewSalesOrder3(Session, Order.GUIDOrder), SalesOrder).SubTotal)
     End Sub
 
+    ' A pick-list lot whose row was already deleted, when deleted, is no longer found by its GUID.
+    <Test>
+    Public Sub PicklistLotDeletedAfterItsRowIsNoLongerFoundByItsGUID()
+        Dim Made = Picklist.CreateAndUpdatePicklists(Session, {Guid.Parse(NewOrder(2D).GUIDOrder)}, "", False)
+        Dim Pick = CType(Interop.NewPicklist(Session, Made(0).GUIDPicklist.ToString()), Picklist)
+        Dim Lot = Pick.Details(0).CreateLot(), GUIDPicklistDetailLot = Lot.GUIDPicklistDetailLot
+        Pick.LotTable.Select("GUIDPicklistDetailLot = '" & Guid.Parse(GUIDPicklistDetailLot).ToString() & "'").Single().Delete()
+        Lot.Delete()
+        Assert.IsNull(Pick.Details(0).Lots.GetByGUIDPicklistDetailLot(GUIDPicklistDetailLot))
+    End Sub
+
 End Class

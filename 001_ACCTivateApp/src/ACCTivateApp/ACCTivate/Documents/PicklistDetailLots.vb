@@ -95,10 +95,13 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
         Protected Overrides Sub OnCollectionItemDelete(Item As PicklistDetailLot)
             MyBase.OnCollectionItemDelete(Item)
-            ' Lots already marked as deleted skip both the index removal and the row marking. Only
-            ' lots flagged InDatabase are queued; the others are just dropped.
+            ' A lot already marked as deleted can no longer read its GUID, so its index entry is
+            ' found by the lot itself, and its row is not marked again. Only lots flagged
+            ' InDatabase are queued; the others are just dropped.
             If Not Item.MarkedAsDeleted Then
                 m_LotsByGUIDPicklistDetailLot.Remove(ToGuid(Item.GUIDPicklistDetailLot))
+            Else
+                m_LotsByGUIDPicklistDetailLot.Remove(m_LotsByGUIDPicklistDetailLot.FirstOrDefault(Function(P) P.Value Is Item).Key)
             End If
             If Item.InDatabase Then
                 m_MarkedForDeletion.Add(Item)
