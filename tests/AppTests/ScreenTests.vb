@@ -228,6 +228,20 @@ Public Class ScreenTests
         WaitFor(Function() Loaded AndAlso Not Paging.Running)
         Assert.AreEqual(Tag & "3", CType(Paging.GetRow(3, False), DataRow)("CustId"))
     End Sub
+
+    ' Once the total is known, a range past the last record loads nothing and one reaching past it
+    ' is cut at the last record.
+    <Test>
+    Public Sub PagingDatasourceLoadsNoRangePastTheLastRecord()
+        AddCustomers(0, 0, 0, 0, 0)
+        Dim Paging = Shown(New AsyncPagingDatasource)
+        Paging.Run(User, False, "SELECT CustId, Name FROM tbCustomer", "CustId, Name", "CustId LIKE '" & Tag & "%'", "CustId", 0, 2)
+        WaitFor(Function() Paging.CountComplete AndAlso Not Paging.Running)
+        Assert.IsFalse(Paging.LoadRange(False, 5, 2))
+        Assert.IsTrue(Paging.LoadRange(False, 4, 2))
+        Assert.AreEqual(1, Paging.RequestedCount)
+        WaitFor(Function() Not Paging.Running)
+    End Sub
 #End Region
 
 #Region "Notes and e-mails"

@@ -474,13 +474,13 @@ Partial Public Class AsyncPagingDatasource
         ' Bring row count down by that amount
         Dim IntendedRowCount As Integer = RowCount
         NormalizeRange(StartRow, IntendedRowCount)
-        If RowCount < 0 Then Return False
+        If IntendedRowCount <= 0 Then Return False
 
         ' Check both start and end row to see if the entire range is already within the block in hand.
         ' If not, requery.
         If ForceRequery OrElse Not RowLoaded(StartRow) AndAlso RowLoadable(StartRow) OrElse Not RowLoaded(StartRow + IntendedRowCount - 1) AndAlso RowLoadable(StartRow + IntendedRowCount - 1) Then
             ' One of the rows isn't loaded. Load it.
-            RunB(m_User, ForceRequery, New AsyncPagingParameters(m_Parameters, StartRow, RowCount))
+            RunB(m_User, ForceRequery, New AsyncPagingParameters(m_Parameters, StartRow, IntendedRowCount))
             ' True only when a new query was started.
             LoadRange = True
         End If
