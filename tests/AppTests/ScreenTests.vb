@@ -242,6 +242,20 @@ Public Class ScreenTests
         Assert.AreEqual(1, Paging.RequestedCount)
         WaitFor(Function() Not Paging.Running)
     End Sub
+
+    ' A count query of the caller's own is kept when another block is loaded.
+    <Test>
+    Public Sub PagingDatasourceKeepsItsCountQueryForTheNextBlock()
+        AddCustomers(0, 0, 0, 0, 0)
+        Dim Paging = Shown(New AsyncPagingDatasource)
+        Paging.Run(User, False, "SELECT CustId, Name FROM tbCustomer", "CustId, Name", "CustId LIKE '" & Tag & "%'", "CustId", 0, 2, "SELECT CustId FROM tbCustomer")
+        Dim CountSql = Paging.CountSql
+        Paging.Rerun(False, 2, 2)
+        Assert.AreEqual(CountSql, Paging.CountSql)
+        Paging.LoadRange(False, 4, 2)
+        Assert.AreEqual(CountSql, Paging.CountSql)
+        WaitFor(Function() Not Paging.Running)
+    End Sub
 #End Region
 
 #Region "Notes and e-mails"

@@ -138,6 +138,7 @@ Partial Public Class AsyncPagingDatasource
             m_Sort = Sort
             m_StartRow = StartRow
             m_RowCount = RowCount
+            m_CountQuery = CountQuery
             ' A blank CountQuery falls back to the main query, and the filter applies in both
             ' cases.
             m_CountSql = Common.Lookup_GetCountSql(If(CountQuery <> "", CountQuery, m_Query), m_Filter)
@@ -145,8 +146,8 @@ Partial Public Class AsyncPagingDatasource
         End Sub
 
         Public Sub New(ByVal Previous As AsyncPagingParameters, ByVal StartRow As Integer, ByVal RowCount As Integer)
-            ' CountQuery is not passed on here, so the count SQL is rebuilt from Query and Filter.
-            Me.New(Previous.Query, Previous.Columns, Previous.Filter, Previous.Sort, StartRow, RowCount)
+            ' CountQuery is passed on too, so the count SQL stays the same.
+            Me.New(Previous.Query, Previous.Columns, Previous.Filter, Previous.Sort, StartRow, RowCount, Previous.m_CountQuery)
         End Sub
 
         Private m_Query As String
@@ -155,6 +156,7 @@ Partial Public Class AsyncPagingDatasource
         Private m_Sort As String
         Private m_StartRow As Integer
         Private m_RowCount As Integer
+        Private m_CountQuery As String
         Private m_CountSql As String
         Private m_DataSql As String
 
