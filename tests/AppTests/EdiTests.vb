@@ -438,6 +438,7 @@ Public Class EdiTests
     End Sub
 
     Private Sub StartFtpServer()
+        If FtpServer IsNot Nothing Then Return
         Dim Root = Path.Combine(Folder, "ftproot")
         Directory.CreateDirectory(Path.Combine(Root, "mailbox"))
         Directory.CreateDirectory(Path.Combine(Folder, "ftpempty"))
@@ -482,6 +483,32 @@ Public Class EdiTests
         Assert.AreEqual(1, Fetched.Count)
         Assert.AreEqual("ASN" & vbTab & "PO1", File.ReadAllText(Path.Combine(InBox, "PARTNER_856_1.txt")))
         Assert.IsEmpty(Client.RetrieveFiles(InBox, FtpUrl))
+    End Sub
+
+    ' A folder of the FTP server's own, with the given mode, and a local inbox for it; Url is its address.
+    Private Function FtpFolder(Name As String, Mode As String, ByRef InBox As String, ByRef Url As String) As String
+        StartFtpServer()
+        Dim Dir = Path.Combine(Folder, "ftproot", Name)
+        Directory.CreateDirectory(Dir)
+        Process.Start("chmod", Mode & " " & Dir).WaitForExit()
+        InBox = Path.Combine(Folder, Name & "-in")
+        Directory.CreateDirectory(InBox)
+        Url = FtpUrl.Replace("/mailbox/", "/" & Name & "/")
+        Return Dir
+    End Function
+
+    <Test>
+    Public Sub FtpRetrieveTakesAFileWhoseNameEndsAnotherOnceWithItsOwnSize()
+        Dim InBox As String = Nothing, Url As String = Nothing
+        Dim Dir = FtpFolder("suffix", "777", InBox, Url)
+        File.WriteAllText(Path.Combine(Dir, "1.txt"), "one")
+        File.WriteAllText(Path.Combine(Dir, "PO1.txt"), "second file")
+
+        Dim Fetched = New FTP("anonymous", "edi").RetrieveFiles(InBox, Url, "", True)
+
+        Assert.AreEqual(2, Fetched.Count)
+        Assert.AreEqual("one", File.ReadAllText(Path.Combine(InBox, "1.txt")))
+        Assert.IsEmpty(Directory.GetFiles(Dir))
     End Sub
 
 End Class

@@ -418,9 +418,10 @@ Public Class FTP
 				Dim IsTimeStamp As Boolean = Date.TryParse(PotentialDateTime, New Date)
 
 				For Each FileName In SimpleEntries
-					' Detail lines are matched to simple names by suffix, so an entry's name
-					' always comes from the simple list and never from the detail text.
-					If Item.EndsWithThis(FileName, True) Then
+					' Detail lines are matched to simple names by the name that ends them after a
+					' space, so an entry's name always comes from the simple list and never from
+					' the detail text, and "1.txt" does not take the line of "PO1.txt".
+					If Item.EndsWithThis(" " & FileName, True) Then
 						If IsTimeStamp Then
 							Dim DirEntry As New DirEntry
 							DirEntry.FileName = FileName
