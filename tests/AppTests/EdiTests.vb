@@ -511,4 +511,23 @@ Public Class EdiTests
         Assert.IsEmpty(Directory.GetFiles(Dir))
     End Sub
 
+    <Test>
+    Public Sub FtpRetrieveGoesOnToTheNextFileWhenTheServerRefusesADelete()
+        Dim InBox As String = Nothing, Url As String = Nothing
+        ' sticky: the server's user may delete what it uploaded (b.txt), not a.txt
+        Dim Dir = FtpFolder("sticky", "1777", InBox, Url)
+        File.WriteAllText(Path.Combine(Dir, "a.txt"), "kept")
+        File.WriteAllText(Path.Combine(Folder, "b.txt"), "fetched")
+        Dim Client As New FTP("anonymous", "edi")
+        Client.UploadFile("b.txt", Folder, Url)
+        Dim Errors As New List(Of String)
+        AddHandler Client.Message, Sub(Message As String) Errors.Add(Message)
+
+        Client.RetrieveFiles(InBox, Url, "", True)
+
+        Assert.AreEqual("fetched", File.ReadAllText(Path.Combine(InBox, "b.txt")))
+        Assert.AreEqual({Path.Combine(Dir, "a.txt")}, Directory.GetFiles(Dir))
+        Assert.AreEqual(1, Errors.Count)
+    End Sub
+
 End Class

@@ -267,8 +267,9 @@ Public Class FTP
 						If LocalFileSize = DirEntry.FileSize Then
 							' Delete it
 							Dim Msgs As List(Of String) = DeleteFile(DirEntry.FileName, FtpPath)
-							' Only the first message from DeleteFile is inspected.
-							If Msgs(0).ContainsThis("success", True) Then
+							' Only the first message from DeleteFile is inspected. A refused delete gives
+							' none (its error goes to the Message event), and the next file follows.
+							If Msgs.Count > 0 AndAlso Msgs(0).ContainsThis("success", True) Then
 								Result.Add(DirEntry.FileName.QuotedText.ConcatThis(" successfully downloaded."))
 							Else
 								Result.AddRange(Msgs)
