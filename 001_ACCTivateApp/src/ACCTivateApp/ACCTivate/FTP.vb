@@ -262,8 +262,8 @@ Public Class FTP
 						' Verify file size, then delete from FTP
 						Dim LocalFileSize As Long = New IO.FileInfo(LocalFileName).Length
 						' The server copy is deleted only when the local length equals the listed
-						' size. For entries from date-first listings the listed size is 0, so only
-						' an empty local file matches.
+						' size, so a failed download, which leaves an empty file, keeps it unless the
+						' listed size is 0.
 						If LocalFileSize = DirEntry.FileSize Then
 							' Delete it
 							Dim Msgs As List(Of String) = DeleteFile(DirEntry.FileName, FtpPath)
@@ -413,8 +413,8 @@ Public Class FTP
 					Continue For
 				End If
 				' When the first 10 characters parse as a date, the line is treated as a
-				' date-first listing. Such entries get only FileName: size stays 0, IsFile stays
-				' False, and directories are not filtered out.
+				' date-first listing. Such entries get only FileName and FileSize (a "<DIR>"
+				' leaves 0): IsFile stays False, and directories are not filtered out.
 				Dim PotentialDateTime As String = Item.VBLeft(10)
 				Dim IsTimeStamp As Boolean = Date.TryParse(PotentialDateTime, New Date)
 
@@ -426,6 +426,8 @@ Public Class FTP
 						If IsTimeStamp Then
 							Dim DirEntry As New DirEntry
 							DirEntry.FileName = FileName
+							' The size is the last field before the name.
+							Long.TryParse(Item.VBLeft(Item.Length - FileName.Length).Trim.SplitAt(" ", True).RightHalf, DirEntry.FileSize)
 							Result.Add(DirEntry)
 						Else
 							Dim DirEntry As DirEntry = ParseUnixEntry(Item, FileName)
