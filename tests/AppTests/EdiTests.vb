@@ -530,4 +530,19 @@ Public Class EdiTests
         Assert.AreEqual(1, Errors.Count)
     End Sub
 
+    <Test>
+    Public Sub X12OrderOfAProductNotYetInTheOrderWarehouseIsImported()
+        Dim ID = "W850"
+        Dim Partner = AddPartner(ID, True, "C", "850", "997")
+        Dim Other = Guid.NewGuid()
+        Run("INSERT INTO tbWarehouse (GUIDWarehouse, WarehouseID, Description, Active) VALUES (@p0, @p1, 'EDI 2', 1)", Other, "W" & Other.ToString("N").Substring(0, 6))
+        Run("UPDATE tbEDIPartnerTransactionOption SET OptionValue=@p1 WHERE OptionLabel='EDIOrderWarehouse' AND GUIDPartnerTransaction IN (SELECT GUIDPartnerTransaction FROM tbEDIPartnerTransaction WHERE GUIDPartner=@p0)", Partner, Other.ToString("B").ToUpper())
+        EDI.Partners_RefreshList("PartnerID")
+        WriteX12Orders(ID, "PO-" & ID)
+
+        RunMailBox(ID, "850")
+
+        Assert.AreEqual(2, CInt(Value("SELECT COUNT(*) FROM tbOrderDetail d INNER JOIN tbOrders o ON o.GUIDOrder=d.GUIDOrder WHERE o.PO=@p0 AND d.GUIDWarehouse=@p1", "PO-" & ID, Other)))
+    End Sub
+
 End Class

@@ -920,7 +920,7 @@ Namespace ACCTivateApp.ACCTivate.EDI
                     'Create warehouse record
                     rsProductWarehouse = ProductWarehouse_CreateNew(GUIDProduct, EDIOrderWarehouse)
                     Dim sMsg As String = "Order:{0} Line:{1} ProductID:{2} Warehouse:" & EDIOrderWarehouseName & " - Product warehouse added"
-                    RaiseLogEvent(sMsg.FormatWith(Header.OrderID, Detail.LineNumber, Detail.TheirProductID), Log.EntryType.ErrorNote)
+                    RaiseLogEvent(sMsg.FormatWith(Header.OrderID, Detail.LineNumber, Detail.TheirProductID), Log.EntryType.InformationNote)
                 End If
 
                 Return True
