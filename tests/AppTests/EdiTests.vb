@@ -545,4 +545,19 @@ Public Class EdiTests
         Assert.AreEqual(2, CInt(Value("SELECT COUNT(*) FROM tbOrderDetail d INNER JOIN tbOrders o ON o.GUIDOrder=d.GUIDOrder WHERE o.PO=@p0 AND d.GUIDWarehouse=@p1", "PO-" & ID, Other)))
     End Sub
 
+    <Test>
+    Public Sub X12OrdersWithoutCttEachKeepTheirOwnLines()
+        Dim ID = "E850"
+        AddPartner(ID, True, "C", "850", "997")
+        WriteX12Orders(ID, "PO-C" & ID, "PO-D" & ID)
+        Dim Orders = Path.Combine(Folder, ID, "in", "orders.txt")
+        File.WriteAllText(Orders, File.ReadAllText(Orders).Replace("CTT*2~SE*14", "SE*13"))
+
+        RunMailBox(ID, "850")
+
+        For Each PO In {"PO-C" & ID, "PO-D" & ID}
+            Assert.AreEqual(2, CInt(Value("SELECT COUNT(*) FROM tbOrderDetail d INNER JOIN tbOrders o ON o.GUIDOrder=d.GUIDOrder WHERE o.GUIDCustomer=@p0 AND o.PO=@p1", Customer, PO)))
+        Next
+    End Sub
+
 End Class

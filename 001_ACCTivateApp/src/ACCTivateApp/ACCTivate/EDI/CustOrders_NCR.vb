@@ -414,7 +414,7 @@ Namespace ACCTivateApp.ACCTivate.EDI
             Return o
         End Function
         ''' <summary>
-        ''' Returns a list holding only this PO1's detail. Fields is left on the PO1, CTT or AMT
+        ''' Returns a list holding only this PO1's detail. Fields is left on the PO1, CTT, AMT or SE
         ''' that ended it.
         ''' </summary>
         Private Function Details_Fill(ByVal objX12 As X12, ByRef Fields() As String, ByRef LineCount As Integer, ByRef Header As OrderHeaderNCR) As ArrayList
@@ -457,10 +457,10 @@ Namespace ACCTivateApp.ACCTivate.EDI
                         objDest.Info = Header.OrderComments
                         ShipToInfo_Fill(objX12, Fields, LineCount, objDest)
                         colDest.Add(objDest)
-                        ' ShipToInfo_Fill stops on the next N1, PO1, CTT or AMT without consuming
-                        ' it. A following N1 starts another destination here.
+                        ' ShipToInfo_Fill stops on the next N1, PO1, CTT, AMT or SE without
+                        ' consuming it. A following N1 starts another destination here.
                         fNext = True
-                    Case "PO1", "CTT", "AMT"
+                    Case "PO1", "CTT", "AMT", "SE"
                         'These lines indicate end of details
                         Exit Do
                     Case Else
@@ -997,7 +997,7 @@ Namespace ACCTivateApp.ACCTivate.EDI
                         Destination.ShipVia = Fields.Item(4)
 
                     ' Leaves Fields on the terminating segment for Details_Fill to handle.
-                    Case "N1", "PO1", "CTT", "AMT"
+                    Case "N1", "PO1", "CTT", "AMT", "SE"
                         'These lines indicate end of destinations
                         Exit Do
                     Case Else
