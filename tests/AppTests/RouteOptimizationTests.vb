@@ -36,4 +36,12 @@ Public Class RouteOptimizationTests
         Dim Graph As New UndirectedGraph(4, {{N, 1, N, N}, {1, N, N, N}, {N, N, N, 1}, {N, N, 1, N}})
         Assert.AreEqual({-1, 0, -1, -1}, SpanningTree.Prim(Graph, 0))
     End Sub
+
+    ' Stop 1 leads cheaply to 2 and 3, so the first spanning tree branches at 1 and is no path:
+    ' the vertex weights have to change before the tour 0, 1, 3, 2 (20) turns up.
+    <Test, Timeout(20000)>
+    Public Sub SubgradientRouteVisitsEachStopOnce()
+        Dim Weights As Single(,) = {{0, 9, 9, 1}, {9, 0, 1, 1}, {9, 9, 0, 9}, {9, 9, 1, 0}}
+        Assert.AreEqual({0, 1, 3, 2}, New ATSPOneTree(4, Weights).ComputeRouteFromSubgradient())
+    End Sub
 End Class
