@@ -30,4 +30,15 @@ Public Class DataMiningTests
                                         "MUG => SPOON 2", "SPOON => MUG 2", "TEA => SAUCER 2", "SAUCER => TEA 2", "CUP,MUG => SPOON 2", "CUP,SPOON => MUG 2", "MUG,SPOON => CUP 2"},
                                        Rules.Select(Function(R) String.Join(",", R.Left) & " => " & String.Join(",", R.Right) & " " & R.Support * 8))
     End Sub
+
+    ' CUP lies in 6 of the 8 baskets, MUG in 4, both in 4: leverage is 4/8 - 6/8 * 4/8.
+    <Test>
+    Public Sub LeverageSubtractsTheProductOfTheSupports()
+        Dim Tree As New FPGrowthTree(Of String)({"TEA", "CUP", "MUG", "SPOON", "SAUCER"})
+        For Each Basket In {"CUP MUG SPOON", "CUP MUG SPOON", "CUP SAUCER", "CUP MUG", "TEA SPOON", "CUP MUG SAUCER", "TEA SAUCER", "TEA CUP SAUCER"}
+            Tree.AddTransaction(Basket.Split(" "c))
+        Next
+        Dim Rules = Tree.GenerateAssociations(100, 0.25, 1, 1, 1, 1, Function(A) A.Lift, Function(A) True, New FPGrowthTree(Of String).ProcessControl)
+        Assert.AreEqual(0.125, Rules.Single(Function(R) R.Left(0) = "CUP" AndAlso R.Right(0) = "MUG").Leverage, 0.000001)
+    End Sub
 End Class

@@ -189,7 +189,7 @@ Namespace ACCTivateApp.ACCTivate.DataMining
 
             Public ReadOnly Property Leverage As Double
                 Get
-                    Return (CountBoth - (CountLeft * CountRight)) / Parent.TransactionCount
+                    Return Support - (SupportLeft * SupportRight)
                 End Get
             End Property
 
