@@ -307,4 +307,14 @@ Public Class ConnectorTests
         Next
     End Sub
 
+    ' With a key set, a card number still stored as plain digits comes back as it is, beside one
+    ' the native connector encrypted.
+    <Test>
+    Public Sub NativeConnectorReadsPlainAndEncryptedCardNumbers()
+        Dim Key = New String("0"c, 62) & "2A"
+        Dim Connector As New NativeConnector(New ConnectorState(Nothing, Nothing, IO.Path.GetTempPath()))
+        Assert.AreEqual("4111111111111111", Connector.DecryptCCNumber(Key, "4111111111111111"))
+        Assert.AreEqual("4111111111111111", Connector.DecryptCCNumber(Key, NativeConnector.EncryptCCNumber(Key, "4111111111111111")))
+    End Sub
+
 End Class

@@ -134,7 +134,8 @@ Public Class NativeConnector
 
     ' Split gives exactly four parts for "$AES256CBC$iv$cipher": an empty part before the leading
     ' dollar, the tag, the IV and the ciphertext. Base64 never contains a dollar, so the split is
-    ' unambiguous. With a key set, any other shape, including plain digits, throws below.
+    ' unambiguous. With a key set, plain digits come back as stored, and any other shape throws
+    ' below.
     If UBound(Encoded) = 3 AndAlso Encoded(0) = "" AndAlso Encoded(1) = "AES256CBC" Then
       Dim KeyBytes() As Byte = HexToByteArray(Key)
       Dim IV() As Byte = Convert.FromBase64String(Encoded(2))
@@ -153,6 +154,8 @@ Public Class NativeConnector
           Return Result.TrimEnd(New Char() {ControlChars.NullChar})
         End Using
       End Using
+    ElseIf Not Value Like "*[!0-9]*" Then
+      Return Value
     Else
       Throw New ACCTivateException("The encrypted number is in an unknown format.")
     End If
