@@ -261,6 +261,10 @@ Public Class Company
         Return FindRow(Currency, "GUIDCurrency", GUIDCurrency)
     End Function
 
+    Public Function GetCurrencyFromCurrencyCode(ByVal CurrencyCode As String) As DataRow
+        Return FindRow(Currency, "CurrencyCode", CurrencyCode)
+    End Function
+
     ''' <summary>
     ''' The currency named by the Currency/HomeCurrency option, else the first active currency.
     ''' </summary>

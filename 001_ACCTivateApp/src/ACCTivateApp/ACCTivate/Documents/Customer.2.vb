@@ -931,11 +931,7 @@ Public Class Customer
         End Get
         Set(ByVal value As String)
             If value <> "" Then
-                Dim currencyRow As DataRow
-                Using selectCommand As New SqlClient.SqlCommand("SELECT GUIDCurrency FROM tbCurrency WHERE CurrencyCode = @CurrencyCode")
-                    selectCommand.Parameters.Add("CurrencyCode", SqlDbType.VarChar).Value = value
-                    currencyRow = m_Session.Connections.ReturnDataRow(selectCommand, "tbCurrency")
-                End Using
+                Dim currencyRow As DataRow = m_Session.Company.GetCurrencyFromCurrencyCode(value)
                 If currencyRow Is Nothing Then Throw New ACCTivateWarningException("Unknown currency '" & value & "'")
                 GUIDCurrency = CStr(DefaultIfNull(DBGUIDToString(currencyRow("GUIDCurrency")), ""))
             Else

@@ -1139,9 +1139,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
             End Get
             Set(value As String)
                 If value <> "" Then
-                    Dim Cmd As New SqlClient.SqlCommand("SELECT GUIDCurrency FROM tbCurrency WHERE CurrencyCode = @CurrencyCode")
-                    Cmd.Parameters.Add("CurrencyCode", SqlDbType.VarChar).Value = value
-                    Dim CurrencyRow As DataRow = Me.m_Session.Connections.ReturnDataRow(Cmd, "tbCurrency")
+                    Dim CurrencyRow As DataRow = Me.m_Session.Company.GetCurrencyFromCurrencyCode(value)
                     If CurrencyRow Is Nothing Then
                         Throw New ACCTivateWarningException("Unknown currency '" & value & "'")
                     Else

@@ -1154,11 +1154,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
       End Get
       Set(Value As String)
         If Value <> "" Then
-          Dim drCurr As DataRow
-          Using cmd As New SqlCommand("SELECT GUIDCurrency FROM tbCurrency WHERE CurrencyCode = @CurrencyCode")
-            cmd.Parameters.Add("CurrencyCode", SqlDbType.VarChar).Value = Value
-            drCurr = m_Session.Connections.ReturnDataRow(cmd, "tbCurrency")
-          End Using
+          Dim drCurr As DataRow = m_Session.Company.GetCurrencyFromCurrencyCode(Value)
           If drCurr Is Nothing Then
             Throw New ACCTivateWarningException("Unknown currency '" & Value & "'")
           End If
