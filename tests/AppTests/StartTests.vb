@@ -139,6 +139,19 @@ Public Class StartTests
         End Using
     End Sub
 
+    ' When the server has ended the session, and the transaction with it, Close still closes every
+    ' connection and marks the object closed, and the failed rollback still reaches the caller.
+    <Test>
+    Public Sub CloseAfterTheServerEndedTheTransactionClosesAll()
+        Dim Conn = App.OpenCompanyConnectionInformation(CompanyID).OpenConnections()
+        Dim NoShape = Conn.ConnectionADODB
+        Conn.BeginTransaction()
+        Assert.Catch(Sub() Conn.ExecuteADODotNetCommand("SELECT pg_terminate_backend(@@SPID)"))
+        Assert.Throws(Of InvalidOperationException)(Sub() Conn.Close())
+        Assert.IsFalse(Conn.IsOpen)
+        Assert.AreEqual(CInt(ADODB.ObjectStateEnum.adStateClosed), NoShape.State)
+    End Sub
+
     ' An inner level disposed without Commit rolls back the outer Commit too.
     <Test>
     Public Sub InnerRollbackCancelsTheOuterCommit()

@@ -48,25 +48,29 @@ Namespace ACCTivateApp.ACCTivate
 
     Public Sub Close()
       If Not m_Closed Then
-        ' The open transaction is rolled back before the connections close. The count is set to 0,
-        ' so a Transaction that is still open later drives the count below zero and never reaches
-        ' the branch that uses the cleared transaction.
-        If Not Me.m_TransactionADODotNet Is Nothing Then
-          m_TransactionOpenCount = 0
-          m_TransactionCanceled = True
+        Try
+          ' The open transaction is rolled back before the connections close. The count is set to 0,
+          ' so a Transaction that is still open later drives the count below zero and never reaches
+          ' the branch that uses the cleared transaction.
+          If Not Me.m_TransactionADODotNet Is Nothing Then
+            m_TransactionOpenCount = 0
+            m_TransactionCanceled = True
 
-          m_TransactionADODotNet.Rollback()
+            m_TransactionADODotNet.Rollback()
+          End If
+        Finally
+          ' The Finally block clears the transaction and closes the connections even when Rollback
+          ' throws (the server may have ended the transaction already); the exception then
+          ' propagates. Close runs at most once, because m_Closed is checked at the top and set here.
           m_TransactionADODotNet = Nothing
-        End If
+          If m_ConnectionADODB IsNot Nothing Then m_ConnectionADODB.Close()
+          If m_ConnectionADODBWithShape IsNot Nothing Then m_ConnectionADODBWithShape.Close()
 
-        ' Close runs at most once, because m_Closed is checked at the top and set at the end.
-        If m_ConnectionADODB IsNot Nothing Then m_ConnectionADODB.Close()
-        If m_ConnectionADODBWithShape IsNot Nothing Then m_ConnectionADODBWithShape.Close()
-
-        If Not Me.m_ConnectionADODotNet Is Nothing Then
-          Me.m_ConnectionADODotNet.Close()
-        End If
-        m_Closed = True
+          If Not Me.m_ConnectionADODotNet Is Nothing Then
+            Me.m_ConnectionADODotNet.Close()
+          End If
+          m_Closed = True
+        End Try
       End If
     End Sub
 #End Region
