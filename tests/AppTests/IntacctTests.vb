@@ -48,6 +48,18 @@ Public Class IntacctTests
         Assert.IsInstanceOf(Of Integer)(Scalar(Cn, "SELECT TxnID FROM tbInvoice WHERE GUIDInvoice=@p0", Invoice))
     End Sub
 
+    ' A tax category whose taxes all have a zero rate leaves nothing to share the tax by.
+    <Test>
+    Public Sub InvoiceWithAZeroRatedTaxCategoryGoesToIntacct()
+        Dim Invoice = Guid.NewGuid(), Account = Guid.NewGuid(), TaxCat = Guid.NewGuid(), Tax = Guid.NewGuid(), Cn = Session.Connections.ConnectionADODotNet
+        Exec(Cn, "INSERT INTO tbGLAccount (GUIDAccount, Account, Description, Active) VALUES (@p0, '2200', 'Sales tax', 1)", Account)
+        Exec(Cn, "INSERT INTO tbTaxID (GUIDTaxID, TaxID, TaxRate, Active, GUIDGLAccrualAccount) VALUES (@p0, 'EXEMPT', 0, 1, @p1); INSERT INTO tbTaxCatDefinition (GUIDTaxCategory, GUIDTaxID) VALUES (@p2, @p0)", Tax, Account, TaxCat)
+        Exec(Cn, "INSERT INTO tbInvoice (GUIDInvoice, InvoiceNumber, InvoiceDate, CustomerID, SalesTax, FromOther, GUIDTaxCategory) VALUES (@p0, @p1, '2026-01-02', 'C1', 0, 0, @p2)", Invoice, "Z" & Invoice.ToString("N").Substring(0, 8), TaxCat)
+        Exec(Cn, "INSERT INTO tbInvoiceDetail (GUIDInvoiceDetail, GUIDInvoice, LineType, ProductID, Amount, GUIDSalesAccount) VALUES (NEWID(), @p0, 'N', 'Widget', 12.5, @p1)", Invoice, Account)
+        NewIntacct("admin-secret").SyncOneInvoiceEntry("I", Invoice.ToString, "", True)
+        Assert.IsInstanceOf(Of Integer)(Scalar(Cn, "SELECT TxnID FROM tbInvoice WHERE GUIDInvoice=@p0", Invoice))
+    End Sub
+
     <Test>
     Public Sub BillGoesToIntacctAndItsKeyIsWrittenBack()
         Dim Bill = Guid.NewGuid(), Vendor = Guid.NewGuid(), Account = Guid.NewGuid(), Cn = Session.Connections.ConnectionADODotNet

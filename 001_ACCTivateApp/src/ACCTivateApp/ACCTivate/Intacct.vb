@@ -201,7 +201,8 @@ Partial Public Class Intacct
 					.ItemElementName = Request.ItemChoiceType.glaccountno
 					.Item = taxrow.Account
 					'Have to allocate the tax amount to the tax rates using the same percentage as the tax rates apply to the total amount of the invoice
-					.amount = (hdr.Field(Of Decimal)("SalesTax") * taxrow.GroupRate / totalRate).ToString("0.00")
+					'When every rate is zero, the groups' rates are equal, so each group takes an equal share
+					.amount = If(totalRate = 0, hdr.Field(Of Decimal)("SalesTax") / sortedTaxMap.Count, hdr.Field(Of Decimal)("SalesTax") * taxrow.GroupRate / totalRate).ToString("0.00")
 					.memo = "Sales tax"
 				End With
 				SetDimensions(.invoiceitems(j), DimView, info, Dimensions)
