@@ -187,4 +187,21 @@ Public Class IntacctTests
         Assert.AreEqual(Customer.CustId, Scalar(Session.Connections.ConnectionADODotNet, "SELECT CustId FROM tbCustomer WHERE GUIDCustomer=@p0", New Guid(Customer.GUIDCustomer)))
     End Sub
 
+    <Test>
+    Public Sub LoadedCustomerEditIsSentToIntacct()
+        Dim Sync = NewIntacct("admin-secret"), Cn = Session.Connections.ConnectionADODotNet
+        Sync.CopyCompanyInfo()
+        CType(Sync, Intacct).CopyCompanyPrefs()
+        Dim Customer = CType(Interop.NewCustomer(Session), Documents.Customer)
+        Customer.CompanyName = "Before"
+        Customer.Update()
+        Customer = Documents.Customer.LoadByGUIDCustomer(Session, Customer.GUIDCustomer)
+        Customer.CompanyName = "After"
+        Customer.Update()
+        ' Intacct's copy, now newer than the local row, comes back over it.
+        Exec(Cn, "UPDATE tbCustomer SET UpdatedDate='2000-01-01' WHERE GUIDCustomer=@p0", New Guid(Customer.GUIDCustomer))
+        CType(Sync, Intacct).SyncCustomers_Full()
+        Assert.AreEqual("After", Scalar(Cn, "SELECT CompanyName FROM tbCustomer WHERE GUIDCustomer=@p0", New Guid(Customer.GUIDCustomer)))
+    End Sub
+
 End Class

@@ -153,6 +153,9 @@ Namespace ACCTivateApp.ACCTivate.Documents
             Dim CustomerShipToInfosView As DataView = New DataView(CustomerShipToInfos, "", "GUIDLocation", DataViewRowState.CurrentRows)
 
             m_Session = Session
+            m_JITSync = m_Session.Company.GetOptionBool("Intacct", "JITSync")
+            m_UseIntacctCustIDs = m_Session.Company.GetOptionBool("Intacct", "UseIntacctCustIDs")
+            m_CanCreateCustomer = Not (m_UseIntacctCustIDs AndAlso Not m_JITSync)
             m_CustomerRow = CustomerRow
             m_CustomerInfoRow = CustomerInfoRow
             m_CustomerShipToTable = CustomerShipTos

@@ -161,6 +161,9 @@ Namespace ACCTivateApp.ACCTivate.Documents
       Dim drvShipToInfos As New DataView(CustomerShipToInfos, "", "GUIDLocation", DataViewRowState.CurrentRows)
 
       Me.m_Session = Session
+      m_JITSync = m_Session.Company.GetOptionBool("Intacct", "JITSync")
+      m_UseIntacctCustIDs = m_Session.Company.GetOptionBool("Intacct", "UseIntacctCustIDs")
+      m_CanCreateCustomer = Not m_UseIntacctCustIDs OrElse m_JITSync
       Me.m_CustomerRow = CustomerRow
       Me.m_CustomerInfoRow = CustomerInfoRow
       Me.m_CustomerShipToTable = CustomerShipTos
