@@ -188,6 +188,15 @@ Public Class IntacctTests
     End Sub
 
     <Test>
+    Public Sub CustomerSaveThatIntacctRefusesThrows()
+        NewIntacct("admin-secret").CopyCompanyInfo()
+        Session.Company.SetOption("Intacct", "UseIntacctCustIDs", "0")
+        Dim Customer = CType(Interop.NewCustomer(Session), Documents.Customer)
+        Customer.CustId = "CUST1" ' Intacct already has it
+        StringAssert.Contains("already exists", Assert.Throws(Of IntacctException)(Sub() Customer.Update()).Message)
+    End Sub
+
+    <Test>
     Public Sub LoadedCustomerEditIsSentToIntacct()
         Dim Sync = NewIntacct("admin-secret"), Cn = Session.Connections.ConnectionADODotNet
         Sync.CopyCompanyInfo()

@@ -426,7 +426,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
             ' Start the transaction that will encompass everything
             Using trn As Transaction = m_Session.Connections.BeginTransaction
-                ' Commit stays True unless the sync returns an empty customer ID.
+                ' Commit stays True; an empty customer ID from the sync throws instead.
                 Dim Commit As Boolean = True
 
                 ' Run the update statements for the document lines, rows, documents
@@ -441,11 +441,11 @@ Namespace ACCTivateApp.ACCTivate.Documents
                         ' The sync runs after the rows are written and before commit. Its returned
                         ' ID replaces CustId.
                         m_CustomerRow.CustId = Qbi.SyncOneCustomerEntry(If(InDatabase, Intacct.EventLogOperation.Update, Intacct.EventLogOperation.Add), New Guid(GUIDCustomer), "", True)
-                        If m_CustomerRow.CustId = "" Then Commit = False
+                        If m_CustomerRow.CustId = "" Then Throw New IntacctException("Could not sync customer with Intacct: " & Qbi.ErrorMessage)
                     End If
                 End If
 
-                ' When Commit is False, the Using block ends without committing, and the row
+                ' When the sync throws, the Using block ends without committing, and the row
                 ' object keeps the empty CustId the sync returned.
                 If Commit Then
                     trn.Commit()

@@ -421,7 +421,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
           If Not Me.MarkedAsDeleted Then
             m_CustomerRow.CustId = intacct.SyncOneCustomerEntry(If(InDatabase, Intacct.EventLogOperation.eloUpdate, Intacct.EventLogOperation.eloInsert), New Guid(Me.GUIDCustomer), "", True)
             If m_CustomerRow.CustId = "" Then
-              Success = False
+              Throw New IntacctException("Could not sync customer with Intacct: " & intacct.ErrorMessage)
             End If
           End If
         End If
