@@ -426,9 +426,6 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
             ' Start the transaction that will encompass everything
             Using trn As Transaction = m_Session.Connections.BeginTransaction
-                ' Commit stays True; an empty customer ID from the sync throws instead.
-                Dim Commit As Boolean = True
-
                 ' Run the update statements for the document lines, rows, documents
                 m_Session.Connections.ExecuteADODotNetCommands(Statements, False)
 
@@ -447,9 +444,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
 
                 ' When the sync throws, the Using block ends without committing, and the row
                 ' object keeps the empty CustId the sync returned.
-                If Commit Then
-                    trn.Commit()
-                End If
+                trn.Commit()
             End Using
         End Sub
 #End Region

@@ -401,8 +401,8 @@ Namespace ACCTivateApp.ACCTivate.Documents
     ''' <summary>
     ''' All statements are built before the transaction opens, so a creation error at
     ''' GenerateUpdateStatements leaves no transaction behind. Commit is called only when the
-    ''' optional Intacct sync returns a non-empty customer ID. A deleted customer is never sent to
-    ''' Intacct.
+    ''' optional Intacct sync returns a non-empty customer ID; an empty one throws IntacctException
+    ''' and the transaction rolls back. A deleted customer is never sent to Intacct.
     ''' </summary>
     Public Overridable Sub Update(DisableJITSync As Boolean)
 
@@ -410,8 +410,6 @@ Namespace ACCTivateApp.ACCTivate.Documents
       GenerateUpdateStatements(Statements)
 
       Using Transaction As Transaction = m_Session.Connections.BeginTransaction
-        Dim Success = True
-
         Me.Session.Connections.ExecuteADODotNetCommands(Statements, False)
 
         ' Assign the Customer ID
@@ -426,9 +424,7 @@ Namespace ACCTivateApp.ACCTivate.Documents
           End If
         End If
 
-        If Success Then
-          Transaction.Commit()
-        End If
+        Transaction.Commit()
       End Using
 
       Return
